@@ -1,0 +1,8 @@
+Public Class Export_GaikinHattyu
+    Inherits Export_PageBase
+
+    'Function：ページロード
+    Private Sub Page_Load(sender As Object, e As EventArgs) Handles Me.Load
+        Call Page.DataBind()
+    End Sub
+End Class

@@ -1,0 +1,30 @@
+Imports System.Web
+Imports System.Web.UI
+Imports System.Web.UI.WebControls
+Public Class Import
+	Inherits Import_PageBase
+
+	Private Sub Page_Load(sender As Object, e As EventArgs) Handles Me.Load
+		Call Page.DataBind()
+	End Sub
+
+	Protected Overrides Sub startProc()
+		MyBase.startProc()
+		MyBase.setSession2BrowserData(False)
+	End Sub
+
+	''' <summary>
+	''' ファイルが存在するかチェック
+	''' </summary>
+	''' <returns></returns>
+	Protected Overrides Function checkFile() As Boolean
+		'ファイルが存在するかチェックする
+		Dim mydb As New DataCheck_base
+		If Not mydb.CheckFileExist(appName) Then
+			Return False
+		End If
+
+		Return True
+	End Function
+
+End Class

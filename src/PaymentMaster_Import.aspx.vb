@@ -1,0 +1,54 @@
+Imports TKMP
+
+Public Class PaymentMaster_Import
+    Inherits Import_PageBase
+#Region "メイン処理"
+
+    Protected Overrides Function checkFile() As Boolean
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' 初期設定
+    ''' </summary>
+    Public Overrides Sub result_initProc()
+        '-------------------------------------------------------------------
+
+        If isMobile() Then
+            mobileError()
+            Exit Sub
+        End If
+
+        'アクセス制限チェック
+        Dim HaveCompetence As Boolean = False
+        Try
+            Select Case Integer.Parse(Me.get__dc_loginADM(ADM.iCompetence))
+                Case ADMIN_levelINF.ROOT, ADMIN_levelINF.AGENT, ADMIN_levelINF.ADMIN, ADMIN_levelINF.AuthADMIN
+                    HaveCompetence = True
+                Case Else
+            End Select
+        Catch ex As Exception
+
+        End Try
+
+        If Not HaveCompetence Then
+            notCompetenceError()
+        End If
+
+        set_PageDataProc("PaymentMaster_Search.aspx", "PaymentMaster_List.aspx", "決済番号制限マスタ")
+        setTitle("決済番号制限マスタインポート")
+
+    End Sub
+
+    ''' <summary>
+    ''' テーブル名設定
+    ''' </summary>
+    Public Overrides Sub setTableName()
+
+        tableName = tblPaymentMaster.tablename
+
+    End Sub
+
+#End Region
+
+End Class

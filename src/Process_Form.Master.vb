@@ -1,0 +1,4 @@
+Public Class Process_Form
+	Inherits System.Web.UI.MasterPage
+
+End Class

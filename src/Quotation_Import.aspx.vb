@@ -1,0 +1,73 @@
+Public Class Quotation_Import
+    Inherits Import_PageBase
+
+    Protected Overrides Function checkFile() As Boolean
+        checkFile = True
+    End Function
+
+    Public Overrides Sub result_initProc()
+
+        Dim bcError As Boolean = False
+        If isMobile() Then
+            mobileError()
+        Else
+            bcError = False
+            Try
+                Select Case Integer.Parse(dc_loginADM(ADM.iCompetence))
+                    Case 0
+                        bcError = True
+                    Case 1
+                        bcError = True
+                    Case 2, 5
+                        If Not dc_loginOGM(OGM.iQuotationFlg).Equals("1") Then
+                            bcError = True
+                        End If
+                    Case 4
+                        bcError = True
+                End Select
+            Catch ex As Exception
+
+            End Try
+
+            If bcError Then
+                notCompetenceError()
+            End If
+            Call set_PageDataProc("Quotation_Search.aspx", "", "%Quotation_Master_Title%", "")
+            Call setTitle("%Quotation_Import_Title%")
+        End If
+    End Sub
+
+    Public Overrides Sub setTableName()
+        tableName = QuotationTable.tableName
+    End Sub
+
+    Public Overrides Sub completeProc()
+        Dim msg As String = String.Empty
+        MyBase.completeProc()
+        Dim mefc As New clsMakeEditInputForm(Me.Item(OGM.sOrgaID), "", DBConnection)
+        If mefc.makeInputFormMain(DBConnection) = False Then
+            msg = "%Quotation_Msg_Err004%<br>%Quotation_Msg_Err005%<BR>"
+        End If
+
+        Try
+            If Not clsCommon.lf_MakeGenkoMasterJS(Me.Item(OGM.sOrgaID), DBConnection) Then
+                If msg <> String.Empty Then
+                    msg &= "<BR>"
+                End If
+                msg &= "%Quotation_Msg_Err011%"
+            End If
+        Catch ex As Exception
+            clsLog.Debug(ex.Message, ex)
+            If msg <> String.Empty Then
+                msg &= "<BR>"
+            End If
+            msg &= "%Quotation_Msg_Err011%"
+        End Try
+
+        If msg <> String.Empty Then
+            setMSG(msg)
+        End If
+
+    End Sub
+
+End Class

@@ -1,0 +1,3 @@
+Public Class clsExternalExe
+
+End Class

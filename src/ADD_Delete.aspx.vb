@@ -23,7 +23,7 @@ Public Class ADD_Delete
         ' not listed pass.
         Dim bcheck As Boolean = False
         Try
-            Select Case Integer.Parse(get__dc_loginADM(ADM.iCompetence))
+            Select Case Integer.Parse(_dc_loginADM(ADM.iCompetence))
                 Case ADM_KENGEN.Master
                     bcheck = True
                 Case ADM_KENGEN.Syain_Admin, ADM_KENGEN.Oganaizer_Admin
@@ -65,7 +65,7 @@ Public Class ADD_Delete
                 rtn = dbValue.DBDelete(sWhere)
 
                 'Addマスタ用JS作成
-                If (clsSettingXML.get__dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") = True) Then
+                If (clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") = True) Then
                     'SETTINGS外勤、外勤MDRTで別住所を有効に設定している。
                     If rtn Then
                         '削除成功の場合
@@ -117,7 +117,7 @@ Public Class ADD_Delete
         ' organisation "0") with MakeSideADDMente ON rebuilds for every organisation in the posted
         ' list; every other user rebuilds for the login organisation only.
         If rtn Then
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideADDMente).Equals("ON") And get__dc_loginADM(ADM.sOrgaID).Equals("0") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideADDMente).Equals("ON") And _dc_loginADM(ADM.sOrgaID).Equals("0") Then
                 If Not Me("sOrgaID").Trim().Length = 0 Then
                     Dim sOrgaIDList() As String = Me("sOrgaID").Split(",")
                     Dim sOrgaIDSyuiList() As String = Nothing
@@ -167,11 +167,11 @@ Public Class ADD_Delete
                     End If
                 End If
             Else
-                rtn = clsWebCommon.create_js_AddMaster(get__dc_loginADM(ADM.sOrgaID), 0)
+                rtn = clsWebCommon.create_js_AddMaster(_dc_loginADM(ADM.sOrgaID), 0)
                 If rtn = False Then
                     errMSG = "%ADD_Msg_Error002%"
                 End If
-                rtn = clsWebCommon.create_js_AddMaster(get__dc_loginADM(ADM.sOrgaID), 1)
+                rtn = clsWebCommon.create_js_AddMaster(_dc_loginADM(ADM.sOrgaID), 1)
                 If rtn = False Then
                     errMSG = "%ADD_Msg_Error002%"
                 End If
@@ -219,7 +219,7 @@ Public Class ADD_Delete
             End If
         Next
         '削除実行
-        Dim iCompetence As Integer = Integer.Parse(clsSettingXML.get__dcXMLValue(ConfigKeys.MASTER_PAGEMAX))
+        Dim iCompetence As Integer = Integer.Parse(clsSettingXML._dcXMLValue(ConfigKeys.MASTER_PAGEMAX))
         ' The requested count is the longer list's length, e.g. organisations "A,B" and offices
         ' "1,2,3" give 3.
         Dim iSetCnt As Integer = sSetOrgaIDList.Length

@@ -31,7 +31,7 @@ Public Class ADD_Edit
         ' unless iAddMasterFlg is "1".
         Dim bcheck As Boolean = False
         Try
-            Select Case Integer.Parse(get__dc_loginADM(ADM.iCompetence))
+            Select Case Integer.Parse(_dc_loginADM(ADM.iCompetence))
                 Case ADM_KENGEN.Master
                     bcheck = True
                 Case ADM_KENGEN.Syain_Admin, ADM_KENGEN.Oganaizer_Admin
@@ -64,7 +64,7 @@ Public Class ADD_Edit
         ' The organisation ID input exists only when a company-wide user inserts a row, so focus
         ' goes there; every other case starts on the office name.
         If isMode_I Then
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideADDMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideADDMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
                 setReplace_Value("%OBJECT_SETFOCUS_ONLOAD%", tblAddMaster.sOrgaID)
             Else
                 setReplace_Value("%OBJECT_SETFOCUS_ONLOAD%", tblAddMaster.sOfficeName)
@@ -92,7 +92,7 @@ Public Class ADD_Edit
                 '新規時（初期値を設定する）
                 dictionary.Add(tblAddMaster.sOrgaID, Me(OGM.sOrgaID))
                 'ADDOn且つ全社ADDユーザならセレクト表示にする
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideADDMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideADDMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
                     ' Free-text organisation ID, at most 16 characters.
                     ORGAID = "<input type=""text"" class=""ime_off form-control"" MAXLENGTH=""16"" SIZE=""12"" NAME=""sOrgaID"" VALUE="""">" & vbCrLf
                 Else
@@ -104,7 +104,7 @@ Public Class ADD_Edit
                 dictionary.Add(tblAddMaster.lType, "1") '利用タイプ
                 ' The checks run 3, 2, 1, so the lowest enabled type wins, e.g. types 2 and 3
                 ' enabled gives "2". With no type enabled the default "1" stays.
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.AddMasterSelectUseType).Equals("ON") = True Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.AddMasterSelectUseType).Equals("ON") = True Then
                     If (Me(OGM.iUseAddType3) = "1") Then
                         dictionary.Item(tblAddMaster.lType) = "3"
                     End If
@@ -133,7 +133,7 @@ Public Class ADD_Edit
                 ' DBの主キーからデータ取得
                 ' 主キー意外の値でも取得できる毎に注意(Trimとか大文字に変換の場合)
 
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideADDMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideADDMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
                     ' A company-wide user looks up by every table key in the request. Other users
                     ' always take the organisation part from Me(OGM.sOrgaID), so only the office
                     ' ID comes from the posted row.
@@ -148,7 +148,7 @@ Public Class ADD_Edit
                 cTable.DBSelect(cTable.createWhere(cTable2), "", "", Nothing, 0, True)
                 dictionary = cTable.getRow2dc()
                 'ADDOn且つ全社ADDユーザならセレクト表示にする
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideADDMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideADDMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
                     ' Shows the organisation ID as text plus a hidden copy, so it posts back
                     ' unchanged and cannot be edited on update.
                     ORGAID = System.Web.HttpUtility.HtmlEncode(dictionary.Item("sOrgaID").ToString()) + "<INPUT TYPE=""hidden"" NAME=""sOrgaID"" VALUE=""" + System.Web.HttpUtility.HtmlEncode(dictionary.Item("sOrgaID").ToString()) + """>" & vbCrLf
@@ -197,7 +197,7 @@ Public Class ADD_Edit
         HIDEORGAID_E = ""
         ORGAID_CHECK = ""
         sCheckOrgaIDStr = ""
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideADDMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideADDMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
             ORGAID_S = ""
             ORGAID_E = ""
             HIDEORGAID_S = "<!--"
@@ -253,7 +253,7 @@ Public Class ADD_Edit
         Dim AddType1_E = ""
         Dim AddType2_E = ""
         Dim AddType3_E = ""
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.AddMasterSelectUseType).Equals("ON") = True Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.AddMasterSelectUseType).Equals("ON") = True Then
             If (Me(OGM.iUseAddType1) = "0") Then
                 AddType1_S = "<!--"
                 AddType1_E = "-->"

@@ -21,7 +21,7 @@ Public Class ADD_Export
         ' Refuses Master and admin roles always, and staff roles unless iAddMasterFlg is "1".
         Dim bcheck As Boolean = False
         Try
-            Select Case Integer.Parse(get__dc_loginADM(ADM.iCompetence))
+            Select Case Integer.Parse(_dc_loginADM(ADM.iCompetence))
                 Case ADM_KENGEN.Master
                     bcheck = True
                 Case ADM_KENGEN.Syain_Admin, ADM_KENGEN.Oganaizer_Admin

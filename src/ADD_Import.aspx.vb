@@ -22,7 +22,7 @@ Public Class ADD_Import
         End If
         Dim bcheck As Boolean = False
         Try
-            Select Case Integer.Parse(get__dc_loginADM(ADM.iCompetence))
+            Select Case Integer.Parse(_dc_loginADM(ADM.iCompetence))
                 Case ADM_KENGEN.Master
                     bcheck = True
                 Case ADM_KENGEN.Syain_Admin, ADM_KENGEN.Oganaizer_Admin
@@ -56,17 +56,17 @@ Public Class ADD_Import
         MyBase.mainProc()
         'Addマスタ用JS作成
         'ADDON且つ全社ADDユーザならCreateJSを行わない
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideADDMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideADDMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
         Else
             'ADD設定
-            If clsWebCommon.create_js_AddMaster(get__dc_loginADM(ADM.sOrgaID), 0) Then
+            If clsWebCommon.create_js_AddMaster(_dc_loginADM(ADM.sOrgaID), 0) Then
 
             Else
                 ' Response.Redirect ends the response, so a failure on variant 0 stops before
                 ' variant 1 is built.
                 Response.Redirect(clsWebCommon.SendErrPage("%ADD_Msg_Error002%", "ADD_Search.aspx", Nothing, Nothing, "", ""))
             End If
-            If clsWebCommon.create_js_AddMaster(get__dc_loginADM(ADM.sOrgaID), 1) Then
+            If clsWebCommon.create_js_AddMaster(_dc_loginADM(ADM.sOrgaID), 1) Then
 
             Else
                 Response.Redirect(clsWebCommon.SendErrPage("%ADD_Msg_Error002%", "ADD_Search.aspx", Nothing, Nothing, "", ""))

@@ -20,7 +20,7 @@ Public Class ADD_List
                 ' A True flag means the login role may not open this page and leads to
                 ' notCompetenceError below. For 一般管理者 and リセラー the result depends on whether the
                 ' organisation's iAddMasterFlg is "1".
-                Select Case Integer.Parse(get__dc_loginADM(ADM.iCompetence))
+                Select Case Integer.Parse(_dc_loginADM(ADM.iCompetence))
                     Case clsCommon.Competence.システム管理者
                         competencecheck = True
                         Exit Select
@@ -51,11 +51,11 @@ Public Class ADD_List
             Dim listRow As New List(Of String)
             Dim Listheader As New List(Of List(Of String))
 
-            clsLog.Debug(ConfigKeys.MakeSideADDMente & clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideADDMente), Nothing)
+            clsLog.Debug(ConfigKeys.MakeSideADDMente & clsSettingXML._dcXMLValue(ConfigKeys.MakeSideADDMente), Nothing)
             ' The organisation column is shown only when MakeSideADDMente is exactly "ON" and the
             ' login belongs to organisation "0". valueConvertTableData applies the same setting
             ' when it fills the cells.
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideADDMente).Equals("ON") And get__dc_loginADM(ADM.sOrgaID).Equals("0") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideADDMente).Equals("ON") And _dc_loginADM(ADM.sOrgaID).Equals("0") Then
                 listRow.Clear()
                 listRow.AddRange({tblAddMaster.sOrgaID, "%OGM_str_OrgaID%", clsCommon.ListFlg.view, clsCommon.htmlPosition.left})
                 ' A copy is added because listRow is cleared and refilled for each column. Adding
@@ -160,7 +160,7 @@ Public Class ADD_List
                 End If
             ' When MakeSideADDMente is not "ON", the organisation cell stays empty.
             Case tblAddMaster.sOrgaID
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideADDMente).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideADDMente).Equals("ON") Then
                     ans_flg = True
                 End If
             Case Else

@@ -16,7 +16,7 @@ Public Class ADD_Register
 
                 ' A True flag leads to notCompetenceError. The role rule is the same as on
                 ' ADD_List.
-                Select Case Integer.Parse(get__dc_loginADM(ADM.iCompetence))
+                Select Case Integer.Parse(_dc_loginADM(ADM.iCompetence))
                     Case clsCommon.Competence.システム管理者
                         competencecheck = True
                         Exit Select
@@ -106,7 +106,7 @@ Public Class ADD_Register
             Case Else
 
         End Select
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
             If result Then
                 If Not Me(OGM.iGaikinFlg) = "0" Then
                     clsLog.Debug("--------START 外勤、外勤MDRTで同じ住所マスタを登録する--------", Nothing)
@@ -172,10 +172,10 @@ Public Class ADD_Register
             dbValue.DBCommit()
             Dim db__ADDlis As Dictionary(Of String, String) = dbValue.getRow2dc(Nothing)
 
-            Dim dispOrgaID As String = get__dc_loginADM(ADM.sOrgaID)
+            Dim dispOrgaID As String = _dc_loginADM(ADM.sOrgaID)
             ' With MakeSideADDMente "ON", a login from organisation "0" regenerates the scripts of
             ' the saved row's organisation instead of its own.
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideADDMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideADDMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
                 dispOrgaID = db__ADDlis(tblAddMaster.sOrgaID)
             End If
             If clsWebCommon.create_js_AddMaster(dispOrgaID, clsCommon.PrintSide.PrintOne) Then
@@ -189,7 +189,7 @@ Public Class ADD_Register
 
             ' Scripts for the linked organisation use the same ID derivation and existence check
             ' as the save above.
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
                 If Not Me(OGM.iGaikinFlg) = "0" Then
                     clsLog.Debug("--------START 外勤、外勤MDRTで同じJSを作成する--------", Nothing)
 

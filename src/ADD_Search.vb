@@ -16,7 +16,7 @@ Public Class ADD_Search
         ' A parse failure is swallowed by the empty Catch. isCompetenceErr then stays False and
         ' the screen is built.
         Try
-            Select Case Integer.Parse(get__dc_loginADM(ADM.iCompetence))
+            Select Case Integer.Parse(_dc_loginADM(ADM.iCompetence))
                 Case 0
                     isCompetenceErr = True
                 Case 1, 4
@@ -129,7 +129,7 @@ Public Class ADD_Search
         Dim ORGAID_S As String = "<!--"
         Dim ORGAID_E As String = "-->"
         '営業所側のログイン以外で、法人コードを入力できるようにするiniファイルのON OFF
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideADDMente).Equals("ON") _
+        If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideADDMente).Equals("ON") _
                     And dc_loginADM.Item(ADM.sOrgaID).Equals("0") Then
             '法人コードの入力を生成する
             ORGAID_S = ""
@@ -155,16 +155,16 @@ Public Class ADD_Search
 
         ' With the setting OFF, all three types stay visible. With it ON, each type is hidden when
         ' its OGM flag is "0".
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.AddMasterSelectUseType).Equals("ON") Then
-            If (Me.Item(OGM.iUseAddType1).Equals("0")) Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.AddMasterSelectUseType).Equals("ON") Then
+            If (Me(OGM.iUseAddType1).Equals("0")) Then
                 AddType1_S = "<!--"
                 AddType1_E = "-->"
             End If
-            If (Me.Item(OGM.iUseAddType2).Equals("0")) Then
+            If (Me(OGM.iUseAddType2).Equals("0")) Then
                 AddType2_S = "<!--"
                 AddType2_E = "-->"
             End If
-            If (Me.Item(OGM.iUseAddType3).Equals("0")) Then
+            If (Me(OGM.iUseAddType3).Equals("0")) Then
                 AddType3_S = "<!--"
                 AddType3_E = "-->"
             End If
@@ -184,7 +184,7 @@ Public Class ADD_Search
 
         'MakeSideADDMenteがONの場合、法人コードの入力欄を作る
         '営業所側のログイン以外で、法人コードを入力できるようにするiniファイルのON OFF
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideADDMente).Equals("ON") _
+        If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideADDMente).Equals("ON") _
                     And dc_loginADM.Item(ADM.sOrgaID).Equals("0") Then
             '法人コードの入力を生成する
             focusOnloadValue = "SearchOrgaID"

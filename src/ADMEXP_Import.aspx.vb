@@ -49,7 +49,7 @@ Public Class ADMExp_Import
                         isEnd = "True"
                         completeProc()      '完了処理
                         setReplace_Value("%HelpMessage%", "%Import_PageBase_Msg_Info004%")
-                        Dim dratatiaMode As String = clsSettingXML.get__dcXMLValue(ConfigKeys.OGMGaikinAdd)
+                        Dim dratatiaMode As String = clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd)
                         If dratatiaMode.Equals("ON") Then
                             bDratatiaAgencyRebild = True
                         End If
@@ -240,9 +240,9 @@ Public Class ADMExp_Import
         Dim con_SepKey As String = "\s*,\s*(?=(?:[^""]*""[^""]*"")*[^""]*$)"
         ADMEXPtoADM = False
         Dim sOrgaID As String = "solnero"
-        clsLog.Debug("clsSettingXML._dcXMLValue(ConfigKeys.Solnero_ImportDefOrgaID)=" & clsSettingXML.get__dcXMLValue(ConfigKeys.Solnero_ImportDefOrgaID), Nothing)
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.Solnero_ImportDefOrgaID).ToString.Length > 0 Then
-            sOrgaID = clsSettingXML.get__dcXMLValue(ConfigKeys.Solnero_ImportDefOrgaID).ToString()
+        clsLog.Debug("clsSettingXML._dcXMLValue(ConfigKeys.Solnero_ImportDefOrgaID)=" & clsSettingXML._dcXMLValue(ConfigKeys.Solnero_ImportDefOrgaID), Nothing)
+        If clsSettingXML._dcXMLValue(ConfigKeys.Solnero_ImportDefOrgaID).ToString.Length > 0 Then
+            sOrgaID = clsSettingXML._dcXMLValue(ConfigKeys.Solnero_ImportDefOrgaID).ToString()
         End If
         clsLog.Debug("sOrgaID=" & sOrgaID, Nothing)
         Dim sADMEXP As String
@@ -263,8 +263,8 @@ Public Class ADMExp_Import
         Dim aADMEXP() As String = Split(sADMEXP, vbCrLf)
         Dim i As Long = 0
         Dim j As Long = 1
-        clsLog.Debug("clsSettingXML._dcXMLValue(ConfigKeys.Solnero_ImportHeaderWith)=" & clsSettingXML.get__dcXMLValue(ConfigKeys.Solnero_ImportHeaderWith), Nothing)
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.Solnero_ImportHeaderWith).ToString() <> "1" Then
+        clsLog.Debug("clsSettingXML._dcXMLValue(ConfigKeys.Solnero_ImportHeaderWith)=" & clsSettingXML._dcXMLValue(ConfigKeys.Solnero_ImportHeaderWith), Nothing)
+        If clsSettingXML._dcXMLValue(ConfigKeys.Solnero_ImportHeaderWith).ToString() <> "1" Then
             j = 0
         End If
         For i = j To aADMEXP.Count - 1
@@ -272,14 +272,14 @@ Public Class ADMExp_Import
                 Exit For
             End If
 
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.ImportRegSplitFmt).Length > 0 Then
-                con_SepKey = clsSettingXML.get__dcXMLValue(ConfigKeys.ImportRegSplitFmt)
+            If clsSettingXML._dcXMLValue(ConfigKeys.ImportRegSplitFmt).Length > 0 Then
+                con_SepKey = clsSettingXML._dcXMLValue(ConfigKeys.ImportRegSplitFmt)
             End If
             Dim aFld() As String = Regex.Split(aADMEXP(i), con_SepKey)
             sWriteString = sOrgaID
             sWriteString += "," & aFld(0)                                              '社員番号  sSyainNo
-            sWriteString += "," & clsSettingXML.get__dcXMLValue(ConfigKeys.Solnero_ImportDefPassword)      'パスワード sPassword
-            sWriteString += "," & clsSettingXML.get__dcXMLValue(ConfigKeys.Solnero_ImportDefCompetence)    '権限       iCompetence
+            sWriteString += "," & clsSettingXML._dcXMLValue(ConfigKeys.Solnero_ImportDefPassword)      'パスワード sPassword
+            sWriteString += "," & clsSettingXML._dcXMLValue(ConfigKeys.Solnero_ImportDefCompetence)    '権限       iCompetence
             Dim sysyaNo As String = ""
             If aFld(8).Equals("") Then
                 sysyaNo = "-"
@@ -307,8 +307,8 @@ Public Class ADMExp_Import
 
             ' 国内
             sWriteString += "," & aFld(0)                                              ' sFirstName
-            sWriteString += "," & clsSettingXML.get__dcXMLValue(ConfigKeys.Solnero_ImportDefRecvAplyMail)  ' iRecvAplyMail
-            sWriteString += "," & clsSettingXML.get__dcXMLValue(ConfigKeys.Solnero_ImportDefApproval)      'lApproval
+            sWriteString += "," & clsSettingXML._dcXMLValue(ConfigKeys.Solnero_ImportDefRecvAplyMail)  ' iRecvAplyMail
+            sWriteString += "," & clsSettingXML._dcXMLValue(ConfigKeys.Solnero_ImportDefApproval)      'lApproval
             sWriteString += "," & aFld(2)                                             ' sLastName
             sWriteString += "," & aFld(3)                                             ' sJigyosho
             sWriteString += "," & aFld(4)                                             ' sBiko

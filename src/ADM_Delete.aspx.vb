@@ -55,7 +55,7 @@ Public Class ADM_Delete
                     End If
                     Exit Select
                 Case clsCommon.Competence.一般使用者
-                    If clsSettingXML.get__dcXMLValue(ConfigKeys.ADM_DairiShinseiSyainMaster).Equals("ON") Then
+                    If clsSettingXML._dcXMLValue(ConfigKeys.ADM_DairiShinseiSyainMaster).Equals("ON") Then
                         If Me(OGM.ShoninCheck_ADM).Equals("1") Or Me(OGM.ShoninCheck_ADM).Equals("2") Then
                         Else
                             competencecheck = True
@@ -93,7 +93,7 @@ Public Class ADM_Delete
                 ' fails. Both must succeed before anything is committed.
                 result = dbValue.DBDelete(sWhere) And dc_MSD.DBDelete(sWhere)
 
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
                     If result Then
                         If Not Me(OGM.iGaikinFlg) = "0" Then
                             clsLog.Debug("--------START 外勤、外勤MDRTで同じ社員を削除する--------", Nothing)
@@ -184,7 +184,7 @@ Public Class ADM_Delete
         Next
 
         '削除可能数
-        Dim max As Integer = Integer.Parse(clsSettingXML.get__dcXMLValue(ConfigKeys.MASTER_PAGEMAX))
+        Dim max As Integer = Integer.Parse(clsSettingXML._dcXMLValue(ConfigKeys.MASTER_PAGEMAX))
         ' The count to check is the length of the longer list. For example, two organisation IDs
         ' and three employee numbers give 3.
         Dim chkcount As Integer = setOrgaID.Length

@@ -119,16 +119,16 @@ Public Class ADM_Edit
             Case 0
                 notCompetenceFlg = True
             Case 1
-                If Me.Item(OGM.ShoninCheck_ADM).Equals("1") Or Me.Item(OGM.ShoninCheck_ADM).Equals("2") Then
+                If Me(OGM.ShoninCheck_ADM).Equals("1") Or Me(OGM.ShoninCheck_ADM).Equals("2") Then
                     ' 2018.03.19 一般承認者を編集可能と見做す
                 Else
                     notCompetenceFlg = True
                 End If
             Case 2, 5
-                If Not (Me.Item(OGM.iSyainFlg).Equals("1")) Then notCompetenceFlg = True
+                If Not (Me(OGM.iSyainFlg).Equals("1")) Then notCompetenceFlg = True
             Case 4
                 If clsSettingXML._dcXMLValue(ConfigKeys.ADM_DairiShinseiSyainMaster).Equals("ON") Then
-                    If Me.Item(OGM.ShoninCheck_ADM).Equals("1") Or Me.Item(OGM.ShoninCheck_ADM).Equals("2") Then
+                    If Me(OGM.ShoninCheck_ADM).Equals("1") Or Me(OGM.ShoninCheck_ADM).Equals("2") Then
                         ' 2018.03.19 代理店承認者を編集可能と見做す
                     Else
                         notCompetenceFlg = True
@@ -330,7 +330,7 @@ Public Class ADM_Edit
                     dcEditADM = EditADM.getRow2dc()
 
                     ' 2017.09.25 リンクアドレスTOP追加
-                    If (clsSettingXML._dcXMLValue(ConfigKeys.ADMNewAddLink).Equals("ON") AndAlso Me.Item(OGM.lADMNewADDLink).Equals("1")) Or (clsSettingXML._dcXMLValue(ConfigKeys.ApplyKanriID).Equals("ON") AndAlso Me.Item(OGM.lApplyKanriID).Equals("1")) Then
+                    If (clsSettingXML._dcXMLValue(ConfigKeys.ADMNewAddLink).Equals("ON") AndAlso Me(OGM.lADMNewADDLink).Equals("1")) Or (clsSettingXML._dcXMLValue(ConfigKeys.ApplyKanriID).Equals("ON") AndAlso Me(OGM.lApplyKanriID).Equals("1")) Then
 
                         If dcEditADM.ContainsKey(ADM.sOfficeCode) Then
                             OFFICECODEVALUE = dcEditADM(ADM.sOfficeCode)
@@ -621,8 +621,8 @@ Public Class ADM_Edit
         If bKanriIDHidden = True Then
             ' These hidden values come from the logged-in account, not from the record being
             ' edited.
-            KANRIID &= clsCommon.gTab(9) & "<input type=""hidden"" NAME=""sHiKanriID"" VALUE=""" & Web.HttpUtility.HtmlEncode(get__dc_loginADM(ADM.sHiKanriID)) & """>" & vbCrLf
-            KANRIID &= clsCommon.gTab(9) & "<input type=""hidden"" NAME=""sKanriID"" VALUE=""" & Web.HttpUtility.HtmlEncode(get__dc_loginADM(ADM.sKanriID)) & """>" & vbCrLf
+            KANRIID &= clsCommon.gTab(9) & "<input type=""hidden"" NAME=""sHiKanriID"" VALUE=""" & Web.HttpUtility.HtmlEncode(_dc_loginADM(ADM.sHiKanriID)) & """>" & vbCrLf
+            KANRIID &= clsCommon.gTab(9) & "<input type=""hidden"" NAME=""sKanriID"" VALUE=""" & Web.HttpUtility.HtmlEncode(_dc_loginADM(ADM.sKanriID)) & """>" & vbCrLf
 
         Else
 
@@ -801,7 +801,7 @@ Public Class ADM_Edit
         ' current one is disabled, so users cannot change their own competence. SYAINNOVALUE is
         ' only filled when the record is loaded from the database (HTML-encoded); after a postback
         ' it stays empty.
-        If get__dc_loginADM(ADM.sSyainNo).Equals(SYAINNOVALUE) Then
+        If _dc_loginADM(ADM.sSyainNo).Equals(SYAINNOVALUE) Then
             For Each i In lCompetences
                 buf &= clsCommon.gTab(12) & "<OPTION VALUE=""" & i.ToString() & """ " &
                     IIf(COMPETENCEVALUE.Equals(i.ToString()) = True, "SELECTED", "disabled = """"") &
@@ -1141,7 +1141,7 @@ Public Class ADM_Edit
     ''' </summary>
     Private Sub ApplyFlow_set(ByRef dcEditADM As Dictionary(Of String, String))
         Dim strADM_ApplyFlow As String = ""
-        If clsCommon.EnableApplyFlow(Me.Item(OGM.iDirectOrder), Me.Item(OGM.lMultiApproval)) = True Then
+        If clsCommon.EnableApplyFlow(Me(OGM.iDirectOrder), Me(OGM.lMultiApproval)) = True Then
             '一般社員制御コメント解除
 
             Dim iChecked As String() = {"checked", ""}
@@ -1231,7 +1231,7 @@ Public Class ADM_Edit
 
         ' Must match the condition in Value_Set that loads OFFICECODEVALUE. That value is only
         ' filled when a stored record is loaded.
-        If (clsSettingXML._dcXMLValue(ConfigKeys.ADMNewAddLink).Equals("ON") AndAlso Me.Item(OGM.lADMNewADDLink).Equals("1")) Or (clsSettingXML._dcXMLValue(ConfigKeys.ApplyKanriID).Equals("ON") AndAlso Me.Item(OGM.lApplyKanriID).Equals("1")) Then
+        If (clsSettingXML._dcXMLValue(ConfigKeys.ADMNewAddLink).Equals("ON") AndAlso Me(OGM.lADMNewADDLink).Equals("1")) Or (clsSettingXML._dcXMLValue(ConfigKeys.ApplyKanriID).Equals("ON") AndAlso Me(OGM.lApplyKanriID).Equals("1")) Then
             buf_OfficeCode &= clsCommon.gTab(4) & "<div class=""form-group"">" & vbCrLf
             buf_OfficeCode &= clsCommon.gTab(4) & "<label class=""col-md-3 control-label"">オフィスコード</label>" & vbCrLf             'オフィスコード
             buf_OfficeCode &= clsCommon.gTab(4) & "<div class=""col-md-9"">" & vbCrLf

@@ -17,7 +17,7 @@ Public Class ADMExport
 
         ' ReDim Preserve with the old length as the upper bound grows the array by one. For
         ' example, three items become four, with sKyotenName at index 3.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MYPlusKyotenMaster).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MYPlusKyotenMaster).Equals("ON") Then
             Dim nums As Integer = NoExport.Length
             ReDim Preserve NoExport(nums)
             NoExport(nums) = ADM.sKyotenName
@@ -52,7 +52,7 @@ Public Class ADMExport
                         End If
                         Exit Select
                     Case clsCommon.Competence.一般使用者
-                        If clsSettingXML.get__dcXMLValue(ConfigKeys.ADM_DairiShinseiSyainMaster).Equals("ON") Then
+                        If clsSettingXML._dcXMLValue(ConfigKeys.ADM_DairiShinseiSyainMaster).Equals("ON") Then
                             If Me(OGM.ShoninCheck_ADM).Equals("2") Then
                             Else
                                 competencecheck = True
@@ -78,7 +78,7 @@ Public Class ADMExport
             If Not Me(OGM.lMultiApproval).Equals("1") Then
                 ExclusionList.Add(ADM.lApproval)
             End If
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.NOHIKANRIIDMODE).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.NOHIKANRIIDMODE).Equals("ON") Then
                 ExclusionList.Add(ADM.sHiKanriID)
             End If
             ExclusionList.Add(ADM.notLogin) '非表示順番　N+1　
@@ -87,10 +87,10 @@ Public Class ADMExport
 
             ' "ON" excludes the column for every organisation. Any other setting value is passed,
             ' with the login organisation ID, to gf_FlagCheck, and a True result excludes it.
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.HiddenApplyMailRecv).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.HiddenApplyMailRecv).Equals("ON") Then
                 ExclusionList.Add(ADM.iRecvAplyMail)
             Else
-                If clsWebCommon.gf_FlagCheck(clsSettingXML.get__dcXMLValue(ConfigKeys.HiddenApplyMailRecv), dc_loginOGM(OGM.sOrgaID)) Then
+                If clsWebCommon.gf_FlagCheck(clsSettingXML._dcXMLValue(ConfigKeys.HiddenApplyMailRecv), dc_loginOGM(OGM.sOrgaID)) Then
                     ExclusionList.Add(ADM.iRecvAplyMail)
                 End If
             End If
@@ -98,12 +98,12 @@ Public Class ADMExport
             ' sOfficeCode is exported only when ApplyKanriID or ADMNewAddLink is "ON" and the
             ' organisation's matching flag is "1".
             Dim ApplyKanriID As Boolean = True
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.ApplyKanriID).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.ApplyKanriID).Equals("ON") Then
                 If Me(OGM.lApplyKanriID).Equals("1") Then
                     ApplyKanriID = False
                 End If
             End If
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.ADMNewAddLink).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.ADMNewAddLink).Equals("ON") Then
                 If Me(OGM.lADMNewADDLink).Equals("1") Then
                     ApplyKanriID = False
                 End If

@@ -64,18 +64,18 @@ Public Class ADM_List
             Case 1
                 ' Viewing needs ShoninCheck_ADM "1" or "2", while import and the import/export
                 ' buttons need "2".
-                If Not (Me.Item(OGM.ShoninCheck_ADM).Equals("1") Or Me.Item(OGM.ShoninCheck_ADM).Equals("2")) Then
+                If Not (Me(OGM.ShoninCheck_ADM).Equals("1") Or Me(OGM.ShoninCheck_ADM).Equals("2")) Then
                     bError = True
                 End If
                 '一般・一般＋
             Case 2, 5
-                If Not Me.Item(OGM.iSyainFlg).Equals("1") Then
+                If Not Me(OGM.iSyainFlg).Equals("1") Then
                     bError = True
                 End If
             Case 4 '代理申請者
                 '会社指定モード：ON 一般権限者の会社の会社マスタフラグ＝参照/非参照フラグ(未使用) か 一般権限者の会社の会社マスタフラグ＝代理申請フラグ(未使用) が 代理申請であれば 2: 閲覧モード　設定する
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.ADM_DairiShinseiSyainMaster).Equals("ON") Then
-                    If Not (Me.Item(OGM.ShoninCheck_ADM).Equals("1") Or Me.Item(OGM.ShoninCheck_ADM).Equals("2")) Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.ADM_DairiShinseiSyainMaster).Equals("ON") Then
+                    If Not (Me(OGM.ShoninCheck_ADM).Equals("1") Or Me(OGM.ShoninCheck_ADM).Equals("2")) Then
                         bError = True
                     End If
                 Else
@@ -96,7 +96,7 @@ Public Class ADM_List
             '基本はまず一覧に表示する項目をセットする
             ' DBの名前　CodeBehindで受け取る変数 ListHTML取得のキーにする　表示する項目の名称　データの表示方法
             '管理権限が管理者の場合は会社を表示する
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideADMMente).Equals("ON") And get__dc_loginADM(ADM.sOrgaID).Equals("0") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideADMMente).Equals("ON") And _dc_loginADM(ADM.sOrgaID).Equals("0") Then
                 colDef.Clear()
                 colDef.AddRange(New String() {ADM.sOrgaID, "%OGM_str_OrgaID%", clsCommon.ListFlg.view, clsCommon.htmlPosition.left})
                 ' A copy is added because colDef is reused and cleared for the next column. Adding
@@ -118,12 +118,12 @@ Public Class ADM_List
 
             ' When the setting is exactly ON, the column is hidden for every company. Any other
             ' value is passed to gf_FlagCheck with the login company's ID, and a match hides it.
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.HiddenApplyMailRecv).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.HiddenApplyMailRecv).Equals("ON") Then
                 '共通設定の非表示OGMがONならこのままで有効
                 HiddenApplyMailRecv = False
             Else
                 '会社毎の非表示フラグがたっていれば有効
-                HiddenApplyMailRecv = Not clsWebCommon.gf_FlagCheck(clsSettingXML.get__dcXMLValue(ConfigKeys.HiddenApplyMailRecv), dc_loginOGM(OGM.sOrgaID))
+                HiddenApplyMailRecv = Not clsWebCommon.gf_FlagCheck(clsSettingXML._dcXMLValue(ConfigKeys.HiddenApplyMailRecv), dc_loginOGM(OGM.sOrgaID))
             End If
             If HiddenApplyMailRecv Then
                 colDef.Clear()
@@ -134,7 +134,7 @@ Public Class ADM_List
             colDef.AddRange(New String() {ADM.sBusho, "%ADM_str_Busho%", clsCommon.ListFlg.spHidden, clsCommon.htmlPosition.left})
             listColDef.Add(New List(Of String)(colDef))
             'My⁺拠点利用 20151028
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.MYPlusKyotenMaster).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.MYPlusKyotenMaster).Equals("ON") Then
                 colDef.Clear()
                 colDef.AddRange(New String() {ADM.sKyotenCode, "%ADM_str_KyotenCode%", clsCommon.ListFlg.spHidden, clsCommon.htmlPosition.left})
                 listColDef.Add(New List(Of String)(colDef))
@@ -150,7 +150,7 @@ Public Class ADM_List
                 Select Case iCompetence_Admin
                 Case 0 'システム管理者
                 Case 1, 2, 3, 4, 5 '会社管理者、一般、一般＋、代理申請者
-                    If Not clsSettingXML.get__dcXMLValue(ConfigKeys.NOHIKANRIIDMODE).Equals("ON") Then
+                    If Not clsSettingXML._dcXMLValue(ConfigKeys.NOHIKANRIIDMODE).Equals("ON") Then
                         ' The managed-ID column is left out in NOHIKANRIIDMODE, matching the empty
                         ' cell returned for it in valueConvertTableData.
                         colDef.AddRange({ADM.sHiKanriID, "%ADM_str_ManagedID%", clsCommon.ListFlg.spHidden, clsCommon.htmlPosition.left})
@@ -169,14 +169,14 @@ Public Class ADM_List
             ' colDef is empty on every path that reaches here, so no Clear is needed.
             colDef.AddRange({ADM.sEMail, "%ADM_str_EMail%", clsCommon.ListFlg.view, clsCommon.htmlPosition.left})
             listColDef.Add(New List(Of String)(colDef))
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.WindowsID).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.WindowsID).Equals("ON") Then
                 colDef.Clear()
                 colDef.AddRange(New String() {ADM.sWindowsID, "%ADM_str_WindowsID%", clsCommon.ListFlg.hidden_noAction, clsCommon.htmlPosition.left})
                 listColDef.Add(New List(Of String)(colDef))
             End If
 
             'ログイン制限機能の追加
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.NotLoginRestriction).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.NotLoginRestriction).Equals("ON") Then
                 ' Only roles 2 and 3 get the login restriction and last login columns.
                 Dim iCompetence_Admin As Integer = Integer.Parse(dc_loginADM(ADM.iCompetence).ToString)
                 Select Case iCompetence_Admin
@@ -202,7 +202,7 @@ Public Class ADM_List
                 ' company import flag "1", and always for role 3. Role 0, role 4 and any exception
                 ' leave them hidden.
                 Case 1  '会社管理者のみ 代理申請フラグ
-                    bIniBtn = Me.Item(OGM.ShoninCheck_ADM).Equals("2")
+                    bIniBtn = Me(OGM.ShoninCheck_ADM).Equals("2")
                 Case 2, 5
                     bIniBtn = dc_loginOGM(OGM.iSyainImportFlg).Equals("1")        '一般・一般＋のみ
                 Case 3
@@ -229,20 +229,20 @@ Public Class ADM_List
             End If
 
             '代行 @ADM.sContact省略
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.ADM_Contact).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.ADM_Contact).Equals("ON") Then
                 colDef.Clear()
                 colDef.AddRange(New String() {ADM.sContact, "%ADM_str_Contact%", clsCommon.ListFlg.spHidden, clsCommon.htmlPosition.left})
                 listColDef.Add(New List(Of String)(colDef))
             End If
             'QRコード
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.ADM_QRCode).Equals("1") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.ADM_QRCode).Equals("1") Then
                 colDef.Clear()
                 colDef.AddRange(New String() {ADM.sQRCode, "%ADM_str_QRCode%", clsCommon.ListFlg.spHidden, clsCommon.htmlPosition.left})
                 listColDef.Add(New List(Of String)(colDef))
             End If
 
             '20191030ADD_負担者承認フロー設定　START
-            If clsCommon.EnableApplyFlow(Me.Item(OGM.iDirectOrder), Me.Item(OGM.lMultiApproval)) Then
+            If clsCommon.EnableApplyFlow(Me(OGM.iDirectOrder), Me(OGM.lMultiApproval)) Then
                 colDef.Clear()
                 colDef.AddRange(New String() {ADM.iApplyFlow, "承認フロー", clsCommon.ListFlg.spHidden, clsCommon.htmlPosition.left})
                 listColDef.Add(New List(Of String)(colDef))
@@ -264,7 +264,7 @@ Public Class ADM_List
         '２０１８/０６/１８追加☆
         '非管理者部分と管理者部分の物を切り分ける
         '非管理者部か管理者部か探す
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.NOHIKANRIIDMODE) = "ON" Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.NOHIKANRIIDMODE) = "ON" Then
             ' In this mode the template parts between %CMOS% and %CMOE% become an HTML comment.
             CMOS = "<!-- "
             CMOE = " -->"
@@ -302,7 +302,7 @@ Public Class ADM_List
                 Exit Function
                 '非管理者ID
             Case ADM.sHiKanriID
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.NOHIKANRIIDMODE) = "ON" Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.NOHIKANRIIDMODE) = "ON" Then
                     Exit Function
                 Else
                     bRedefhinCode = True
@@ -338,7 +338,7 @@ Public Class ADM_List
                 '会社マスタ管理がONなら会社ID列
             Case ADM.sOrgaID
                 ' With MakeSideADMMente not ON, the company ID cell is empty.
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideADMMente).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideADMMente).Equals("ON") Then
                     bRedefhinCode = True
                 End If
                 '承認フロー

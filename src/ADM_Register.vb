@@ -33,7 +33,7 @@ Public Class ADM_Register
             Case 4 '営業所管理者の場合
 
                 '代理申請により社員マスタも設定できる場合
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.ADM_DairiShinseiSyainMaster).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.ADM_DairiShinseiSyainMaster).Equals("ON") Then
                     '正社員管理者ではない場合に権限なし
                     If (Not (Me(OGM.ShoninCheck_ADM).Equals("1") Or Me(OGM.ShoninCheck_ADM).Equals("2"))) Then
                         isCompetenceErr = True
@@ -44,7 +44,7 @@ Public Class ADM_Register
 
         End Select
         'ログイン者のADMユーザが一般の場合はこちら
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.LoginUserEdit).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.LoginUserEdit).Equals("ON") Then
             ' When LoginUserEdit is ON, any rights error set above is cleared, so every level
             ' passes. Levels 0, 1 and 4 are then sent to the result-only template.
             isCompetenceErr = False
@@ -129,7 +129,7 @@ Public Class ADM_Register
                     clsLog.Debug("正しくないモードが設定されています。", Nothing)
             End Select
             'XML設定を読み込み、外勤、外勤MDRT追加フラグがONであったら
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
                 '外勤 外勤MDRT共通法人、コードから一致するものがあった場合は両方に登録
                 'ADMテーブルの値を保存
                 cGMD = New clsDataTable(ADM.tableName, DBConnection)
@@ -179,7 +179,7 @@ Public Class ADM_Register
                     End If
                 End If
             End If
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.DratatiaADMNewAndMSDIns).Equals("1") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.DratatiaADMNewAndMSDIns).Equals("1") Then
                 '新規作成時のみ、MSDテーブル情報を登録
                 'iniファイルでMSDテーブルへのインサート許可ティンっているか＆編集モードが「I」(新規作成)の場合
                 If Me("Edit_Mode") = "I" Then
@@ -231,26 +231,26 @@ Public Class ADM_Register
                 End If
                 ' The three tables are committed one after another, not as a single unit.
                 dbValue.DBCommit()
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
                     '入力した法人コードで登録があったとき、
                     If Not cGMD Is Nothing Then
                         cGMD.DBCommit()
                     End If
                 End If
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.DratatiaADMNewAndMSDIns).Equals("1") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.DratatiaADMNewAndMSDIns).Equals("1") Then
                     If (Me("Edit_Mode") = "I") Then
                         clsMSDTable.DBCommit()
                     End If
                 End If
             Else
                 dbValue.DBRollBack()
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
                     '入力した法人コードで登録があったとき、
                     If Not cGMD Is Nothing Then
                         cGMD.DBRollBack()
                     End If
                 End If
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.DratatiaADMNewAndMSDIns).Equals("1") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.DratatiaADMNewAndMSDIns).Equals("1") Then
                     '新規作成時のみ、MSDテーブル情報を登録
                     'iniファイルでMSDテーブルへのインサート許可ティンっているか＆編集モードが「I」(新規作成)の場合
                     If (Me("Edit_Mode") = "I") Then
@@ -263,12 +263,12 @@ Public Class ADM_Register
             rtn = False
             clsLog.Err(ex.Message, Nothing)
             dbValue.DBRollBack()
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
                 If Not cGMD Is Nothing Then
                     cGMD.DBRollBack()
                 End If
             End If
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.DratatiaADMNewAndMSDIns).Equals("1") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.DratatiaADMNewAndMSDIns).Equals("1") Then
                 '新規作成時のみ、MSDテーブル情報を登録
                 'iniファイルでMSDテーブルへのインサート許可ティンっているか＆編集モードが「I」(新規作成)の場合
                 If (Me("Edit_Mode") = "I") Then

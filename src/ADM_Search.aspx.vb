@@ -62,7 +62,7 @@ Public Class ADM_Search : Inherits MasterSearch_pageBase
                         bErr = True
                     End If
                 Case 4 ' 代理処理実施者
-                    If (clsSettingXML.get__dcXMLValue(ConfigKeys.ADM_DairiShinseiSyainMaster).Equals("ON")) Then
+                    If (clsSettingXML._dcXMLValue(ConfigKeys.ADM_DairiShinseiSyainMaster).Equals("ON")) Then
                         If (Not (dc_loginOGM(OGM.ShoninCheck_ADM).Equals("1") Or dc_loginOGM(OGM.ShoninCheck_ADM).Equals("2"))) Then
                             bErr = True
                         End If
@@ -97,12 +97,12 @@ Public Class ADM_Search : Inherits MasterSearch_pageBase
 
             Dim bginDef As String = ""
             Dim endDef As String = ""
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.HiddenApplyMailRecv).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.HiddenApplyMailRecv).Equals("ON") Then
                 bginDef = "<!--"
                 endDef = "-->"
             Else
                 '機能制限フラグチェック
-                If clsWebCommon.gf_FlagCheck(clsSettingXML.get__dcXMLValue(ConfigKeys.HiddenApplyMailRecv), dc_loginOGM(OGM.sOrgaID)) Then
+                If clsWebCommon.gf_FlagCheck(clsSettingXML._dcXMLValue(ConfigKeys.HiddenApplyMailRecv), dc_loginOGM(OGM.sOrgaID)) Then
                     bginDef = "<!--"
                     endDef = "-->"
                 End If
@@ -162,14 +162,14 @@ Public Class ADM_Search : Inherits MasterSearch_pageBase
     Protected Sub Length_Set()
 
         '社員No桁数取得
-        SYAINNO_LENGTH = Integer.Parse(clsSettingXML.get__dcXMLValue(ConfigKeys.SYAINNO_LENGTH))
+        SYAINNO_LENGTH = Integer.Parse(clsSettingXML._dcXMLValue(ConfigKeys.SYAINNO_LENGTH))
         setReplace_Value("%SYAINNO_LENGTH%", SYAINNO_LENGTH)
 
-        NAME_MAXLEN = Integer.Parse(clsSettingXML.get__dcXMLValue(ConfigKeys.NAMEMAXLEN))
+        NAME_MAXLEN = Integer.Parse(clsSettingXML._dcXMLValue(ConfigKeys.NAMEMAXLEN))
         setReplace_Value("%NAME_MAXLEN%", NAME_MAXLEN)
 
         '在職中メールアドレス長さ
-        EMAIL_LENGTH = Integer.Parse(clsSettingXML.get__dcXMLValue(ConfigKeys.CHANGE_EMAILSIZE))
+        EMAIL_LENGTH = Integer.Parse(clsSettingXML._dcXMLValue(ConfigKeys.CHANGE_EMAILSIZE))
         setReplace_Value("%EMAIL_LENGTH%", EMAIL_LENGTH)
 
     End Sub
@@ -196,7 +196,7 @@ Public Class ADM_Search : Inherits MasterSearch_pageBase
             '2020/11/05 介護BizCard-516 終了
         Else
 
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.NOHIKANRIIDMODE) = "ON" Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.NOHIKANRIIDMODE) = "ON" Then
                 '管理ID表示名が管理/非管理IDの場合での表示切替
                 '管理ID
                 KANRIID &= gTab(4) & "<div class=""form-group"">" & vbCrLf
@@ -247,7 +247,7 @@ Public Class ADM_Search : Inherits MasterSearch_pageBase
 
         Dim contact As String = ""
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.ADM_Contact).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.ADM_Contact).Equals("ON") Then
             contact &= gTab(4) & "<div class=""form-group"">" & vbCrLf
             contact &= gTab(5) & "<label class=""col-md-3 control-label"">%ADM_str_Contact%</label>" & vbCrLf
             contact &= gTab(5) & "<div class=""col-md-9"">" & vbCrLf
@@ -265,7 +265,7 @@ Public Class ADM_Search : Inherits MasterSearch_pageBase
 
         Dim windowsid As String = ""
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.WindowsID).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.WindowsID).Equals("ON") Then
             windowsid &= gTab(4) & "<div class=""form-group"">" & vbCrLf
             windowsid &= gTab(5) & "<label class=""col-md-3 control-label"">%ADM_str_WindowsID%</label>" & vbCrLf
             windowsid &= gTab(5) & "<div class=""col-md-9"">" & vbCrLf
@@ -282,7 +282,7 @@ Public Class ADM_Search : Inherits MasterSearch_pageBase
 
         Dim bgIn As String = "<!--"
         Dim edIn As String = "-->"
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideADMMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideADMMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
             bgIn = ""
             edIn = ""
         End If
@@ -354,7 +354,7 @@ Public Class ADM_Search : Inherits MasterSearch_pageBase
                     bDeleteImport = True
 
                 Case 4 ' 代理処理実施者
-                    If (clsSettingXML.get__dcXMLValue(ConfigKeys.ADM_DairiShinseiSyainMaster).Equals("ON")) Then
+                    If (clsSettingXML._dcXMLValue(ConfigKeys.ADM_DairiShinseiSyainMaster).Equals("ON")) Then
                         bImport = dc_loginOGM(OGM.ShoninCheck_ADM).Equals("2")
                     End If
 
@@ -409,7 +409,7 @@ Public Class ADM_Search : Inherits MasterSearch_pageBase
     Private Sub Focus_OnloadSet()
         Dim Object_Setfocus_Onload As String = "sSyainNo"
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideADMMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideADMMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
             Object_Setfocus_Onload = "SearchOrgaID"
         End If
 
@@ -421,7 +421,7 @@ Public Class ADM_Search : Inherits MasterSearch_pageBase
 
         Dim qrcode As String = ""
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.ADM_QRCode).Equals("1") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.ADM_QRCode).Equals("1") Then
             qrcode &= gTab(4) & "<div class=""form-group"">" & vbCrLf
             qrcode &= gTab(5) & "<label class=""col-md-3 control-label"">%ADM_str_QRCode%</label>" & vbCrLf
             qrcode &= gTab(5) & "<div class=""col-md-9"">" & vbCrLf
@@ -444,7 +444,7 @@ Public Class ADM_Search : Inherits MasterSearch_pageBase
         Dim bginDef As String = "<!--"
         Dim endDef As String = "-->"
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.Solnero_ADMExpansion).Equals("1") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.Solnero_ADMExpansion).Equals("1") Then
             '表示
             bginDef = ""
             endDef = ""

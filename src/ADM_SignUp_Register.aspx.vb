@@ -224,12 +224,12 @@ Exit_Fnc:
         Body = Body.Replace("%EMAIL%", dcData(tblADMTmpRegist.sEMail))
         Body = Body.Replace("%BUSHO%", dcData(tblADMTmpRegist.sBusho))
         Body = Body.Replace("%NAME%", dcData(tblADMTmpRegist.sNameSei) + " " + dcData(tblADMTmpRegist.sNameMei))
-        Body = Body.Replace("%URL%", clsSettingXML.get__dcXMLValue(ConfigKeys.SignUpURL) + dcData(tblADMTmpRegist.sGUID))
+        Body = Body.Replace("%URL%", clsSettingXML._dcXMLValue(ConfigKeys.SignUpURL) + dcData(tblADMTmpRegist.sGUID))
         Dim expDate As String = getExpDate(dcData(tblADMTmpRegist.registDate))
         expDate = RoundDate(expDate)
         Body = Body.Replace("%EXP_DATE%", expDate)
 
-        If Not clsSettingXML.get__dcXMLValue(ConfigKeys.demoMode).Equals("ON") Then
+        If Not clsSettingXML._dcXMLValue(ConfigKeys.demoMode).Equals("ON") Then
             '仮登録	
             ret = The_Mailer.SendMail(Tolist, FromName, Body)
         Else
@@ -322,7 +322,7 @@ Exit_Fnc:
         Dim bResult As Boolean
 
         Try
-            Dim sExpDate As String = clsSettingXML.get__dcXMLValue(ConfigKeys.ExpirationDate)  '--有効期限の取得
+            Dim sExpDate As String = clsSettingXML._dcXMLValue(ConfigKeys.ExpirationDate)  '--有効期限の取得
             Dim ExpDate As DateTime = DateTime.Now                                             '--現在日時の取得
             Dim dtRegistDate As DateTime = CType(registDate, DateTime)                           '--登録日の取得
             Dim tmpDate As DateTime
@@ -375,7 +375,7 @@ Exit_Fnc:
     Private Function getExpDate(ByVal registDate As String) As String
         Dim sResult As String = registDate
 
-        Dim sExpDate As String = clsSettingXML.get__dcXMLValue(ConfigKeys.ExpirationDate)  '--有効期限の取得
+        Dim sExpDate As String = clsSettingXML._dcXMLValue(ConfigKeys.ExpirationDate)  '--有効期限の取得
         Dim ExpDate As DateTime = DateTime.Now                                             '--現在日時の取得
         Dim dtRegistDate As DateTime = CType(registDate, DateTime)                           '--登録日の取得
         Dim tmpDate As String = ""

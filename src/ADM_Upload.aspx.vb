@@ -16,7 +16,7 @@ Public Class ADM_Upload
 
 
         ' ログインチェック
-        CheckProductionSide(get__dc_loginADM("sOrgaID"), Response)
+        CheckProductionSide(_dc_loginADM("sOrgaID"), Response)
 
         ' 対象テンプレート
         HTMLFileName = "ADM_Upload.html"
@@ -35,14 +35,14 @@ Public Class ADM_Upload
 
         Dim sRelativeADMFileName As String
         Dim sADMFileName As String
-        Dim sImportDir As String = clsSettingXML.get__dcXMLValue(ConfigKeys.ADM_AutoImportPath)
+        Dim sImportDir As String = clsSettingXML._dcXMLValue(ConfigKeys.ADM_AutoImportPath)
         If sImportDir = "" Then
             sImportDir = "../upload/PersonnelData"
         Else
             sImportDir = "../" & sImportDir
         End If
         Dim sDir As String = System.Web.HttpContext.Current.Server.MapPath(sImportDir)
-        sADMFileName = sDir & "\" & get__dc_loginADM("sOrgaID") & ".csv"
+        sADMFileName = sDir & "\" & _dc_loginADM("sOrgaID") & ".csv"
 
         'ログインしたアカウントの組織IDをCSVファイル名にする
         Dim strBtn = String.Empty
@@ -51,7 +51,7 @@ Public Class ADM_Upload
 
             Dim sTime = "　アップロード日：" + Format(Fi.LastAccessTime, "yyyy/MM/dd HH:mm:ss")
 
-            sRelativeADMFileName = "<a href=""" + sImportDir + "/" + get__dc_loginADM("sOrgaID") + ".csv"">(あり)" + sTime + "</a>"
+            sRelativeADMFileName = "<a href=""" + sImportDir + "/" + _dc_loginADM("sOrgaID") + ".csv"">(あり)" + sTime + "</a>"
 
             strBtn += "<div>"
             strBtn += "<p>%Kigawari_Menu_str_DeleteTitle%<input id=""btnDelete"" class=""action btn btn-sub"" type=""button"" value=""削除"" name=""op"" OnClick=""JavaScript:DeleteProc();"" /></p>"

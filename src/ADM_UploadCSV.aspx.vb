@@ -21,7 +21,7 @@ Public Class ADM_UploadCSV
         ' replaces the previous one.
         Dim siZippedFilename As String = _dc_loginADM("sOrgaID") & ".csv"
 
-        Dim siPATH As String = clsSettingXML.get__dcXMLValue(ConfigKeys.ADM_AutoImportPath)
+        Dim siPATH As String = clsSettingXML._dcXMLValue(ConfigKeys.ADM_AutoImportPath)
 
         ' An empty setting falls back to the default folder. Either way the path is relative to
         ' this page's folder, hence the "../".
@@ -98,7 +98,7 @@ Public Class ADM_UploadCSV
 
         ' This must give the same folder as mainProc, because the final rename assumes both files
         ' are in one directory.
-        Dim tmpsiPath As String = clsSettingXML.get__dcXMLValue(ConfigKeys.ADM_AutoImportPath)
+        Dim tmpsiPath As String = clsSettingXML._dcXMLValue(ConfigKeys.ADM_AutoImportPath)
 
         If tmpsiPath = "" Then
             tmpsiPath = "../upload/PersonnelData"
@@ -166,8 +166,8 @@ Public Class ADM_UploadCSV
 
         ' The header text from this setting is passed to the CSV parser. It stays empty when the
         ' setting is not set.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.Import_ADMUploadAddHeader) <> "" Then
-            siAddHeader = clsSettingXML.get__dcXMLValue(ConfigKeys.Import_ADMUploadAddHeader)
+        If clsSettingXML._dcXMLValue(ConfigKeys.Import_ADMUploadAddHeader) <> "" Then
+            siAddHeader = clsSettingXML._dcXMLValue(ConfigKeys.Import_ADMUploadAddHeader)
         End If
 
         Dim listADM_check As List(Of Dictionary(Of String, String)) = clsAboutCSV.csv2List_Dictionary(fileName, dataDirPath + "\", "", siAddHeader)
@@ -175,7 +175,7 @@ Public Class ADM_UploadCSV
 
         ' With this setting "ON", every column and value check is skipped, and any file the parser
         ' accepted becomes the pending import.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.Import_ADMUploadNotCheckUploadFile).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.Import_ADMUploadNotCheckUploadFile).Equals("ON") Then
             bRet = True
         Else
             If importCheck("ADM", listADM_check, sErrMsg) Then
@@ -280,7 +280,7 @@ Public Class ADM_UploadCSV
                                 ' that into a False result with no row message.
                                 Select Case t(ADM.iCompetence)
                                     Case 0
-                                        If clsSettingXML.get__dcXMLValue(ConfigKeys.IPPAN_REQUIRED).Equals("ON") Then
+                                        If clsSettingXML._dcXMLValue(ConfigKeys.IPPAN_REQUIRED).Equals("ON") Then
                                             '一般ユーザーの時のチェック 空チェック
                                             If t(k).Equals("") Then
                                                 sProcMsg = "%DataCheck_Msg_Err006%"
@@ -294,7 +294,7 @@ Public Class ADM_UploadCSV
                                 End Select
                             End If
                         Case ADM.sKanriID
-                            If clsSettingXML.get__dcXMLValue(ConfigKeys.NOHIKANRIIDMODE).Equals("ON") Then
+                            If clsSettingXML._dcXMLValue(ConfigKeys.NOHIKANRIIDMODE).Equals("ON") Then
                                 ' With NOHIKANRIIDMODE on, sHiKanriID is always taken from
                                 ' sKanriID, and the key is added if the row lacks it. The
                                 ' sHiKanriID case below then skips its own check.
@@ -305,7 +305,7 @@ Public Class ADM_UploadCSV
                             ' when they find an error.
                             sProcMsg = check_KanriID(t(k), dbList(cnt - 1)(ADM.iCompetence))
                         Case ADM.sHiKanriID
-                            If Not clsSettingXML.get__dcXMLValue(ConfigKeys.NOHIKANRIIDMODE).Equals("ON") Then
+                            If Not clsSettingXML._dcXMLValue(ConfigKeys.NOHIKANRIIDMODE).Equals("ON") Then
                                 sProcMsg = check_KanriID(t(k), dbList(cnt - 1)(ADM.iCompetence))
                             End If
                     End Select
@@ -439,7 +439,7 @@ Public Class ADM_UploadCSV
                             If Not column.AllowDBNull Then
                                 '項目漏れはエラーにはしない仕組みに変更
                                 If Not lstcsvkey_NOTNULL.Contains(column.ColumnName) Then
-                                    If (clsSettingXML.get__dcXMLValue(ConfigKeys.Import_ADMUploadNotCheckDBNull).Equals("ON")) Then 'DBNULLロジック一時無効時はデフォルト値を設定しない
+                                    If (clsSettingXML._dcXMLValue(ConfigKeys.Import_ADMUploadNotCheckDBNull).Equals("ON")) Then 'DBNULLロジック一時無効時はデフォルト値を設定しない
                                     Else
                                     End If
                                 End If
@@ -454,7 +454,7 @@ Public Class ADM_UploadCSV
                             ' row. If the default is empty, the row is left without that column.
                             If (Not defstr.Equals("")) Then
                                 lstDataTable(cntRow - 1).Add(column.ColumnName, defstr)
-                            ElseIf (clsSettingXML.get__dcXMLValue(ConfigKeys.Import_ADMUploadNotCheckDBNull).Equals("ON")) Then 'DBNULLロジック一時無効時はデフォルト値を設定しない
+                            ElseIf (clsSettingXML._dcXMLValue(ConfigKeys.Import_ADMUploadNotCheckDBNull).Equals("ON")) Then 'DBNULLロジック一時無効時はデフォルト値を設定しない
                                 '項目漏れをchekしない場合は何もしない
                             End If
                         End If
@@ -524,11 +524,11 @@ Public Class ADM_UploadCSV
         '-------------------------------------
         ' '*** ユーザーＩＤの文字数が設定ファイルの設定数を超えていないかをチェック ***/
 
-        If Not clsSettingXML.get__dcXMLValue(ConfigKeys.SYAINNO_LENGTH).Equals("") Then
+        If Not clsSettingXML._dcXMLValue(ConfigKeys.SYAINNO_LENGTH).Equals("") Then
             ' The setting is a string compared numerically, so it must hold a number. Example:
             ' "10" with an 11-character ID gives "10%DataCheck_Msg_Err107%".
-            If checkStr.Length > clsSettingXML.get__dcXMLValue(ConfigKeys.SYAINNO_LENGTH) Then
-                errmsg = clsSettingXML.get__dcXMLValue(ConfigKeys.SYAINNO_LENGTH) & "%DataCheck_Msg_Err107%"
+            If checkStr.Length > clsSettingXML._dcXMLValue(ConfigKeys.SYAINNO_LENGTH) Then
+                errmsg = clsSettingXML._dcXMLValue(ConfigKeys.SYAINNO_LENGTH) & "%DataCheck_Msg_Err107%"
             End If
         End If
 
@@ -597,9 +597,9 @@ Public Class ADM_UploadCSV
         If checkStr.Equals("") Then
             errmsg = "%DataCheck_Msg_Err006%"
         Else
-            If Not clsSettingXML.get__dcXMLValue(ConfigKeys.NAMEMAXLEN).Equals("") Then
-                If checkStr.Length > clsSettingXML.get__dcXMLValue(ConfigKeys.NAMEMAXLEN) Then
-                    errmsg = clsSettingXML.get__dcXMLValue(ConfigKeys.NAMEMAXLEN) & "%DataCheck_Msg_Err107%"
+            If Not clsSettingXML._dcXMLValue(ConfigKeys.NAMEMAXLEN).Equals("") Then
+                If checkStr.Length > clsSettingXML._dcXMLValue(ConfigKeys.NAMEMAXLEN) Then
+                    errmsg = clsSettingXML._dcXMLValue(ConfigKeys.NAMEMAXLEN) & "%DataCheck_Msg_Err107%"
                 End If
             End If
         End If
@@ -739,7 +739,7 @@ Public Class ADM_UploadCSV
             If isString_NarrowOnly(checkStr) Then
                 ' "|" is barred only for competence "0" rows, and only when
                 ' IppanDisableMultiKanriID is "ON".
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.IppanDisableMultiKanriID).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.IppanDisableMultiKanriID).Equals("ON") Then
                     If Competence = "0" Then '一般ユーザー
                         If checkStr.Contains("|") Then
                             check_KanriID = "%DataCheck_Msg_Err119%"

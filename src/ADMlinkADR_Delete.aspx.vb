@@ -65,14 +65,14 @@ Public Class ADMlinkADR_Delete
                 bRET = dbValue.DBDelete(sWhere)
 
                 ''ADマスタ作成自動化
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
 
                     ' The paired delete runs only after the first delete succeeded.
                     If bRET Then
 
                         ' Flag "0" has no paired organisation, so only the selected rows are
                         ' deleted.
-                        If Not Me.Item(OGM.iGaikinFlg) = "0" Then
+                        If Not Me(OGM.iGaikinFlg) = "0" Then
                             Call clsLog.Debug("--------START 外勤、外勤MDRTで同じオフィスコード住所マスタを削除する--------")
 
                             Dim sDOrgaID As String = ""
@@ -80,10 +80,10 @@ Public Class ADMlinkADR_Delete
                             ' Flag "2" strips the five-character suffix, e.g. "AB12_mdrt" becomes
                             ' "AB12". Other flags append "_mdrt". An ID shorter than five
                             ' characters throws here, and the Catch rolls back.
-                            If (Me.Item(OGM.iGaikinFlg) = "2") Then
-                                sDOrgaID = Me.Item(OGM.sOrgaID).Substring(0, Me.Item(OGM.sOrgaID).Length - 5)
+                            If (Me(OGM.iGaikinFlg) = "2") Then
+                                sDOrgaID = Me(OGM.sOrgaID).Substring(0, Me(OGM.sOrgaID).Length - 5)
                             Else
-                                sDOrgaID = Me.Item(OGM.sOrgaID) + "_mdrt"
+                                sDOrgaID = Me(OGM.sOrgaID) + "_mdrt"
                             End If
                             Dim table As New clsDataTable(OGM.tableName, DBConnection)
 
@@ -185,7 +185,7 @@ Public Class ADMlinkADR_Delete
         Next
 
         ' Throws if MASTER_PAGEMAX is not an integer.
-        Dim intPageMax As Integer = Integer.Parse(clsSettingXML.get__dcXMLValue(ConfigKeys.MASTER_PAGEMAX))
+        Dim intPageMax As Integer = Integer.Parse(clsSettingXML._dcXMLValue(ConfigKeys.MASTER_PAGEMAX))
         Dim intSelCount As Integer
 
         Dim iDelCount As Integer

@@ -102,7 +102,7 @@ Public Class ADMlinkADR_Edit
                 Dim dicWhere As New Generic.Dictionary(Of String, String)
                 ' The row is looked up by the posted organisation ID. %sOrgaID% below comes from
                 ' the login user instead.
-                dicWhere.Add(tblADMlinkADR.sOrgaID, Me.Item(OGM.sOrgaID))
+                dicWhere.Add(tblADMlinkADR.sOrgaID, Me(OGM.sOrgaID))
                 dicWhere.Add(tblADMlinkADR.sOfficeCode, Me.Item(tblADMlinkADR.sOfficeCode))
                 cls.DBSelect(cls.createWhere(dicWhere))
 
@@ -129,7 +129,7 @@ Public Class ADMlinkADR_Edit
         Me.setReplace_Value("%U_TELB1VALUE%", HttpUtility.HtmlEncode(rowValues(tblADMlinkADR.sU_TelB1)))
 
         Me.setReplace_Value("%Edit_Mode%", Me.Item("Edit_Mode"))
-        Me.setReplace_Value("%sOrgaID%", Me.get__dc_loginADM(ADM.sOrgaID))
+        Me.setReplace_Value("%sOrgaID%", Me._dc_loginADM(ADM.sOrgaID))
     End Sub
 
 

@@ -133,15 +133,15 @@ Partial Public Class ADMlinkADR_Export
         clsLog.Debug("ExportLink_set start", Nothing)
         Dim RtnExportLink As String
         Dim dt As Date = DateTime.Now
-        Dim exportEx As String = clsSettingXML.get__dcXMLValue(ConfigKeys.ExportExtension)
+        Dim exportEx As String = clsSettingXML._dcXMLValue(ConfigKeys.ExportExtension)
         Dim FilePath As String
         Dim FileName As String
 
         ' テーブル名により拡張子を設定
         Select Case tableName
             Case "ADM", "QuotationTable", "tblAddMaster", "tblGaiji", "tblHaiso", "tblProduct", "tblSeikyu", "PTM", "tblProductPTM", "tblPriceTable"
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.ExportExtensionMaster) <> "" Then
-                    exportEx = clsSettingXML.get__dcXMLValue(ConfigKeys.ExportExtensionMaster)
+                If clsSettingXML._dcXMLValue(ConfigKeys.ExportExtensionMaster) <> "" Then
+                    exportEx = clsSettingXML._dcXMLValue(ConfigKeys.ExportExtensionMaster)
                 End If
         End Select
 
@@ -168,8 +168,8 @@ Partial Public Class ADMlinkADR_Export
         Dim downPath As String = Page.Request.Url.Scheme & "://" & Request.Url.Authority
 
         ' iniファイルから送信先パス取得
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.ExportURL) <> "" Then
-            downPath = clsSettingXML.get__dcXMLValue(ConfigKeys.ExportURL)
+        If clsSettingXML._dcXMLValue(ConfigKeys.ExportURL) <> "" Then
+            downPath = clsSettingXML._dcXMLValue(ConfigKeys.ExportURL)
         End If
 
         ' 送信先サーバーのパスはcgi・Webの同列に作成する為、ローカルパスは不要

@@ -118,7 +118,7 @@ Partial Public Class ADMlinkADR_List
                 RtnValue = Web.HttpUtility.HtmlEncode(DBNull2String(row.Item(ColumnName)) & DBNull2String(row.Item(ADM.sNameMei)))
             Case ADM.sNameMei
             Case ADM.sHiKanriID ''ハイフンを含む識別IDを表示する
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.NOHIKANRIIDMODE) = "ON" Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.NOHIKANRIIDMODE) = "ON" Then
                 Else
                     NotconvertMode = True
                 End If
@@ -153,7 +153,7 @@ Partial Public Class ADMlinkADR_List
             Case ADM.sOrgaID
                 '所属サイドADMでないとき
 
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideADMMente).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideADMMente).Equals("ON") Then
                     NotconvertMode = True
                 End If
 

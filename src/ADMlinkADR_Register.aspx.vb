@@ -18,7 +18,7 @@ Partial Public Class ADMlinkADR_Register
             ' 権限チェック　アクセス不許可の人
             Dim competence As Boolean = False
             Try
-                Select Case Integer.Parse(get__dc_loginADM(ADM.iCompetence))
+                Select Case Integer.Parse(_dc_loginADM(ADM.iCompetence))
                     Case OgmType.All
                         competence = True
                     Case OgmType.Group, OgmType.GroupMDRT
@@ -82,7 +82,7 @@ Partial Public Class ADMlinkADR_Register
         End Select
 
         ' 外勤、外勤MDRTで同じオフィスコード住所マスタを登録する
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
             If retValue = True Then
                 If Not Me(OGM.iGaikinFlg) = "0" Then
                     clsLog.Debug("--------START 外勤、外勤MDRTで同じオフィスコード住所マスタを登録する--------", Nothing)

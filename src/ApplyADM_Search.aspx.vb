@@ -89,7 +89,7 @@ Public Class ApplyADM_Search
         setReplace_Value("%BUSHOVALUE%", HttpUtility.HtmlEncode(sOrgaID))
         setReplace_Value("%MEISHISYAINNOVALUE%", HttpUtility.HtmlEncode(sMeishiSyainNo))
 
-        setReplace_Value("%ORGAIDVALUE%", get__dc_loginADM(ADM.sOrgaID))
+        setReplace_Value("%ORGAIDVALUE%", _dc_loginADM(ADM.sOrgaID))
         setReplace_Value("%loginSyainNo%", HttpUtility.HtmlEncode(Me.Item("loginSyainNo")))
 
         setReplace_Value("%MODE%", HttpUtility.HtmlEncode(Me.Item("sMode")))
@@ -104,15 +104,15 @@ Public Class ApplyADM_Search
 #Region "文字数初期処理"
     Private Sub Length_Set()
         ' 社員番号設定
-        SYAINNO_LENGTH = Integer.Parse(clsSettingXML.get__dcXMLValue(ConfigKeys.SYAINNO_LENGTH))
+        SYAINNO_LENGTH = Integer.Parse(clsSettingXML._dcXMLValue(ConfigKeys.SYAINNO_LENGTH))
         setReplace_Value("%SYAINNO_LENGTH%", SYAINNO_LENGTH)
 
         ' 氏名長設定
-        NAME_MAXLEN = Integer.Parse(clsSettingXML.get__dcXMLValue(ConfigKeys.NAMEMAXLEN))
+        NAME_MAXLEN = Integer.Parse(clsSettingXML._dcXMLValue(ConfigKeys.NAMEMAXLEN))
         setReplace_Value("%NAME_MAXLEN%", NAME_MAXLEN)
 
         'email長設定
-        EMAIL_LENGTH = Integer.Parse(clsSettingXML.get__dcXMLValue(ConfigKeys.CHANGE_EMAILSIZE))
+        EMAIL_LENGTH = Integer.Parse(clsSettingXML._dcXMLValue(ConfigKeys.CHANGE_EMAILSIZE))
         setReplace_Value("%EMAIL_LENGTH%", EMAIL_LENGTH)
     End Sub
 #End Region
@@ -154,23 +154,23 @@ Public Class ApplyADM_Search
     Protected Sub setApprovalLevel()
         Dim strApproval As String = ""
         '▼▼多段階承認外の場合はhiddenにセットしない　：　ADD 20180116
-        If Me.Item(OGM.lMultiApproval).Equals("1") Then
+        If Me(OGM.lMultiApproval).Equals("1") Then
             ' By default the target is the next level, e.g. login level 2 gives lApproval 3.
-            strApproval = "<input type=""hidden"" name=""lApproval"" value=""" + (Integer.Parse(get__dc_loginADM(ADM.lApproval)) + 1).ToString() + """ />"
+            strApproval = "<input type=""hidden"" name=""lApproval"" value=""" + (Integer.Parse(_dc_loginADM(ADM.lApproval)) + 1).ToString() + """ />"
 
             '▼▼緊急対応 * 対象社員を申請者と同じ最終承認レベルにする
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.SelectShonin_ShoninSyainShinseiSameLevel).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.SelectShonin_ShoninSyainShinseiSameLevel).Equals("ON") Then
                 ' With the setting ON, logins of role 1 or 4 that are not in approval mode "1"
                 ' target their own level instead of the next.
                 If Not Me.Item("approval").Equals("1") Then
-                    If get__dc_loginADM(ADM.iCompetence).Equals("1") Or get__dc_loginADM(ADM.iCompetence).Equals("4") Then
-                        strApproval = "<input type=""hidden"" name=""lApproval"" value=""" + Integer.Parse(get__dc_loginADM(ADM.lApproval)).ToString() + """ />"
+                    If _dc_loginADM(ADM.iCompetence).Equals("1") Or _dc_loginADM(ADM.iCompetence).Equals("4") Then
+                        strApproval = "<input type=""hidden"" name=""lApproval"" value=""" + Integer.Parse(_dc_loginADM(ADM.lApproval)).ToString() + """ />"
                     End If
                 End If
             End If
             ' At the last level, or when no approver sits above the login, no hidden lApproval is
             ' written. In approval mode "1" the upper-approver check is skipped.
-            If Me.Item(OGM.lMultiApprovalLvl) = get__dc_loginADM(ADM.lApproval) Then
+            If Me(OGM.lMultiApprovalLvl) = _dc_loginADM(ADM.lApproval) Then
                 strApproval = ""
             Else
                 If Not Me.Item("approval").Equals("1") Then '#4018
@@ -189,13 +189,13 @@ Public Class ApplyADM_Search
     Protected Sub setKanriID()
         Dim strKanriID As String = ""
         ' 非管理IDを使わない設定の場合
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.NOHIKANRIIDMODE) = "ON" Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.NOHIKANRIIDMODE) = "ON" Then
             ' 管理IDを使う
-            strKanriID = get__dc_loginADM(ADM.sKanriID)
+            strKanriID = _dc_loginADM(ADM.sKanriID)
 
         Else
             ' 非管理IDを使う
-            strKanriID = get__dc_loginADM(ADM.sHiKanriID)
+            strKanriID = _dc_loginADM(ADM.sHiKanriID)
 
         End If
 
@@ -210,7 +210,7 @@ Public Class ApplyADM_Search
     ''' </summary>
     Protected Function bJumpToList()
         Dim ret As Boolean = False
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.DirectJumpToApplayADMList).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.DirectJumpToApplayADMList).Equals("ON") Then
 
             Dim DataClass As New clsDataTable(ADM.tableName, DBConnection)
             Dim DataCheck As DataCheck_base = DataCheck_base.GetInstance(ADM.tableName)
@@ -238,16 +238,16 @@ Public Class ApplyADM_Search
             End With
 
             '多段階承認なら
-            If (Me.Item(OGM.lMultiApproval).Equals("1")) Then
+            If (Me(OGM.lMultiApproval).Equals("1")) Then
                 ' At the last approval level no lApproval is added, so the count is not narrowed
                 ' by level.
-                If Me.Item(OGM.lMultiApprovalLvl) = get__dc_loginADM(ADM.lApproval) Then
+                If Me(OGM.lMultiApprovalLvl) = _dc_loginADM(ADM.lApproval) Then
                 Else
                     If Not browserData.ContainsKey("lApproval") Then
                         ' Targets the next approval step: a login at level 2 searches for level 3.
-                        browserData.Add("lApproval", (Integer.Parse(get__dc_loginADM(ADM.lApproval)) + 1).ToString())
+                        browserData.Add("lApproval", (Integer.Parse(_dc_loginADM(ADM.lApproval)) + 1).ToString())
                     Else
-                        browserData("lApproval") = (Integer.Parse(get__dc_loginADM(ADM.lApproval)) + 1).ToString()
+                        browserData("lApproval") = (Integer.Parse(_dc_loginADM(ADM.lApproval)) + 1).ToString()
                     End If
 
                     ' With no higher approver, the target level falls back to the login's own
@@ -255,7 +255,7 @@ Public Class ApplyADM_Search
                     ' to the list.
                     If Not CheckUpperApprovalLevelSyainExist() Then
                         iApproval = False
-                        browserData("lApproval") = Integer.Parse(get__dc_loginADM(ADM.lApproval)).ToString()
+                        browserData("lApproval") = Integer.Parse(_dc_loginADM(ADM.lApproval)).ToString()
                     End If
                 End If
             End If
@@ -275,7 +275,7 @@ Public Class ApplyADM_Search
                 SendInput = SendInput + "<Input type=""hidden"" name=""sNameMei"" value="""">"
                 SendInput = SendInput + "<Input type=""hidden"" name=""sEMail"" value="""">"
                 SendInput = SendInput + "<Input type=""hidden"" name=""sBusho"" value="""">"
-                SendInput = SendInput + "<Input type=""hidden"" name=""sOrgaID"" value=""" + get__dc_loginADM(ADM.sOrgaID) + """>"
+                SendInput = SendInput + "<Input type=""hidden"" name=""sOrgaID"" value=""" + _dc_loginADM(ADM.sOrgaID) + """>"
                 SendInput = SendInput + "<Input type=""hidden"" name=""sKanriID"" value=""" + HttpUtility.HtmlEncode(Me.Item(ADM.sKanriID)) + """>"
                 SendInput = SendInput + "<Input type=""hidden"" name=""sMode"" value=""" + HttpUtility.HtmlEncode(Me.Item("sMODE")) + """>"
                 SendInput = SendInput + "<Input type=""hidden"" name=""WhereMode"" value=""SelectApply"">"
@@ -287,14 +287,14 @@ Public Class ApplyADM_Search
                 SendInput = SendInput + "<Input type=""hidden"" name=""approval"" value=""" + HttpUtility.HtmlEncode(Me.Item("approval")) + """>"
 
                 '多段階承認なら
-                If (Me.Item(OGM.lMultiApproval).Equals("1")) Then
-                    If Me.Item(OGM.lMultiApprovalLvl) = get__dc_loginADM(ADM.lApproval) Then
+                If (Me(OGM.lMultiApproval).Equals("1")) Then
+                    If Me(OGM.lMultiApprovalLvl) = _dc_loginADM(ADM.lApproval) Then
                     Else
                         '最上位に合わせるのではなく申請者と同じにする。
                         If Not iApproval Then
-                            SendInput = SendInput + "<input type=""hidden"" name=""lApproval"" value=""" + Integer.Parse(get__dc_loginADM(ADM.lApproval)).ToString() + """ />"
+                            SendInput = SendInput + "<input type=""hidden"" name=""lApproval"" value=""" + Integer.Parse(_dc_loginADM(ADM.lApproval)).ToString() + """ />"
                         Else
-                            SendInput = SendInput + "<input type=""hidden"" name=""lApproval"" value=""" + (Integer.Parse(get__dc_loginADM(ADM.lApproval)) + 1).ToString() + """ />"
+                            SendInput = SendInput + "<input type=""hidden"" name=""lApproval"" value=""" + (Integer.Parse(_dc_loginADM(ADM.lApproval)) + 1).ToString() + """ />"
 
                         End If
                     End If
@@ -313,7 +313,7 @@ Public Class ApplyADM_Search
 
     Protected Sub setTokurei()
         '特例申請
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.TGS_TokureiShinsei).Equals("1") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.TGS_TokureiShinsei).Equals("1") Then
             setReplace_Value("%TokureiValue%", HttpUtility.HtmlEncode(browserData("Tokurei")))
 
         End If

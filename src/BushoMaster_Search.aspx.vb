@@ -30,7 +30,7 @@ Public Class BushoMaster_Search
                     blnErr = True
                 Case 2
                     '一般管理者（受注＆発送）
-                    If Not Me.Item(OGM.iPatternFlg).Equals("1") Then
+                    If Not Me(OGM.iPatternFlg).Equals("1") Then
                         blnErr = True
                     End If
                 Case 3
@@ -41,7 +41,7 @@ Public Class BushoMaster_Search
                     blnErr = True
                 Case 5
                     '一般管理者（発送データ作成のみ）
-                    If Not Me.Item(OGM.iPatternFlg).Equals("1") Then
+                    If Not Me(OGM.iPatternFlg).Equals("1") Then
                         blnErr = True
                     End If
             End Select
@@ -101,7 +101,7 @@ Public Class BushoMaster_Search
         Dim startComment As String = "<!--"
         Dim endComment As String = "-->"
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideBushoMasterMente).Equals("ON") And dc_loginADM.Item(ADM.sOrgaID).Equals("0") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideBushoMasterMente).Equals("ON") And dc_loginADM.Item(ADM.sOrgaID).Equals("0") Then
             startComment = ""
             endComment = ""
         End If
@@ -119,7 +119,7 @@ Public Class BushoMaster_Search
     Private Sub Focus_OnloadSet()
         Dim strObjectSetFocus As String = "sID"
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideBushoMasterMente).Equals("ON") And dc_loginADM.Item(ADM.sOrgaID).Equals("0") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideBushoMasterMente).Equals("ON") And dc_loginADM.Item(ADM.sOrgaID).Equals("0") Then
             strObjectSetFocus = "SearchOrgaID"
         End If
 

@@ -82,7 +82,7 @@ Public Class ChangePassword_Edit
         setReplace_Value("%Edit_Mode%", modeStr)
 
         Dim OfficeCode As String = ""
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.ADMNewAddLink).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.ADMNewAddLink).Equals("ON") Then
             If (dc_loginOGM(OGM.lADMNewADDLink).Equals("1")) Then
                 OfficeCode = "<input type=""hidden"" name=""sOfficeCode"" value=""" & dc_loginADM(ADM.sOfficeCode) & """ />"
             End If
@@ -97,7 +97,7 @@ Public Class ChangePassword_Edit
     '------------------------------------------------------------------------------------------
     Private Sub setSyainLength()
         '変数取得処理
-        setReplace_Value("%SYAINNO_LENGTH%", clsSettingXML.get__dcXMLValue(ConfigKeys.SYAINNO_LENGTH))
+        setReplace_Value("%SYAINNO_LENGTH%", clsSettingXML._dcXMLValue(ConfigKeys.SYAINNO_LENGTH))
     End Sub
 
     '------------------------------------------------------------------------------------------

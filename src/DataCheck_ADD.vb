@@ -35,7 +35,7 @@ Public Class DataCheck_ADD : Inherits DataCheck_base
             Next
         End If
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideADDMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideADDMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
             d.Remove(tblAddMaster.sOrgaID)
         End If
 
@@ -44,7 +44,7 @@ Public Class DataCheck_ADD : Inherits DataCheck_base
 
         '「共通」のデータを出力するためのWhereを作る
         d.Clear()
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideADDMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideADDMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
             If browserData("SearchOrgaID").Length > 0 Then
                 d.Add(ADM.sOrgaID, browserData("SearchOrgaID"))
             End If
@@ -136,7 +136,7 @@ Public Class DataCheck_ADD : Inherits DataCheck_base
                         Case tblAddMaster.sOrgaID
                             '組織IDが0の場合はチェック不要
                             '0以外は削除する値と一致しているかどうかを求める。
-                            If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideADDMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
+                            If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideADDMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
                             Else
                                 If Not row(Key).ToLower.Equals(dc_loginADM(Key).ToLower) Then
                                     msg = msg & clsCommon.gTab(1) & "%DataCheck_Msg_Err005%" & vbCrLf
@@ -220,7 +220,7 @@ Public Class DataCheck_ADD : Inherits DataCheck_base
                             Case tblAddMaster.sOrgaID
                                 '組織IDが0の場合はチェック不要
                                 '0以外は削除する値と一致しているかどうかを求める。
-                                If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideADDMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
+                                If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideADDMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
                                 Else
                                     '一覧で選択されている組織でなければエラー
                                     If Not row(Key).ToLower.Equals(dc_loginADM(Key).ToLower) Then
@@ -258,19 +258,19 @@ Public Class DataCheck_ADD : Inherits DataCheck_base
                                 Else
                                     Select Case clsCommon.DBNull2String(row(Key))
                                         Case "1"
-                                            If clsSettingXML.get__dcXMLValue(ConfigKeys.AddMasterSelectUseType).Equals("ON") Then
+                                            If clsSettingXML._dcXMLValue(ConfigKeys.AddMasterSelectUseType).Equals("ON") Then
                                                 If dc_loginOGM(OGM.iUseAddType1).Equals("0") Then
                                                     msg = "%DataCheck_Msg_Err131%"
                                                 End If
                                             End If
                                         Case "2"
-                                            If clsSettingXML.get__dcXMLValue(ConfigKeys.AddMasterSelectUseType).Equals("ON") Then
+                                            If clsSettingXML._dcXMLValue(ConfigKeys.AddMasterSelectUseType).Equals("ON") Then
                                                 If dc_loginOGM(OGM.iUseAddType2).Equals("0") Then
                                                     msg = "%DataCheck_Msg_Err131%"
                                                 End If
                                             End If
                                         Case "3"
-                                            If clsSettingXML.get__dcXMLValue(ConfigKeys.AddMasterSelectUseType).Equals("ON") Then
+                                            If clsSettingXML._dcXMLValue(ConfigKeys.AddMasterSelectUseType).Equals("ON") Then
                                                 If dc_loginOGM(OGM.iUseAddType3).Equals("0") Then
                                                     msg = "%DataCheck_Msg_Err131%"
                                                 End If

@@ -34,7 +34,7 @@ Public Class DataCheck_ADM
             'チェックキー
             Dim wherekey As New Dictionary(Of String, String)
 
-            If dc_loginADM(ADM.sOrgaID) = "0" And clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideADMMente).Equals("ON") Then
+            If dc_loginADM(ADM.sOrgaID) = "0" And clsSettingXML._dcXMLValue(ConfigKeys.MakeSideADMMente).Equals("ON") Then
                 '媒体管理者ログイン時
             Else
                 '対象のSQL
@@ -87,7 +87,7 @@ Public Class DataCheck_ADM
 
                 'インポート時には無条件にパスワードが提供されないので強制パスワード
                 'XMLの設定がONで該当データが存在しない場合に仮パスワード
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.DratatiaAgency).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.DratatiaAgency).Equals("ON") Then
                     Dim checkADMCount As Integer
                     Dim checkADMTable As clsDataTable
                     Dim searchADM As Dictionary(Of String, String) = New Dictionary(Of String, String)
@@ -115,7 +115,7 @@ Public Class DataCheck_ADM
             Next
 
             'アカウントロック機能がONの場合、強制的にキーがある状況
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.NotLoginRestriction).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.NotLoginRestriction).Equals("ON") Then
                 '未ログインアカウントロック機能がONの場合
                 CounCsvColumnNum = 0 'また0に戻す。
                 For Each tmpDic As Dictionary(Of String, String) In dbList
@@ -165,10 +165,10 @@ Public Class DataCheck_ADM
 
                     Select Case key
                         Case ADM.sOrgaID
-                            If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideADMMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
+                            If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideADMMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
                                 '媒体管理者ログイン時
                             Else
-                                If clsSettingXML.get__dcXMLValue(ConfigKeys.ADM_AutoInport).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
+                                If clsSettingXML._dcXMLValue(ConfigKeys.ADM_AutoInport).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
                                     Exit Select
                                 End If
                                 If Not tmpDic(key).ToLower.Equals(dc_loginADM(key).ToLower) Then
@@ -262,7 +262,7 @@ Public Class DataCheck_ADM
                             Else
                                 Select Case tmpDic(ADM.iCompetence)
                                     Case iCompetence.nomal
-                                        If clsSettingXML.get__dcXMLValue(ConfigKeys.IPPAN_REQUIRED).Equals("ON") Then
+                                        If clsSettingXML._dcXMLValue(ConfigKeys.IPPAN_REQUIRED).Equals("ON") Then
                                             '一般社員必須項目チェックONの場合
                                             'Nullチェック
                                             If tmpDic(key).Equals("") Then
@@ -280,12 +280,12 @@ Public Class DataCheck_ADM
                             End If
                         Case ADM.sKanriID
                             'XMLの設定により秘管理者は非表示(不完全対応)
-                            If clsSettingXML.get__dcXMLValue(ConfigKeys.NOHIKANRIIDMODE).Equals("ON") Then
+                            If clsSettingXML._dcXMLValue(ConfigKeys.NOHIKANRIIDMODE).Equals("ON") Then
                                 dbList(RowNum - 1)(ADM.sHiKanriID) = tmpDic(ADM.sKanriID)
                             End If
                             errText = check_KanriID(tmpDic(key), dbList(RowNum - 1)(ADM.iCompetence))
                         Case ADM.sHiKanriID
-                            If Not clsSettingXML.get__dcXMLValue(ConfigKeys.NOHIKANRIIDMODE).Equals("ON") Then
+                            If Not clsSettingXML._dcXMLValue(ConfigKeys.NOHIKANRIIDMODE).Equals("ON") Then
                                 errText = check_KanriID(tmpDic(key), dbList(RowNum - 1)(ADM.iCompetence))
                             End If
                         Case ADM.accountLock_Time   'アカウントロック日時フィールドは空白だとDBでエラーとなる為、1990-01-01 00:00を格納する。
@@ -334,11 +334,11 @@ Public Class DataCheck_ADM
                                 End If
                             End If
                         Case ADM.sOfficeCode
-                            If clsSettingXML.get__dcXMLValue(ConfigKeys.ADMNewAddLink).Equals("ON") Then
+                            If clsSettingXML._dcXMLValue(ConfigKeys.ADMNewAddLink).Equals("ON") Then
                                 '営業所単位に編集する場合の所属オフィスコードチェック
                                 If dc_loginOGM(OGM.lADMNewADDLink).Equals("1") Then
                                     'ADMのカード新規追加：0 末端社員，1 管理者（社員登録時の所属オフィス情報）
-                                    If clsSettingXML.get__dcXMLValue(ConfigKeys.ApplyKanriID).Equals("ON") Then
+                                    If clsSettingXML._dcXMLValue(ConfigKeys.ApplyKanriID).Equals("ON") Then
                                         If dc_loginOGM(OGM.lApplyKanriID) = "1" Then
                                         Else
                                             Exit Select
@@ -348,7 +348,7 @@ Public Class DataCheck_ADM
                                 End If
                             End If
                         Case ADM.iApplyFlow
-                            If clsSettingXML.get__dcXMLValue(ConfigKeys.IppanSyainSelectApplyFlow).Equals("ON") Then
+                            If clsSettingXML._dcXMLValue(ConfigKeys.IppanSyainSelectApplyFlow).Equals("ON") Then
                                 '一般場合
                                 If Not tmpDic(ADM.iCompetence) = "0" Then
                                     dbList(RowNum - 1)(key) = "0"
@@ -481,7 +481,7 @@ Public Class DataCheck_ADM
         End If
 
         'week用インポート不備不良対応
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideADMMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideADMMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
             keyWord.Remove("sOrgaID")
         End If
 
@@ -499,7 +499,7 @@ Public Class DataCheck_ADM
 
         Dim searchReference As String = String.Empty
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideADMMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideADMMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
             '検索時にログインした媒体管理者の営業所以外が表示されてしまうので消す
             keyWord.Clear()
             If browserData("SearchOrgaID").Length > 0 Then
@@ -550,12 +550,12 @@ Public Class DataCheck_ADM
         End If
 
         'XMLの設定により強制ログアウト時のロックフィルドデータは表示しない
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.Solnero_ExclusionKanriID).Equals("1") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.Solnero_ExclusionKanriID).Equals("1") Then
             keyWord.Remove(ADM.lApproval)
         End If
 
         'XMLの設定により申請時ロックフィルドデータは表示しない
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.BELNEZA_TokureiShinsei).Equals("1") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.BELNEZA_TokureiShinsei).Equals("1") Then
             If Me("Tokurei").ToLower = "false" Then
                 keyWord.Remove(ADM.lApproval)
             End If
@@ -570,7 +570,7 @@ Public Class DataCheck_ADM
         'XMLの設定により秘密管理者と管理者権限は申請者と同じレベル者をセレクトする
         '複数承認が有効の場合は、ログインユーザーの承認と同レベル時、同レベルの人をセレクトする
         If bMultiApproval Then
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.SelectShonin_ShoninSyainShinseiSameLevel).Equals("ON") AndAlso Not Me("approval").Equals("1") _
+            If clsSettingXML._dcXMLValue(ConfigKeys.SelectShonin_ShoninSyainShinseiSameLevel).Equals("ON") AndAlso Not Me("approval").Equals("1") _
                 AndAlso (dc_loginADM(ADM.iCompetence).Equals("1") Or dc_loginADM(ADM.iCompetence).Equals("4")) Then
                 where_approval = dc_loginADM(ADM.lApproval)
             Else
@@ -579,10 +579,10 @@ Public Class DataCheck_ADM
         End If
 
         'ロック許可の場合、デフォルトフィールドデータと同じレベル者をセレクトする。デフォルトフィールドデータは必ず0
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.Solnero_ExclusionKanriID).Equals("1") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.Solnero_ExclusionKanriID).Equals("1") Then
             where_approval = ""
         End If
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.BELNEZA_TokureiShinsei).Equals("1") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.BELNEZA_TokureiShinsei).Equals("1") Then
             If Me("Tokurei").ToLower = "false" Then
                 where_approval = ""
             End If
@@ -593,7 +593,7 @@ Public Class DataCheck_ADM
         where &= " AND " & whereLevelString
 
         '自分自身を検索対象から外す
-        If Not clsSettingXML.get__dcXMLValue(ConfigKeys.ShoninMyMeishiData).Equals("ON") Then
+        If Not clsSettingXML._dcXMLValue(ConfigKeys.ShoninMyMeishiData).Equals("ON") Then
             'ADMに名刺情報がある場合
             If browserData.ContainsKey("sMeishiSyainNo") Then
                 Dim rmvLoginList As New List(Of String)
@@ -704,7 +704,7 @@ Public Class DataCheck_ADM
                         errText = ""
                         Select Case key
                             Case ADM.sOrgaID
-                                If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideADMMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
+                                If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideADMMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
                                     '媒体管理者ログイン時
                                 Else
                                     '同一組織IDチェック
@@ -775,7 +775,7 @@ Public Class DataCheck_ADM
                     dbList.AddRange(RigReList)
                 End If
 
-                ErrCsv = clsAboutCSV.ListDictionary2ExportCSV(RectiefilelList, clsSettingXML.get__dcXMLValue(ConfigKeys.SEPARATE_STR))
+                ErrCsv = clsAboutCSV.ListDictionary2ExportCSV(RectiefilelList, clsSettingXML._dcXMLValue(ConfigKeys.SEPARATE_STR))
                 clsLog.Err("ErrMSG = " & ErrMSG)
                 ImportLog.importLog(ErrMSG)
                 Exit Try
@@ -804,9 +804,9 @@ Public Class DataCheck_ADM
     ''' </remarks>
     Private Function checkSyainNo(ByVal checkStr As String, ByRef errmsg As String) As Boolean
         Dim bRet As Boolean = True
-        If Not clsSettingXML.get__dcXMLValue(ConfigKeys.SYAINNO_LENGTH) = "" Then
-            If checkStr.Length > CDbl(clsSettingXML.get__dcXMLValue(ConfigKeys.SYAINNO_LENGTH)) Then
-                errmsg = clsSettingXML.get__dcXMLValue(ConfigKeys.SYAINNO_LENGTH) & "%DataCheck_Msg_Err107%"
+        If Not clsSettingXML._dcXMLValue(ConfigKeys.SYAINNO_LENGTH) = "" Then
+            If checkStr.Length > CDbl(clsSettingXML._dcXMLValue(ConfigKeys.SYAINNO_LENGTH)) Then
+                errmsg = clsSettingXML._dcXMLValue(ConfigKeys.SYAINNO_LENGTH) & "%DataCheck_Msg_Err107%"
             End If
         End If
         If checkStr.Equals("") Then
@@ -879,9 +879,9 @@ Public Class DataCheck_ADM
         If checkStr.Equals("") Then
             errmsg = "%DataCheck_Msg_Err006%"
         Else
-            If Not clsSettingXML.get__dcXMLValue(ConfigKeys.NAMEMAXLEN).Equals("") Then
-                If checkStr.Length > CDbl(clsSettingXML.get__dcXMLValue(ConfigKeys.NAMEMAXLEN)) Then
-                    errmsg = clsSettingXML.get__dcXMLValue(ConfigKeys.NAMEMAXLEN) & "%DataCheck_Msg_Err107%"
+            If Not clsSettingXML._dcXMLValue(ConfigKeys.NAMEMAXLEN).Equals("") Then
+                If checkStr.Length > CDbl(clsSettingXML._dcXMLValue(ConfigKeys.NAMEMAXLEN)) Then
+                    errmsg = clsSettingXML._dcXMLValue(ConfigKeys.NAMEMAXLEN) & "%DataCheck_Msg_Err107%"
                 End If
             End If
         End If
@@ -1019,7 +1019,7 @@ Public Class DataCheck_ADM
             If Not clsCommon.isString_NarrowOnly(checkStr) Then
                 check_KanriID = "%DataCheck_Msg_Err016%"
             Else
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.IppanDisableMultiKanriID).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.IppanDisableMultiKanriID).Equals("ON") Then
                     If Competence = "0" Then
                         If checkStr.Contains("|") Then
                             check_KanriID = "%DataCheck_Msg_Err119%"

@@ -185,7 +185,7 @@ Public Class DataCheck_Busho
                         Case tblBushoMaster.sOrgaID '組織ID が異なっていた場合エラー
                             ' Otherwise the organization must match the login's organization,
                             ' ignoring case.
-                            If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideBushoMasterMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
+                            If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideBushoMasterMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
                             Else
                                 If deleteData.Item(sKey).ToLower.Equals(dc_loginADM(sKey).ToLower) = False Then
                                     strErrMSGTmp &= clsCommon.gTab(1) & "%DataCheck_Msg_Err005%" & vbCrLf
@@ -283,7 +283,7 @@ Public Class DataCheck_Busho
 
                     Select Case sKey
                         Case tblBushoMaster.sOrgaID
-                            If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideBushoMasterMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
+                            If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideBushoMasterMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
                             Else
                                 If csvData(sKey).ToLower.Equals(dc_loginADM(sKey).ToLower) = False Then
                                     strErrMSGTmp = "%DataCheck_Msg_Err005%" & "(" & dc_loginADM(sKey) & ")"
@@ -330,7 +330,7 @@ Public Class DataCheck_Busho
                     '帳票ロゴ画像格納用フォルダパス変数に格納
                     Dim sPath As String = clsCommon.getBaseDirectory & "cgi\Parts\" & dc_loginOGM("sOrgaID") & "\"
 
-                    If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideBushoMasterMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
+                    If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideBushoMasterMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
                     Else
                     End If
                 End If

@@ -308,7 +308,7 @@ Public Class DataCheck_Haiso
     Protected Function set_HaisoMax() As Dictionary(Of String, Integer)
         Dim HaisoMax As New Dictionary(Of String, Integer)
         Dim HaisoInputMax As New List(Of String)
-        HaisoInputMax.AddRange(Microsoft.VisualBasic.Split(clsSettingXML.get__dcXMLValue(ConfigKeys.HaisoInputMax), "|"))
+        HaisoInputMax.AddRange(Microsoft.VisualBasic.Split(clsSettingXML._dcXMLValue(ConfigKeys.HaisoInputMax), "|"))
         Dim count As Integer = 0
         Dim cutCount As Integer = Integer.Parse(IIf(IsNumeric(HaisoInputMax(count)), Integer.Parse(HaisoInputMax(count)), 50))
         HaisoMax.Add(tblHaiso.sHaisoName, cutCount)

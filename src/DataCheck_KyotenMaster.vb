@@ -381,7 +381,7 @@ Public Class DataCheck_KyotenMaster
 
 
                 ' The rejected rows are returned as CSV with the configured separator.
-                ErrCsv = clsAboutCSV.ListDictionary2ExportCSV(ErrDbList, clsSettingXML.get__dcXMLValue(ConfigKeys.SEPARATE_STR), Nothing, Nothing, Nothing, "", Nothing)
+                ErrCsv = clsAboutCSV.ListDictionary2ExportCSV(ErrDbList, clsSettingXML._dcXMLValue(ConfigKeys.SEPARATE_STR), Nothing, Nothing, Nothing, "", Nothing)
 
                 'エラーログ
                 clsLog.Err("ErrMSG = " & ErrMSG, Nothing)

@@ -259,7 +259,7 @@ Public Class DataCheck_KyotenMasterMY
                     dbList.RemoveAt(preRowDeleteNumber)
                 Next
                 ' The separator comes from the SEPARATE_STR setting rather than a fixed comma.
-                ErrCsv = clsAboutCSV.ListDictionary2ExportCSV(dbList_RowError, clsSettingXML.get__dcXMLValue(ConfigKeys.SEPARATE_STR), Nothing, Nothing, Nothing, "", Nothing)
+                ErrCsv = clsAboutCSV.ListDictionary2ExportCSV(dbList_RowError, clsSettingXML._dcXMLValue(ConfigKeys.SEPARATE_STR), Nothing, Nothing, Nothing, "", Nothing)
                 clsLog.Err("ErrMSG = " & ErrMSG, Nothing)
                 iLog.importLog(ErrMSG, 0, False)
                 ' Exit Function returns the function's implicit value, False, which matches ret.

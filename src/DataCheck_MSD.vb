@@ -27,7 +27,7 @@ Public Class DataCheck_MSD
 
         ' In maintenance mode, an administrator whose organization is "0" can pick back rows from
         ' any organization. An empty SearchOrgaID means all organizations.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideADDMente).Equals("ON") And dc_loginADM("sOrgaID") = "0" Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideADDMente).Equals("ON") And dc_loginADM("sOrgaID") = "0" Then
             If browserData("SearchOrgaID").Length = 0 Then
                 '企業ID未指定
                 whereSql.Append(" select URA.* from ( SELECT * FROM MSD WHERE lPrintSide=1")
@@ -149,7 +149,7 @@ Public Class DataCheck_MSD
 
         ' The organization is removed from the direct comparisons here. The organization condition
         ' is added again after dcWhere is cleared.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideMSDMente).Equals("ON") And dc_loginADM.Item(ADM.sOrgaID).Equals("0") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideMSDMente).Equals("ON") And dc_loginADM.Item(ADM.sOrgaID).Equals("0") Then
             dcWhere.Remove("sOrgaID")
         End If
 
@@ -197,7 +197,7 @@ Public Class DataCheck_MSD
             clsLog.Debug("dc_loginADM(ADM.iCompetence)=" & dc_loginADM(ADM.iCompetence), Nothing)
             If Not Integer.Parse(dc_loginADM(ADM.iCompetence)).Equals(CInt(clsCommon.iCompetence.refernce)) Then
                 Dim BoolShoninSyainADD As Boolean = True
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.Solnero_ExclusionKanriID).Equals("1") And
+                If clsSettingXML._dcXMLValue(ConfigKeys.Solnero_ExclusionKanriID).Equals("1") And
                    dc_loginADM(ADM.iCompetence).Equals("2") Then
                     BoolShoninSyainADD = False
                 End If
@@ -209,11 +209,11 @@ Public Class DataCheck_MSD
                     End If
                     ' With approver selection on, rows with no approver yet also match, as they do
                     ' for the special application from the admin screen.
-                    If dc_loginOGM(OGM.iSelectShonin) = "1" And clsSettingXML.get__dcXMLValue(ConfigKeys.SelectShonin_CheckOrSearch).Equals("1") = True Then
+                    If dc_loginOGM(OGM.iSelectShonin) = "1" And clsSettingXML._dcXMLValue(ConfigKeys.SelectShonin_CheckOrSearch).Equals("1") = True Then
                         whereSql &= "(" & "MSD." & MSD.sShoninSyainNo & " = " & dbMSD.GetColumnSQL(MSD.sShoninSyainNo, strSearchPartOfShoninSyainNo, False, True) & " or " & "MSD." & MSD.sShoninSyainNo & " = ''" & ")"
                     Else
                         '特例申請（管理画面からの申請）
-                        If clsSettingXML.get__dcXMLValue(ConfigKeys.BELNEZA_TokureiShinsei).Equals("1") = True And dc_loginADM(ADM.iCompetence).Equals("2") = True Then
+                        If clsSettingXML._dcXMLValue(ConfigKeys.BELNEZA_TokureiShinsei).Equals("1") = True And dc_loginADM(ADM.iCompetence).Equals("2") = True Then
                             whereSql &= "(" & "MSD." & MSD.sShoninSyainNo & " = " & dbMSD.GetColumnSQL(MSD.sShoninSyainNo, strSearchPartOfShoninSyainNo, False, True) & " or " & "MSD." & MSD.sShoninSyainNo & " ='')"
                         Else
                             whereSql &= "MSD." & MSD.sShoninSyainNo & " = " & dbMSD.GetColumnSQL(MSD.sShoninSyainNo, strSearchPartOfShoninSyainNo, False, True)
@@ -232,7 +232,7 @@ Public Class DataCheck_MSD
         End If
 
         '014604 A-1-5 承認者は自分の申請案件のみ閲覧できる
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.ApprovalOnlyOwnShinsei).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.ApprovalOnlyOwnShinsei).Equals("ON") Then
             ' Only for competence "1" under the organization's own-application flag. Status "1"
             ' limits rows to the user's own applications. Status "" keeps drafts plus the user's
             ' own submitted rows. Status "0" and any other status add nothing.
@@ -278,7 +278,7 @@ Public Class DataCheck_MSD
         dcWhere.Clear()
 
         ' From here on dcWhere always holds sOrgaID, and the AND added just below relies on that.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideMSDMente).Equals("ON") And dc_loginADM.Item(ADM.sOrgaID).Equals("0") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideMSDMente).Equals("ON") And dc_loginADM.Item(ADM.sOrgaID).Equals("0") Then
             dcWhere.Add(MSD.sOrgaID, Me("SearchOrgaID"))
         Else
             dcWhere.Add(MSD.sOrgaID, dc_loginADM(MSD.sOrgaID))
@@ -306,7 +306,7 @@ Public Class DataCheck_MSD
         End Try
 
         Dim BoolTemp As Boolean = False
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideMSDMente).Equals("ON") And dc_loginADM.Item(ADM.sOrgaID).Equals("0") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideMSDMente).Equals("ON") And dc_loginADM.Item(ADM.sOrgaID).Equals("0") Then
             BoolTemp = True
         End If
         ' The second argument is True only in maintenance mode. It is the same flag value as in
@@ -398,7 +398,7 @@ Public Class DataCheck_MSD
                                 strTempMSG &= clsCommon.gTab(1) & "%DataCheck_Msg_Err074%" & vbCrLf
                             End If
                         Case MSD.sOrgaID
-                            If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideMSDMente).Equals("ON") And dc_loginADM.Item(ADM.sOrgaID).Equals("0") Then
+                            If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideMSDMente).Equals("ON") And dc_loginADM.Item(ADM.sOrgaID).Equals("0") Then
                                 'MSD一括更新機能の時は企業IDのチェックを行わない
                             Else
                                 ' The organization must match the login, ignoring case, unless
@@ -488,7 +488,7 @@ Public Class DataCheck_MSD
         Dim dbMSD As New clsDataTable(MSD.tableName, DBConnection)
         ' Files with item names on the first row and logical names on the second are converted
         ' first, and dbList is replaced by the converted rows.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.GenkoCSV1Row).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.GenkoCSV1Row).Equals("ON") Then
             dbMSD = clsAboutCSV.row1ImportCSV2clsMSD(dbList, dbMSD.dbconnect)
             dbtDataTable = dbMSD.TableValue
             dbList = clsAboutCSV.clsDataTable2listDictionary(dbMSD, True)
@@ -531,7 +531,7 @@ Public Class DataCheck_MSD
             Next
 
             ' MaxNumOfMeishi must be an integer setting, or the whole check ends in the Catch.
-            Dim intMaxMeishiNum As Integer = Integer.Parse(clsSettingXML.get__dcXMLValue(ConfigKeys.MaxNumOfMeishi))
+            Dim intMaxMeishiNum As Integer = Integer.Parse(clsSettingXML._dcXMLValue(ConfigKeys.MaxNumOfMeishi))
             Dim listHakoNum As List(Of String) = Me.getHakoNumList(dc_loginOGM(OGM.sOrgaID), DBConnection)
 
             'メモ項目チェック用
@@ -544,7 +544,7 @@ Public Class DataCheck_MSD
             Dim dbPTMEnableGenkoColumn As clsDataTable = Nothing
             strColumnMSG = ""
             Dim isEnableGenkoColumn As Boolean = False
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.RequiredGenkoColumn).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.RequiredGenkoColumn).Equals("ON") Then
                 '原稿設定有のチェック
                 Dim dcWhere As New Dictionary(Of String, String)
                 dcWhere.Add(tblPTMEnableGenkoColumn.sOrgaID, dc_loginOGM(OGM.sOrgaID))
@@ -742,7 +742,7 @@ Public Class DataCheck_MSD
                             ' With code checks on, sBiko and sBusho are checked by form settings
                             ' even when the pattern does not list them. This result replaces the
                             ' one above.
-                            If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeInputForm_checkCode).Equals("1") Then
+                            If clsSettingXML._dcXMLValue(ConfigKeys.MakeInputForm_checkCode).Equals("1") Then
                                 If key = MSK.sBiko Or key = MSK.sBusho Then
                                     tempMSG = dataCheckFGF(row, key, dbMakeInputForm)
                                 End If
@@ -759,7 +759,7 @@ Public Class DataCheck_MSD
                         End If
 
                         '原稿設定有の場合、チェックする
-                        If clsSettingXML.get__dcXMLValue(ConfigKeys.RequiredGenkoColumn).Equals("ON") Then
+                        If clsSettingXML._dcXMLValue(ConfigKeys.RequiredGenkoColumn).Equals("ON") Then
                             ' The required and disabled manuscript checks run even when the column
                             ' already has an error, and each adds its own block.
                             If isEnableGenkoColumn Then
@@ -775,7 +775,7 @@ Public Class DataCheck_MSD
                         End If
 
                         '原稿設定無の場合、チェックする
-                        If clsSettingXML.get__dcXMLValue(ConfigKeys.DisabledGenkoColumn).Equals("ON") Then
+                        If clsSettingXML._dcXMLValue(ConfigKeys.DisabledGenkoColumn).Equals("ON") Then
                             If isEnableGenkoColumn Then
                                 tempMSG = dataCheck_PTMDisabledGenkoColumn(row, key, dbPTMEnableGenkoColumn)
                                 If tempMSG.Equals("") = False Then
@@ -1012,8 +1012,8 @@ Public Class DataCheck_MSD
         Dim strOrderBy As String = "MSD.sOrgaID , MSD.sSyainNo , MSD.sMeishiNo , MSD.lPrintSide "
 
         ' The configured ORDER BY is used as written, and only when bOrder is True.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.OrderListOrderBy).ToString.Length > 0 And bOrder Then
-            strOrderBy = clsSettingXML.get__dcXMLValue(ConfigKeys.OrderListOrderBy)
+        If clsSettingXML._dcXMLValue(ConfigKeys.OrderListOrderBy).ToString.Length > 0 And bOrder Then
+            strOrderBy = clsSettingXML._dcXMLValue(ConfigKeys.OrderListOrderBy)
         End If
 
         clsLog.Debug("createPageOrderByMSD=" & strOrderBy, Nothing)
@@ -1056,7 +1056,7 @@ Public Class DataCheck_MSD
                 Case clsCommon.iCompetence.refernce
                     'A-9-2-2
                     'リファレンスの誤表示不具合
-                    If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideMSDMente).Equals("ON") And dc_loginADM.Item(ADM.sOrgaID).Equals("0") Then
+                    If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideMSDMente).Equals("ON") And dc_loginADM.Item(ADM.sOrgaID).Equals("0") Then
                         'MSD一括更新機能の時は全てのリファレンス対象を返す
                         strAdmWhere &= " OR( MSD." & MSD.sSyainNo & " like 'reference' )"
                     Else
@@ -1070,7 +1070,7 @@ Public Class DataCheck_MSD
 
                 Case clsCommon.iCompetence.kanri,
                      clsCommon.iCompetence.timeUser
-                    If clsSettingXML.get__dcXMLValue(ConfigKeys.MSDDelLVL2NoKanri).Equals("ON") Then
+                    If clsSettingXML._dcXMLValue(ConfigKeys.MSDDelLVL2NoKanri).Equals("ON") Then
                         ' With MSDDelLVL2NoKanri on, an approval level of 2 or more lifts the
                         ' managed-ID limit.
                         If Integer.Parse(dc_loginADM.Item(ADM.lApproval)) >= 2 Then
@@ -1078,7 +1078,7 @@ Public Class DataCheck_MSD
                             Dim BoolFlagKandri As Boolean = True
                             ' From the order search screen, the managed-ID limit can be left out
                             ' by setting.
-                            If clsSettingXML.get__dcXMLValue(ConfigKeys.LorsaraMSDSearchExcludeKanriID).Equals("ON") Then
+                            If clsSettingXML._dcXMLValue(ConfigKeys.LorsaraMSDSearchExcludeKanriID).Equals("ON") Then
                                 If browserData.ContainsKey("Search") Then
                                     Select Case browserData("Search")
                                         Case "Order_SearchMSD.aspx"
@@ -1093,7 +1093,7 @@ Public Class DataCheck_MSD
 
                     Else
                         Dim boolApplyKanriID As Boolean = False
-                        If clsSettingXML.get__dcXMLValue(ConfigKeys.ApplyKanriID).Equals("ON") Then
+                        If clsSettingXML._dcXMLValue(ConfigKeys.ApplyKanriID).Equals("ON") Then
                             If dc_loginOGM.Item(OGM.lApplyKanriID).Equals("1") And dc_loginADM.Item(ADM.iCompetence).Equals("1") Then            '担当者の場合
                                 If browserData.ContainsKey("lOrderStatus") Then
                                     boolApplyKanriID = True
@@ -1110,7 +1110,7 @@ Public Class DataCheck_MSD
                             dictADM.Add(ADM.sSyainNo, CStr(dbMSD.TableValue.Rows(0)(MSD.sSyainNo)))
                             dbADM.DBSelect(dbADM.createWhere(dictADM, False, True, True, False), "", "", Nothing, 0, True)
                             strAdmWhere &= " AND " & ADM.sOfficeCode & "='" & dbADM.TableValue.Rows(0)(ADM.sOfficeCode) & "'"
-                        ElseIf clsSettingXML.get__dcXMLValue(ConfigKeys.Solnero_ExclusionKanriID).Equals("1") Then
+                        ElseIf clsSettingXML._dcXMLValue(ConfigKeys.Solnero_ExclusionKanriID).Equals("1") Then
                             '001102 A-1-3 検索結果に他の管理者のデータが表示
                             'この設定の場合、申請一覧画面からの検索では管理者IDによる絞り込みを行わない。
                             Dim BoolFlag As Boolean = False
@@ -1125,7 +1125,7 @@ Public Class DataCheck_MSD
                             End If
                         Else
                             strAdmWhere &= " AND " & DataCheck_base.makeMultiKanriIDWhere("ADM.sHiKanriID", dc_loginADM(ADM.sKanriID))
-                            If clsSettingXML.get__dcXMLValue(ConfigKeys.DratatiaAgency).Equals("1") Then
+                            If clsSettingXML._dcXMLValue(ConfigKeys.DratatiaAgency).Equals("1") Then
                                 If dc_loginOGM.Item(OGM.iGaikinFlg).Equals("3") = True Or
                                     dc_loginOGM.Item(OGM.iGaikinFlg).Equals("0") Then
                                     strAdmWhere &= " or MSD.sShoninSyainNo='" & dc_loginADM(ADM.sSyainNo) & "'"
@@ -1255,7 +1255,7 @@ Public Class DataCheck_MSD
         ' Name length uses the NAMEMAXLEN setting. Other columns use the form's display size.
         If column.Equals(MSD.sNameSei) = True Or
             column.Equals(MSD.sNameMei) = True Then
-            MaxLen = Integer.Parse(clsSettingXML.get__dcXMLValue(ConfigKeys.NAMEMAXLEN))
+            MaxLen = Integer.Parse(clsSettingXML._dcXMLValue(ConfigKeys.NAMEMAXLEN))
         Else
             MaxLen = Integer.Parse(row_makeinputform.Item(MakeInputForm.dispSize))
         End If
@@ -1294,7 +1294,7 @@ Public Class DataCheck_MSD
         End If
 
         ' A code-check message is appended to any earlier one.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeInputForm_checkCode).Equals("1") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MakeInputForm_checkCode).Equals("1") Then
             If row_makeinputform.ContainsKey(MakeInputForm.codeCheck) Then
                 If row_makeinputform.Item(MakeInputForm.codeCheck).ToString <> "0" Then
                     'コードチェック
@@ -1304,7 +1304,7 @@ Public Class DataCheck_MSD
         End If
 
         ' The half-width alphanumeric-and-symbol check replaces any earlier message.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeInputForm_HankakuCheckAlphabetNumberSymbol).Equals("ON") = True Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MakeInputForm_HankakuCheckAlphabetNumberSymbol).Equals("ON") = True Then
             If row_makeinputform.Item(MakeInputForm.HankakuCheck).Equals("1") = True Then
                 If clsCommon.isString_HankakuStringCheck(row(column)) = False Then
                     NameEx = row_makeinputform.Item(MakeInputForm.sViewName) & "：" & "%DataCheck_Msg_Err142%"
@@ -1352,7 +1352,7 @@ Public Class DataCheck_MSD
             ' On a match that differs only in case, the stored row takes the login's spelling.
             ' Example: "abc" under login "ABC" is stored as "ABC".
             If row(column).ToUpper.Equals(dc_loginADM.Item(column).ToUpper) = False Then
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideMSDMente).Equals("ON") And dc_loginADM.Item(ADM.sOrgaID).Equals("0") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideMSDMente).Equals("ON") And dc_loginADM.Item(ADM.sOrgaID).Equals("0") Then
                     'MSD一括更新機能の時は企業IDのチェックを行わない
                 Else
                     tempMSG = "%DataCheck_Msg_Err005%(" & dc_loginADM(column) & ")"
@@ -1395,8 +1395,8 @@ Public Class DataCheck_MSD
                 tempMSG = "%DataCheck_Msg_Err104%"
             Else
                 ' SYAINNO_LENGTH is the longest allowed ID, and it must be an integer setting.
-                If row(column).Length > CInt(clsSettingXML.get__dcXMLValue(ConfigKeys.SYAINNO_LENGTH)) Then
-                    tempMSG = clsSettingXML.get__dcXMLValue(ConfigKeys.SYAINNO_LENGTH) & "%DataCheck_Msg_Err107%"
+                If row(column).Length > CInt(clsSettingXML._dcXMLValue(ConfigKeys.SYAINNO_LENGTH)) Then
+                    tempMSG = clsSettingXML._dcXMLValue(ConfigKeys.SYAINNO_LENGTH) & "%DataCheck_Msg_Err107%"
                 End If
             End If
         End If
@@ -1623,7 +1623,7 @@ Public Class DataCheck_MSD
                                    ByVal listHakoNum As List(Of String),
                                    ByRef DBConnection As clsDBConnection)
         ' With EDI on, order status is not checked.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.EDI).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.EDI).Equals("ON") Then
             Return
         End If
 
@@ -1687,7 +1687,7 @@ Public Class DataCheck_MSD
                         End If
                     End If
 
-                    If clsSettingXML.get__dcXMLValue(ConfigKeys.RyomenOnly).Equals("ON") Then
+                    If clsSettingXML._dcXMLValue(ConfigKeys.RyomenOnly).Equals("ON") Then
                         If tempMSG = "" Then
                             ' Assumes the row has lPAPR_MODE whenever RyomenOnly and the
                             ' organization's iMenCheck are on.
@@ -1718,7 +1718,7 @@ Public Class DataCheck_MSD
                                 ByVal listHakoNum As List(Of String))
 
         ' With EDI on, the box count is not checked.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.EDI).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.EDI).Equals("ON") Then
             Return
         End If
 
@@ -2058,7 +2058,7 @@ Public Class DataCheck_MSD
         ' HaisoInputMax lists seven |-separated integer limits in this order: name, send name,
         ' postal code, address 1, address 2, address 3, contact. Example "50|50|8|100|100|100|30"
         ' caps sHaisoYubin at 8.
-        listValueExt.AddRange(clsSettingXML.get__dcXMLValue(ConfigKeys.HaisoInputMax).Split("|"))
+        listValueExt.AddRange(clsSettingXML._dcXMLValue(ConfigKeys.HaisoInputMax).Split("|"))
 
         ' 100 applies to columns not listed below.
         Dim intMax As Integer = 100
@@ -2244,7 +2244,7 @@ Public Class DataCheck_MSD
         If row(column) <> "" Then
             Dim listExt As New List(Of String)
             Dim BoolFlag As Boolean = False
-            listExt.AddRange(clsSettingXML.get__dcXMLValue(ConfigKeys.IMAGE_EXTENSION).Split("|"))
+            listExt.AddRange(clsSettingXML._dcXMLValue(ConfigKeys.IMAGE_EXTENSION).Split("|"))
             For Each strExt As String In listExt
                 ' The extension may appear anywhere in the value and is matched with case.
                 ' Example: with ".png" allowed, "a.png" passes.
@@ -2255,7 +2255,7 @@ Public Class DataCheck_MSD
             Next
             If Not BoolFlag Then
                 tempMSG = "拡張子が見つからないか指定できない拡張子が入力されています。"
-                tempMSG &= "入力可能な拡張子[" & clsSettingXML.get__dcXMLValue(ConfigKeys.IMAGE_EXTENSION).Replace("|", ",") & "]"
+                tempMSG &= "入力可能な拡張子[" & clsSettingXML._dcXMLValue(ConfigKeys.IMAGE_EXTENSION).Replace("|", ",") & "]"
             End If
         End If
     End Function

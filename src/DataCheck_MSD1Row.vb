@@ -75,7 +75,7 @@ Public Class DataCheck_MSD1Row
         End Try
         ' In maintenance mode with login organisation "0", the posted sOrgaID is left out of the
         ' general conditions. The organisation condition is added later from SearchOrgaID.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideMSDMente).Equals("ON") And dc_loginADM.Item(ADM.sOrgaID).Equals("0") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideMSDMente).Equals("ON") And dc_loginADM.Item(ADM.sOrgaID).Equals("0") Then
             dcWhere.Remove("sOrgaID")
         End If
         '-----------------------------------------------------------------------------
@@ -132,7 +132,7 @@ Public Class DataCheck_MSD1Row
         '自分の申請分のみ表示は、 全ての社員が承認権限を行使する場合、内容を確認した上で
         ' 承認を行わなくてはならないため検索結果を真とする(clsSettingXML.ApprovalOnlyOwnShinsei)
         ''承認者のみ実行（何故かオペレータやシステムも変更できるようなコードが入っていた）
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.ApprovalOnlyOwnShinsei).Equals("ON") _
+        If clsSettingXML._dcXMLValue(ConfigKeys.ApprovalOnlyOwnShinsei).Equals("ON") _
         AndAlso browserData.ContainsKey("lOrderStatus") _
         AndAlso dc_loginOGM.Item(OGM.iApprovalOnlyOwnShinsei).Equals("1") _
         AndAlso dc_loginADM.Item(ADM.iCompetence).Equals("1") Then
@@ -171,7 +171,7 @@ Public Class DataCheck_MSD1Row
         ' organisation and kigawari conditions only.
         dcWhere.Clear()
         ''自組織以外の検索は不可だそうです
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideMSDMente).Equals("ON") And dc_loginADM.Item(ADM.sOrgaID).Equals("0") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideMSDMente).Equals("ON") And dc_loginADM.Item(ADM.sOrgaID).Equals("0") Then
             dcWhere.Add(MSD.sOrgaID, Me("SearchOrgaID"))
         Else
             dcWhere.Add(MSD.sOrgaID, dc_loginADM.Item(MSD.sOrgaID))
@@ -191,7 +191,7 @@ Public Class DataCheck_MSD1Row
             clsLog.Err(ex.Message)
         End Try
         Dim useAllWhere As Boolean = False
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideMSDMente).Equals("ON") And dc_loginADM.Item(ADM.sOrgaID).Equals("0") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideMSDMente).Equals("ON") And dc_loginADM.Item(ADM.sOrgaID).Equals("0") Then
             useAllWhere = True
         End If
         sWHERE = where1 & MSDRowTable.createWhere(dcWhere, useAllWhere)
@@ -296,7 +296,7 @@ Public Class DataCheck_MSD1Row
             Next
             ' MaxNumOfMeishi from the settings is the upper limit for card numbers in
             ' checkMeishiNo.
-            Dim Loopcnt As Integer = Integer.Parse(clsSettingXML.get__dcXMLValue(ConfigKeys.MaxNumOfMeishi))
+            Dim Loopcnt As Integer = Integer.Parse(clsSettingXML._dcXMLValue(ConfigKeys.MaxNumOfMeishi))
             '-------------------------------------------------------------------------------
             '箱Noリストと入力フォーム定義を取得する
             Dim listHakoNum As List(Of String) = getHakoNumList(dc_loginOGM(OGM.sOrgaID), DBConnection)
@@ -719,7 +719,7 @@ Public Class DataCheck_MSD1Row
         Try
             Select Case Integer.Parse(dc_loginADM(ADM.iCompetence))
                 Case clsCommon.iCompetence.dairiKanri
-                    If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideMSDMente).Equals("ON") And dc_loginADM.Item(ADM.sOrgaID).Equals("0") Then
+                    If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideMSDMente).Equals("ON") And dc_loginADM.Item(ADM.sOrgaID).Equals("0") Then
                         ' dairiKanri adds reference rows through OR. In maintenance mode with
                         ' login organisation "0" these come from every organisation, otherwise
                         ' only from the login's own.
@@ -827,7 +827,7 @@ Public Class DataCheck_MSD1Row
             Or column.Equals("ura_sNameMei") Then
             ' Name fields take their maximum length from the settings instead of the form's
             ' display size.
-            MaxLen = Integer.Parse(clsSettingXML.get__dcXMLValue(ConfigKeys.NAMEMAXLEN))
+            MaxLen = Integer.Parse(clsSettingXML._dcXMLValue(ConfigKeys.NAMEMAXLEN))
         Else
             MaxLen = Integer.Parse(row2dc(MakeInputForm.dispSize))
         End If
@@ -861,7 +861,7 @@ Public Class DataCheck_MSD1Row
                 tempMsg = row2dc.Item(MakeInputForm.sViewName) & "：%DataCheck_Msg_Err086%"
             End If
         End If
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeInputForm_HankakuCheckAlphabetNumberSymbol).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MakeInputForm_HankakuCheckAlphabetNumberSymbol).Equals("ON") Then
             If row2dc.Item(MakeInputForm.HankakuCheck).Equals("1") Then
                 If Not clsCommon.isString_HankakuStringCheck(row(column)) Then
                     tempMsg = row2dc.Item(MakeInputForm.sViewName) & "：%DataCheck_Msg_Err142%"
@@ -893,7 +893,7 @@ Public Class DataCheck_MSD1Row
             ' so "abc" against a login of "ABC" is saved as "ABC". In maintenance mode another
             ' organisation is accepted but not normalised.
             If Not row.Item(column).ToUpper.Equals(dc_loginADM.Item(column).ToUpper) Then
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideMSDMente).Equals("ON") And dc_loginADM.Item(ADM.sOrgaID).Equals("0") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideMSDMente).Equals("ON") And dc_loginADM.Item(ADM.sOrgaID).Equals("0") Then
                 Else
                     tempMSG = "%DataCheck_Msg_Err005%(" & dc_loginADM.Item(column) & ")"
                 End If
@@ -927,8 +927,8 @@ Public Class DataCheck_MSD1Row
             tempMSG = "%DataCheck_Msg_Err104%"
         Else
             ' For example, with a limit of 8 a 9-character number fails.
-            If row.Item(column).Length > CInt(clsSettingXML.get__dcXMLValue(ConfigKeys.SYAINNO_LENGTH)) Then
-                tempMSG = clsSettingXML.get__dcXMLValue(ConfigKeys.SYAINNO_LENGTH) & "%DataCheck_Msg_Err107%"
+            If row.Item(column).Length > CInt(clsSettingXML._dcXMLValue(ConfigKeys.SYAINNO_LENGTH)) Then
+                tempMSG = clsSettingXML._dcXMLValue(ConfigKeys.SYAINNO_LENGTH) & "%DataCheck_Msg_Err107%"
             End If
         End If
     End Sub
@@ -1389,7 +1389,7 @@ Public Class DataCheck_MSD1Row
         Dim listMAXNUMInput As New List(Of String)
         ' The limits are "|"-separated and indexed by iHaisoMaxInput, with a default of 100. For
         ' example, a limit of 30 rejects a 31-character value.
-        listMAXNUMInput.AddRange(clsSettingXML.get__dcXMLValue(ConfigKeys.HaisoInputMax).Split("|"))
+        listMAXNUMInput.AddRange(clsSettingXML._dcXMLValue(ConfigKeys.HaisoInputMax).Split("|"))
         Dim LenLimit As Integer = 100
         Select Case column
             Case MSD.sHaisoName
@@ -1562,7 +1562,7 @@ Public Class DataCheck_MSD1Row
         Dim lstAllRubi As New List(Of String)
         Dim iTmpMonoLen As Integer
 
-        iTmpMonoLen = Integer.Parse(clsSettingXML.get__dcXMLValue(ConfigKeys.NumOfMonoRubi))
+        iTmpMonoLen = Integer.Parse(clsSettingXML._dcXMLValue(ConfigKeys.NumOfMonoRubi))
         ' An empty reading, or one with no comma, is not in the single form.
         If Not sAllRubi = "" Then
             If sAllRubi.Contains(sDelimiter) Then
@@ -1632,7 +1632,7 @@ Public Class DataCheck_MSD1Row
         If Not row(column) = "" Then
             Dim listImage As New List(Of String)
             Dim isImage As Boolean = False
-            listImage.AddRange(clsSettingXML.get__dcXMLValue(ConfigKeys.IMAGE_EXTENSION).Split("|"))
+            listImage.AddRange(clsSettingXML._dcXMLValue(ConfigKeys.IMAGE_EXTENSION).Split("|"))
             For Each image As String In listImage
                 ' A value passes when any configured extension appears anywhere in it, not only at
                 ' the end. An empty value passes.
@@ -1643,7 +1643,7 @@ Public Class DataCheck_MSD1Row
             Next
             If Not isImage Then
                 tempMSG = "拡張子が見つからないか指定できない拡張子が入力されています。"
-                tempMSG &= "入力可能な拡張子[" & clsSettingXML.get__dcXMLValue(ConfigKeys.IMAGE_EXTENSION).Replace("|", ",") & "]"
+                tempMSG &= "入力可能な拡張子[" & clsSettingXML._dcXMLValue(ConfigKeys.IMAGE_EXTENSION).Replace("|", ",") & "]"
             End If
         End If
     End Function

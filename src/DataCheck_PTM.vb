@@ -49,7 +49,7 @@ Public Class DataCheck_PTM
 
             ' When maintenance mode is ON and the login belongs to organisation "0", the row's
             ' sOrgaID filter is dropped. The organisation comes from SearchOrgaID instead.
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSidePTMMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.MakeSidePTMMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
 
                 wDic.Remove("sOrgaID")
 
@@ -59,7 +59,7 @@ Public Class DataCheck_PTM
             ' cleared first.
             wDic.Clear()
 
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSidePTMMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.MakeSidePTMMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
 
                 ' An empty SearchOrgaID adds no organisation condition, so all organisations are
                 ' listed.
@@ -189,7 +189,7 @@ Public Class DataCheck_PTM
                         Case PTM.sOrgaID
 
                             'ADMINISTRATOR以外は別の組織に所属しない。
-                            If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSidePTMMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
+                            If clsSettingXML._dcXMLValue(ConfigKeys.MakeSidePTMMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
                             Else
 
                                 If Not ima(col).ToLower.Equals(dc_loginADM(col).ToLower) Then
@@ -304,7 +304,7 @@ Public Class DataCheck_PTM
 
                 ' The checkbox value "on" is rewritten to "1" in the caller's dictionaries before
                 ' copying, so dbList and the copies both hold "1".
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.PatternMaster_SentakuSearch).Equals("1") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.PatternMaster_SentakuSearch).Equals("1") Then
 
                     If dic(PTM.iSentaku1Search) = "on" Then
 
@@ -341,7 +341,7 @@ Public Class DataCheck_PTM
                 whereDic.Clear()
 
                 '★GENKO項目の値をDisable、必須チェック用のリストに追加する。
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.DisabledGenkoColumn).Equals("ON") Or clsSettingXML.get__dcXMLValue(ConfigKeys.RequiredGenkoColumn).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.DisabledGenkoColumn).Equals("ON") Or clsSettingXML._dcXMLValue(ConfigKeys.RequiredGenkoColumn).Equals("ON") Then
 
                     Dim dCol As String = ""
                     Dim nCol As String = ""
@@ -387,7 +387,7 @@ Public Class DataCheck_PTM
 
                         Case PTM.sOrgaID
 
-                            If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSidePTMMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
+                            If clsSettingXML._dcXMLValue(ConfigKeys.MakeSidePTMMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
 
                                 ' Creates the subfolders 1 to 4 under cgi\Parts\<sOrgaID>\<lID>\.
                                 ' For example, org A and lID 12 give Parts\A\12\1 through
@@ -412,7 +412,7 @@ Public Class DataCheck_PTM
 
                             End If
 
-                            If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSidePTMMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
+                            If clsSettingXML._dcXMLValue(ConfigKeys.MakeSidePTMMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
                             Else
 
                                 'ADMINISTRATOR以外は別の組織に所属しない。
@@ -544,7 +544,7 @@ Public Class DataCheck_PTM
 
                         Case PTM.lPatternMDRT
 
-                            If clsSettingXML.get__dcXMLValue(ConfigKeys.PatternMDRT).Equals("ON") Then
+                            If clsSettingXML._dcXMLValue(ConfigKeys.PatternMDRT).Equals("ON") Then
 
                                 ' If iGaikinFlg is "1", only 2, 3 and 4 are allowed. If it is "2",
                                 ' only 0 and 1 are allowed. Any other flag allows only 0.
@@ -610,7 +610,7 @@ Public Class DataCheck_PTM
 
                     Dim dir As String = ima("lID")
 
-                    If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSidePTMMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
+                    If clsSettingXML._dcXMLValue(ConfigKeys.MakeSidePTMMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
                     Else
 
                         For i As Integer = 1 To 4

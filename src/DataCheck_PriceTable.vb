@@ -336,7 +336,7 @@ Public Class DataCheck_PriceTable
 
                 ' Only rows in the error list are exported, using the configured separator, so
                 ' they can be corrected and imported again.
-                ErrCsv = clsAboutCSV.ListDictionary2ExportCSV(dbList_Err, clsSettingXML.get__dcXMLValue(ConfigKeys.SEPARATE_STR))
+                ErrCsv = clsAboutCSV.ListDictionary2ExportCSV(dbList_Err, clsSettingXML._dcXMLValue(ConfigKeys.SEPARATE_STR))
 
                 clsLog.Err("ErrMSG = " & ErrMSG)
                 ' Logged as information, whereas an exception is logged as error detail.

@@ -186,7 +186,7 @@ Public Class DataCheck_Product
         If Not lPrintSide = "-1" And Not lPrintSide = "" Then dic.Add(tblProduct.lPrintSide, lPrintSide)
 
         'オプション設定がONなら追加条件
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.FennevanProduct) = "ON" Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.FennevanProduct) = "ON" Then
 
             'セレクトボックスの値を取得
             Dim lOColor As String = Me(tblProduct.lOColor)
@@ -353,7 +353,7 @@ Public Class DataCheck_Product
                 Next
 
                 ' The CSV separator comes from the settings XML.
-                ErrCsv = clsAboutCSV.ListDictionary2ExportCSV(errList, clsSettingXML.get__dcXMLValue(ConfigKeys.SEPARATE_STR))
+                ErrCsv = clsAboutCSV.ListDictionary2ExportCSV(errList, clsSettingXML._dcXMLValue(ConfigKeys.SEPARATE_STR))
 
 
                 clsLog.Err("ErrMSG = " & ErrMSG)

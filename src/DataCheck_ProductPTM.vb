@@ -359,7 +359,7 @@ NEXT_COLUMN:
                 Next
 
                 'エラー行を出力
-                ErrCsv = clsAboutCSV.ListDictionary2ExportCSV(productPTMList, clsSettingXML.get__dcXMLValue(ConfigKeys.SEPARATE_STR))
+                ErrCsv = clsAboutCSV.ListDictionary2ExportCSV(productPTMList, clsSettingXML._dcXMLValue(ConfigKeys.SEPARATE_STR))
                 clsLog.Err("ErrMSG = " & ErrMSG)
                 importLog.importLog(ErrMSG)
 

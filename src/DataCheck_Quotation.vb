@@ -455,7 +455,7 @@ Public Class DataCheck_Quotation
                 Next
 
                 '削除csvにエラー作成
-                ErrCsv = clsAboutCSV.ListDictionary2ExportCSV(wImportDataList, clsSettingXML.get__dcXMLValue(ConfigKeys.SEPARATE_STR), Nothing, Nothing, Nothing, "", Nothing)
+                ErrCsv = clsAboutCSV.ListDictionary2ExportCSV(wImportDataList, clsSettingXML._dcXMLValue(ConfigKeys.SEPARATE_STR), Nothing, Nothing, Nothing, "", Nothing)
 
                 clsLog.Err("ErrMSG = " & ErrMSG, Nothing)
                 'ImportDataにエラーがあった場合にインポートログにて出力を行う

@@ -82,7 +82,7 @@ Public Class DataCheck_RRK : Inherits DataCheck_base
                     Case "iDeliveryRecord"
                         ' When AddDeliveryRecord is not "1", the key still has its own Case, so it
                         ' never falls through to Case Else and never becomes a condition.
-                        If clsSettingXML.get__dcXMLValue(ConfigKeys.AddDeliveryRecord).Equals("1") Then
+                        If clsSettingXML._dcXMLValue(ConfigKeys.AddDeliveryRecord).Equals("1") Then
                             If Me(columnSelectData).Equals("0") Then
                                 '全て時は作成しない
                             ElseIf Me(columnSelectData).Equals("1") Then
@@ -94,7 +94,7 @@ Public Class DataCheck_RRK : Inherits DataCheck_base
                     Case "lHiyoFutan"
                         ' This filter applies only when MYPlusHiyoFutan is "ON". Values 1 and 2
                         ' are used unchanged, and 0 adds no condition.
-                        If clsSettingXML.get__dcXMLValue(ConfigKeys.MYPlusHiyoFutan).Equals("ON") Then
+                        If clsSettingXML._dcXMLValue(ConfigKeys.MYPlusHiyoFutan).Equals("ON") Then
                             If Me(columnSelectData).Equals("0") Then
                                 '全て時は作成しない
                             ElseIf Me(columnSelectData).Equals("1") Then
@@ -138,7 +138,7 @@ Public Class DataCheck_RRK : Inherits DataCheck_base
                             ' When RirekiOrderDateAddTime is set, the start uses the chosen hour
                             ' and minute, and an empty part becomes "00". For example, hour "9"
                             ' and no minute give " 9:00:00.000".
-                            If Not clsSettingXML.get__dcXMLValue(ConfigKeys.RirekiOrderDateAddTime) = "" Then
+                            If Not clsSettingXML._dcXMLValue(ConfigKeys.RirekiOrderDateAddTime) = "" Then
                                 Dim selHourS As String = Me("selHourS")
                                 Dim selMinuteS As String = Me("selMinuteS")
                                 If selHourS = "" Then selHourS = "00"
@@ -159,7 +159,7 @@ Public Class DataCheck_RRK : Inherits DataCheck_base
                         If Not Trim(Me("selOrderDateE")) = "" Then
                             Dim sValue = Me("selOrderDateE").Replace("/", "-").Replace("'", "''")
                             If SelOrderDaySpan.Length > 0 Then SelOrderDaySpan &= " AND "
-                            If Not clsSettingXML.get__dcXMLValue(ConfigKeys.RirekiOrderDateAddTime) = "" Then
+                            If Not clsSettingXML._dcXMLValue(ConfigKeys.RirekiOrderDateAddTime) = "" Then
                                 Dim selHourE As String = Me("selHourE")
                                 Dim selMinuteE As String = Me("selMinuteE")
                                 If selHourE = "" Then selHourE = "00"
@@ -266,7 +266,7 @@ Public Class DataCheck_RRK : Inherits DataCheck_base
                         ' When this setting is "1", the bit-mask result is discarded. Value "1"
                         ' matches rows with no reception name and "2" matches rows with one, and
                         ' any other value adds no state condition.
-                        If clsSettingXML.get__dcXMLValue(ConfigKeys.Rireki_StatausUketsukeModeOnly).Equals("1") Then
+                        If clsSettingXML._dcXMLValue(ConfigKeys.Rireki_StatausUketsukeModeOnly).Equals("1") Then
                             Satei = ""
                             Dim strStateでのSQL As String = ""
                             Select Case Me(columnSelectData)
@@ -463,11 +463,11 @@ Public Class DataCheck_RRK : Inherits DataCheck_base
                 sResult &= " AND (iOwn_Competence <= 1 or iOwn_Competence=4)))"
             End If
             '配布可否が0の物を外す-----------------------------------------------------------------------------------------------
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.AddDeliveryRecord).Equals("1") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.AddDeliveryRecord).Equals("1") Then
                 sResult &= " AND iDeliveryRecord=0"
             End If
         End If
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.ApprovalOnlyOwnShinsei).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.ApprovalOnlyOwnShinsei).Equals("ON") Then
             If dc_loginADM(OGM.sOrgaID).Equals("0") = False And dc_loginOGM(OGM.iApprovalOnlyOwnShinsei).Equals("1") Then
                 'クライアント管理者以外、組織管理者以外で管理画面承認のみ自分申請OK)がONの場合
                 'それが1(チェックON)
@@ -480,7 +480,7 @@ Public Class DataCheck_RRK : Inherits DataCheck_base
         End If
         ' The acceptance export is limited to delivered and accepted rows, and only for a login
         ' whose administrator organization is "0".
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.Acceptance).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.Acceptance).Equals("ON") Then
             ' ContainsKey is checked first because this key is not always sent by the browser.
             If browserData.ContainsKey("exportAcceptance") AndAlso browserData.Item("exportAcceptance").Equals("1") Then
                 'クライアントの場合は全組織の中で対象とする
@@ -678,7 +678,7 @@ Public Class DataCheck_RRK : Inherits DataCheck_base
 
         Dim ImportLog As clsImportLog = AbstractSingletonClass(Of clsImportLog).GetInstance()
         If strAppName.ToLower.Contains("import") Then
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.Acceptance).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.Acceptance).Equals("ON") Then
                 clsLog.info("AppName:" & strAppName)
                 clsLog.info("渡されたリスト内のデータのチェックを行います。")
 

@@ -209,9 +209,9 @@ L_Exit:
     ''' </summary>
     Private Function checkSyainNo(ByVal checkStr As String, ByRef errmsg As String) As Boolean
         Dim bOK As Boolean = True
-        If Not clsSettingXML.get__dcXMLValue(ConfigKeys.SYAINNO_LENGTH).Equals("") Then
-            If checkStr.Length > CDbl(clsSettingXML.get__dcXMLValue(ConfigKeys.SYAINNO_LENGTH)) Then
-                errmsg = clsSettingXML.get__dcXMLValue(ConfigKeys.SYAINNO_LENGTH) & "%DataCheck_Msg_Err107%"
+        If Not clsSettingXML._dcXMLValue(ConfigKeys.SYAINNO_LENGTH).Equals("") Then
+            If checkStr.Length > CDbl(clsSettingXML._dcXMLValue(ConfigKeys.SYAINNO_LENGTH)) Then
+                errmsg = clsSettingXML._dcXMLValue(ConfigKeys.SYAINNO_LENGTH) & "%DataCheck_Msg_Err107%"
             End If
         End If
         If checkStr.Equals("") Then
@@ -259,9 +259,9 @@ L_Exit:
         Dim bOK As Boolean = True
         If checkStr.Equals("") Then
             errmsg = "%DataCheck_Msg_Err006%"
-        ElseIf Not clsSettingXML.get__dcXMLValue(ConfigKeys.NAMEMAXLEN).Equals("") Then
-            If checkStr.Length > CDbl(clsSettingXML.get__dcXMLValue(ConfigKeys.NAMEMAXLEN)) Then
-                errmsg = clsSettingXML.get__dcXMLValue(ConfigKeys.NAMEMAXLEN) & "%DataCheck_Msg_Err107%"
+        ElseIf Not clsSettingXML._dcXMLValue(ConfigKeys.NAMEMAXLEN).Equals("") Then
+            If checkStr.Length > CDbl(clsSettingXML._dcXMLValue(ConfigKeys.NAMEMAXLEN)) Then
+                errmsg = clsSettingXML._dcXMLValue(ConfigKeys.NAMEMAXLEN) & "%DataCheck_Msg_Err107%"
             End If
         End If
         Return bOK

@@ -125,13 +125,13 @@ Public Class DratatiaAgencyADM_Import
         Dim dr As DataRow
 
         ' 取得先が違う場合一旦ここにあらかじめ格納する
-        sShareCode = clsSettingXML.get__dcXMLValue(ConfigKeys.DratatiaAgency_ShareCode)
-        sCol1 = clsSettingXML.get__dcXMLValue(ConfigKeys.DratatiaAgency_Col1)
-        sCol2 = clsSettingXML.get__dcXMLValue(ConfigKeys.DratatiaAgency_Col2)
-        sCol3 = clsSettingXML.get__dcXMLValue(ConfigKeys.DratatiaAgency_Col3)
-        sCol4 = clsSettingXML.get__dcXMLValue(ConfigKeys.DratatiaAgency_Col4)
-        sCol5 = clsSettingXML.get__dcXMLValue(ConfigKeys.DratatiaAgency_Col5)
-        sCol6 = clsSettingXML.get__dcXMLValue(ConfigKeys.DratatiaAgency_Col6)
+        sShareCode = clsSettingXML._dcXMLValue(ConfigKeys.DratatiaAgency_ShareCode)
+        sCol1 = clsSettingXML._dcXMLValue(ConfigKeys.DratatiaAgency_Col1)
+        sCol2 = clsSettingXML._dcXMLValue(ConfigKeys.DratatiaAgency_Col2)
+        sCol3 = clsSettingXML._dcXMLValue(ConfigKeys.DratatiaAgency_Col3)
+        sCol4 = clsSettingXML._dcXMLValue(ConfigKeys.DratatiaAgency_Col4)
+        sCol5 = clsSettingXML._dcXMLValue(ConfigKeys.DratatiaAgency_Col5)
+        sCol6 = clsSettingXML._dcXMLValue(ConfigKeys.DratatiaAgency_Col6)
 
         If cDratatiaAgency.TableValue.Rows.Count > 0 Then
         Else

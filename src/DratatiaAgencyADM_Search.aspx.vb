@@ -16,7 +16,7 @@ Public Class DratatiaAgencyADM_Search
         End If
 
         ' 外金フラグがパケット外金の場合
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.DratatiaAgency).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.DratatiaAgency).Equals("ON") Then
             If Me(OGM.iGaikinFlg).Equals("3") Or Me(OGM.iGaikinFlg).Equals("4") Then
             End If
         End If
@@ -42,7 +42,7 @@ Public Class DratatiaAgencyADM_Search
         Dim sTargetID As String
 
         sTargetID = "sSyainNo"
-        If (clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideADMMente).Equals("ON") And Me.dc_loginADM(ADM.sOrgaID).Equals("0")) Then
+        If (clsSettingXML._dcXMLValue(ConfigKeys.MakeSideADMMente).Equals("ON") And Me.dc_loginADM(ADM.sOrgaID).Equals("0")) Then
             sTargetID = "SearchOrgaID"
         End If
 

@@ -43,7 +43,7 @@ Public Partial Class Edit
         '2013/07/22 追加
         '編集連続遷移制御の場合　▼　かつ　編集遷移元:連続ならば
         '「restoreSerachURL」Dictionaryから・・・具体的にはbrowserDataを精査し、前回の状態を再現する。
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.EditChangeSyain).Equals("ON") AndAlso _
+        If clsSettingXML._dcXMLValue(ConfigKeys.EditChangeSyain).Equals("ON") AndAlso _
            dc_loginOGM.ContainsKey(OGM.lEditChangeSyain) AndAlso _
            Me(OGM.lEditChangeSyain).Equals("1") AndAlso _
            (Me(OGM.iGaikinFlg).Equals("1") Or Me(OGM.iGaikinFlg).Equals("2")) AndAlso _
@@ -93,8 +93,8 @@ Public Partial Class Edit
         Dim extraHidden As String = String.Empty
 
         '追加画面　外勤クラブの場合　依頼
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.DratatiaFuto).Equals("ON") _
-                And clsSettingXML.get__dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") _
+        If clsSettingXML._dcXMLValue(ConfigKeys.DratatiaFuto).Equals("ON") _
+                And clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") _
                 Then
             If Me(OGM.iGaikinFlg) = "4" Then
                 'オーダー制御（場所、オプション区分）用キー　隠し項目
@@ -111,7 +111,7 @@ Public Partial Class Edit
 
                 'clsSettingXMLの「EditForm_showDisabledInitCheck」が１の時は、名刺が無ければ
                 '「使用不可の事業所を表示する」にチェックを入れた状態とする。
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.EditForm_showDisabledInitCheck).Equals("1") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.EditForm_showDisabledInitCheck).Equals("1") Then
                     Dim msdCount As Integer = dbMSD.DBSelectCount(dbMSD.createWhere(dcMSDKey))
                     clsLog.Debug("msdCount : " & msdCount.ToString)
                     If msdCount = 0 Then
@@ -119,7 +119,7 @@ Public Partial Class Edit
                     End If
                 End If
 
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.DratatiaAgency).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.DratatiaAgency).Equals("ON") Then
                     '自動入稿の場合　編集区分の判定
                     If Me(OGM.iGaikinFlg) = "3" And newRow(MSD.lPrintSide) = "0" Then
 
@@ -246,8 +246,8 @@ Public Partial Class Edit
                         End If
                     End If
 
-                    If clsSettingXML.get__dcXMLValue(ConfigKeys.AutoInsert).Equals("ON") Then
-                        If clsSettingXML.get__dcXMLValue(ConfigKeys.AutoInsertUraAutoSave).Equals("ON") Then
+                    If clsSettingXML._dcXMLValue(ConfigKeys.AutoInsert).Equals("ON") Then
+                        If clsSettingXML._dcXMLValue(ConfigKeys.AutoInsertUraAutoSave).Equals("ON") Then
                             If Me(OGM.iAutoInsertFlg) = "1" Then
                                 If tmp_sidex = 0 Then
                                     AutoInsertProc(dbMSD)
@@ -259,7 +259,7 @@ Public Partial Class Edit
                     Dim dbADM As New clsDataTable(ADM.tableName, dbMSD.dbconnect)
                     dbADM.DBBeginTransaction()
 
-                    If clsSettingXML.get__dcXMLValue(ConfigKeys.ADMNewAddLink).Equals("ON") AndAlso _
+                    If clsSettingXML._dcXMLValue(ConfigKeys.ADMNewAddLink).Equals("ON") AndAlso _
                         Me.dc_loginOGM.ContainsKey(OGM.lADMNewADDLink) AndAlso _
                         Me.dc_loginOGM(OGM.lADMNewADDLink).Equals("1") Then
 
@@ -295,7 +295,7 @@ Public Partial Class Edit
                     '2013/07/17 追加
 
                     '編集連続遷移処理制御情報テーブル 内容作成
-                    If Me("Edit_ChangeSyain_Mode").Equals("1") And clsSettingXML.get__dcXMLValue(ConfigKeys.EditChangeSyain).Equals("ON") Then
+                    If Me("Edit_ChangeSyain_Mode").Equals("1") And clsSettingXML._dcXMLValue(ConfigKeys.EditChangeSyain).Equals("ON") Then
                         If Me(OGM.lEditChangeSyain).Equals("1") Then
                             dbEditRRK = New clsDataTable(tblEditChangeSyainList.tablename, dbMSD.dbconnect)
                         End If
@@ -309,7 +309,7 @@ Public Partial Class Edit
                     '2013/07/17 追加
 
                     '編集連続遷移処理制御情報テーブル 登録処理
-                    If Me("Edit_ChangeSyain_Mode").Equals("1") And clsSettingXML.get__dcXMLValue(ConfigKeys.EditChangeSyain).Equals("ON") Then
+                    If Me("Edit_ChangeSyain_Mode").Equals("1") And clsSettingXML._dcXMLValue(ConfigKeys.EditChangeSyain).Equals("ON") Then
                         If Me(OGM.lEditChangeSyain).Equals("1") Then
 
                             '登録用キーの設定と登録
@@ -375,9 +375,9 @@ Public Partial Class Edit
                     '2018/10/01 追加 マスタ整備
                     Dim dbMSD_BELNEZABusho As New clsMSDTable("", dbMSD.dbconnect)
                     Dim bln_UraUpdate As Boolean = False
-                    clsLog.Debug("clsSettingXML._dcXMLValue(ConfigKeys.BushoMaster_BushoMaster)=" & clsSettingXML.get__dcXMLValue(ConfigKeys.BushoMaster_BushoMaster))
-                    clsLog.Debug("clsSettingXML._dcXMLValue(ConfigKeys.BushoMaster_Uramen)=" & clsSettingXML.get__dcXMLValue(ConfigKeys.BushoMaster_Uramen))
-                    If clsSettingXML.get__dcXMLValue(ConfigKeys.BushoMaster_BushoMaster).Equals("1") And clsSettingXML.get__dcXMLValue(ConfigKeys.BushoMaster_Uramen).Equals("1") Then
+                    clsLog.Debug("clsSettingXML._dcXMLValue(ConfigKeys.BushoMaster_BushoMaster)=" & clsSettingXML._dcXMLValue(ConfigKeys.BushoMaster_BushoMaster))
+                    clsLog.Debug("clsSettingXML._dcXMLValue(ConfigKeys.BushoMaster_Uramen)=" & clsSettingXML._dcXMLValue(ConfigKeys.BushoMaster_Uramen))
+                    If clsSettingXML._dcXMLValue(ConfigKeys.BushoMaster_BushoMaster).Equals("1") And clsSettingXML._dcXMLValue(ConfigKeys.BushoMaster_Uramen).Equals("1") Then
                         '裏面部署設定有り、裏面具備ありの場合
 
                         clsLog.Debug("_dc_loginOGM(OGM.iBushoMaster)=" & Me(OGM.iBushoMaster))
@@ -608,7 +608,7 @@ Public Partial Class Edit
                     li_kagenTarget.Add(n)
                 Next
 
-                Dim str_NOTREFERENCE_COLUMNs As String() = clsSettingXML.get__dcXMLValue(ConfigKeys.NOTREFERENCE_COLUMN).Split(",")
+                Dim str_NOTREFERENCE_COLUMNs As String() = clsSettingXML._dcXMLValue(ConfigKeys.NOTREFERENCE_COLUMN).Split(",")
                 For Each str_NOTREFERENCE_COLUMN As String In str_NOTREFERENCE_COLUMNs
                     If str_NOTREFERENCE_COLUMN.Equals("") Then
                         Exit For
@@ -629,13 +629,13 @@ Public Partial Class Edit
                 Dim refMSD As Dictionary(Of String, String) = refDBMSD.getRow2dc
 
                 '「参照から上書きしない項目」による抑止
-                '「clsSettingXML.get__dcXMLValue(ConfigKeys.EditForm_ReferenceColumn)」設定ファイルの中にある文字列をもつキーを
+                '「clsSettingXML._dcXMLValue(ConfigKeys.EditForm_ReferenceColumn)」設定ファイルの中にある文字列をもつキーを
                 'キーリストから削除する。
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.EditForm_ReferenceColumn).ToString.Length > 0 Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.EditForm_ReferenceColumn).ToString.Length > 0 Then
                     Dim i As Long = 0
                     Dim j As Long = 0
                     Dim EditForm_ReferenceColumns() As String = Nothing
-                    EditForm_ReferenceColumns = Split(clsSettingXML.get__dcXMLValue(ConfigKeys.EditForm_ReferenceColumn).ToString, ",")
+                    EditForm_ReferenceColumns = Split(clsSettingXML._dcXMLValue(ConfigKeys.EditForm_ReferenceColumn).ToString, ",")
                     For i = 0 To EditForm_ReferenceColumns.Count - 1
                         'MSD冗長対象リストの個数
                         For j = 0 To li_kagenTarget.Count - 1
@@ -724,7 +724,7 @@ Public Partial Class Edit
             newRow(MSD.lPAPR_MODE) = 1
         End If
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.FilterEditDdl).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.FilterEditDdl).Equals("ON") Then
             setReplace_Value("%S_FilterEditDdl%", "")
             setReplace_Value("%E_FilterEditDdl%", "")
         Else
@@ -738,7 +738,7 @@ Public Partial Class Edit
         Dim keywordCheckStr_order As String = ""
 
         'キーワードチェック対象ならば、
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.EditFormKeywordCheck).ToString.Length > 0 Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.EditFormKeywordCheck).ToString.Length > 0 Then
             '　保存用チェックスクリプト生成
             '　注文時チェックスクリプト生成
             keywordCheckStr_save = clsCommon.set_KeywordCheck(dbMSD, newRow, dc_loginOGM)

@@ -81,7 +81,7 @@ Partial Public Class Edit
         'AddBy230314 For 部署で対象従業員を自動追加 ----------------------------------------------------------------------------------------------------- Start --
         'sOrgaIDチェック!!
 
-        sOrgaID = clsCommon.sqlStrFilter(Me.item(OGM.sOrgaID), False)
+        sOrgaID = clsCommon.sqlStrFilter(Me(OGM.sOrgaID), False)
         ' Filtering the already filtered value a second time must leave it unchanged. If it still
         ' changes, the organization ID is rejected and the error page is sent.
         sOrgaID2 = clsCommon.sqlStrFilter(sOrgaID, False)
@@ -100,7 +100,7 @@ Partial Public Class Edit
 
         'DB : MSD
         '管理職のDCがあり、その従業員が自身でないものとする
-        If (Not get__dc_loginADM(ADM.sSyainNo).Equals(dcMSDKey(MSD.sSyainNo))) Then
+        If (Not _dc_loginADM(ADM.sSyainNo).Equals(dcMSDKey(MSD.sSyainNo))) Then
             Dim dbADM As New clsDataTable(ADM.tableName, DBConnection)
 
             If (dbADM.DBSelectCount(dbADM.createWhere(dcMSDKey, , True, True)) > 0) Then
@@ -155,7 +155,7 @@ Partial Public Class Edit
         '2015.10.16
         Dim KyotenMasterjs As String = ""
         '2016.07.13
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.KyotenMasterMode).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.KyotenMasterMode).Equals("ON") Then
             ' The script file depends on the print side, e.g. lPrintSide 1 loads
             ' _KyotenMaster1.js.
             KyotenMasterjs = "<script src=""../js/%sOrgaID%/%sOrgaID%_KyotenMaster" & rowMSD(MSD.lPrintSide) & ".js?%JSrandom%""></script>"
@@ -164,9 +164,9 @@ Partial Public Class Edit
 
         '2021.11.02
         Dim DairitenMasterjs As String = ""
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.DratatiaAgency).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.DratatiaAgency).Equals("ON") Then
             ' The agency script is added only for gaikin flag 3 or 4 on the front side.
-            If (Me.item(OGM.iGaikinFlg) = "3" Or Me.item(OGM.iGaikinFlg) = "4") And rowMSD(MSD.lPrintSide) = "0" Then
+            If (Me(OGM.iGaikinFlg) = "3" Or Me(OGM.iGaikinFlg) = "4") And rowMSD(MSD.lPrintSide) = "0" Then
                 DairitenMasterjs = "<script src=""../js/%sOrgaID%/%sOrgaID%_DratatiaAgency0.js?%JSrandom%""></script>"
             End If
         End If
@@ -175,8 +175,8 @@ Partial Public Class Edit
 
         '2023.01.13
         Dim DratatiaFutoSelect As String = ""
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.DratatiaFuto).Equals("ON") And clsSettingXML.get__dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
-            If Me.item(OGM.iGaikinFlg) = "4" Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.DratatiaFuto).Equals("ON") And clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
+            If Me(OGM.iGaikinFlg) = "4" Then
                 DratatiaFutoSelect = "<script src=""../js/selectpattern.js?%JSrandom%""></script>"
             End If
         End If
@@ -198,12 +198,12 @@ Partial Public Class Edit
         Dim sApplyOrder As String = "btnApply"
         Dim sApplyValue As String = "%Edit_OrderApply%"
 
-        If clsCommon.EnableApplyFlow(Me.item(OGM.iDirectOrder), Me.item(OGM.lMultiApproval)) Then
+        If clsCommon.EnableApplyFlow(Me(OGM.iDirectOrder), Me(OGM.lMultiApproval)) Then
 
             ' With the approval flow enabled, only a user with competence 0 and apply flow 1 gets
             ' the order button, and everyone else applies.
-            If get__dc_loginADM(ADM.iCompetence).Equals("0") _
-                And get__dc_loginADM(ADM.iApplyFlow).Equals("1") Then
+            If _dc_loginADM(ADM.iCompetence).Equals("0") _
+                And _dc_loginADM(ADM.iApplyFlow).Equals("1") Then
 
                 sApplyOrder = "btnOrder"
                 sApplyValue = "%Edit_Order%"
@@ -212,8 +212,8 @@ Partial Public Class Edit
         Else
             ' Without the flow, direct order 2 gives every user the order button, while direct
             ' order 1 gives it only to users with competence 0.
-            If (Me.item(OGM.iDirectOrder).Equals("1") And get__dc_loginADM(ADM.iCompetence).Equals("0")) _
-                    Or (Me.item(OGM.iDirectOrder).Equals("2")) Then
+            If (Me(OGM.iDirectOrder).Equals("1") And _dc_loginADM(ADM.iCompetence).Equals("0")) _
+                    Or (Me(OGM.iDirectOrder).Equals("2")) Then
 
                 sApplyOrder = "btnOrder"
                 sApplyValue = "%Edit_Order%"
@@ -254,7 +254,7 @@ Partial Public Class Edit
             Dim wherePairs As New Dictionary(Of String, String)
             Dim sGenkoinitValue As String = ""
 
-            wherePairs.Add(MakeInputForm.sOrgaID, get__dc_loginADM(ADM.sOrgaID))
+            wherePairs.Add(MakeInputForm.sOrgaID, _dc_loginADM(ADM.sOrgaID))
             wherePairs.Add(MakeInputForm.lPrintSide, rowMSD.Item(MSD.lPrintSide))
             wherePairs.Add(MakeInputForm.isHidden, "0")
             Call dbGNK.DBSelect(dbGNK.createWhere(wherePairs, , True, False))
@@ -293,7 +293,7 @@ Partial Public Class Edit
 
 
     Protected Sub AutoAdjustNumber(ByVal sColumn As String, ByRef sValue As String)
-        Dim w_autoEditKeys() As String = clsSettingXML.get__dcXMLValue(ConfigKeys.EditForm_AutoAdjustNumber).Split("|")
+        Dim w_autoEditKeys() As String = clsSettingXML._dcXMLValue(ConfigKeys.EditForm_AutoAdjustNumber).Split("|")
         Dim w_autoEditKeyAndNum() As String
         Dim w_flagMatched As Boolean
         ' Entries are split by "|", and each reads "columns;length;pattern;replacement" with
@@ -329,12 +329,12 @@ Partial Public Class Edit
         Dim setData As Boolean = False
 
         '新規設定の場合、選択した名刺の情報をコピーして設定したい、という要求に応える
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.EditFormCopyNew).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.EditFormCopyNew).Equals("ON") Then
             ' Copying applies only to new front-side cards in mode 0, when the organization allows
             ' list copying and all four encrypted source keys were sent. Otherwise False lets the
             ' caller create a blank card.
             If (Me.item("Edit_Mode") = "0") And dcMSDKey.Item(MSD.lPrintSide).Equals("0") Then
-                If (Me.item(OGM.iMSDListCopyNew) = "1") Then
+                If (Me(OGM.iMSDListCopyNew) = "1") Then
                     '一覧で複製をしていなかった場合のみ、さらに追加の場合ONにする
                     If (Me.item("Copy_sOrgaID") <> "") And (Me.item("Copy_sSyainNo") <> "") And (Me.item("Copy_sMeishiNo") <> "") And (Me.item("Copy_lKigawari") <> "") Then
 
@@ -448,7 +448,7 @@ Partial Public Class Edit
         '--20170419 add
         Dim sReturnStr As String = ""
         ' The folder is chosen by the logged-in user's organization, not the card's.
-        PTMFilePath = clsCommon.getBaseDirectory() & "cgi\patternstd\" & get__dc_loginADM(ADM.sOrgaID) & "\"
+        PTMFilePath = clsCommon.getBaseDirectory() & "cgi\patternstd\" & _dc_loginADM(ADM.sOrgaID) & "\"
         Dim jtfPattern As Boolean = dcPTM(PTM.lPatternType).Equals("2")
 
         clsLog.Debug("パターンマスタの種別が条件分岐 :" & jtfPattern.ToString())

@@ -53,7 +53,7 @@ Partial Public Class Edit
 
         Dim strIPPANCode As String = "" '<管理者と一般利用者で参照するテンプレートが違うのでファイル名を変える>
 
-        Select Case get__dc_loginADM(ADM.iCompetence)
+        Select Case _dc_loginADM(ADM.iCompetence)
             Case "0"
                 If Me(OGM.iInputRestrictIppan).Equals("1") Then
                     ' The access value picks the template suffix. Access "0" with
@@ -106,7 +106,7 @@ Partial Public Class Edit
         'なので管理者でも一般利用者でも編集出来る項目を
         Dim dbMuke As clsDataTable = New clsDataTable(tableNameList.MakeInputForm, DBConnection)
         Dim dcWhereMuke As Dictionary(Of String, String) = New Dictionary(Of String, String)
-        dcWhereMuke.Add(MakeInputForm.sOrgaID, get__dc_loginADM(ADM.sOrgaID))
+        dcWhereMuke.Add(MakeInputForm.sOrgaID, _dc_loginADM(ADM.sOrgaID))
         dcWhereMuke.Add(MakeInputForm.lPrintSide, rowMSD(MSD.lPrintSide))
         dcWhereMuke.Add(MakeInputForm.isHidden, "0")
         ' Only the visible form rows for the logged-in organization and this print side are
@@ -401,7 +401,7 @@ Partial Public Class Edit
         If clsSettingXML._dcXMLValue(DM_Common.ConfigKeys.PATTERN_LIST_IMAGE) = "ON" Then
             _patternlistimage2 = "<INPUT TYPE=""button"" class=""btn btn-sub btn-pattern"" VALUE=""%Common_Button_Search%"" onClick=""window.open('./Edit_PatternImageList.aspx"
             ' The encrypted values are URL-encoded so they pass intact as query parameters.
-            _patternlistimage2 &= "?sOrgaID=" & HttpUtility.UrlEncode(cKey.EncryptString(get__dc_loginADM(ADM.sOrgaID), ""))
+            _patternlistimage2 &= "?sOrgaID=" & HttpUtility.UrlEncode(cKey.EncryptString(_dc_loginADM(ADM.sOrgaID), ""))
             _patternlistimage2 &= "&lPrintSide=" & HttpUtility.UrlEncode(cKey.EncryptString(CInt(rowMSD(MSD.lPrintSide)), ""))
             _patternlistimage2 &= "&windowStatus=1');"">"
         End If
@@ -662,7 +662,7 @@ Partial Public Class Edit
         '<Javasctipt一意化定数追加>
         setReplace_Value("%JSrandom%", Format(Now, "yyyyMMddHHmmssfffff"))
 
-        Call set_NoUramenExist(get__dc_loginADM(ADM.sOrgaID), rowMSD(MSD.lPrintSide)) '<裏面なし管理追記
+        Call set_NoUramenExist(_dc_loginADM(ADM.sOrgaID), rowMSD(MSD.lPrintSide)) '<裏面なし管理追記
         '画面　：申込内容参照から開いたEdit.aspxかどうか
         Dim strMSDDataRef_S As String = ""
         Dim strMSDDataRef_E As String = ""

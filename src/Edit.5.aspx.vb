@@ -109,7 +109,7 @@ Partial Public Class Edit
                         sScript = sScript & gTab(3) & "){" & vbCrLf
                         ' When a required back colour is configured, the page helper colours the
                         ' empty field instead of adding only the plain message.
-                        If clsSettingXML.get__dcXMLValue(ConfigKeys.RequiredGenkoColumnBackColor).Length > 0 Then
+                        If clsSettingXML._dcXMLValue(ConfigKeys.RequiredGenkoColumnBackColor).Length > 0 Then
                             sScript = sScript & gTab(4) & RequiredMonoRubiBackColor(0) & vbCrLf
                         Else
                             sScript = sScript & gTab(4) & "sNeedMsg = sNeedMsg + '" & sColName & "\n';" & vbCrLf
@@ -122,7 +122,7 @@ Partial Public Class Edit
                     End If
                 Else
                     sScript = sScript & gTab(3) & "if (document.frm." & sColumn & ".value == """"){" & vbCrLf
-                    If clsSettingXML.get__dcXMLValue(ConfigKeys.RequiredGenkoColumnBackColor).Length > 0 Then
+                    If clsSettingXML._dcXMLValue(ConfigKeys.RequiredGenkoColumnBackColor).Length > 0 Then
                         sScript = sScript & gTab(4) & RequiredBackColor(sColumn, sColName) & vbCrLf
                     Else
                         sScript = sScript & gTab(4) & "sNeedMsg = sNeedMsg + '" & sColName & "\n';" & vbCrLf
@@ -148,8 +148,8 @@ Partial Public Class Edit
         sScript = "sNeedMsg = sNeedMsg  + NeedValueBackColorSet(" & sObject & "," & sComboObject & "," & sSelectObject & ",'" & sColumnName & "');"
 
         Dim sGenkoColumnBackColor As String = "#FFFFFF"
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.RequiredGenkoColumnBackColor).Length > 0 Then
-            sGenkoColumnBackColor = clsSettingXML.get__dcXMLValue(ConfigKeys.RequiredGenkoColumnBackColor)
+        If clsSettingXML._dcXMLValue(ConfigKeys.RequiredGenkoColumnBackColor).Length > 0 Then
+            sGenkoColumnBackColor = clsSettingXML._dcXMLValue(ConfigKeys.RequiredGenkoColumnBackColor)
         End If
 
         ' Puts the configured colour into the page's %Required_BackColor% placeholder, with white
@@ -165,8 +165,8 @@ Partial Public Class Edit
         sScript = "sNeedMsg = sNeedMsg  + NeedValueBackColorSetMonoRubi('" & iMode & "');"
 
         Dim sGenkoColumnBackColor As String = "#FFFFFF"
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.RequiredGenkoColumnBackColor).Length > 0 Then
-            sGenkoColumnBackColor = clsSettingXML.get__dcXMLValue(ConfigKeys.RequiredGenkoColumnBackColor)
+        If clsSettingXML._dcXMLValue(ConfigKeys.RequiredGenkoColumnBackColor).Length > 0 Then
+            sGenkoColumnBackColor = clsSettingXML._dcXMLValue(ConfigKeys.RequiredGenkoColumnBackColor)
         End If
 
         setReplace_Value("%Required_BackColor%", sGenkoColumnBackColor)
@@ -182,16 +182,16 @@ Partial Public Class Edit
         Dim sHtml As String = ""
 
         If dcPTM(PTM.lW500) = "1" Then
-            Dim sW500Colm As String = clsSettingXML.get__dcXMLValue(ConfigKeys.W500SentakuImage)
+            Dim sW500Colm As String = clsSettingXML._dcXMLValue(ConfigKeys.W500SentakuImage)
             Dim lShikakuMax As Integer = dcPTM(PTM.lW500ShikakuMax)
 
             ' A limit of -1 turns the line-count check off.
             If lShikakuMax > -1 Then
-                Dim sShikakuColm = clsSettingXML.get__dcXMLValue(ConfigKeys.W500DefColumn)
+                Dim sShikakuColm = clsSettingXML._dcXMLValue(ConfigKeys.W500DefColumn)
 
                 Dim lstShikakuColm As New List(Of String)
                 lstShikakuColm.AddRange(sShikakuColm.Split(",").ToArray())
-                sShikakuColm = clsSettingXML.get__dcXMLValue(ConfigKeys.DoubleLinePTMColumn)
+                sShikakuColm = clsSettingXML._dcXMLValue(ConfigKeys.DoubleLinePTMColumn)
 
                 Dim sShikakuRec As String()
                 ' Entries are split by "|" and have the form "orgaID,patternID,col,col,...". The
@@ -263,7 +263,7 @@ Partial Public Class Edit
                         ' may not select one too.
                         If dbPTM.TableValue.Rows(0)(PTM.lW500) = "1" Then
                             sHtml = sHtml & gTab(1) & "if ( document.frm." & sW500Colm & ".value != """" ){" & vbCrLf
-                            sHtml = sHtml & gTab(2) & "alert(""" & clsSettingXML.get__dcXMLValue(ConfigKeys.W500ErrMsg) & """);" & vbCrLf
+                            sHtml = sHtml & gTab(2) & "alert(""" & clsSettingXML._dcXMLValue(ConfigKeys.W500ErrMsg) & """);" & vbCrLf
                             sHtml = sHtml & gTab(2) & "return false;" & vbCrLf
                             sHtml = sHtml & gTab(1) & "}" & vbCrLf
                         End If
@@ -339,10 +339,10 @@ Partial Public Class Edit
             rowMSD(MSD.lPAPR_MODE) = "1"
             rowMSD(MSD.lPrintSide) = "1"
 
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.BushoMaster_BushoMaster).Equals("1") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.BushoMaster_BushoMaster).Equals("1") Then
                 If Me.OGM(OGM.iBushoMaster).Equals("1") Then
                     ' The back-side department is taken from the front record's department.
-                    If clsSettingXML.get__dcXMLValue(ConfigKeys.BushoMaster_Uramen).Equals("1") And dcKey(MSK.sBusho).Length>0 Then
+                    If clsSettingXML._dcXMLValue(ConfigKeys.BushoMaster_Uramen).Equals("1") And dcKey(MSK.sBusho).Length>0 Then
                         BELNEZA_UramenBusho_SetDataRow(rowMSD, dcKey(MSK.sBusho))
                     End If
                 End If
@@ -374,19 +374,19 @@ Partial Public Class Edit
 
         If sPrintSide.Equals("1") Then
             '■でふぉ裏面
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.DefaultPatternUra) <> "" Then
-                rowMSD(MSD.lPatternID) = clsSettingXML.get__dcXMLValue(ConfigKeys.DefaultPatternUra)
+            If clsSettingXML._dcXMLValue(ConfigKeys.DefaultPatternUra) <> "" Then
+                rowMSD(MSD.lPatternID) = clsSettingXML._dcXMLValue(ConfigKeys.DefaultPatternUra)
             End If
         Else
             '■でふぉ表面
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.DefaultPatternOmote) <> "" Then
-                rowMSD(MSD.lPatternID) = clsSettingXML.get__dcXMLValue(ConfigKeys.DefaultPatternOmote)
+            If clsSettingXML._dcXMLValue(ConfigKeys.DefaultPatternOmote) <> "" Then
+                rowMSD(MSD.lPatternID) = clsSettingXML._dcXMLValue(ConfigKeys.DefaultPatternOmote)
             End If
         End If
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.EditFormInitValue) <> "" Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.EditFormInitValue) <> "" Then
             '■
-            Dim sFromInitValue = clsSettingXML.get__dcXMLValue(ConfigKeys.EditFormInitValue)
+            Dim sFromInitValue = clsSettingXML._dcXMLValue(ConfigKeys.EditFormInitValue)
             ' Entries are split by "|" and have the form "column,value,side". A value is applied
             ' only when its side matches, for example "sTitle,Manager,0" sets it on fronts only.
             Dim sInitValue() As String = sFromInitValue.Split("|")
@@ -406,7 +406,7 @@ Partial Public Class Edit
         ' The row is added before AutoInsertProc, which works on the table.
         dbMSD.TableValue.Rows.Add(rowMSD)
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.AutoInsert).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.AutoInsert).Equals("ON") Then
             If Me.OGM(OGM.iAutoInsertFlg) = "1" Then
                 If sPrintSide.Equals("1") Then
                     AutoInsertProc(dbMSD, False)
@@ -415,15 +415,15 @@ Partial Public Class Edit
         End If
 
         ' Set after AutoInsertProc, so that it does not overwrite these values.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MYPlusMobile).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MYPlusMobile).Equals("ON") Then
             rowMSD(MSD.sKeitai) = dcmsdADM(ADM.sKeitai)
         End If
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MYPlusLINEID).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MYPlusLINEID).Equals("ON") Then
             rowMSD(MSD.sEmail3) = dcmsdADM(ADM.sLineID)
         End If
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.EditForm_InitValueSet_OmoteBushoNm1).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.EditForm_InitValueSet_OmoteBushoNm1).Equals("ON") Then
             If sPrintSide.Equals("0") Then
                 rowMSD(MSD.sBusyoNm1) = dcmsdADM(ADM.sBusho)
             End If
@@ -435,7 +435,7 @@ Partial Public Class Edit
 
 
         ' Runs after ADMtoMSD, so the split applies to the final front-side department.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.Solnero_ReturnBusyo).Equals("") = False Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.Solnero_ReturnBusyo).Equals("") = False Then
             If sPrintSide = "0" Then
                 initProc_ReturnBusyo(rowMSD)
             End If
@@ -443,7 +443,7 @@ Partial Public Class Edit
     End Sub
 
     Protected Sub initProc_ReturnBusyo(ByRef rowMSD As DataRow)
-        Dim lLength = clsSettingXML.get__dcXMLValue(ConfigKeys.Solnero_ReturnBusyo)
+        Dim lLength = clsSettingXML._dcXMLValue(ConfigKeys.Solnero_ReturnBusyo)
         Dim sBusyo1 As String = rowMSD(MSD.sBusyoNm1)
         Dim sBusyo2 As String = ""
         ' Splits an over-long department at the last half-width or full-width space at or before

@@ -29,7 +29,7 @@ Partial Public Class Edit
             dbMakeInputForm.DBSelect(dbMakeInputForm.createWhere(dcKey, False, True), MakeInputForm.lPrintSide & "," & MakeInputForm.lSort)
         End If
 
-        Dim sRiyouPath As String = clsWebCommon.getBaseDirectory & "cgi\patternstd\" & get__dc_loginADM(ADM.sOrgaID) & "\"
+        Dim sRiyouPath As String = clsWebCommon.getBaseDirectory & "cgi\patternstd\" & _dc_loginADM(ADM.sOrgaID) & "\"
 
         Dim sReturnValue As String = ""
         Dim sCodeCheck As String = ""

@@ -33,7 +33,7 @@ Partial Public Class Edit
         where_ptn = dbPTM.createWhere(list)
 
         '互換パターンに対応するパターンマスターの検索(S)
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.PatternMDRT).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.PatternMDRT).Equals("ON") Then
             ' Only the back side (lPrintSide "1") is narrowed by the front side's lPatternMDRT.
             If rowMSD(MSD.lPrintSide) = "1" Then
                 Select Case Me(OGM.iGaikinFlg)
@@ -91,7 +91,7 @@ Partial Public Class Edit
             sb.Append(clsCommon.gTab(8) & "<OPTION ")
             If row_ptn.Item(PTM.lID).Equals(rowMSD(MSD.lPatternID)) Then
                 sb.Append("SELECTED ")
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.PatternBunrui).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.PatternBunrui).Equals("ON") Then
                     If Me(OGM.lPtnBunrui).Equals("1") Then
                         sPatternBunrui = row_ptn.Item(PTM.sPtnBunrui)
                     End If
@@ -103,7 +103,7 @@ Partial Public Class Edit
         ' When grouping is ON and the selected pattern has a group, the list is rebuilt with only
         ' that group's patterns. If no row matched lPatternID, sPatternBunrui stays "" and the
         ' full list is kept.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.PatternBunrui).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.PatternBunrui).Equals("ON") Then
             If (Me(OGM.lPtnBunrui).Equals("1")) Then
                 If sPatternBunrui <> "" Then
                     sb.Clear()
@@ -189,7 +189,7 @@ Partial Public Class Edit
         Dim Extension As New List(Of String)
         Dim lstfile As New List(Of String)
         ' Extensions are "|"-separated, for example "png|jpg".
-        Extension.AddRange(clsSettingXML.get__dcXMLValue(ConfigKeys.IMAGE_EXTENSION).Split("|"))
+        Extension.AddRange(clsSettingXML._dcXMLValue(ConfigKeys.IMAGE_EXTENSION).Split("|"))
         For Each ext As String In Extension
 
             For Each fi In di.GetFiles("*." & ext, SearchOption.TopDirectoryOnly)
@@ -198,7 +198,7 @@ Partial Public Class Edit
                 ' A file with no permission rows for the organisation is always listed. A file
                 ' that has rows is listed only when one of them matches dcmsdADM's sKyotenCode.
                 ' cSelPrtPermission and dcmsdADM must be loaded whenever this setting is ON.
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.MYPlusSelectPartsPermission).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.MYPlusSelectPartsPermission).Equals("ON") Then
                     Dim Wheresstr As String = ""
                     Wheresstr = "sOrgaID='" & Me(OGM.sOrgaID) & "' and sFile='" & fi.Name & "'"
                     If cSelPrtPermission.TableValue.Select(Wheresstr).Count > 0 Then
@@ -280,8 +280,8 @@ Partial Public Class Edit
             sb.AppendLine(clsCommon.gTab(TAB) & "</select>")
             ' The text filter box is added only when FilterEditDdl is ON and
             ' FilterEditDdlSentakuOnly is not ON.
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.FilterEditDdl).Equals("ON") Then
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.FilterEditDdlSentakuOnly).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.FilterEditDdl).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.FilterEditDdlSentakuOnly).Equals("ON") Then
                 Else
                     sb.AppendLine(clsCommon.gTab(TAB) & "<input type=""text""  class=""form-control"" style=""width:125px"" id=""txt_selAddMaster" & index.ToString & """>")
                 End If
@@ -352,7 +352,7 @@ Partial Public Class Edit
 
                 ' Runs after the value is stored, so the adjustment sees the value with control
                 ' characters removed.
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.EditForm_AutoAdjustNumber) <> "" Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.EditForm_AutoAdjustNumber) <> "" Then
                     AutoAdjustNumber(bkey, rowMSD.Item(bkey))
                 End If
 
@@ -395,7 +395,7 @@ Partial Public Class Edit
 
                     Case 1
                         ' 一文字づつの処理
-                        Dim max_rubi As Integer = Integer.Parse(clsSettingXML.get__dcXMLValue(ConfigKeys.RubiMax))
+                        Dim max_rubi As Integer = Integer.Parse(clsSettingXML._dcXMLValue(ConfigKeys.RubiMax))
 
                         Dim rubiSeilist As New List(Of String)
                         Dim rubiMeilist As New List(Of String)
@@ -448,7 +448,7 @@ Partial Public Class Edit
         End If
 
         ''Gaijiに保存する件数の算出
-        Dim lGaijiCnt As Integer = Integer.Parse(clsSettingXML.get__dcXMLValue(ConfigKeys.GaijiMax))
+        Dim lGaijiCnt As Integer = Integer.Parse(clsSettingXML._dcXMLValue(ConfigKeys.GaijiMax))
         If (lCountSei + lCountMei) > lGaijiCnt Then
             lGaijiCnt = lCountSei + lCountMei
         End If

@@ -22,7 +22,7 @@ Partial Public Class Edit_InputApply
     Private Sub HaisoFilter()
         Dim str As String = String.Empty
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.HaisoFilter).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.HaisoFilter).Equals("ON") Then
             str &= gTab(0) & "<script type=""text/javascript"">" & vbCrLf
             str &= gTab(1) & "$(document).ready(function(){" & vbCrLf
             str &= gTab(2) & "var dataNameList = [];" & vbCrLf
@@ -113,7 +113,7 @@ Partial Public Class Edit_InputApply
         clsLog.Debug("omoteP=" & omoteP, Nothing)
         clsLog.Debug("uraP  =" & uraP, Nothing)
 
-        dcResult = getProductRow(get__dc_loginADM("sOrgaID"), omoteP, uraP, Nothing, Nothing, DBConnection)
+        dcResult = getProductRow(_dc_loginADM("sOrgaID"), omoteP, uraP, Nothing, Nothing, DBConnection)
 
         ' An empty product code means the front/back pair has no product, so the message is added
         ' and the function returns False.
@@ -136,7 +136,7 @@ Partial Public Class Edit_InputApply
         '-----------------------------------------------------------------------------------------------
         '全体で発注処理に対して入力値を初期値に戻す
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.ResetMSDInputValue).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.ResetMSDInputValue).Equals("ON") Then
             '処理中ステータスの場合
             If inputFormMSD(MSD.lOrderStatus).Equals("0") Then
                 clsLog.Debug("申請時に入力値を初期値に戻すモードがONのため、MSD情報をクリアする", Nothing)
@@ -167,7 +167,7 @@ Partial Public Class Edit_InputApply
 
         '-----------------------------------------------------------------------------------------------
         '申請時に配送先の入力項目を初期化する
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.EditInputApply_ShinseiHaisoReset).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.EditInputApply_ShinseiHaisoReset).Equals("ON") Then
             ' Reading lOrderStatus throws KeyNotFoundException if the dictionary lacks that key.
             If inputFormMSD(MSD.lOrderStatus).Equals("0") Then
                 clsLog.Debug("申請時に入力値を初期値に戻すモードがONのため、MSD情報をクリアする", Nothing)
@@ -189,7 +189,7 @@ Partial Public Class Edit_InputApply
                 inputFormMSD(MSD.sHaisoContact) = ""
 
                 '【設定】配送先依頼書選択機能
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.NorrarixHaisoSelect).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.NorrarixHaisoSelect).Equals("ON") Then
                     inputFormMSD(MSD.lDeliveryType) = ""
                 End If
             End If
@@ -266,7 +266,7 @@ Partial Public Class Edit_InputApply
         Dim retHtml As String = ""
         Dim onLoad As String = ""
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MYPlusHiyoFutan).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MYPlusHiyoFutan).Equals("ON") Then
 
             ' Index 0 is unused. Index 1 is personal and index 2 is company, and personal is
             ' checked by default.
@@ -352,7 +352,7 @@ Partial Public Class Edit_InputApply
         Dim Kyoten_Detail_Js As String = ""
 
         '拠点コードを判定する
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MYPlusKyotenMaster).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MYPlusKyotenMaster).Equals("ON") Then
 
             Dim sKyotenCode As String = ""
             Dim sKyotenName As String = ""
@@ -434,7 +434,7 @@ Partial Public Class Edit_InputApply
         Dim isExistJs As Boolean = False
 
         '拠点コードを判定する
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MYPlusKyotenMaster).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MYPlusKyotenMaster).Equals("ON") Then
             sScript &= gTab(2) & "var kyoten = """";" & vbCrLf
             sScript &= gTab(2) & "var HiyoFutan = """";" & vbCrLf
             sScript &= gTab(2) & "let elements;" & vbCrLf
@@ -536,7 +536,7 @@ Partial Public Class Edit_InputApply
         Dim sHtml As String = String.Empty
         ' The hidden field carries the change mode into the next post only when the request
         ' already had it, the setting is ON and the organisation allows it.
-        If Me("Edit_ChangeSyain_Mode").Equals("1") And clsSettingXML.get__dcXMLValue(ConfigKeys.EditChangeSyain).Equals("ON") Then
+        If Me("Edit_ChangeSyain_Mode").Equals("1") And clsSettingXML._dcXMLValue(ConfigKeys.EditChangeSyain).Equals("ON") Then
             If Me(OGM.lEditChangeSyain).Equals("1") Then
                 sHtml = "<input type=""hidden"" name=""Edit_ChangeSyain_Mode"" value=""1"">"
             End If

@@ -14,13 +14,13 @@ Public Class Edit_ChangeSyainSelect
 
     Public Overrides Sub mainProc()
         Me.HTMLFileName = "Edit_ChangeSyainSelect.html"
-        If Not clsSettingXML.get__dcXMLValue(ConfigKeys.EditChangeSyain).Equals("ON") Then
+        If Not clsSettingXML._dcXMLValue(ConfigKeys.EditChangeSyain).Equals("ON") Then
             Response.Redirect(clsWebCommon.SendErrPage("%Common_Msg_Err003%", "MenuOrderSystem.aspx", Nothing, Nothing, "", ""))
         End If
-        If Not Me.Item(OGM.lEditChangeSyain).Equals("1") Then
+        If Not Me(OGM.lEditChangeSyain).Equals("1") Then
             Response.Redirect(clsWebCommon.SendErrPage("%Common_Msg_Err003%", "MenuOrderSystem.aspx", Nothing, Nothing, "", ""))
         End If
-        If Not Me.Item(OGM.iGaikinFlg).Equals("1") And Not Me.Item(OGM.iGaikinFlg).Equals("2") Then
+        If Not Me(OGM.iGaikinFlg).Equals("1") And Not Me(OGM.iGaikinFlg).Equals("2") Then
             Response.Redirect(clsWebCommon.SendErrPage("%Common_Msg_Err003%", "MenuOrderSystem.aspx", Nothing, Nothing, "", ""))
         End If
         If Me.isMobile Then
@@ -51,10 +51,10 @@ Public Class Edit_ChangeSyainSelect
                 '機能にアクセスする権限がない場合
                 Me.notCompetenceError()
             End If
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.EditChangeSyain).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.EditChangeSyain).Equals("ON") Then
                 If Me.dc_loginOGM.ContainsKey(OGM.lEditChangeSyain) Then
-                    If Me.Item(OGM.lEditChangeSyain).Equals("1") Then
-                        If get__dc_loginADM(OGM.iGaikinFlg).Equals("1") Or get__dc_loginADM(OGM.iGaikinFlg).Equals("2") Then
+                    If Me(OGM.lEditChangeSyain).Equals("1") Then
+                        If _dc_loginADM(OGM.iGaikinFlg).Equals("1") Or _dc_loginADM(OGM.iGaikinFlg).Equals("2") Then
                             'OGM.lEditChangeSyainが1でもOGM.iGaikinFlgが1か、2なら機能利用不可
                             Response.Redirect(clsWebCommon.SendErrPage("%Common_Msg_Err%", "MenuOrderSystem.aspx", Nothing, Nothing, "", ""))
                         End If
@@ -184,7 +184,7 @@ Public Class Edit_ChangeSyainSelect
             Case "lOrderStatus"
                 '   ステータスが申請中なら注文状況に追加する
                 tdStr = clsWebCommon.set_orderStatus(clsCommon.DBNull2String((row(ColumnName))))
-                If Me.Item(OGM.lMultiApproval).Equals("1") And row(ColumnName).ToString.Equals("1") Then
+                If Me(OGM.lMultiApproval).Equals("1") And row(ColumnName).ToString.Equals("1") Then
                     tdStr = tdStr & ("[" & row(MSD.lApproval) & "]")
                 End If
 
@@ -218,11 +218,11 @@ Public Class Edit_ChangeSyainSelect
                 '編集ボタン
                 tdStr &= "<button class=""center edit btn btn-primary btn-sm" & disabled & """  type=""button"" name=""btnEdit"" onclick=""JavaScript:editMSD('" & rowCount.ToString & "'," & clsCommon.DBNull2String(row("lOrderStatus")) & ");"" /><span class=""icon-pencil""></span></button>" & vbCrLf
 
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.InputRestrictNoEdit).Equals("ON") Then
-                    If get__dc_loginADM(ADM.iCompetence) = 0 And Me.Item(OGM.iInputRestrictIppan) = 2 Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.InputRestrictNoEdit).Equals("ON") Then
+                    If _dc_loginADM(ADM.iCompetence) = 0 And Me(OGM.iInputRestrictIppan) = 2 Then
                         tdStr = ""
                     End If
-                    If get__dc_loginADM(ADM.iCompetence) = 1 And Me.Item(OGM.iInputRestrictShonin) = 2 Then
+                    If _dc_loginADM(ADM.iCompetence) = 1 And Me(OGM.iInputRestrictShonin) = 2 Then
                         tdStr = ""
                     End If
                 End If

@@ -6,13 +6,13 @@ Public Class Edit_ChangeSyainStart
     Public Overrides Sub mainProc()
         Me.HTMLFileName = "Edit_ChangeSyainStart.html"
 
-        If Not clsSettingXML.get__dcXMLValue(ConfigKeys.EditChangeSyain).Equals("ON") Then
+        If Not clsSettingXML._dcXMLValue(ConfigKeys.EditChangeSyain).Equals("ON") Then
             Response.Redirect(clsWebCommon.SendErrPage("%Common_Msg_Err003%", "MenuOrderSystem.aspx", Nothing, Nothing, "", ""))
         End If
-        If Not Me.Item(OGM.lEditChangeSyain).Equals("1") Then
+        If Not Me(OGM.lEditChangeSyain).Equals("1") Then
             Response.Redirect(clsWebCommon.SendErrPage("%Common_Msg_Err003%", "MenuOrderSystem.aspx", Nothing, Nothing, "", ""))
         End If
-        If Not Me.Item(OGM.iGaikinFlg).Equals("1") And Not Me.Item(OGM.iGaikinFlg).Equals("2") Then
+        If Not Me(OGM.iGaikinFlg).Equals("1") And Not Me(OGM.iGaikinFlg).Equals("2") Then
             Response.Redirect(clsWebCommon.SendErrPage("%Common_Msg_Err003%", "MenuOrderSystem.aspx", Nothing, Nothing, "", ""))
         End If
 
@@ -50,7 +50,7 @@ Public Class Edit_ChangeSyainStart
     End Sub
 
     Protected Sub set_sSyainNo()
-        Dim str_SYAINNO_LENGTH As String = clsSettingXML.get__dcXMLValue(ConfigKeys.SYAINNO_LENGTH)
+        Dim str_SYAINNO_LENGTH As String = clsSettingXML._dcXMLValue(ConfigKeys.SYAINNO_LENGTH)
         Dim str_SYAINNOVALUE As String = ""
         Dim str_SYAINRO As String = ""
 

@@ -14,11 +14,11 @@ Public Class Edit_GaijiRegister
 
         ' Only slots 1 to wGaijiMax are read back, so this must match the maximum the input page
         ' rendered.
-        Dim wGaijiMax = Integer.Parse(clsSettingXML.get__dcXMLValue(ConfigKeys.GaijiMax))
+        Dim wGaijiMax = Integer.Parse(clsSettingXML._dcXMLValue(ConfigKeys.GaijiMax))
 
         ' These are the same five keys as on the input page. The organisation ID comes from the
         ' login session and the rest arrive encrypted.
-        Dim wOrgaID As String = get__dc_loginADM(ADM.sOrgaID)    '組織ID
+        Dim wOrgaID As String = _dc_loginADM(ADM.sOrgaID)    '組織ID
         Dim wPrintSide As String = Me(MSD.lPrintSide)     '印刷面
         Dim wSyainNo As String = Me(MSD.sSyainNo)    '社員No.
         Dim wMeisihNo As String = Me(MSD.sMeishiNo)       '名刺No.

@@ -78,11 +78,11 @@ Partial Public Class Edit_InputApply
             End If
             'コンボボックスや、●、★の処理
             resetMSDValue(dcRowDetail)
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.EditInputApplyPreview).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.EditInputApplyPreview).Equals("ON") Then
                 '仮プレビューの処理表示
                 sOtherHtml &= make_PreviewProc(dcRowDetail, iRowCount)
             End If
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.NorrarixSeikyu).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.NorrarixSeikyu).Equals("ON") Then
                 sOtherHtml &= gTab(2) & "<div class=""form-group"">" & vbCrLf
                 sOtherHtml &= gTab(3) & "<label class=""col-md-3 control-label"">%Seikyu_Norrarix_SeikyuName1%</label>" & vbCrLf
                 sOtherHtml &= gTab(3) & "<div class=""col-md-8"">" & vbCrLf
@@ -144,7 +144,7 @@ Partial Public Class Edit_InputApply
             sOtherHtml &= gTab(3) & "</div>" & vbCrLf
             sOtherHtml &= gTab(2) & "</div>" & vbCrLf
 
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.DratatiaAgency).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.DratatiaAgency).Equals("ON") Then
                 '募集人コードの表示
                 If _dcLogin.getValue(OGM.iGaikinFlg) = "3" Then
                     sOtherHtml &= gTab(2) & "<div class=""form-group"">" & vbCrLf
@@ -215,7 +215,7 @@ Partial Public Class Edit_InputApply
             Dim BikoOnclick As String = ""
             ' Setting "1" puts onClickBiko on the remarks field; otherwise the token is replaced
             ' by nothing.
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.EditInputApplyBikoOnFocus).Equals("1") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.EditInputApplyBikoOnFocus).Equals("1") Then
                 BikoOnclick = "onclick=""JavaScript:onClickBiko();"""
             End If
             sOtherHtml &= BikoHacchuText.Replace("%BIKO_ONCLICK%", BikoOnclick)
@@ -226,8 +226,8 @@ Partial Public Class Edit_InputApply
 
             '備考必須入力機能(リクエストタグ無し)
             Dim RequiredInputTagStart As String = "//"
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.BikoHacchu_RequiredInputOrgaID) <> "" Then
-                For Each sOrgaID As String In clsSettingXML.get__dcXMLValue(ConfigKeys.BikoHacchu_RequiredInputOrgaID).Split(","c)
+            If clsSettingXML._dcXMLValue(ConfigKeys.BikoHacchu_RequiredInputOrgaID) <> "" Then
+                For Each sOrgaID As String In clsSettingXML._dcXMLValue(ConfigKeys.BikoHacchu_RequiredInputOrgaID).Split(","c)
                     If sOrgaID.ToLower = dc_loginOGM.Item(OGM.sOrgaID).ToLower Then
                         RequiredInputTagStart = ""
                     End If
@@ -240,7 +240,7 @@ Partial Public Class Edit_InputApply
             ' The department master form is used only when both the setting and the login
             ' organization's iBushoMaster are "1".
             Dim bUseBushoMaster As Boolean = False
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.BushoMaster_BushoMaster).Equals("1") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.BushoMaster_BushoMaster).Equals("1") Then
                 clsLog.Debug("_dc_loginOGM(OGM.iBushoMaster)=" & _dc_loginOGM(OGM.iBushoMaster))
                 If _dc_loginOGM(OGM.iBushoMaster).Equals("1") Then
                     bUseBushoMaster = True
@@ -271,7 +271,7 @@ Partial Public Class Edit_InputApply
             ' field and iHaiso stays 0.
             If Val(_dc_loginOGM(OGM.lHaisoType).ToString) > 0 Then
                 Dim HaisoTypeList As New List(Of String)
-                Dim sHaisoType As String = clsSettingXML.get__dcXMLValue(ConfigKeys.HaisoTypeStr)
+                Dim sHaisoType As String = clsSettingXML._dcXMLValue(ConfigKeys.HaisoTypeStr)
                 ' With no configured list the three default labels are used. Otherwise each
                 ' comma-separated entry becomes a label as written.
                 If sHaisoType.Equals("") Then
@@ -287,7 +287,7 @@ Partial Public Class Edit_InputApply
                 ' The list is rebuilt from the organization's lHaisoType: 1 keeps the first label,
                 ' 2 the first and second, 3 the first and third, 4 all three. Any other value
                 ' leaves the list empty.
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.Haiso_HaisoTypeExpAndExtraExp).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.Haiso_HaisoTypeExpAndExtraExp).Equals("ON") Then
                     HaisoTypeList.Clear()
                     Dim saryHaisoType As String() = Nothing
                     If sHaisoType.Equals("") Then
@@ -332,7 +332,7 @@ Partial Public Class Edit_InputApply
                 End If
 
                 '外宣以外の場合外宣の分を外す
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
                     '外宣以外のとき
                     If _dc_loginOGM.Item(OGM.iGaikinFlg).Equals("0") Then
                         HaisoTypeList.Clear()
@@ -349,8 +349,8 @@ Partial Public Class Edit_InputApply
 
                 '社員別配送先マスタ選択の判定
                 Dim iCntHaisoSelect As Integer = 0
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.SelectHaisoTypeOnHaisoMaster).Equals("ON") Then
-                    If clsSettingXML.get__dcXMLValue(ConfigKeys.HaisoDDLHidden).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.SelectHaisoTypeOnHaisoMaster).Equals("ON") Then
+                    If clsSettingXML._dcXMLValue(ConfigKeys.HaisoDDLHidden).Equals("ON") Then
                         'hidden追加して終了
                         Dim SelHaiso As String = dcRowDetail(tblHaiso.lHaisoType)
                         For Each iro As String In HaisoTypeList
@@ -393,7 +393,7 @@ Partial Public Class Edit_InputApply
                 Else
                     ' With flag "4" no field is written and iHaiso stays 0.
                     Dim bSelectDdl As Boolean = True
-                    If clsSettingXML.get__dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
+                    If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
                         If _dc_loginOGM.Item(OGM.iGaikinFlg).Equals("4") Then
                             bSelectDdl = False
                         End If
@@ -434,7 +434,7 @@ Partial Public Class Edit_InputApply
             ' When the flag isn't "1" the placeholder is emptied. With the BELNEZA setting "1"
             ' the deadline HTML is skipped but the date list is still built.
             If _dc_loginOGM(OGM.iShimeDateFlg).Equals("1") Then
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.BELNEZA_TokureiShinsei).Equals("1") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.BELNEZA_TokureiShinsei).Equals("1") Then
                 Else
                     sOtherHtml &= make_ShimeDateHtml(iHaiso, iRowCount)
                 End If
@@ -453,7 +453,7 @@ Partial Public Class Edit_InputApply
             sOtherHtml &= makeKdihHtml
             '拠点マスタMY　hidden向け
 
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.MYPlusKyotenMaster).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.MYPlusKyotenMaster).Equals("ON") Then
                 If _browserData.Item("mode") = "approval" Then
                 Else
                     Dim KyotenJs As String = clsCommon.getBaseDirectory & "js\" & _dc_loginOGM(OGM.sOrgaID) & "\" & _dc_loginOGM(OGM.sOrgaID) & "_KyotenMasterMY" & ".js"
@@ -463,7 +463,7 @@ Partial Public Class Edit_InputApply
             End If
 
             '部材用法人名
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.MelrevanHiyoCode).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.MelrevanHiyoCode).Equals("ON") Then
                 Dim makeMelrevanHiyoCodeHtml As String = ""
                 makeMelrevanHiyoCodeHtml = make_MelrevanHiyoCode(iRowCount, dcRowDetail)
                 sOtherHtml &= makeMelrevanHiyoCodeHtml
@@ -476,7 +476,7 @@ Partial Public Class Edit_InputApply
 
             '予算選択
             If dcData.Count > 1 And bFirstFlg Then
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.Welbetor_SelectShonin).Equals("1") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.Welbetor_SelectShonin).Equals("1") Then
                 Else
                     sOtherHtml &= "<input id=""btnRecord"" class=""btn btn-primary btn-auto"" type=""button"" value=""%Edit_str_ApplyCopyTitle%"" name=""op"" onclick=""JavaScript:copyProc();"">"
                 End If
@@ -484,7 +484,7 @@ Partial Public Class Edit_InputApply
             End If
             sOtherHtml &= setSelectYosanCodeProc(dcRowDetail, bMakeYosanCodeFlg)
             'Online Mode
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.Online).Equals("ON") And clsSettingXML.get__dcXMLValue(ConfigKeys.Online_OnlineMode).Equals("1") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.Online).Equals("ON") And clsSettingXML._dcXMLValue(ConfigKeys.Online_OnlineMode).Equals("1") Then
                 Dim makeOnlineHtml As String = ""
                 makeOnlineHtml &= gTab(2) & "<div class=""form-group"">" & vbCrLf
                 makeOnlineHtml &= gTab(3) & "<label class=""col-md-3 control-label"">%OnlineMode_Title%</label>" & vbCrLf
@@ -509,7 +509,7 @@ Partial Public Class Edit_InputApply
                 makeOnlineHtml &= gTab(4) & "</div>" & vbCrLf
                 makeOnlineHtml &= gTab(3) & "</div>" & vbCrLf
                 makeOnlineHtml &= gTab(2) & "</div>" & vbCrLf
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
                     ' The string flag is compared with a number, so a non-numeric iGaikinFlg
                     ' throws here. Flag 4 replaces the dropdown with a hidden 0.
                     If _dc_loginOGM.Item(OGM.iGaikinFlg) = 4 Then
@@ -522,7 +522,7 @@ Partial Public Class Edit_InputApply
 
             '注文時の添付ファイルアップロードをする場合
             'アプリの場合は何もしない
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.Order_InputTempFile).Equals("1") And browserData("mode") <> "approval" Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.Order_InputTempFile).Equals("1") And browserData("mode") <> "approval" Then
                 Dim Attach_Filename As String = ""
                 Dim Exist_Flg As String = ""
                 Dim div_upload As String = ""
@@ -574,7 +574,7 @@ Partial Public Class Edit_InputApply
         If _dc_loginOGM(OGM.iSeikyu).Equals("1") Then
             'リクエストで請求先選択させる場合
             'AP連携している場合
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.SAPUserSelectMode).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.SAPUserSelectMode).Equals("ON") Then
                 Dim iCountRowcount As Integer = dcData.Count
                 ' One changeSeikyu call per row, indexed 0 to count-1 like iRowCount.
                 sChangeSeikyu &= "for(i = 0; i < " & iCountRowcount & "; i++){" & vbCrLf
@@ -594,7 +594,7 @@ Partial Public Class Edit_InputApply
 
         Dim sSelectYosanCodeScript As String = ""
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.Welbetor_SelectShonin).Equals("1") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.Welbetor_SelectShonin).Equals("1") Then
             ' The arrFlg branch indexes each field by row and prefixes messages with row number
             ' i+1. The other branch uses the field directly.
             sSelectYosanCodeScript &= gTab(2) & vbCrLf & "if (arrFlg) {" & vbCrLf
@@ -653,7 +653,7 @@ Partial Public Class Edit_InputApply
 
         End If
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.Welbetor_SelectShonin).Equals("1") And bMakeYosanCodeFlg Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.Welbetor_SelectShonin).Equals("1") And bMakeYosanCodeFlg Then
             ' selectedIndex -1 means nothing is chosen; the alert is followed by a return.
             sSelectYosanCodeScript &= gTab(2) & "if( document.frm.selHikanriID.selectedIndex == -1){" & vbCrLf
             sSelectYosanCodeScript &= gTab(3) & "alert(""%Edit_InputApply_Msg_Error003%"");" & vbCrLf
@@ -668,7 +668,7 @@ Partial Public Class Edit_InputApply
         Dim sNorrarixSeikyuEscapeCommaScript As String = ""
 
         Dim sOnLoadHaisoTypeChangeScript As String = ""
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.NorrarixSeikyu).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.NorrarixSeikyu).Equals("ON") Then
             ' Disabled inputs are not submitted, so after this runs only the escapeComma result in
             ' the hidden field is posted.
             sNorrarixSeikyuEscapeCommaScript &= "$(""input[name='sSeikyuCodeK_text']"").each(function(){" & vbCrLf
@@ -699,7 +699,7 @@ Partial Public Class Edit_InputApply
         End If
 
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.NorrarixHaisoSelect).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.NorrarixHaisoSelect).Equals("ON") Then
             Dim BackFromOrderInfomationConfirm As String = ""
             If _browserData.Item("mode") = "approval" Then
                 BackFromOrderInfomationConfirm = "1"
@@ -724,7 +724,7 @@ Partial Public Class Edit_InputApply
         ' Same "//" trick: with the setting ON the payment script becomes active and the remarks
         ' script is commented out.
         Dim sPaymentScript As String = "//"
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.RennotecLife_Payment).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.RennotecLife_Payment).Equals("ON") Then
             sBikoScript = "//"
             sPaymentScript = ""
         End If

@@ -15,7 +15,7 @@ Partial Public Class Edit_InputApply
     Protected Function make_PreviewProc(dcMSD As Dictionary(Of String, String), index As Integer) As String
 
         Dim retHtml As String = ""
-        Dim PreviewMode As String = clsSettingXML.get__dcXMLValue(ConfigKeys.PreviewInputApply)
+        Dim PreviewMode As String = clsSettingXML._dcXMLValue(ConfigKeys.PreviewInputApply)
         ' Any preview setting other than "0" to "3" returns an empty string.
         Select Case PreviewMode
             Case "0"
@@ -29,7 +29,7 @@ Partial Public Class Edit_InputApply
                 retHtml &= gTab(3) & "<input id=""btnPreview2"" class=""btn btn-primary btn-main"" type=""button"" value=""プレビュー"" name=""op"" OnClick=""JavaScript:MeishiPreview('" & css & "','" & cso & "','" & csm & "','" & csk & "');"
                 ' When the setting is ON, CheckPreviewDone runs in the same onclick, after
                 ' MeishiPreview.
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.EditInputApply_ShinseiUntilCheckAllPreview).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.EditInputApply_ShinseiUntilCheckAllPreview).Equals("ON") Then
                     retHtml &= "CheckPreviewDone(" & index & ");"
                 End If
                 retHtml &= """>" & vbCrLf
@@ -80,13 +80,13 @@ Partial Public Class Edit_InputApply
                 retHtml &= gTab(2) & "<div class=""form-group"">" & vbCrLf
                 retHtml &= gTab(3) & "<label class=""col-md-3 control-label""></label>" & vbCrLf
                 retHtml &= gTab(3) & "<div class=""col-md-8"">" & vbCrLf
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.EditInputApply_ShinseiUntilCheckAllPreview).Equals("ON") _
-                    Or clsSettingXML.get__dcXMLValue(ConfigKeys.EditInputApply_ShinseiPreview).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.EditInputApply_ShinseiUntilCheckAllPreview).Equals("ON") _
+                    Or clsSettingXML._dcXMLValue(ConfigKeys.EditInputApply_ShinseiPreview).Equals("ON") Then
                     ' The button is emitted only when either setting is ON. Its onclick calls only
                     ' CheckPreviewDone.
                     retHtml &= gTab(3) & "<input id=""btnPreview2"" class=""btn btn-primary btn-main"" type=""button"" value=""プレビュー"" name=""op"" OnClick=""CheckPreviewDone(" & index & ");"">" & vbCrLf
                 End If
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.EditInputApply_ShinseiUntilCheckAllPreviewMsg01).ToString.Length > 0 Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.EditInputApply_ShinseiUntilCheckAllPreviewMsg01).ToString.Length > 0 Then
                     ' This placeholder token is emitted literally into the returned HTML.
                     retHtml &= "%CheckAllPreviewMsg01%"
                 End If
@@ -197,7 +197,7 @@ Partial Public Class Edit_InputApply
             dataCopyScript &= gTab(3) & "document.frm.lMoskmNum[i].selectedIndex=document.frm.lMoskmNum[0].selectedIndex;" & vbCrLf
             dataCopyScript &= gTab(3) & "document.frm.sBikoHacchu_text[i].value=document.frm.sBikoHacchu_text[0].value;" & vbCrLf
             If Me(OGM.iHaiso).Equals("1") Then
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.NorrarixHaisoSelect).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.NorrarixHaisoSelect).Equals("ON") Then
                     dataCopyScript &= gTab(3) & "document.frm.lDeliveryType[i].value=document.frm.lDeliveryType[0].value;" & vbCrLf
                     ' This is called after the type is copied and before the delivery fields. Any
                     ' change it makes to those fields is then overwritten by the copies below.
@@ -205,7 +205,7 @@ Partial Public Class Edit_InputApply
                 End If
                 dataCopyScript &= gTab(3) & "document.frm.selHaiso[i].value=document.frm.selHaiso[0].value;" & vbCrLf
                 dataCopyScript &= gTab(3) & "document.frm.sHaisoCode[i].value=document.frm.sHaisoCode[0].value;" & vbCrLf
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.EditInputApply_DispHaisoName).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.EditInputApply_DispHaisoName).Equals("ON") Then
                     dataCopyScript &= gTab(3) & "document.frm.sHaisoName_text[i].value=document.frm.sHaisoName_text[0].value;" & vbCrLf
                 End If
                 dataCopyScript &= gTab(3) & "document.frm.sHaisoSendName_text[i].value=document.frm.sHaisoSendName_text[0].value;" & vbCrLf
@@ -218,11 +218,11 @@ Partial Public Class Edit_InputApply
             If Me(OGM.iSeikyu).Equals("1") Then
                 dataCopyScript &= gTab(3) & "document.frm.sSeikyuCode[i].value=document.frm.sSeikyuCode[0].value;" & vbCrLf
                 '請求先名称もコピー
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.brimelixEditInput) = Me(OGM.sOrgaID) Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.brimelixEditInput) = Me(OGM.sOrgaID) Then
                     dataCopyScript &= gTab(3) & "document.frm.sSeikyuName_text[i].value=document.frm.sSeikyuName_text[0].value;" & vbCrLf
                 End If
             End If
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.NorrarixSeikyu).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.NorrarixSeikyu).Equals("ON") Then
                 dataCopyScript &= gTab(3) & "document.frm.sSeikyuCodeK_text[i].value=document.frm.sSeikyuCodeK_text[0].value;" & vbCrLf
                 dataCopyScript &= gTab(3) & "document.frm.sSeikyuName1_text[i].value=document.frm.sSeikyuName1_text[0].value;" & vbCrLf
                 dataCopyScript &= gTab(3) & "document.frm.sSeikyuName2_text[i].value=document.frm.sSeikyuName2_text[0].value;" & vbCrLf
@@ -235,7 +235,7 @@ Partial Public Class Edit_InputApply
             ' This uses the login organization's iSeikyu, whereas the billing copy above uses the
             ' request value.
             If Me.dc_loginOGM.Item(OGM.iSeikyu).Equals("1") Then
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.SAPUserSelectMode).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.SAPUserSelectMode).Equals("ON") Then
                     Dim SAPSeikyu As String = ""
                     SAPSeikyu &= gTab(3) & "document.frm.sGenkaCode[i].value=document.frm.sGenkaCode[0].value;" & vbCrLf
                     SAPSeikyu &= gTab(3) & "document.frm.txtGenkaCode_text[i].value=document.frm.txtGenkaCode_text[0].value;" & vbCrLf
@@ -248,11 +248,11 @@ Partial Public Class Edit_InputApply
                     dataCopyScript &= SAPSeikyu
                 End If
             End If
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.MYPlusKyotenMaster).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.MYPlusKyotenMaster).Equals("ON") Then
                 dataCopyScript &= gTab(3) & "document.frm.sKyotenCode[i].value = document.frm.sKyotenCode[0].value;" & vbCrLf
                 dataCopyScript &= gTab(3) & "document.frm.sKyotenName[i].value = document.frm.sKyotenName[0].value;" & vbCrLf
             End If
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.MelrevanHiyoCode).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.MelrevanHiyoCode).Equals("ON") Then
                 If Me(OGM.iHiyoCode).Equals("1") Then
                     dataCopyScript &= gTab(3) & "document.frm.sBumonCode[i].value  = document.frm.sBumonCode[0].value;" & vbCrLf
                     dataCopyScript &= gTab(3) & "document.frm.sTantouNo[i].value   = document.frm.sTantouNo[0].value;" & vbCrLf

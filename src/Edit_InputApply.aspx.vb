@@ -34,7 +34,7 @@ Partial Public Class Edit_InputApply
         '**************************************************
         '請求選択（SAP用）
         If dc_loginOGM(OGM.iSeikyu).Equals("1") Then
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.SAPUserSelectMode).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.SAPUserSelectMode).Equals("ON") Then
                 '原価コード
                 retBodyHTML += gTab(2) & "<div class=""form-group"">" & vbCrLf
                 retBodyHTML += gTab(3) & "<label class=""col-md-3 control-label"" style=""text-align:left;"">原価コード：自動で表記される場合は操作不要です</label>" & vbCrLf

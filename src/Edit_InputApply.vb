@@ -60,7 +60,7 @@ Partial Public Class Edit_InputApply
             End If
         End If
 
-        If (clsSettingXML.get__dcXMLValue(ConfigKeys.OmoteUraLofSizeCheck).Equals("ON")) Then
+        If (clsSettingXML._dcXMLValue(ConfigKeys.OmoteUraLofSizeCheck).Equals("ON")) Then
             Me.check_OmoteUraLofSize()
         End If
 
@@ -137,8 +137,8 @@ Partial Public Class Edit_InputApply
         Dim sCheckPreview_element As String = ""
         Dim sPrevO_List As String = ""
         Dim sPrevU_List As String = ""
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.EditInputApply_ShinseiUntilCheckAllPreview).Equals("ON") _
-                Or clsSettingXML.get__dcXMLValue(ConfigKeys.EditInputApply_ShinseiPreview).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.EditInputApply_ShinseiUntilCheckAllPreview).Equals("ON") _
+                Or clsSettingXML._dcXMLValue(ConfigKeys.EditInputApply_ShinseiPreview).Equals("ON") Then
             sCheckPreview_S = ""
             sCheckPreview_E = ""
             Dim bBckFromOIC As String = Me.get__dc_URLValue("backFromOrderInfomationConfirm")
@@ -148,17 +148,17 @@ Partial Public Class Edit_InputApply
             ' from the confirm page, and not be approval mode unless ShoninUntilCheckAllPreview is
             ' ON.
             sOnLoad_CheckPreview = "CheckPreviewDone(-1,'');"
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.PreviewInputApply) = "1" Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.PreviewInputApply) = "1" Then
                 sOnLoad_CheckPreview = ""
             End If
             If bBckFromOIC = "1" Then
                 sOnLoad_CheckPreview = ""
             End If
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.EditInputApply_ShinseiPreview).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.EditInputApply_ShinseiPreview).Equals("ON") Then
                 sOnLoad_CheckPreview = ""
             End If
             If (sMode = "approval") Then
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.EditInputApply_ShoninUntilCheckAllPreview).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.EditInputApply_ShoninUntilCheckAllPreview).Equals("ON") Then
                     '申請後、現在の優先度より下の優先度のオーダー全てのプレビュー表示をする（承認→申請する場合）場合
                 Else
                     '承認の場合かつ設定ONの時、チェックプレビューは行わない
@@ -174,7 +174,7 @@ Partial Public Class Edit_InputApply
                 ' With ShoninUntilCheckAllPreview ON, a flag is true only on return from the order
                 ' information confirm page. Otherwise it is true when ShinseiPreview is ON, on
                 ' that return, or in approval mode.
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.EditInputApply_ShoninUntilCheckAllPreview).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.EditInputApply_ShoninUntilCheckAllPreview).Equals("ON") Then
                     '申請後、現在の優先度より下の優先度のオーダー全てのプレビュー表示をする（承認→申請する場合）場合
                     If bBckFromOIC = "1" Then
                         'オーダー情報修正戻り時
@@ -184,7 +184,7 @@ Partial Public Class Edit_InputApply
                         sCheckPreview_element &= "false"
                     End If
                 Else
-                    If clsSettingXML.get__dcXMLValue(ConfigKeys.EditInputApply_ShinseiPreview).Equals("ON") Then
+                    If clsSettingXML._dcXMLValue(ConfigKeys.EditInputApply_ShinseiPreview).Equals("ON") Then
                         'チェックプレビュー表示設定ON時
                         sCheckPreview_element &= "true"
 
@@ -275,21 +275,21 @@ Partial Public Class Edit_InputApply
         Dim sFENNEVAN_INPUT_BRIMELIX As String = "//"
         ' The block is built only in approval mode with FennevanProduct ON. Otherwise
         ' %Fennevan_InputForm% gets an empty string.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.FennevanProduct) = "ON" And Me.get__dc_URLValue("mode") = "approval" Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.FennevanProduct) = "ON" And Me.get__dc_URLValue("mode") = "approval" Then
 
             s &= clsCommon.gTab(1) & "<div class=""form-body"" style=""border-bottom: 2px solid #dedede;"">" & vbNewLine '<!-- BEGIN プリセット入力項目部分 -->
             s &= clsCommon.gTab(2) & "<div class=""form-group"">" & vbNewLine
             s &= clsCommon.gTab(3) & "<label class=""col-md-3 control-label"">%ADM_str_Busho%</label>" & vbNewLine
-            s &= clsCommon.gTab(3) & "<div class=""col-md-8 read-only"">" & Me.get__dc_loginADM(ADM.sBusho) & "</div>" & vbNewLine
+            s &= clsCommon.gTab(3) & "<div class=""col-md-8 read-only"">" & Me._dc_loginADM(ADM.sBusho) & "</div>" & vbNewLine
             s &= clsCommon.gTab(2) & "</div>" & vbNewLine
             s &= clsCommon.gTab(2) & "<div class=""form-group"">" & vbNewLine
             s &= clsCommon.gTab(3) & "<label class=""col-md-3 control-label"">%ADM_str_Name%</label>" & vbNewLine
-            s &= clsCommon.gTab(3) & "<div class=""col-md-8 read-only"">" & Me.get__dc_loginADM(ADM.sNameSei) & " " & Me.get__dc_loginADM(ADM.sNameMei) & "</div>" & vbNewLine
+            s &= clsCommon.gTab(3) & "<div class=""col-md-8 read-only"">" & Me._dc_loginADM(ADM.sNameSei) & " " & Me._dc_loginADM(ADM.sNameMei) & "</div>" & vbNewLine
             s &= clsCommon.gTab(2) & "</div>" & vbNewLine
 
             '[%Edit_str_TollNo%]
 
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.brimelixEditInput) = Me.get__dc_OrderValue(OGM.sOrgaID) Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.brimelixEditInput) = Me.get__dc_OrderValue(OGM.sOrgaID) Then
                 s &= clsCommon.gTab(2) & "<div class=""form-group"">" & vbNewLine
                 s &= clsCommon.gTab(3) & "<label class=""col-md-3 control-label"">%Edit_str_TollNo%</label>" & vbNewLine
                 s &= clsCommon.gTab(3) & "<div class=""col-md-2"">" & vbNewLine
@@ -306,7 +306,7 @@ Partial Public Class Edit_InputApply
 
             s &= clsCommon.gTab(2) & "<div class=""form-group"">" & vbNewLine
             s &= clsCommon.gTab(3) & "<label class=""col-md-3 control-label"">%ADM_str_EMail%</label>" & vbNewLine
-            s &= clsCommon.gTab(3) & "<div class=""col-md-8 read-only"">" & Me.get__dc_loginADM(ADM.sEMail) & "</div>" & vbNewLine
+            s &= clsCommon.gTab(3) & "<div class=""col-md-8 read-only"">" & Me._dc_loginADM(ADM.sEMail) & "</div>" & vbNewLine
             s &= clsCommon.gTab(2) & "</div>" & vbNewLine
 
 
@@ -319,14 +319,14 @@ Partial Public Class Edit_InputApply
             s &= "<input type=""hidden"" NAME=""sOrderNo"" VALUE=""" & System.Web.HttpUtility.HtmlEncode(Me.get__dc_OrderValue(OGM.sOrderNo)) & """>" & vbNewLine
 
             s &= clsCommon.gTab(3) & "</div>" & vbNewLine
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.brimelixEditInput) = Me.get__dc_OrderValue(OGM.sOrgaID) Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.brimelixEditInput) = Me.get__dc_OrderValue(OGM.sOrgaID) Then
                 s &= clsCommon.gTab(3) & "<div class=""col-md-7"">※購買注文書と同じ「%Edit_str_OrderNo%」を入れてください。</div>" & vbNewLine
             End If
             s &= clsCommon.gTab(2) & "</div>" & vbNewLine
 
             '[%Edit_str_Noki%]
             s &= clsCommon.gTab(2) & "<div class=""form-group"">" & vbNewLine
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.brimelixEditInput) = Me.get__dc_OrderValue(OGM.sOrgaID) Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.brimelixEditInput) = Me.get__dc_OrderValue(OGM.sOrgaID) Then
                 s &= clsCommon.gTab(3) & "<label class=""col-md-3 control-label"">注文年月日</label>" & vbNewLine
             Else
                 s &= clsCommon.gTab(3) & "<label class=""col-md-3 control-label"">送付年月日</label>" & vbNewLine
@@ -346,7 +346,7 @@ Partial Public Class Edit_InputApply
             s &= "<input type=""hidden"" NAME=""sNoki"" VALUE=""" & System.Web.HttpUtility.HtmlEncode(Me.get__dc_OrderValue(OGM.sNoki)) & """>" & vbNewLine
 
             s &= clsCommon.gTab(3) & "</div>" & vbNewLine
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.brimelixEditInput) = Me.get__dc_OrderValue(OGM.sOrgaID) Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.brimelixEditInput) = Me.get__dc_OrderValue(OGM.sOrgaID) Then
                 s &= clsCommon.gTab(3) & "<div class=""col-md-7"">※購買注文書と同じ「%Edit_str_Noki%」を入れてください。</div>" & vbNewLine
             Else
                 s &= clsCommon.gTab(3) & "<div class=""col-md-7"">※納期は注文日を含めて５営業日を確保願います。</div>" & vbNewLine

@@ -25,7 +25,7 @@ Partial Public Class Edit_InputApply : Inherits Edit_PageBase
         ' delivery is off and manual entry is off.
         Dim HtmlWK As String = ""
 
-        Dim readonly_column As String = clsSettingXML.get__dcXMLValue(ConfigKeys.HaisoReadOnly_Column)
+        Dim readonly_column As String = clsSettingXML._dcXMLValue(ConfigKeys.HaisoReadOnly_Column)
         Dim sJSHaisoClick As String = ""
 
         ' "1" turns on the delivery section. Otherwise the manual-entry name field or nothing is
@@ -39,14 +39,14 @@ Partial Public Class Edit_InputApply : Inherits Edit_PageBase
             If Me("mode") = "approval" Then
             Else
                 ' "ON" clears for every organisation.
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.EditInputApply_HaisoCodeClear).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.EditInputApply_HaisoCodeClear).Equals("ON") Then
                     sClearHaisoCode = True
-                ElseIf clsSettingXML.get__dcXMLValue(ConfigKeys.EditInputApply_HaisoCodeClear) <> "" Then
+                ElseIf clsSettingXML._dcXMLValue(ConfigKeys.EditInputApply_HaisoCodeClear) <> "" Then
                     ' Any other non-empty value is a comma-separated list of organisation IDs. It
                     ' is compared with the login organisation ignoring case only, so "abc,Def"
                     ' matches "ABC" but " def" does not match "def". An empty setting never
                     ' clears.
-                    Dim strOrgas() As String = clsSettingXML.get__dcXMLValue(ConfigKeys.EditInputApply_HaisoCodeClear).Split(","c)
+                    Dim strOrgas() As String = clsSettingXML._dcXMLValue(ConfigKeys.EditInputApply_HaisoCodeClear).Split(","c)
                     For Each strOrgaID In strOrgas
                         If strOrgaID.ToLower = dc_loginOGM(OGM.sOrgaID).ToLower Then
                             sClearHaisoCode = True
@@ -79,7 +79,7 @@ Partial Public Class Edit_InputApply : Inherits Edit_PageBase
             setReplace_Value("%HaisoJS%", "<script src=""../js/" & Me(OGM.sOrgaID) & "/" & Me("sOrgaID") & "_Haiso.js?" & Format(Now, "yyyyMMddHHmmssfffff") & """></script>")
 
             ''ヒアリング（配送機能有、発注時選択がなしの場合選択肢を表示しない）
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.brimelixEditInput) = Me(OGM.sOrgaID) Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.brimelixEditInput) = Me(OGM.sOrgaID) Then
 
                 ' In this branch the pick-list is not shown. Only the name is a visible text box,
                 ' and every other delivery input is hidden and posted empty.
@@ -111,8 +111,8 @@ Partial Public Class Edit_InputApply : Inherits Edit_PageBase
                 '------------------------------------------------------------------------
                 '2020/9/9 追加
                 '------------------------------------------------------------------------
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.NorrarixHaisoSelect).Equals("ON") Then
-                    Dim Norrarix_DeliveryTypes As String = clsSettingXML.get__dcXMLValue(ConfigKeys.NorrarixHaisoSelectType)
+                If clsSettingXML._dcXMLValue(ConfigKeys.NorrarixHaisoSelect).Equals("ON") Then
+                    Dim Norrarix_DeliveryTypes As String = clsSettingXML._dcXMLValue(ConfigKeys.NorrarixHaisoSelectType)
                     Dim aryDeliveryType() As String = Norrarix_DeliveryTypes.Split("|"c)
                     Dim aryItemKeyValue() As String
                     Dim deliveryType As String = CStr(backBrowserData(dcMSD, MSD.lDeliveryType, index))
@@ -150,7 +150,7 @@ Partial Public Class Edit_InputApply : Inherits Edit_PageBase
                 ' SouhuNohinPrint ON swaps the labels for this block and for postcode, address 1
                 ' and address 2 to the %areaName%, %shopNumber%, %bushoName% and %groupName%
                 ' tokens.
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.SouhuNohinPrint).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.SouhuNohinPrint).Equals("ON") Then
                     HtmlWK += gTab(3) & "<label class=""col-md-3 control-label"">%areaName%</label>" & vbCrLf
                 Else
                     HtmlWK += gTab(3) & "<label class=""col-md-3 control-label labelselhaiso"">%Edit_str_Haiso%</label>" & vbCrLf
@@ -159,7 +159,7 @@ Partial Public Class Edit_InputApply : Inherits Edit_PageBase
                 HtmlWK += gTab(3) & "<div class=""col-md-8"">" & vbCrLf
 
                 ' The filter box appears only with HaisoFilter ON.
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.HaisoFilter).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.HaisoFilter).Equals("ON") Then
                     HtmlWK += gTab(4) & "<div style=""margin-bottom: 15px;"">" & vbCrLf
                     HtmlWK += gTab(5) & "%Filter%" & vbCrLf
                     HtmlWK += gTab(5) & "<input type=""text"" id=""txtHaiso"" class=""form-control"" style=""width:300px;"">" & vbCrLf
@@ -239,7 +239,7 @@ Partial Public Class Edit_InputApply : Inherits Edit_PageBase
 
                 '2021/01/04　表示項目の制御
                 '*********************************************************************************************
-                Dim sHaisodispList As String = clsSettingXML.get__dcXMLValue(ConfigKeys.Haisodisp_Column)
+                Dim sHaisodispList As String = clsSettingXML._dcXMLValue(ConfigKeys.Haisodisp_Column)
                 ' An empty Haisodisp_Column shows every field. The checks below are substring
                 ' tests on the raw setting, not a split list, so a column name contained in a
                 ' longer entry also matches.
@@ -248,7 +248,7 @@ Partial Public Class Edit_InputApply : Inherits Edit_PageBase
 
                 ' HaisoMasterDispColumn, unlike the list above, is split on commas and each item
                 ' must match exactly, so "sYubin" does not match " sYubin".
-                Dim goodsInput_dispCls As String() = Split(clsSettingXML.get__dcXMLValue(ConfigKeys.HaisoMasterDispColumn), ",")
+                Dim goodsInput_dispCls As String() = Split(clsSettingXML._dcXMLValue(ConfigKeys.HaisoMasterDispColumn), ",")
 
                 Dim bSendName As Boolean = goodsInput_dispCls.Contains("sSendName")
                 Dim bYubin As Boolean = goodsInput_dispCls.Contains("sYubin")
@@ -260,7 +260,7 @@ Partial Public Class Edit_InputApply : Inherits Edit_PageBase
                 ' The name needs DispHaisoName ON as well as the display list. When either fails,
                 ' no sHaisoName_text or sHaisoName input is written at all, unlike the other
                 ' fields, which fall back to hidden inputs.
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.EditInputApply_DispHaisoName).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.EditInputApply_DispHaisoName).Equals("ON") Then
                     If isEmptyItem Or sHaisodispList.Contains(tblHaiso.sHaisoName) Then
 
                         '納品先名
@@ -325,7 +325,7 @@ Partial Public Class Edit_InputApply : Inherits Edit_PageBase
                 '郵便番号
                 If isEmptyItem Or sHaisodispList.Contains(tblHaiso.sYubin) Then
                     HtmlWK += gTab(2) & "<div class=""form-group yubin"">" & vbCrLf
-                    If clsSettingXML.get__dcXMLValue(ConfigKeys.SouhuNohinPrint).Equals("ON") Then
+                    If clsSettingXML._dcXMLValue(ConfigKeys.SouhuNohinPrint).Equals("ON") Then
                         HtmlWK += gTab(3) & "<label class=""col-md-3 control-label"">%shopNumber%</label>" & vbCrLf
                     Else
                         HtmlWK += gTab(3) & "<label class=""col-md-3 control-label labelhaisoyubin"">%Yubin%</label>" & vbCrLf
@@ -333,7 +333,7 @@ Partial Public Class Edit_InputApply : Inherits Edit_PageBase
                     ' The postcode uses a narrower column than the other fields.
                     HtmlWK += gTab(3) & "<div class=""col-md-2"">" & vbCrLf
                     Dim strClass As String = ""
-                    If clsSettingXML.get__dcXMLValue(ConfigKeys.HaisoYubinDictionary).Equals("ON") Then
+                    If clsSettingXML._dcXMLValue(ConfigKeys.HaisoYubinDictionary).Equals("ON") Then
                         ' These class names are the ones the YubinBango postcode script reads. The
                         ' hidden country span and p-postal-code mark the input, p-region marks
                         ' address 1, and the locality and street classes mark address 2. Without
@@ -367,7 +367,7 @@ Partial Public Class Edit_InputApply : Inherits Edit_PageBase
                 '住所１
                 If isEmptyItem Or sHaisodispList.Contains(tblHaiso.sAdd1) Then
                     HtmlWK += gTab(2) & "<div class=""form-group add1"">" & vbCrLf
-                    If clsSettingXML.get__dcXMLValue(ConfigKeys.SouhuNohinPrint).Equals("ON") Then
+                    If clsSettingXML._dcXMLValue(ConfigKeys.SouhuNohinPrint).Equals("ON") Then
                         HtmlWK += gTab(3) & "<label class=""col-md-3 control-label"">%bushoName%</label>" & vbCrLf
                     Else
                         HtmlWK += gTab(3) & "<label class=""col-md-3 control-label labelhaisoadd1"">%address1%</label>" & vbCrLf
@@ -375,7 +375,7 @@ Partial Public Class Edit_InputApply : Inherits Edit_PageBase
 
                     HtmlWK += gTab(3) & "<div class=""col-md-8"">" & vbCrLf
                     Dim strClass As String = ""
-                    If clsSettingXML.get__dcXMLValue(ConfigKeys.HaisoYubinDictionary).Equals("ON") Then
+                    If clsSettingXML._dcXMLValue(ConfigKeys.HaisoYubinDictionary).Equals("ON") Then
                         strClass = " p-region"
                     End If
                     If readonly_column.Contains("sAdd1") Then
@@ -406,7 +406,7 @@ Partial Public Class Edit_InputApply : Inherits Edit_PageBase
                 '住所２（区、市、道) 
                 If isEmptyItem Or sHaisodispList.Contains(tblHaiso.sAdd2) Then
                     HtmlWK += gTab(2) & "<div class=""form-group add2"">" & vbCrLf
-                    If clsSettingXML.get__dcXMLValue(ConfigKeys.SouhuNohinPrint).Equals("ON") Then
+                    If clsSettingXML._dcXMLValue(ConfigKeys.SouhuNohinPrint).Equals("ON") Then
                         HtmlWK += gTab(3) & "<label class=""col-md-3 control-label"">%groupName%</label>" & vbCrLf
                     Else
                         HtmlWK += gTab(3) & "<label class=""col-md-3 control-label labelhaisoadd2"">%address2%</label>" & vbCrLf
@@ -414,7 +414,7 @@ Partial Public Class Edit_InputApply : Inherits Edit_PageBase
 
                     HtmlWK += gTab(3) & "<div class=""col-md-8"">" & vbCrLf
                     Dim strClass As String = ""
-                    If clsSettingXML.get__dcXMLValue(ConfigKeys.HaisoYubinDictionary).Equals("ON") Then
+                    If clsSettingXML._dcXMLValue(ConfigKeys.HaisoYubinDictionary).Equals("ON") Then
                         strClass = " p-locality p-street-address p-extended-address"
                     End If
                     If readonly_column.Contains("sAdd2") Then
@@ -444,7 +444,7 @@ Partial Public Class Edit_InputApply : Inherits Edit_PageBase
 
                 ' With SouhuNohinPrint ON, address 3 is left out entirely, so this method writes
                 ' no sHaisoAdd3 or sHaisoAdd3_text input.
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.SouhuNohinPrint).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.SouhuNohinPrint).Equals("ON") Then
                 Else
                     '住所３（番地） 
                     If isEmptyItem Or sHaisodispList.Contains(tblHaiso.sAdd3) Then
@@ -519,7 +519,7 @@ Partial Public Class Edit_InputApply : Inherits Edit_PageBase
             sJSHaisoClick += gTab(1) & "}" & vbCrLf
 
             '配送機能無かつ納品先を手入力にできる場合
-        ElseIf clsSettingXML.get__dcXMLValue(ConfigKeys.Welbetor_LocationInput).Equals("1") Then
+        ElseIf clsSettingXML._dcXMLValue(ConfigKeys.Welbetor_LocationInput).Equals("1") Then
 
             '納品先名
             HtmlWK += gTab(2) & "<div class=""form-group"">" & vbCrLf
@@ -552,7 +552,7 @@ Partial Public Class Edit_InputApply : Inherits Edit_PageBase
 
         ' This setting discards all script built above, including the manual-entry checks, so
         ' %HAISO_VALUE_INPUT% is replaced with an empty string.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.Welbetor_SelectShonin).Equals("1") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.Welbetor_SelectShonin).Equals("1") Then
             sJSHaisoClick = ""
         End If
 
@@ -560,8 +560,8 @@ Partial Public Class Edit_InputApply : Inherits Edit_PageBase
         Dim sYubinJS As String = ""
 
         ' An empty setting leaves the postcode script out.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.HaisoYubinBangoJS) <> "" Then
-            sYubinJS = clsSettingXML.get__dcXMLValue(ConfigKeys.HaisoYubinBangoJS)
+        If clsSettingXML._dcXMLValue(ConfigKeys.HaisoYubinBangoJS) <> "" Then
+            sYubinJS = clsSettingXML._dcXMLValue(ConfigKeys.HaisoYubinBangoJS)
         End If
 
 

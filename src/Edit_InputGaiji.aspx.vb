@@ -63,14 +63,14 @@ Public Class Edit_InputGaiji
 
         ' The organisation ID comes from the login session and is used as is. The other four keys
         ' arrive encrypted in the request and are decrypted only after the empty check.
-        Dim wOrgaID = get__dc_loginADM(ADM.sOrgaID)    '組織ID
+        Dim wOrgaID = _dc_loginADM(ADM.sOrgaID)    '組織ID
         Dim wPrintSide = Me(MSD.lPrintSide)     '印刷面
         Dim wSyainNo = Me(MSD.sSyainNo)    '社員No.
         Dim wMeisihNo = Me(MSD.sMeishiNo)       '名刺No.
         Dim wKigawari = Me(MSD.lKigawari)       '機変
 
         '外字数
-        Dim wGaijiMax = Integer.Parse(clsSettingXML.get__dcXMLValue(ConfigKeys.GaijiMax))
+        Dim wGaijiMax = Integer.Parse(clsSettingXML._dcXMLValue(ConfigKeys.GaijiMax))
 
         Dim GNKDC As Dictionary(Of String, String)
 

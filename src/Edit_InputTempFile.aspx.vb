@@ -10,7 +10,7 @@ Public Class Edit_InputTempFile
     Protected Sub MakeHtml()
         Dim uploadfilename As String = ""
         Dim uploadbutton As String = ""
-        Dim relativePath As String = clsSettingXML.get__dcXMLValue(ConfigKeys.Order_InputTempFilePath)
+        Dim relativePath As String = clsSettingXML._dcXMLValue(ConfigKeys.Order_InputTempFilePath)
 
         ' An empty setting falls back to "../work". Otherwise "../" is prefixed, so a setting of
         ' "tmp" gives "../tmp".

@@ -203,7 +203,7 @@ Public Class Edit_InputTempFileUpload
                             Else
                                 Select Case Row(ADM.iCompetence)
                                     Case 0
-                                        If clsSettingXML.get__dcXMLValue(ConfigKeys.IPPAN_REQUIRED).Equals("ON") Then
+                                        If clsSettingXML._dcXMLValue(ConfigKeys.IPPAN_REQUIRED).Equals("ON") Then
                                             If Row(key).Equals("") Then
                                                 value = "%DataCheck_Msg_Err006%"
                                             End If
@@ -215,12 +215,12 @@ Public Class Edit_InputTempFileUpload
                                 End Select
                             End If
                         Case ADM.sKanriID  ' 管理ID
-                            If clsSettingXML.get__dcXMLValue(ConfigKeys.NOHIKANRIIDMODE).Equals("ON") Then
+                            If clsSettingXML._dcXMLValue(ConfigKeys.NOHIKANRIIDMODE).Equals("ON") Then
                                 dbList(lineCount - 1).Item(ADM.sHiKanriID) = Row(ADM.sKanriID)
                             End If
                             value = check_KanriID(Row(key), dbList(lineCount - 1).Item(ADM.iCompetence))
                         Case ADM.sHiKanriID  ' 非表示管理ID
-                            If Not clsSettingXML.get__dcXMLValue(ConfigKeys.NOHIKANRIIDMODE).Equals("ON") Then
+                            If Not clsSettingXML._dcXMLValue(ConfigKeys.NOHIKANRIIDMODE).Equals("ON") Then
                                 value = check_KanriID(Row(key), dbList(lineCount - 1).Item(ADM.iCompetence))
                             End If
                     End Select
@@ -442,9 +442,9 @@ Public Class Edit_InputTempFileUpload
     ''' <returns></returns>
     Private Function checkSyainNo(checkStr As String, ByRef errmsg As String) As Boolean
         Dim result As Boolean = True
-        If Not clsSettingXML.get__dcXMLValue(ConfigKeys.SYAINNO_LENGTH).Equals("") Then
-            If checkStr.Length > clsSettingXML.get__dcXMLValue(ConfigKeys.SYAINNO_LENGTH) Then
-                errmsg = clsSettingXML.get__dcXMLValue(ConfigKeys.SYAINNO_LENGTH) & "%DataCheck_Msg_Err107%"
+        If Not clsSettingXML._dcXMLValue(ConfigKeys.SYAINNO_LENGTH).Equals("") Then
+            If checkStr.Length > clsSettingXML._dcXMLValue(ConfigKeys.SYAINNO_LENGTH) Then
+                errmsg = clsSettingXML._dcXMLValue(ConfigKeys.SYAINNO_LENGTH) & "%DataCheck_Msg_Err107%"
             End If
         End If
 
@@ -507,9 +507,9 @@ Public Class Edit_InputTempFileUpload
         Dim result As Boolean = True
         If checkStr.Equals("") Then
             errmsg = "%DataCheck_Msg_Err006%"
-        ElseIf Not clsSettingXML.get__dcXMLValue(ConfigKeys.NAMEMAXLEN).Equals("") Then
-            If checkStr.Length > clsSettingXML.get__dcXMLValue(ConfigKeys.NAMEMAXLEN) Then
-                errmsg = clsSettingXML.get__dcXMLValue(ConfigKeys.NAMEMAXLEN) & "%DataCheck_Msg_Err107%"
+        ElseIf Not clsSettingXML._dcXMLValue(ConfigKeys.NAMEMAXLEN).Equals("") Then
+            If checkStr.Length > clsSettingXML._dcXMLValue(ConfigKeys.NAMEMAXLEN) Then
+                errmsg = clsSettingXML._dcXMLValue(ConfigKeys.NAMEMAXLEN) & "%DataCheck_Msg_Err107%"
             End If
         End If
 
@@ -638,7 +638,7 @@ Public Class Edit_InputTempFileUpload
         ElseIf Not clsCommon.isString_NarrowOnly(checkStr) Then
             '文字列基本チェック
             checkResult = "%DataCheck_Msg_Err016%"
-        ElseIf clsSettingXML.get__dcXMLValue(ConfigKeys.IppanDisableMultiKanriID).Equals("ON") Then
+        ElseIf clsSettingXML._dcXMLValue(ConfigKeys.IppanDisableMultiKanriID).Equals("ON") Then
             If Competence = "0" Then
                 If checkStr.Contains("|") Then
                     checkResult = "%DataCheck_Msg_Err119%"

@@ -49,7 +49,7 @@ Public Class Edit_ListMSD
         '外注区分による非表示項目
         Dim blCheck As Boolean = True
         ' With OGMGaikinAdd ON, Gaikin flags "1" and "2" leave out the card-number column.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
             If Me.dc_loginOGM(OGM.iGaikinFlg).Equals("1") Or Me.dc_loginOGM(OGM.iGaikinFlg).Equals("2") Then
                 blCheck = False
             End If
@@ -80,7 +80,7 @@ Public Class Edit_ListMSD
         End If
 
         'DratatiaAgency案件が入り次第
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.DratatiaAgency).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.DratatiaAgency).Equals("ON") Then
             If Me.dc_loginOGM(OGM.iGaikinFlg) = "3" Then
                 dcListHtml.Clear()
                 dcListHtml.AddRange(New String() {"action_DratatiaAgency", "募集人コード", clsCommon.ListFlg.spHidden, clsCommon.htmlPosition.left})
@@ -94,7 +94,7 @@ Public Class Edit_ListMSD
         dcList_Data.Add(New List(Of String)(dcListHtml))
 
         '名刺種別(MDRT)任意設定
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.PatternMDRT).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.PatternMDRT).Equals("ON") Then
             If Me.dc_loginOGM(OGM.iGaikinFlg) = "2" Then
                 dcListHtml.Clear()
                 dcListHtml.AddRange(New String() {"action_lPatternMDRT", "名刺種別", clsCommon.ListFlg.spHidden, clsCommon.htmlPosition.left})
@@ -105,7 +105,7 @@ Public Class Edit_ListMSD
         '変更
         Dim blEdit As Boolean = True
         ' With OGMGaikinAdd ON, Gaikin flag "2" gets no change column.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
             If Me.dc_loginOGM(OGM.iGaikinFlg) = "2" Then
                 blEdit = False
             End If
@@ -119,7 +119,7 @@ Public Class Edit_ListMSD
 
 
         '片面/両面
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") AndAlso Me.dc_loginOGM(OGM.iGaikinFlg).Equals("1") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") AndAlso Me.dc_loginOGM(OGM.iGaikinFlg).Equals("1") Then
             dcListHtml.Clear()
             dcListHtml.AddRange(New String() {MSD.lPrintSide, "片面/両面", clsCommon.ListFlg.spHidden, clsCommon.htmlPosition.center})
             dcList_Data.Add(New List(Of String)(dcListHtml))
@@ -136,11 +136,11 @@ Public Class Edit_ListMSD
         ' An exact "ON" always hides the order-status column. Any other value is passed to
         ' gf_FlagCheck with the organisation ID, and the column is shown only when that check
         ' returns False.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.EditListHiddenListOrderStatus).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.EditListHiddenListOrderStatus).Equals("ON") Then
             lOrderStatus = False
         Else
             '注文状態（常に非表示）
-            lOrderStatus = Not clsWebCommon.gf_FlagCheck(clsSettingXML.get__dcXMLValue(ConfigKeys.EditListHiddenListOrderStatus), Me.dc_loginOGM(OGM.sOrgaID))
+            lOrderStatus = Not clsWebCommon.gf_FlagCheck(clsSettingXML._dcXMLValue(ConfigKeys.EditListHiddenListOrderStatus), Me.dc_loginOGM(OGM.sOrgaID))
         End If
 
         If lOrderStatus Then
@@ -150,21 +150,21 @@ Public Class Edit_ListMSD
         End If
 
         '申請日
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.EditListShowShinseiDate).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.EditListShowShinseiDate).Equals("ON") Then
             dcListHtml.Clear()
             dcListHtml.AddRange(New String() {MSD.dShinseiDate, "%Edit_ListMSD_str_ShinseiDate%", clsCommon.ListFlg.spHidden, clsCommon.htmlPosition.center})
             dcList_Data.Add(New List(Of String)(dcListHtml))
 
         End If
         '承認日
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.EditListShowApprovalDate).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.EditListShowApprovalDate).Equals("ON") Then
             dcListHtml.Clear()
             dcListHtml.AddRange(New String() {"dApprovalDate", "%Edit_ListMSD_str_ApprovalDate%", clsCommon.ListFlg.spHidden, clsCommon.htmlPosition.center})
             dcList_Data.Add(New List(Of String)(dcListHtml))
 
         End If
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.EditListShowShoninSyain).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.EditListShowShoninSyain).Equals("ON") Then
 
             dcListHtml.Clear()
             dcListHtml.AddRange(New String() {"action_ShoninSyain", "%Edit_ListMSD_str_ShoninSyain%", clsCommon.ListFlg.spHidden, clsCommon.htmlPosition.left})
@@ -182,10 +182,10 @@ Public Class Edit_ListMSD
 
 
         'GNKリスト追加
-        If Not clsSettingXML.get__dcXMLValue(ConfigKeys.EditListGNK).Equals("") Then
+        If Not clsSettingXML._dcXMLValue(ConfigKeys.EditListGNK).Equals("") Then
             ' GNK columns are appended here, after the optional columns and before Preview and
             ' Edit.
-            Call clsWebCommon.ShowListGNK(clsSettingXML.get__dcXMLValue(ConfigKeys.EditListGNK), dcList_Data)
+            Call clsWebCommon.ShowListGNK(clsSettingXML._dcXMLValue(ConfigKeys.EditListGNK), dcList_Data)
         End If
 
         'プレビュー
@@ -214,7 +214,7 @@ Public Class Edit_ListMSD
         '● パターン３：顧客社員を任命された管理者に対して、その顧客社員になりす
         '     まし同一のページで処理実施可能 出来るだけ違和感無くスムーズに顧客様
         '     業務ができるページパターンを実装しました。
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.ADMNewAddLink).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.ADMNewAddLink).Equals("ON") Then
             ' The key is checked before it is read because the login organisation row may not
             ' carry it.
             If Me.dc_loginOGM.ContainsKey(OGM.lADMNewADDLink) Then
@@ -233,7 +233,7 @@ Public Class Edit_ListMSD
         lst_Data.Add(MSD.sTelA1, "%Edit_ListMSD_str_TelA1%")
 
         'Dratatia外勤名刺用
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
             ' For Gaikin flag 1 or 2 this replaces the whole dictionary, dropping the default rows
             ' and the office-code row added above.
             lst_Data = Me.getInnerDisp_Dratatia(lst_Data)
@@ -242,30 +242,30 @@ Public Class Edit_ListMSD
         '戻るURL
         Dim sBackURL As String = "Edit_SearchMSD.aspx"
         '専用入力
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.brimelixEditInput) = Me.dc_loginOGM(OGM.sOrgaID) Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.brimelixEditInput) = Me.dc_loginOGM(OGM.sOrgaID) Then
             sBackURL = "MenuOrderSystem.aspx"
         End If
         'Dratatia一般名刺発注組織
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.DratatiaDirectOrderIppanOrg) = Me.dc_loginOGM(OGM.sOrgaID) Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.DratatiaDirectOrderIppanOrg) = Me.dc_loginOGM(OGM.sOrgaID) Then
             sBackURL = "MenuOrderSystem.aspx"
         End If
         setReplace_Value("%BACK_SEARCHURL%", sBackURL)
 
         'エラー時に固定項目に表示するか否か
         Dim iDispPattern As Integer = 1
-        If Me.clsSettingXML.get__dcXMLValue(ConfigKeys.EditListHiddenEditListCheck).Equals("ON") Then
+        If Me.clsSettingXML._dcXMLValue(ConfigKeys.EditListHiddenEditListCheck).Equals("ON") Then
             iDispPattern = 2
         End If
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.BELNEZA_TokureiShinsei).Equals("1") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.BELNEZA_TokureiShinsei).Equals("1") Then
             iDispPattern = 0
         End If
 
         '自身の名刺のみ申請可キーチェック用
-        If (clsSettingXML.get__dcXMLValue(ConfigKeys.EditMyDataOnly).Equals("ON")) Then
+        If (clsSettingXML._dcXMLValue(ConfigKeys.EditMyDataOnly).Equals("ON")) Then
             ' The login employee number is encrypted and URI-escaped before going into the page
             ' scripts. Those scripts compare it with each row's hidden sSyainNo value, so
             ' ownership matches only if the row carries the same encrypted, escaped text.
-            Dim enc_session_syainNo As String = Uri.EscapeUriString(cKey.EncryptString(get__dc_loginADM(ADM.sSyainNo), ""))
+            Dim enc_session_syainNo As String = Uri.EscapeUriString(cKey.EncryptString(_dc_loginADM(ADM.sSyainNo), ""))
             setReplace_Value("%EncryptLoginSyainNo%", enc_session_syainNo)
         End If
         ' Both calls set the same %IppanNew_*% placeholders. For the reference account the first
@@ -274,7 +274,7 @@ Public Class Edit_ListMSD
         Call Me.setNewReferenceInfo()
 
         'Dratatia外勤名刺用
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
             ' This clear discards every column built above, including the GNK columns, Preview and
             ' Edit, and DispSet_Dratatia rebuilds the list from the organisation and Gaikin flag.
             ' CInt throws if the flag is not numeric text.
@@ -287,8 +287,8 @@ Public Class Edit_ListMSD
         Dim checkboxCountScript As String = ""
         ' The one-row limit is written over the "//%selectcount_check%" marker. When it is not
         ' needed the marker becomes empty text, and it uses chkCnt from the page script.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.Welbetor_SelectShonin).Equals("1") _
-            Or clsSettingXML.get__dcXMLValue(ConfigKeys.BELNEZA_TokureiShinsei).Equals("1") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.Welbetor_SelectShonin).Equals("1") _
+            Or clsSettingXML._dcXMLValue(ConfigKeys.BELNEZA_TokureiShinsei).Equals("1") Then
             checkboxCountScript = vbCrLf
             checkboxCountScript += "if (chkCnt.length > 1) {" + vbCrLf
             checkboxCountScript += "    alert(""%Common_Msg_alert016%"");" + vbCrLf
@@ -305,7 +305,7 @@ Public Class Edit_ListMSD
         ' With TokureiShinsei "1", the select-all and cancel-all markup is wrapped in HTML comment
         ' markers and the button-disable script in a block comment. Each start marker must keep
         ' its matching end marker.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.BELNEZA_TokureiShinsei).Equals("1") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.BELNEZA_TokureiShinsei).Equals("1") Then
             command_S = "<!--"
             command_E = "-->"
             btn_Disable_S = "<!--"
@@ -331,7 +331,7 @@ Public Class Edit_ListMSD
 
         ' The copy-new button starts disabled. The two class snippets let the template script
         ' enable and disable it as rows are checked.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.EditFormCopyNew).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.EditFormCopyNew).Equals("ON") Then
             If Me.dc_loginOGM(OGM.iMSDListCopyNew) = "1" Then
                 sBody += "<input id=""btnCopyNew"" class=""btn btn-primary btn-main disabled"" type=""button"" value=""%Edit_MSD_Button_CopyNewProc%"" name=""btnCopyNew"" onclick=""JavaScript:EditProcMulti('C');"" />"
                 sCopyNewRemoveClass = "$(""#btnCopyNew"").removeClass(""disabled"");"
@@ -343,21 +343,21 @@ Public Class Edit_ListMSD
 
         ' With EDI ON no order, apply or cancel button is rendered and the order help text stays
         ' empty.
-        If Not clsSettingXML.get__dcXMLValue(ConfigKeys.EDI).Equals("ON") Then
+        If Not clsSettingXML._dcXMLValue(ConfigKeys.EDI).Equals("ON") Then
 
             Dim blEdi As Boolean = False
             ' When the apply flow is enabled, only a general user (competence "0") whose own apply
             ' flow is "1" orders directly. Everyone else gets the apply and cancel buttons
             ' instead.
             If clsCommon.EnableApplyFlow(Me.dc_loginOGM(OGM.iDirectOrder), Me.dc_loginOGM(OGM.lMultiApproval)) = True Then
-                If (Me.get__dc_loginADM(ADM.iCompetence).Equals("0") And Me.get__dc_loginADM(ADM.iApplyFlow).Equals("1")) Then
+                If (Me._dc_loginADM(ADM.iCompetence).Equals("0") And Me._dc_loginADM(ADM.iApplyFlow).Equals("1")) Then
                     blEdi = True
                 End If
             Else
                 ' VB gives And higher precedence than Or, so this reads (DirectOrder 1 And general
                 ' competence) Or DirectOrder 2. With DirectOrder "2" the order button appears for
                 ' any competence.
-                If Me.dc_loginOGM(OGM.iDirectOrder).Equals("1") And Me.get__dc_loginADM(ADM.iCompetence).Equals(clsCommon.iCompetence.ippan.ToString) _
+                If Me.dc_loginOGM(OGM.iDirectOrder).Equals("1") And Me._dc_loginADM(ADM.iCompetence).Equals(clsCommon.iCompetence.ippan.ToString) _
                     Or Me.dc_loginOGM(OGM.iDirectOrder).Equals("2") Then
                     ' iDirectOrder 2:申請フローなし注文用対応
                     blEdi = True
@@ -376,7 +376,7 @@ Public Class Edit_ListMSD
                 ' The apply and cancel buttons start disabled and are enabled by the page scripts
                 ' on selection. With TokureiShinsei "1" they start enabled.
                 Dim tokuDisabled As String = "disabled"
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.BELNEZA_TokureiShinsei).Equals("1") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.BELNEZA_TokureiShinsei).Equals("1") Then
                     tokuDisabled = ""
                 End If
                 sBody += "<input id=""btnRejectApply"" class=""btn btn-main btn-sub " & tokuDisabled & """ type=""button"" value=""%Edit_ListMSD_str_ApplyCancel%"" name=""btnRejectApply"" onclick=""JavaScript:EditProcMulti('R');"" />"
@@ -389,16 +389,16 @@ Public Class Edit_ListMSD
 
         Dim NEW_S As String = ""
         Dim NEW_E As String = ""
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.InputRestrictNoEdit).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.InputRestrictNoEdit).Equals("ON") Then
             ' These are string-to-Integer comparisons, so the setting text is converted to a
             ' number. A restriction value of 2 hides the new-card area: the ippan setting applies
             ' to competence 0 and the shonin setting to competence 1.
-            If get__dc_loginADM(ADM.iCompetence) = 0 And Me.dc_loginOGM(OGM.iInputRestrictIppan) = 2 Then
+            If _dc_loginADM(ADM.iCompetence) = 0 And Me.dc_loginOGM(OGM.iInputRestrictIppan) = 2 Then
                 NEW_S = "<!--"
                 NEW_E = "-->"
             End If
 
-            If get__dc_loginADM(ADM.iCompetence) = 1 And Me.dc_loginOGM(OGM.iInputRestrictShonin) = 2 Then
+            If _dc_loginADM(ADM.iCompetence) = 1 And Me.dc_loginOGM(OGM.iInputRestrictShonin) = 2 Then
                 NEW_S = "<!--"
                 NEW_E = "-->"
             End If
@@ -415,7 +415,7 @@ Public Class Edit_ListMSD
     ''' values.
     ''' </summary>
     Protected Sub setNewIppanInfo()
-        If Not get__dc_loginADM(ADM.iCompetence).Equals("0") Then
+        If Not _dc_loginADM(ADM.iCompetence).Equals("0") Then
             Call setReplace_Value("%IppanNew_sOrgaID%", "")
             Call setReplace_Value("%IppanNew_sSyainNo%", "")
             Call setReplace_Value("%IppanNew_sMeishiNo%", "")
@@ -425,12 +425,12 @@ Public Class Edit_ListMSD
         Else
             Dim dc_ippan As New clsMSDTable("", Me.DBConnection)
             Dim dcInsData As New Dictionary(Of String, String)
-            dcInsData.Add(MSD.sOrgaID, get__dc_loginADM(ADM.sOrgaID))
-            dcInsData.Add(MSD.sSyainNo, get__dc_loginADM(ADM.sSyainNo))
+            dcInsData.Add(MSD.sOrgaID, _dc_loginADM(ADM.sOrgaID))
+            dcInsData.Add(MSD.sSyainNo, _dc_loginADM(ADM.sSyainNo))
             dcInsData.Add(MSD.lPrintSide, "0")
             dcInsData.Add(MSD.lKigawari, "0")
-            Call setReplace_Value("%IppanNew_sOrgaID%", Uri.EscapeUriString(Me.cKey.EncryptString(get__dc_loginADM(ADM.sOrgaID), "")))
-            Call setReplace_Value("%IppanNew_sSyainNo%", Uri.EscapeUriString(Me.cKey.EncryptString(get__dc_loginADM(ADM.sSyainNo), "")))
+            Call setReplace_Value("%IppanNew_sOrgaID%", Uri.EscapeUriString(Me.cKey.EncryptString(_dc_loginADM(ADM.sOrgaID), "")))
+            Call setReplace_Value("%IppanNew_sSyainNo%", Uri.EscapeUriString(Me.cKey.EncryptString(_dc_loginADM(ADM.sSyainNo), "")))
             Call setReplace_Value("%IppanNew_sMeishiNo%", "")
             Call setReplace_Value("%IppanNew_lPrintSide%", Uri.EscapeUriString(Me.cKey.EncryptString("0", "")))
             Call setReplace_Value("%IppanNew_lKigawari%", Uri.EscapeUriString(Me.cKey.EncryptString("0", "")))
@@ -444,17 +444,17 @@ Public Class Edit_ListMSD
     Protected Sub setNewReferenceInfo()
         ' The reference account is competence "3" with the literal employee number "reference".
         ' Everyone else returns here and keeps what setNewIppanInfo set.
-        If Not (get__dc_loginADM(ADM.iCompetence).Equals("3") And Me.dc_loginADM(ADM.sSyainNo).Equals("reference")) Then
+        If Not (_dc_loginADM(ADM.iCompetence).Equals("3") And Me.dc_loginADM(ADM.sSyainNo).Equals("reference")) Then
             Return
         End If
 
         Dim dc_ippan As New clsMSDTable("", Me.DBConnection)
         Dim dcInsData As New Dictionary(Of String, String)
-        dcInsData.Add(MSD.sOrgaID, get__dc_loginADM(ADM.sOrgaID))
+        dcInsData.Add(MSD.sOrgaID, _dc_loginADM(ADM.sOrgaID))
         dcInsData.Add(MSD.sSyainNo, "reference")
         dcInsData.Add(MSD.lPrintSide, "0")
         dcInsData.Add(MSD.lKigawari, "0")
-        Call setReplace_Value("%IppanNew_sOrgaID%", Uri.EscapeUriString(Me.cKey.EncryptString(get__dc_loginADM(ADM.sOrgaID), "")))
+        Call setReplace_Value("%IppanNew_sOrgaID%", Uri.EscapeUriString(Me.cKey.EncryptString(_dc_loginADM(ADM.sOrgaID), "")))
         Call setReplace_Value("%IppanNew_sSyainNo%", Uri.EscapeUriString(Me.cKey.EncryptString("reference", "")))
         Call setReplace_Value("%IppanNew_sMeishiNo%", "")
         Call setReplace_Value("%IppanNew_lPrintSide%", Uri.EscapeUriString(Me.cKey.EncryptString("0", "")))
@@ -474,9 +474,9 @@ Public Class Edit_ListMSD
         Dim editMyDataOnlyScript2 As String = ""
         Dim editMyDataOnly_DataCheck_Script As String = ""
 
-        If (clsSettingXML.get__dcXMLValue(ConfigKeys.EditMyDataOnly).Equals("ON")) Then
-            If (get__dc_loginADM(ADM.iCompetence).Equals("0") Or
-                       get__dc_loginADM(ADM.iCompetence).Equals("1")) Then
+        If (clsSettingXML._dcXMLValue(ConfigKeys.EditMyDataOnly).Equals("ON")) Then
+            If (_dc_loginADM(ADM.iCompetence).Equals("0") Or
+                       _dc_loginADM(ADM.iCompetence).Equals("1")) Then
 
                 editMyDataOnlyScript1 += "<script>" + vbNewLine
                 editMyDataOnlyScript1 += gTab(1) + "$(""input[name='chkSentaku']"").change(function(){" + vbNewLine
@@ -582,7 +582,7 @@ Public Class Edit_ListMSD
     ''' </summary>
     Protected Sub set_DratatiaWhite500Script()
         Dim dratatiaWhite500_Script As String = ""
-        If (clsSettingXML.get__dcXMLValue(ConfigKeys.W500).Equals("ON")) Then
+        If (clsSettingXML._dcXMLValue(ConfigKeys.W500).Equals("ON")) Then
             dratatiaWhite500_Script += "if (mode == ""A"") {" + vbNewLine
             dratatiaWhite500_Script += gTab(3) + "var sMsg;" + vbNewLine
             dratatiaWhite500_Script += gTab(3) + "sMsg = ""以下のデータは両面にホワイト５００が指定されているため、\n"";" + vbNewLine

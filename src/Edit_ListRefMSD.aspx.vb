@@ -47,8 +47,8 @@ Public Class Edit_ListRefMSD
         listheadALL.Add(New List(Of String)(listhead))
 
         Dim tmpGaikin As Boolean = True
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
-            If Me.Item(OGM.iGaikinFlg).Equals("1") Or Me.Item(OGM.iGaikinFlg).Equals("2") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
+            If Me(OGM.iGaikinFlg).Equals("1") Or Me(OGM.iGaikinFlg).Equals("2") Then
                 tmpGaikin = False
             End If
         End If
@@ -58,7 +58,7 @@ Public Class Edit_ListRefMSD
             listheadALL.Add(New List(Of String)(listhead))
         End If
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.DratatiaAgency).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.DratatiaAgency).Equals("ON") Then
             '代理店の場合、募集人コードをリストに追加
             If CDbl(dc_loginOGM(OGM.iGaikinFlg)) = 3 Then
                 listhead.Clear()

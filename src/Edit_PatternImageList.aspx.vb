@@ -26,7 +26,7 @@ Public Class Edit_PatternImageList
         End If
 
         ' パターンプレビュー機能がONでない場合
-        If (clsSettingXML.get__dcXMLValue(ConfigKeys.PATTERN_LIST_IMAGE) <> "ON") Then
+        If (clsSettingXML._dcXMLValue(ConfigKeys.PATTERN_LIST_IMAGE) <> "ON") Then
             clsLog.Debug("パターンプレビュー機能がONでない")
             Response.Redirect(clsWebCommon.SendErrPage("%Common_Msg_Err003%", "MenuOrderSystem.aspx", Nothing))
         End If
@@ -51,7 +51,7 @@ Public Class Edit_PatternImageList
 
         ' セルの高さ
         Dim sCellHeight As String = String.Empty
-        Dim sHeight As String = clsSettingXML.get__dcXMLValue(ConfigKeys.PATTERN_LIST_HEIGHT)
+        Dim sHeight As String = clsSettingXML._dcXMLValue(ConfigKeys.PATTERN_LIST_HEIGHT)
         If Val(sHeight) > 0 Then
         End If
 

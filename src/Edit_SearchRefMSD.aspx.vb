@@ -36,7 +36,7 @@ Public Class Edit_SearchRefMSD
 #Region " 【検索条件】初期値 "
 
     Protected Sub set_sSyainNo()
-        Dim SyainnoLen As String = clsSettingXML.get__dcXMLValue(ConfigKeys.SYAINNO_LENGTH)
+        Dim SyainnoLen As String = clsSettingXML._dcXMLValue(ConfigKeys.SYAINNO_LENGTH)
         Dim sSyainNo As String = ""
         Dim inputAttr As String = ""
 
@@ -45,8 +45,8 @@ Public Class Edit_SearchRefMSD
         End If
 
         '参照のときは社員番号を表示
-        If (get__dc_loginADM(ADM.iCompetence).Equals("0")) Then
-            sSyainNo = System.Web.HttpUtility.HtmlEncode(get__dc_loginADM(ADM.sSyainNo))
+        If (_dc_loginADM(ADM.iCompetence).Equals("0")) Then
+            sSyainNo = System.Web.HttpUtility.HtmlEncode(_dc_loginADM(ADM.sSyainNo))
             inputAttr = "readonly"
         End If
 

@@ -40,12 +40,12 @@ Partial Public Class Edit
             '古いTAG置換処理 ※項目追加時には修正
             sImagePath = sImagePath.Replace("%baseURL%", baseURL)
             sHtml = sHtml.Replace("%baseURL%", baseURL)
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.Mode_PDF).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.Mode_PDF).Equals("ON") Then
                 '＜プレビュー確認の表示を変更＞ ※イメージの縮尺率で拡大率を指定する
                 Dim imagescale As Double
                 Try
                     ' A missing or unparsable ImageScale falls back to 1, that is 100 percent.
-                    imagescale = Double.Parse(clsSettingXML.get__dcXMLValue(ConfigKeys.ImageScale))
+                    imagescale = Double.Parse(clsSettingXML._dcXMLValue(ConfigKeys.ImageScale))
                 Catch ex As Exception
                     imagescale = 1
                 End Try
@@ -171,7 +171,7 @@ Partial Public Class Edit
         ' Unlike rowMSD, checkMSD values are used without a null check.
         Dim dcDBCheckGaiji As Dictionary(Of Integer, String) = nameGaijiSet(checkMSD.Item(MSD.sGaiji), checkMSD.Item(MSD.sNameSei).Length)
 
-        Dim GaijiMax As Integer = Integer.Parse(clsSettingXML.get__dcXMLValue(ConfigKeys.GaijiMax))
+        Dim GaijiMax As Integer = Integer.Parse(clsSettingXML._dcXMLValue(ConfigKeys.GaijiMax))
         For i As Integer = 1 To GaijiMax
             sbDefaultValue.Append("var default_gaiji" & i.ToString & " = """)
             If dcDefaultGaiji.Keys.Contains(i) Then
@@ -270,7 +270,7 @@ Partial Public Class Edit
             Dim lsDBCheckRubi As New List(Of String)
             lsDBCheckRubi.AddRange(sDBCheckRubi.Split(","))
 
-            Dim RubiMax As Integer = Integer.Parse(clsSettingXML.get__dcXMLValue(ConfigKeys.RubiMax))
+            Dim RubiMax As Integer = Integer.Parse(clsSettingXML._dcXMLValue(ConfigKeys.RubiMax))
             For i As Integer = 1 To RubiMax
                 Dim defaultRubi As String = ""
                 ' Parts beyond RubiMax are not output; slots with no part are blank.

@@ -6,6 +6,14 @@ Public Class Export
         Call Page.DataBind()
     End Sub
 
+    Public Overrides Sub result_initProc()
+        SetPage_Data("RRK_Search.aspx", "MenuOrderSystem.aspx")
+    End Sub
+
+    Public Overrides Sub setTableName()
+        tableName = RRK_EX.tableName
+    End Sub
+
     'Function：Menu Orderのデータエクスポートページを作成する
     'Argument：なし
     'Return：なし

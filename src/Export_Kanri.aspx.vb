@@ -5,6 +5,14 @@ Public Class Export_Kanri
         Call Page.DataBind()
     End Sub
 
+    Public Overrides Sub result_initProc()
+        SetPage_Data("RRK_Search.aspx", "RRK_List.aspx", "%RRK_Master_Title%")
+    End Sub
+
+    Public Overrides Sub setTableName()
+        tableName = RRK_EX.tableName
+    End Sub
+
     Public Sub SetPage_Data(ByVal backUrlSearch As String, ByVal backUrlList As String, ByVal menuIndex As String)
 
         clsLog.Debug("backUrlSearch : " & backUrlSearch)

@@ -86,7 +86,7 @@ Public MustInherit Class Export_PageBase
 			strWhere = cls.createPageWhere(db)
 
 			If tableName.ToLower.Equals("rrk_ex") Then
-				If clsSettingXML.get__dcXMLValue(ConfigKeys.Acceptance).Equals("ON") Then
+				If clsSettingXML._dcXMLValue(ConfigKeys.Acceptance).Equals("ON") Then
 					'エクスポートは受付中のデータ以外を表示する
                     If Not strWhere = "" Then
                         strWhere = strWhere & " AND "
@@ -107,7 +107,7 @@ Public MustInherit Class Export_PageBase
 
 		Dim maxCount As Integer = 0
 		Try
-			maxCount = Int(clsSettingXML.get__dcXMLValue(ConfigKeys.ExportMaxCount))
+			maxCount = Int(clsSettingXML._dcXMLValue(ConfigKeys.ExportMaxCount))
 		Catch ex As Exception
 
 		End Try
@@ -126,12 +126,12 @@ Public MustInherit Class Export_PageBase
 
 		'利用していない画面項目を消す
 		If tableName.Equals("PTM") Then
-			If clsSettingXML.get__dcXMLValue(ConfigKeys.DisabledGenkoColumn) _
+			If clsSettingXML._dcXMLValue(ConfigKeys.DisabledGenkoColumn) _
 				.Equals("ON") Then
 				Export_AddGenkoColumn(db, PTM.sDisableCol, "0")
 			End If
 
-			If clsSettingXML.get__dcXMLValue(ConfigKeys.RequiredGenkoColumn) _
+			If clsSettingXML._dcXMLValue(ConfigKeys.RequiredGenkoColumn) _
 				.Equals("ON") Then
 				Export_AddGenkoColumn(db, PTM.sNeedCol, "1")
 			End If
@@ -190,7 +190,7 @@ Public MustInherit Class Export_PageBase
 		Const DATE_FORMAT = "yyMMdd_HHmm"
         Dim dtNow As DateTime = DateTime.Now
 		'***エクセルファイル
-		Dim ExportExtension As String = clsSettingXML.get__dcXMLValue(ConfigKeys.ExportExtension)	' 設定ファイルから情報を取得する
+		Dim ExportExtension As String = clsSettingXML._dcXMLValue(ConfigKeys.ExportExtension)	' 設定ファイルから情報を取得する
 		Dim exportFolder As String
 
 		Dim exportFileName As String
@@ -199,8 +199,8 @@ Public MustInherit Class Export_PageBase
         '新規作成分は作成前に挿入
         Select Case tableName
             Case "PTM", "QuotationTable", "tblProduct", "tblPriceTable", "tblProductPTM", "tblGaiji", "tblHaiso", "tblSeikyu", "tblAddMaster", "ADM"
-            If Not clsSettingXML.get__dcXMLValue(ConfigKeys.ExportExtensionMaster).Equals("") Then
-                ExportExtension = clsSettingXML.get__dcXMLValue(ConfigKeys.ExportExtensionMaster)
+            If Not clsSettingXML._dcXMLValue(ConfigKeys.ExportExtensionMaster).Equals("") Then
+                ExportExtension = clsSettingXML._dcXMLValue(ConfigKeys.ExportExtensionMaster)
             End If
         End Select
 
@@ -223,8 +223,8 @@ Public MustInherit Class Export_PageBase
 
         '***ファイルのダウンロードパスを設定
         Link = Page.Request.Url.Scheme & "://" & Request.Url.Authority	'生成
-        If Not clsSettingXML.get__dcXMLValue(ConfigKeys.ExportURL).Equals("") Then
-            Link = clsSettingXML.get__dcXMLValue(ConfigKeys.ExportURL)
+        If Not clsSettingXML._dcXMLValue(ConfigKeys.ExportURL).Equals("") Then
+            Link = clsSettingXML._dcXMLValue(ConfigKeys.ExportURL)
         End If
 		'現在のディレクトリパスを調べる
 		For Each PathItem As String In Request.Url.LocalPath.Split("/"c)

@@ -20,7 +20,7 @@ Public Class Haiso_List
     '　備　考　：　
     '----------------------------------------------------------------------
     Public Overrides Sub mainProc()
-        CheckProductionSide(get__dc_loginADM("sOrgaID"), Me.Response)
+        CheckProductionSide(_dc_loginADM("sOrgaID"), Me.Response)
 
         HTMLFileName = "Haiso_List.html"
         ' テーブルコントロールがある場合は　検索条件を作成
@@ -36,14 +36,14 @@ Public Class Haiso_List
         ' The type column needs both the org's lHaisoType to be "1" and the setting to be exactly
         ' "ON".
         If dbValue(OGM.lHaisoType).Equals("1") Then
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.SelectHaisoTypeOnHaisoMaster).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.SelectHaisoTypeOnHaisoMaster).Equals("ON") Then
                 verTypeHaisoType = True
             End If
         End If
 
         ' Column names in the setting must match exactly, so " sYubin" with a leading space is not
         ' found.
-        Dim ColumnString() As String = Split(clsSettingXML.get__dcXMLValue(BizCardWEB.ConfigKeys.HaisoMasterDispColumn), ",")
+        Dim ColumnString() As String = Split(clsSettingXML._dcXMLValue(BizCardWEB.ConfigKeys.HaisoMasterDispColumn), ",")
         ' Split on an empty string yields one empty element, so an unset column setting means
         ' every optional column is shown.
         Dim Ver_ColumnString As Boolean = IIf(ColumnString.Count = 1 AndAlso ColumnString(0) = "", True, False)
@@ -79,7 +79,7 @@ Public Class Haiso_List
         ColumnTitle.Clear()
 
         ' Price appears only when the EDI setting is "ON".
-        If clsSettingXML.get__dcXMLValue(BizCardWEB.ConfigKeys.EDI).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(BizCardWEB.ConfigKeys.EDI).Equals("ON") Then
             ColumnTitle.AddRange(New String() {"lPrice", "%Haiso_List_str_Price%", clsCommon.ListFlg.view, clsCommon.htmlPosition.right})
             AllColumns.Add(New List(Of String)(ColumnTitle))
             ColumnTitle.Clear()
@@ -144,7 +144,7 @@ Public Class Haiso_List
         ' the type selector.
         If ogmValue(OGM.lHaisoType).Equals("1") Then
             'CYVAVIK系
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.SelectHaisoTypeOnHaisoMaster).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.SelectHaisoTypeOnHaisoMaster).Equals("ON") Then
                 sHiddenHaisotype = "<input type=""hidden"" name=""SearchHaisoCode"" value=""" + HttpUtility.HtmlEncode(Me("lHaisoType")) + """>"
             End If
         End If
@@ -199,7 +199,7 @@ Public Class Haiso_Edit
     '　備　考　：　
     '----------------------------------------------------------------------
     Overrides Sub mainProc()
-        CheckProductionSide(get__dc_loginADM(ADM.sOrgaID), Me.Response)
+        CheckProductionSide(_dc_loginADM(ADM.sOrgaID), Me.Response)
 
         ' htmlファイルの指定
         HTMLFileName = "Haiso_Edit.html"
@@ -391,14 +391,14 @@ Public Class Haiso_Edit
         ogmValue = tblOGM.getRow2dc(Nothing)
         If ogmValue(OGM.lHaisoType).Equals("1") Then
             'CYVAVIK系
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.SelectHaisoTypeOnHaisoMaster).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.SelectHaisoTypeOnHaisoMaster).Equals("ON") Then
                 wkString &= clsCommon.gTab(9) + "<div class=""form-group"">" + vbNewLine
                 wkString &= clsCommon.gTab(8) + "<label class=""col-md-3 control-label"" for=""radius"">配送種別</label>" + vbNewLine
                 wkString &= clsCommon.gTab(8) + "<div class=""col-md-9"">" + vbNewLine
                 wkString &= clsCommon.gTab(7) + "<select id=""radius"" class=""form-control"" name=""lHaisoType"">" + vbNewLine
 
                 Dim HaisoTypes As List(Of String) = New List(Of String)()
-                Dim sConstStr As String = clsSettingXML.get__dcXMLValue(ConfigKeys.HaisoTypeStr)
+                Dim sConstStr As String = clsSettingXML._dcXMLValue(ConfigKeys.HaisoTypeStr)
                 ' Delivery types come from a comma-separated setting, and an empty setting gives
                 ' three default labels. Each option's value is its zero-based position, so "A,B,C"
                 ' gives values 0, 1 and 2, and reordering the setting changes what stored values
@@ -484,7 +484,7 @@ Public Class Haiso_Edit
         Dim hidden_address3 As String = ""
         Dim hidden_tel As String = ""
 
-        Dim ColumnString() As String = Split(clsSettingXML.get__dcXMLValue(ConfigKeys.HaisoMasterDispColumn), ",")
+        Dim ColumnString() As String = Split(clsSettingXML._dcXMLValue(ConfigKeys.HaisoMasterDispColumn), ",")
         Dim Ver_ColumnString As Boolean = IIf(ColumnString.Count = 1 AndAlso ColumnString(0) = "", True, False)
 
         ' A column hidden by the setting is wrapped in HTML comment markers and re-emitted as a
@@ -563,7 +563,7 @@ Public Class Haiso_Delete
     '　備　考　：　メニュー移動
     '----------------------------------------------------------------------
     Overrides Sub result_initProc()
-        CheckProductionSide(get__dc_loginADM(ADM.sOrgaID), Me.Response)
+        CheckProductionSide(_dc_loginADM(ADM.sOrgaID), Me.Response)
 
         ' Returns to the list page unless the request names a back page.
         set_PageDataProc("Haiso_Search.aspx",
@@ -660,7 +660,7 @@ Public Class Haiso_Delete
         Next
 
         '最終ページとレコード数の整合テスト(OrgaCode,Max)(OrgaCode,HaisoCode)
-        Dim Max As Integer = Integer.Parse(clsSettingXML.get__dcXMLValue(ConfigKeys.MASTER_PAGEMAX))
+        Dim Max As Integer = Integer.Parse(clsSettingXML._dcXMLValue(ConfigKeys.MASTER_PAGEMAX))
         Dim DataLength As Integer = orga.Length
         ' The larger of the two counts is checked, so lists of 3 and 2 items give 3.
         If Haiso.Length > DataLength Then DataLength = Haiso.Length
@@ -700,7 +700,7 @@ Public Class Haiso_Export
         ' The export leaves out sEtc1, sEtc2 and lPrice.
         Dim removeList As String() = New String() {tblHaiso.sEtc1, tblHaiso.sEtc2, tblHaiso.lPrice}
         ' ------------------ サイド制御
-        CheckProductionSide(get__dc_loginADM(ADM.sOrgaID), Me.Response)
+        CheckProductionSide(_dc_loginADM(ADM.sOrgaID), Me.Response)
 
         '　export項目で、外すもの
         ExclusionList = New List(Of String)(removeList)
@@ -754,7 +754,7 @@ Public Class Haiso_Import
         str = clsCommon.OpenFile_getString(fName, IO.FileShare.ReadWrite, Nothing, True)
 
         '　データ項目を変換する
-        Dim csvFile As List(Of Dictionary(Of String, String)) = clsAboutCSV.csv2List_Dictionary(filename, WorkPath, clsSettingXML.get__dcXMLValue(ConfigKeys.SEPARATE_STR), "")
+        Dim csvFile As List(Of Dictionary(Of String, String)) = clsAboutCSV.csv2List_Dictionary(filename, WorkPath, clsSettingXML._dcXMLValue(ConfigKeys.SEPARATE_STR), "")
 
         Dim cnt As Integer = 0
 
@@ -780,7 +780,7 @@ Public Class Haiso_Import
 
     Overrides Sub result_initProc()
 
-        CheckProductionSide(get__dc_loginADM(ADM.sOrgaID), Me.Response)
+        CheckProductionSide(_dc_loginADM(ADM.sOrgaID), Me.Response)
 
         ' The org ID is URL-encoded so the back link stays valid when it holds reserved
         ' characters.

@@ -19,7 +19,7 @@ Public Class Holiday_Edit
         clsLog.Debug("mainProc start")
 
         '本番稼働チェック（本番サーバーからは使用不可）
-        CheckProductionSide(get__dc_loginADM("sOrgaID"), Response)
+        CheckProductionSide(_dc_loginADM("sOrgaID"), Response)
 
         '表示するHTMLファイル名を設定
         HTMLFileName = "Holiday_Edit.html"

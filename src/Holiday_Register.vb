@@ -32,7 +32,7 @@ Public Class Holiday_Register
         Dim iYear As Int32
 
         '本番稼働チェック（本番サーバーからは使用不可）
-        CheckProductionSide(get__dc_loginADM("sOrgaID"), Response)
+        CheckProductionSide(_dc_loginADM("sOrgaID"), Response)
 
         '事前のカレンダー入力取り込み
         clsLog.Debug("targetYear:" & Me.Item("targetYear"))

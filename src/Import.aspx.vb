@@ -17,6 +17,14 @@ Public Class Import
 	''' ファイルが存在するかチェック
 	''' </summary>
 	''' <returns></returns>
+	Public Overrides Sub result_initProc()
+		set_PageDataProc(Me("backPage"), "", "")
+	End Sub
+
+	Public Overrides Sub setTableName()
+		tableName = Me("tableName")
+	End Sub
+
 	Protected Overrides Function checkFile() As Boolean
 		'ファイルが存在するかチェックする
 		Dim mydb As New DataCheck_base

@@ -7,6 +7,14 @@ Public Class Import_ErrorData
 	End Sub
 
 
+	Public Overrides Sub result_initProc()
+		set_PageDataProc(Me("backPage"), "", "")
+	End Sub
+
+	Public Overrides Sub setTableName()
+		tableName = Me("tableName")
+	End Sub
+
 	Protected Overrides Function checkFile() As Boolean
 		'ファイルが存在するかチェックする
 		Dim path As String

@@ -424,7 +424,7 @@ Public Class ItemChange_List
         Dim ptm As New clsDataTable("PTM", DBConnection)
         Dim sWhere As String = ""
 
-        sWhere &= " sOrgaID = '" & clsCommon.sqlStrFilter(get__dc_loginADM("sOrgaID"), False) & "'"
+        sWhere &= " sOrgaID = '" & clsCommon.sqlStrFilter(_dc_loginADM("sOrgaID"), False) & "'"
 
         ' A negative iSide drops the side filter. This page passes 0 for the front and 1 for the
         ' back.
@@ -668,7 +668,7 @@ Public Class ItemChange_List
 
             Dim CurrentPageNum As Integer          '取得するページ数
             ' Integer.Parse throws if the MASTER_PAGEMAX setting is missing or not numeric.
-            iPageMaxCount = Integer.Parse(clsSettingXML.get__dcXMLValue(ConfigKeys.MASTER_PAGEMAX))
+            iPageMaxCount = Integer.Parse(clsSettingXML._dcXMLValue(ConfigKeys.MASTER_PAGEMAX))
             CurrentPageNum = 1                  '取得するページ数
             ' A non-numeric PageNum falls back to page 1. It is logged only when it is not empty.
             If IsNumeric(Me("PageNum")) Then
@@ -725,7 +725,7 @@ Public Class ItemChange_List
 
         Dim ExportMaxCount As Integer = 0
 
-        ExportMaxCount = Int(clsSettingXML.get__dcXMLValue(ConfigKeys.ExportMaxCount))
+        ExportMaxCount = Int(clsSettingXML._dcXMLValue(ConfigKeys.ExportMaxCount))
 
         ' The limit is inclusive. With a maximum of 500, 500 rows are shown and 501 are refused.
         If SelectCount > ExportMaxCount Then

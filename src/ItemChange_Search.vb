@@ -76,7 +76,7 @@ Public Class ItemChange_Search
     ''' </summary>
     Protected Sub set_sSyainNo()
 
-        Dim strSettingKey As String = clsSettingXML.get__dcXMLValue(ConfigKeys.SYAINNO_LENGTH)
+        Dim strSettingKey As String = clsSettingXML._dcXMLValue(ConfigKeys.SYAINNO_LENGTH)
         ' The employee number comes from the request and goes into the HTML, so it is encoded
         ' first.
         Dim syainNoValue As String = HttpUtility.HtmlEncode(Me.Item("sSyainNo"))
@@ -128,15 +128,15 @@ Public Class ItemChange_Search
     ''' </summary>
     Public Function IsKigawariDataLimit() As Boolean
         clsLog.Debug("IsKigawariDataLimit start", Nothing)
-        clsLog.Debug("iCompetence = " & get__dc_loginADM("iCompetence") & " iKigawariFlg=" & Me.Item("iKigawariFlg"), Nothing)
+        clsLog.Debug("iCompetence = " & _dc_loginADM("iCompetence") & " iKigawariFlg=" & Me.Item("iKigawariFlg"), Nothing)
 
         Dim retBool As Boolean = False
         ' Only competence 3, or competence 2 with iKigawariFlg = 1, is free of the limit. Every
         ' other competence returns True and hides the period-change filter.
-        If get__dc_loginADM("iCompetence") = 3 Then
+        If _dc_loginADM("iCompetence") = 3 Then
             'システム管理者
             clsLog.Debug("IsKigawariDataLimit end 【期替わり対応】「システム管理者」又は「制作サイド」名刺番号制限なし", Nothing)
-        ElseIf get__dc_loginADM("iCompetence") = 2 And Me.Item("iKigawariFlg") = 1 Then
+        ElseIf _dc_loginADM("iCompetence") = 2 And Me.Item("iKigawariFlg") = 1 Then
             '管理者で組織マスターフラグの期替わり対応がONの場合
             clsLog.Debug("IsKigawariDataLimit end 【期替わり対応】「管理者で組織マスターフラグがON」名刺番号制限なし", Nothing)
         Else

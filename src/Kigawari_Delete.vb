@@ -51,7 +51,7 @@ Public Class Kigawari_Delete
         End If
 
         ' 社員データＣＳＶファイル名は orgaid.csv 固定とする
-        Dim sFileName As String = get__dc_loginADM("sOrgaID") & ".csv"
+        Dim sFileName As String = _dc_loginADM("sOrgaID") & ".csv"
         ' ファイルパス
         Dim sfilePath As String = System.Web.HttpContext.Current.Server.MapPath("../upload")
         ' ファイルフルパス

@@ -105,7 +105,7 @@ Public Class Kigawari_Launch
             app_KIGAWARI_DLL = DLLPath & "Kigawari.exe"
 
             clsLog.Debug("Kigawari.exe 起動パス:" + app_KIGAWARI_DLL)
-            Dim csvFile As String = DLLPath + "upload\" + get__dc_loginADM("sOrgaID") + ".csv"
+            Dim csvFile As String = DLLPath + "upload\" + _dc_loginADM("sOrgaID") + ".csv"
             ' プロセスオブジェクト生成
             Dim proc As New Process
 
@@ -117,7 +117,7 @@ Public Class Kigawari_Launch
             proc.StartInfo.UseShellExecute = False                    ' シェルから起動
             ' Each argument is wrapped in quotes, so a path with spaces stays one argument: CSV
             ' path, sOrgaID, sSyainNo.
-            proc.StartInfo.Arguments = """" & csvFile & """" & " """ & get__dc_loginADM("sOrgaID") & """" & " """ & get__dc_loginADM("sSyainNo") & """"
+            proc.StartInfo.Arguments = """" & csvFile & """" & " """ & _dc_loginADM("sOrgaID") & """" & " """ & _dc_loginADM("sSyainNo") & """"
             clsLog.Debug("Kigawari.exe パラメータ:" + proc.StartInfo.Arguments)
             ' プロセス起動
             startProcess = proc.Start()

@@ -69,7 +69,7 @@ Public Class Edti_ListADM
         'メニューへの戻り値（編集モード）
         Dim returnScript As String = ""
         '0:一般ユーザ
-        If get__dc_loginADM(iCompetence).Equals("0") Then
+        If _dc_loginADM(iCompetence).Equals("0") Then
             returnScript = "editMSD(0);" ' 'MSD編集ページを表示
             setReplace_Value("%BACK_URL%", "Edit_ListMSD.aspx?lPrintSide=0")
         End If
@@ -85,7 +85,7 @@ Public Class Edti_ListADM
     Private Sub isNoHikanriID()
         '管理IDの部分を隠す
 
-        Dim StrValue As String = clsCommon.get__dcXMLValue(ConfigKeys.NOHIKANRIIDMODE)
+        Dim StrValue As String = clsSettingXML._dcXMLValue(ConfigKeys.NOHIKANRIIDMODE)
 
         '管理ID利用フラグが"ON"だった場合では、管理ID関連項目を表示しない
         If StrValue = "ON" Then
@@ -186,7 +186,7 @@ Public Class Edti_ListADM
         Dim copy_lPrintSide As String = ""
         Dim copy_lKigawari As String = ""
 
-        If clsCommon.get__dcXMLValue(ConfigKeys.EditFormCopyNew).Equals("ON") AndAlso Me(OGM.iMSDListCopyNew) = "1" Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.EditFormCopyNew).Equals("ON") AndAlso Me(OGM.iMSDListCopyNew) = "1" Then
             copy_sOrgaID = Me("Copy_sOrgaID")
             copy_sSyainNo = Me("Copy_sSyainNo")
             copy_sMeishiNo = Me("Copy_sMeishiNo")
@@ -266,7 +266,7 @@ Public Class Edti_ListADM
 
         '配列の作成
         Dim dcTemp As New Dictionary(Of String, String)
-        dcTemp.Add(MSD.sOrgaID, get__dc_loginADM(ADM.sOrgaID))
+        dcTemp.Add(MSD.sOrgaID, _dc_loginADM(ADM.sOrgaID))
         dcTemp.Add(MSD.sSyainNo, row(MSD.sSyainNo))
         dcTemp.Add(MSD.lPrintSide, "0")
         dcTemp.Add(MSD.lKigawari, "0")

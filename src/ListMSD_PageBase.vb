@@ -182,7 +182,7 @@ Partial Public MustInherit Class ListMSD_PageBase
 
         '①パターンマスタ【PTM】と名刺注文アプリ【MSD】を追加する
         ''要件として部分導入で処理を追加した内容です
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.PatternMDRT).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.PatternMDRT).Equals("ON") Then
             ' The whole pattern list is selected again on every cell call when PatternMDRT is ON
             ' and iGaikinFlg is "2" or "4". action_PatternName and makeElementDratatiaWhite500
             ' narrow dbPTM to a single pattern, and action_lPatternMDRT filters the full list.
@@ -300,7 +300,7 @@ Partial Public MustInherit Class ListMSD_PageBase
                         Dim dcADM As Dictionary(Of String, String)
                         tmpcr.Add("sSyainNo", sShinseiNinName)
                         ' The ADM lookup uses the logged-in user's sOrgaID, not the row's.
-                        tmpcr.Add("sOrgaID", Me.get__dc_loginADM("sOrgaID"))
+                        tmpcr.Add("sOrgaID", Me._dc_loginADM("sOrgaID"))
                         tmpADMtbl = New clsDataTable("ADM", DBConnection)
                         tmpADMtbl.DBSelect(tmpADMtbl.createWhere(tmpcr), , , , , False)
                         dcADM = tmpADMtbl.getRow2dc()
@@ -324,7 +324,7 @@ Partial Public MustInherit Class ListMSD_PageBase
                 ' order. A dMoskmDate on or before 1900/01/01 marks the row as new. DateTime.Parse
                 ' raises an exception for a value that cannot be parsed.
                 If (Not (str1.ToString("yyyy/MM/dd").CompareTo("1900/01/01") > 0)) Then
-                    new_str = clsSettingXML.get__dcXMLValue(ConfigKeys.OrderListNewStr)
+                    new_str = clsSettingXML._dcXMLValue(ConfigKeys.OrderListNewStr)
                     If new_str.Equals("") Then
                         new_str = "new"
                     End If
@@ -402,23 +402,23 @@ Partial Public MustInherit Class ListMSD_PageBase
                     & "</button>" & vbCrLf
 
                 '編集制限
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.InputRestrictNoEdit).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.InputRestrictNoEdit).Equals("ON") Then
 
                     ' CDbl raises an InvalidCastException when iCompetence or iInputRestrict* is
                     ' blank or not numeric.
-                    If CDbl(Me.get__dc_loginADM(ADM.iCompetence)) = 0 And CDbl(Me.browserData(OGM.iInputRestrictIppan)) = 2 Then
+                    If CDbl(Me._dc_loginADM(ADM.iCompetence)) = 0 And CDbl(Me.browserData(OGM.iInputRestrictIppan)) = 2 Then
                         str = ""
                     End If
-                    If CDbl(Me.get__dc_loginADM(ADM.iCompetence)) = 1 And CDbl(Me.browserData(OGM.iInputRestrictShonin)) = 2 Then
+                    If CDbl(Me._dc_loginADM(ADM.iCompetence)) = 1 And CDbl(Me.browserData(OGM.iInputRestrictShonin)) = 2 Then
                         str = ""
                     End If
 
                 End If
 
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.EditMyDataOnly).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.EditMyDataOnly).Equals("ON") Then
                     ' Under EditMyDataOnly, competence "0", "1" and "4" lose the button on rows of
                     ' other employees. Other competence values keep it.
-                    If (Me.get__dc_loginADM(ADM.iCompetence).Equals("0") Or Me.get__dc_loginADM(ADM.iCompetence).Equals("1") Or Me.get__dc_loginADM(ADM.iCompetence).Equals("4")) And Me.get__dc_loginADM(ADM.sSyainNo) <> row(MSD.sSyainNo) Then
+                    If (Me._dc_loginADM(ADM.iCompetence).Equals("0") Or Me._dc_loginADM(ADM.iCompetence).Equals("1") Or Me._dc_loginADM(ADM.iCompetence).Equals("4")) And Me._dc_loginADM(ADM.sSyainNo) <> row(MSD.sSyainNo) Then
                         str = ""
                     End If
                 End If
@@ -445,7 +445,7 @@ Partial Public MustInherit Class ListMSD_PageBase
                     'その他の汎用エラーチェック処理（相互チェック・スキームチェック）の呼び出し
                     CheckPatternAndFGF(dc, dcUramenRes, errMsg)
 
-                    If clsSettingXML.get__dcXMLValue(ConfigKeys.PatternMDRT).Equals("ON") Then
+                    If clsSettingXML._dcXMLValue(ConfigKeys.PatternMDRT).Equals("ON") Then
 
                         'うらめん
                         Call Dratatia_MDRT(errMsg, dcOmote, dcUramenRes)
@@ -454,7 +454,7 @@ Partial Public MustInherit Class ListMSD_PageBase
                 Else
                     ''一般のお客様に対応する為に変更
                     '片面パターンでは申請できない。
-                    If clsSettingXML.get__dcXMLValue(ConfigKeys.RyomenOnly).Equals("ON") Then
+                    If clsSettingXML._dcXMLValue(ConfigKeys.RyomenOnly).Equals("ON") Then
                         ' Under RyomenOnly, a card with no back face gets an error only when
                         ' iMenCheck is "1".
                         If browserData(OGM.iMenCheck) = "1" Then
@@ -468,9 +468,9 @@ Partial Public MustInherit Class ListMSD_PageBase
                 '##########################
                 'MY後付け
                 '##########################
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.MYPlusSelectPartsPermission).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.MYPlusSelectPartsPermission).Equals("ON") Then
                     Dim crAdmSel As New Dictionary(Of String, String)
-                    crAdmSel.Add("sOrgaID", Me.get__dc_loginADM("sOrgaID"))
+                    crAdmSel.Add("sOrgaID", Me._dc_loginADM("sOrgaID"))
                     crAdmSel.Add("sSyainNo", CStr(row(MSD.sSyainNo)))
 
                     Dim dbADM As New clsDataTable("ADM", Me.DBConnection)
@@ -486,7 +486,7 @@ Partial Public MustInherit Class ListMSD_PageBase
                 End If
 
                 '選択中のパターンにのキーワードチェック
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.EditFormKeywordCheck).ToString.Length > 0 Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.EditFormKeywordCheck).ToString.Length > 0 Then
 
                     Dim dcMSDKey As New Dictionary(Of String, String)
                     Dim m_DBTbl As clsDataTable
@@ -532,7 +532,7 @@ Partial Public MustInherit Class ListMSD_PageBase
                 str = str & "<input type=""hidden"" name=""" & ColumnName & """ value=""" & Web.HttpUtility.HtmlEncode(BikoHacchu) & """ >"
 
             Case clsDefineDBTableName.MSD.sSeikyuSyainNo
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.SAPUserSelectMode).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.SAPUserSelectMode).Equals("ON") Then
 
                     Dim SeikyuSyainNo As String
                     SeikyuSyainNo = clsCommon.DBNull2String(row(ColumnName))
@@ -586,7 +586,7 @@ Partial Public MustInherit Class ListMSD_PageBase
 
             Case "action_sSeikyuCodeA"
                 ''利用選択承認方法分割による分割コードの
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.Welbetor_SelectShonin).Equals("1") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.Welbetor_SelectShonin).Equals("1") Then
                     '見積コードのみ表示
                     Dim str_arry() As String
                     ' sSeikyuCode holds tab-separated parts. For example, "-1<TAB>X" shows "その他"
@@ -611,7 +611,7 @@ Partial Public MustInherit Class ListMSD_PageBase
 
             Case "action_sSeikyuCodeB"
                 ''利用選択承認方法分割による分割コードの
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.Welbetor_SelectShonin).Equals("1") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.Welbetor_SelectShonin).Equals("1") Then
                     '2016-01-19 申請コードのみに変更
                     Dim str_arry() As String
                     str_arry = Split(CStr(row("sSeikyuCode")), vbTab)
@@ -637,7 +637,7 @@ Partial Public MustInherit Class ListMSD_PageBase
                 '製品選択、JS読み込み、DB格納処理
                 'パターンマスタ参照
 
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.PatternMDRT).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.PatternMDRT).Equals("ON") Then
                     If browserData(OGM.iGaikinFlg) = "2" Then
 
                         str = ""
@@ -667,7 +667,7 @@ Partial Public MustInherit Class ListMSD_PageBase
 
                 '製品選択、JS読み込み、DB格納処理
                 'アポインタ
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.DratatiaAgency).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.DratatiaAgency).Equals("ON") Then
                     If browserData(OGM.iGaikinFlg) = "3" Then
                         str = Web.HttpUtility.HtmlEncode(clsCommon.DBNull2String(row(MSD.sFree4)))
                     End If
@@ -931,7 +931,7 @@ Partial Public MustInherit Class ListMSD_PageBase
         Dim str As String = "<input name=""btnReSearch"" value=""%Common_Button_ReSearch%"" onclick=""JavaScript:BackSearch();"" type=""button"" class=""btn btn-default btn-sm"">"
 
         ' Users with competence "0" get no re-search button.
-        If get__dc_loginADM("iCompetence").Equals("0") Then
+        If _dc_loginADM("iCompetence").Equals("0") Then
             str = ""
         End If
 
@@ -1067,7 +1067,7 @@ Partial Public MustInherit Class ListMSD_PageBase
         html = html & "<input type=""hidden"" name=""lOrderStatus"" value=""" & clsCommon.DBNull2String(row(clsDefineDBTableName.MSD.lOrderStatus)) & """>" & vbCrLf
 
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.W500).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.W500).Equals("ON") Then
             html += Me.makeElementDratatiaWhite500(row)
 
             ' The W500 option also writes the employee and card numbers unencrypted under dec_
@@ -1077,11 +1077,11 @@ Partial Public MustInherit Class ListMSD_PageBase
 
         End If
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.Online).Equals("ON") And clsSettingXML.get__dcXMLValue(ConfigKeys.Online_OnlineMode).Equals("1") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.Online).Equals("ON") And clsSettingXML._dcXMLValue(ConfigKeys.Online_OnlineMode).Equals("1") Then
             'リスト１－１へ追加（2021/09/02）
             '利用モードの隠し項目を作成
             Dim str As String = "<input type=""hidden"" name=""lOnlineMode"" value=""" & System.Uri.EscapeUriString(row(MSD.lOnlineMode).ToString) & """>" & vbCrLf
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
                 ' When OGMGaikinAdd is ON, the lOnlineMode field is left out for the iGaikinFlg
                 ' value clsDefine.iGaikinFlg_RKbn.ac.
                 If Me.browserData(OGM.iGaikinFlg) = clsDefine.iGaikinFlg_RKbn.ac Then
@@ -1205,7 +1205,7 @@ Partial Public MustInherit Class ListMSD_PageBase
 
             End If
 
-            Dim strW500SentakuImage As String = clsSettingXML.get__dcXMLValue(ConfigKeys.W500SentakuImage)
+            Dim strW500SentakuImage As String = clsSettingXML._dcXMLValue(ConfigKeys.W500SentakuImage)
 
             ' W500check stays "0" only when both faces' patterns have lW500 = "1" and both faces
             ' have a non-blank value in the column named by the W500SentakuImage setting. Every

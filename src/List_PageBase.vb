@@ -84,7 +84,7 @@ Public MustInherit Class List_PageBase
 
         clsLog.Debug("lPageMax = " & lPageMax, Nothing)
         'リストの数が１ページの数を超えた時
-        If lPageMax <= 0 Then lPageMax = Integer.Parse(clsSettingXML.get__dcXMLValue(ConfigKeys.MASTER_PAGEMAX))
+        If lPageMax <= 0 Then lPageMax = Integer.Parse(clsSettingXML._dcXMLValue(ConfigKeys.MASTER_PAGEMAX))
         clsLog.Debug("MaxRowCnt = " & MaxRowCnt, Nothing)
 
         'リストの総ページを求める
@@ -240,7 +240,7 @@ Public MustInherit Class List_PageBase
 
             ' Edit change mode replaces the whole condition, so the reference exclusion below is
             ' not added in that mode.
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.EditChangeSyain).Equals("ON") And (Me("Edit_ChangeSyain_Mode") = "1" Or Me("EditChange") = "1") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.EditChangeSyain).Equals("ON") And (Me("Edit_ChangeSyain_Mode") = "1" Or Me("EditChange") = "1") Then
                 sWhere = DC.createPageWhere_Edit_ChangeSyain(dbList)
             Else
                 Dim isString As Boolean = False
@@ -251,7 +251,7 @@ Public MustInherit Class List_PageBase
                     ' The own-employee condition is added only when all four checks hold. Single
                     ' quotes are doubled so the value stays inside the SQL literal.
                     If Me.browserData("Search") = "MSD_Search.aspx" _
-                        And clsSettingXML.get__dcXMLValue(ConfigKeys.LVL1SearchMyDataOnly).Equals("ON") _
+                        And clsSettingXML._dcXMLValue(ConfigKeys.LVL1SearchMyDataOnly).Equals("ON") _
                         And (dc_loginADM(ADM.iCompetence).Equals("1") Or dc_loginADM(ADM.iCompetence).Equals("4")) _
                         And dc_loginADM(ADM.lApproval).Equals("1") Then
 
@@ -278,16 +278,16 @@ Public MustInherit Class List_PageBase
             '20180309 変更 >>>検索系のみ
 
             'LVL2の出力のみユーザーは、Common_Searchの場合も自分のデータのみ表示する。
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.EditMyDataOnly).Equals("ON") And Me.browserData.ContainsKey("Search") = True Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.EditMyDataOnly).Equals("ON") And Me.browserData.ContainsKey("Search") = True Then
                 ' Only applies to the Edit_SearchADM.aspx search. The AND is added only when a
                 ' condition already exists.
-                If (get__dc_loginADM(ADM.iCompetence).Equals("0") Or get__dc_loginADM(ADM.iCompetence).Equals("1") Or get__dc_loginADM(ADM.iCompetence).Equals("4")) _
+                If (_dc_loginADM(ADM.iCompetence).Equals("0") Or _dc_loginADM(ADM.iCompetence).Equals("1") Or _dc_loginADM(ADM.iCompetence).Equals("4")) _
                     And Me.browserData("Search") = "Edit_SearchADM.aspx" Then
                     '20180309<<<
                     If sWhere <> "" Then
                         sWhere = sWhere & " AND "
                     End If
-                    sWhere = sWhere & "sSyainNo='" & Replace(get__dc_loginADM(ADM.sSyainNo), "'", "''") & "'"
+                    sWhere = sWhere & "sSyainNo='" & Replace(_dc_loginADM(ADM.sSyainNo), "'", "''") & "'"
                 End If
             End If
             '20180306<<<
@@ -305,7 +305,7 @@ Public MustInherit Class List_PageBase
 
         'お客様一覧の場合、並び方が特別なため、間にswitchを挟む
         If TableName.Equals("MSD") _
-            And (clsSettingXML.get__dcXMLValue(ConfigKeys.OrderListOrderBy).ToString.Length > 0) Then
+            And (clsSettingXML._dcXMLValue(ConfigKeys.OrderListOrderBy).ToString.Length > 0) Then
 
             Dim setNotOrder As Boolean = False
             ' Frame 1 is the method that called Make_ListHTML. setNotOrder is True only when that
@@ -332,7 +332,7 @@ Public MustInherit Class List_PageBase
         If SplitReadFlg = True Then
 
             '1ページ内リスト表示件数
-            If pageMax.Equals(0) Then pageMax = Integer.Parse(clsSettingXML.get__dcXMLValue(ConfigKeys.MASTER_PAGEMAX))
+            If pageMax.Equals(0) Then pageMax = Integer.Parse(clsSettingXML._dcXMLValue(ConfigKeys.MASTER_PAGEMAX))
 
             '現在のページ
             Dim listPage As Integer = 1
@@ -477,8 +477,8 @@ Public MustInherit Class List_PageBase
 
             Select Case boxState
                 Case 0
-                    If clsSettingXML.get__dcXMLValue(ConfigKeys.Welbetor_SelectShonin).Equals("1") _
-                        Or clsSettingXML.get__dcXMLValue(ConfigKeys.Option_ListSelRadioFirstLineCheck).Equals("1") Then
+                    If clsSettingXML._dcXMLValue(ConfigKeys.Welbetor_SelectShonin).Equals("1") _
+                        Or clsSettingXML._dcXMLValue(ConfigKeys.Option_ListSelRadioFirstLineCheck).Equals("1") Then
                         Dim checked As String = ""
                         ' Only the first row's radio button starts checked, and only when either
                         ' setting is "1".
@@ -659,9 +659,9 @@ Public MustInherit Class List_PageBase
         ''ＣＳＶ出力の限界値 
         If dbList.TableName.Equals("QuotationTable") Then
             ' Int drops the fraction before CInt, so a setting of 100.7 gives a limit of 100.
-            mxCount = CInt(Int(clsSettingXML.get__dcXMLValue(ConfigKeys.QuotationListMax)))
+            mxCount = CInt(Int(clsSettingXML._dcXMLValue(ConfigKeys.QuotationListMax)))
         Else
-            mxCount = CInt(Int(clsSettingXML.get__dcXMLValue(ConfigKeys.ExportMaxCount)))
+            mxCount = CInt(Int(clsSettingXML._dcXMLValue(ConfigKeys.ExportMaxCount)))
         End If
 
         ' A count equal to the limit is still shown.

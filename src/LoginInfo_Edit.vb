@@ -18,7 +18,7 @@ Public Class LoginInfo_Edit
 
         HTMLFileName = "LoginInfo_Edit.html" '<-関連付けるHTMLファイル名を指定
 
-        Dim browse As String = get__dc_loginADM("sOrgaID")
+        Dim browse As String = _dc_loginADM("sOrgaID")
         '生産ブラウザ限定処理
         CheckProductionSide(browse, Response)
 
@@ -43,11 +43,11 @@ Public Class LoginInfo_Edit
     Protected Sub setOshiraseInfo()
 
         '横幅
-        Dim sWidth As String = IIf(get__dcXMLValue(ConfigKeys.LOGININFO_WIDTH).Equals(""), "80%", get__dcXMLValue(ConfigKeys.LOGININFO_WIDTH) & "px")
+        Dim sWidth As String = IIf(clsSettingXML._dcXMLValue(ConfigKeys.LOGININFO_WIDTH).Equals(""), "80%", clsSettingXML._dcXMLValue(ConfigKeys.LOGININFO_WIDTH) & "px")
         Call setReplace_Value("%INFO_WIDTH%", sWidth)
 
         '高さ(ピクセル単位)
-        Dim sHeight As String = IIf(get__dcXMLValue(ConfigKeys.LOGININFO_HEIGHT).Equals(""), "250", get__dcXMLValue(ConfigKeys.LOGININFO_HEIGHT)) & "px"
+        Dim sHeight As String = IIf(clsSettingXML._dcXMLValue(ConfigKeys.LOGININFO_HEIGHT).Equals(""), "250", clsSettingXML._dcXMLValue(ConfigKeys.LOGININFO_HEIGHT)) & "px"
         Call setReplace_Value("%INFO_HEIGHT%", sHeight)
 
         'DB接続が必要

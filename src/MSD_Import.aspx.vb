@@ -63,7 +63,7 @@ Public Class MSD_Import
 
     Public Overrides Sub setTableName()
         tableName = LibCsvDef.MSD.tableName
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.GenkoCSV1Row).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.GenkoCSV1Row).Equals("ON") Then
             tableName = "MSD1Row"
         End If
 
@@ -78,7 +78,7 @@ Public Class MSD_Import
 
         aFilenames.AddRange(sFILENAME.Split(New Char() {"_"}))
 
-        Dim strExtension As String = clsSettingXML.get__dcXMLValue(ConfigKeys.ExportExtension)
+        Dim strExtension As String = clsSettingXML._dcXMLValue(ConfigKeys.ExportExtension)
         Dim exportFileName As String
         Dim lockFileName As String = ""
         Select Case strExtension.ToLower

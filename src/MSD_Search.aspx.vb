@@ -111,7 +111,7 @@ Public Class MSD_Search
     ''' 文字列挿入 User_Master Search画面
     ''' </summary>
     Protected Sub set_sSyainNo()
-        Dim SyainNO_len As String = clsSettingXML.get__dcXMLValue(ConfigKeys.SYAINNO_LENGTH)
+        Dim SyainNO_len As String = clsSettingXML._dcXMLValue(ConfigKeys.SYAINNO_LENGTH)
 
         Dim SyainNoValue As String = Me("sSyainNo")
         setReplace_Value("%SYAINNO_LENGTH%", SyainNO_len)
@@ -121,18 +121,18 @@ Public Class MSD_Search
         Dim E As String = ""
         Dim H As String = ""
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.Lorsara_ShoninSyainLevel1_MSDSearchMyselfOnly).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.Lorsara_ShoninSyainLevel1_MSDSearchMyselfOnly).Equals("ON") Then
             '検索結果をログインユーザーの社員NOに絞る
             '単一承認者であること
             '管理者権限を持っていること
             '単一承認者である場合、ログインの社員NOは管理者権限所持なので、
             '普通にdc_loginADMの社員NOを設定する.
-            If get__dc_loginADM(ADM.iCompetence) = "1" _
-                And get__dc_loginADM(ADM.lApproval) = "1" _
+            If _dc_loginADM(ADM.iCompetence) = "1" _
+                And _dc_loginADM(ADM.lApproval) = "1" _
                 And dc_loginOGM(OGM.lMultiApproval) = "1" Then
                 S = "<!--"
                 E = "-->"
-                H = "<input type=""hidden"" name=""sSyainNo"" value=""" & get__dc_loginADM(ADM.sSyainNo) & """>"
+                H = "<input type=""hidden"" name=""sSyainNo"" value=""" & _dc_loginADM(ADM.sSyainNo) & """>"
             End If
         End If
 
@@ -148,7 +148,7 @@ Public Class MSD_Search
 
     Protected Sub set_BCPExport()
         Dim BCPExport As String = ""
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MSDExportForPro).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MSDExportForPro).Equals("ON") Then
             BCPExport = "<input id=""btnExportBCP"" class=""btn btn-primary btn-main"" type=""button"" value=""BizCardPro用エクスポート"" name=""op"" OnClick=""JavaScript:SearchProc(2);"" />"
 
         End If
@@ -158,7 +158,7 @@ Public Class MSD_Search
     Protected Sub OrgaID_Set()
         Dim S As String = "<!--"
         Dim E As String = "-->"
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideMSDMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideMSDMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
             S = ""
             E = ""
         End If
@@ -172,7 +172,7 @@ Public Class MSD_Search
     ''' </summary>
     Private Sub Focus_OnloadSet()
         Dim Focus As String = "sSyainNo"
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideMSDMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideMSDMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
             Focus = "SearchOrgaID"
         End If
         setReplace_Value("%OBJECT_SETFOCUS_ONLOAD%", Focus)
@@ -186,9 +186,9 @@ Public Class MSD_Search
         Dim S As String = ""
         Dim E As String = ""
         '検索ボタンそのものを取り消す
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MSDKanri_DairiImportOnly).Equals("1") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MSDKanri_DairiImportOnly).Equals("1") Then
             If (Me(OGM.ShoninCheck_MSD).Equals("1") Or Me(OGM.ShoninCheck_MSD).Equals("2")) Then
-                If get__dc_loginADM(ADM.iCompetence).Equals("4") Then
+                If _dc_loginADM(ADM.iCompetence).Equals("4") Then
                     S = "<!--"
                     E = "-->"
 

@@ -35,7 +35,7 @@ Public Class MakeInputForm_Edit
 #End Region
     Public Overrides Sub mainProc()
         dbMSD = New clsMSDTable("", DBConnection)
-        CheckProductionSide(get__dc_loginADM("sOrgaID"), Response)
+        CheckProductionSide(_dc_loginADM("sOrgaID"), Response)
 
         'レイアウト選択
         HTMLFileName = "MakeInputForm_Edit.html"
@@ -47,7 +47,7 @@ Public Class MakeInputForm_Edit
         setPrintSide()
 
         'フィルタ付きドロップダウン検索機能
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.FilterEditDdl).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.FilterEditDdl).Equals("ON") Then
             setReplace_Value("%filterEditDdl_js%", "<script src=""../js/SentakuSearch.js""></script>")
         Else
             setReplace_Value("%filterEditDdl_js%", "")
@@ -158,7 +158,7 @@ Public Class MakeInputForm_Edit
 
         ' Optional columns depend on settings, so header and cells stay aligned only because both
         ' are built from this list.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeInputForm_HankakuCheckAlphabetNumberSymbol).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MakeInputForm_HankakuCheckAlphabetNumberSymbol).Equals("ON") Then
             Column.Clear()
             Column.AddRange(New String() {MakeInputForm.HankakuCheck, "%MakeInputForm_Edit_str_HankakuCheck%", clsCommon.ListFlg.noAction})
             ViewColumnList.Add(New List(Of String)(Column))
@@ -169,7 +169,7 @@ Public Class MakeInputForm_Edit
         ViewColumnList.Add(New List(Of String)(Column))
 
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.FilterEditDdl).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.FilterEditDdl).Equals("ON") Then
             Column.Clear()
             Column.AddRange(New String() {MakeInputForm.filterEditDdlFlg, "%MakeInputForm_Edit_str_filterEditDdlFlg%", clsCommon.ListFlg.noAction})
             ViewColumnList.Add(New List(Of String)(Column))
@@ -196,13 +196,13 @@ Public Class MakeInputForm_Edit
             ViewColumnList.Add(New List(Of String)(Column))
         End If
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeInputForm_checkCode).Equals("1") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MakeInputForm_checkCode).Equals("1") Then
             Column.Clear()
             Column.AddRange(New String() {MakeInputForm.codeCheck, "%MakeInputForm_Edit_str_codeCheck%", clsCommon.ListFlg.view})
             ViewColumnList.Add(New List(Of String)(Column))
         End If
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeInputForm_AlertOnFocus).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MakeInputForm_AlertOnFocus).Equals("ON") Then
             Column.Clear()
             Column.AddRange(New String() {MakeInputForm.AlertOnFocus, "%MakeInputForm_Edit_str_AlertOnFocus%", clsCommon.ListFlg.view})
             ViewColumnList.Add(New List(Of String)(Column))
@@ -312,7 +312,7 @@ Public Class MakeInputForm_Edit
                                 ' checkbox. sPartsSentaku1-4 always get a checkbox, and every
                                 ' other row gets a hidden 0.
                                 If row(MakeInputForm.genkoType).Equals(1) Or row(MakeInputForm.genkoType).Equals(6) Or row(MakeInputForm.genkoType).Equals(8) Then
-                                    If clsSettingXML.get__dcXMLValue(FilterEditDdlSentakuOnly).Equals("ON") Then
+                                    If clsSettingXML._dcXMLValue(FilterEditDdlSentakuOnly).Equals("ON") Then
                                         Tag.AppendLine("<input type=""hidden"" name=""" & columnName & """ value=""0"" " & strValue & " >  </td>")
                                     Else
                                         Tag.AppendLine("<input type=""checkbox"" name=""" & columnName & """ value=""1"" " & strValue & " >  </td>")
@@ -391,14 +391,14 @@ Public Class MakeInputForm_Edit
                                     Tag.AppendLine("<option value=""7"" " & chkd_g(3) & " >%MakeInputForm_Edit_str_Domain%</option>")
                                 End If
 
-                                If clsSettingXML.get__dcXMLValue(ConfigKeys.KyotenMasterMode).Equals("ON") Then
+                                If clsSettingXML._dcXMLValue(ConfigKeys.KyotenMasterMode).Equals("ON") Then
                                     Select Case row("sColumn")
                                         Case "sBusyoNm1", "sBusyoNm2", "sBusyoNm3"
                                             Tag.AppendLine("<option value=""8"" " & chkd_g(4) & " >%MakeInputForm_Edit_str_Kyoten%</option>")
                                     End Select
                                 End If
 
-                                If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeInputForm_AddGenkoType).Equals("ON") Then
+                                If clsSettingXML._dcXMLValue(ConfigKeys.MakeInputForm_AddGenkoType).Equals("ON") Then
                                     Select Case row("sColumn").ToString.ToLower
                                         Case "semail", "semail2", "semail3"
                                         Case Else

@@ -2,7 +2,7 @@ Public Class MakeInputForm_FormMake
     Inherits Result_PageBase
     Public Overrides Sub mainProc()
 
-        CheckProductionSide(get__dc_loginADM("sOrgaID"), Response)
+        CheckProductionSide(_dc_loginADM("sOrgaID"), Response)
 
         result_initProc()
         Dim mainClass As New clsMakeEditInputForm(Me("sOrgaID"), "", DBConnection)

@@ -5,7 +5,7 @@ Public Class MakeInputForm_Register
     Inherits Master_PageBase
     Public Overrides Sub mainProc()
         '出力先のプリンタ側名取得
-        Dim sPrinterSideName As String = get__dc_loginADM(ADM.sOrgaID)
+        Dim sPrinterSideName As String = _dc_loginADM(ADM.sOrgaID)
         CheckProductionSide(sPrinterSideName, Response)
 
         '登録値
@@ -64,12 +64,12 @@ Public Class MakeInputForm_Register
                 End If
             End If
             'filterEditDdlFlgの処理
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.FilterEditDdl).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.FilterEditDdl).Equals("ON") Then
                 If dcMakeInputForm.Item(MakeInputForm.filterEditDdlFlg).Equals("") Then
                     dcMakeInputForm.Item(MakeInputForm.filterEditDdlFlg) = CStr(0)
                 End If
                 If (sGenkoType.Equals("1") Or sGenkoType.Equals("6") Or sGenkoType.Equals("8")) Then
-                    If clsSettingXML.get__dcXMLValue(ConfigKeys.FilterEditDdlSentakuOnly).Equals("ON") Then
+                    If clsSettingXML._dcXMLValue(ConfigKeys.FilterEditDdlSentakuOnly).Equals("ON") Then
                         dcMakeInputForm.Item(MakeInputForm.filterEditDdlFlg) = CStr(0)
                     End If
                 Else

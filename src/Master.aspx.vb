@@ -6,7 +6,7 @@ Public Class PreviewPage : Inherits Master_PageBase
 
         Dim zoom As String = "page-fit"
         Dim output As String = "../pdf_js/web/viewer.html?file=../../work/" & Me("PreviewPath") & "#zoom=" & zoom
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.PreviewPDFHide).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.PreviewPDFHide).Equals("ON") Then
             output = "../pdf_js/web/viewer.html?file=../../cgi/" & Me("PreviewPath") & "#zoom=" & zoom
         End If
         output = output.Replace("%baseURL%", baseURL)

@@ -64,12 +64,12 @@ Public Class MenuOrderSystem
         ' System_NotSessionDelete is "1". Anything another page stored in the session is gone once
         ' the menu is shown.
         If _
-         (clsSettingXML.get__dcXMLValue(ConfigKeys.AddDeliveryRecord).Equals("1") = True) Then
+         (clsSettingXML._dcXMLValue(ConfigKeys.AddDeliveryRecord).Equals("1") = True) Then
             '20210401 過去コードを流用（そのコードにてStop=True時にまでセッションが消える件の修正）
 
         Else
             If _
-             (clsSettingXML.get__dcXMLValue(ConfigKeys.System_NotSessionDelete).Equals("1") = False) Then
+             (clsSettingXML._dcXMLValue(ConfigKeys.System_NotSessionDelete).Equals("1") = False) Then
                 clsLog.Debug("セッション削除 Session.RemoveAll", Nothing)
                 Session.RemoveAll()
             End If
@@ -242,7 +242,7 @@ Public Class MenuOrderSystem
     Private Sub MenuReplace()
 
         'お知らせをメニュー最上部に表示する設定(ON/OFF)
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.CompanyOshiraseShowBelow).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.CompanyOshiraseShowBelow).Equals("ON") Then
             '下段
             setReplace_Value("%MENUINFO%", "")
             ' Both placeholders are always replaced, one with an empty string, so the notice
@@ -304,7 +304,7 @@ Public Class MenuOrderSystem
     ' * */
     Protected Sub set_MenuInfo()
         ' The div wrapper is added only when the notice text is non-blank after Trim.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MenuCompanyOshirase).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MenuCompanyOshirase).Equals("ON") Then
             MENUINFO += clsCommon.gTab(7) & Me(OGM.sOshirase)
             If MENUINFO.Trim() <> "" Then
                 MENUINFO = clsCommon.gTab(6) & "<div id=""menu_info"">" & vbCrLf & MENUINFO & vbCrLf
@@ -322,7 +322,7 @@ Public Class MenuOrderSystem
 
         ' The setting holds one organization ID, compared as a string with the logged-in
         ' organization. Only that organization gets the form-submit link with %SYAINNO% filled.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.brimelixEditInput) = Me(OGM.sOrgaID) Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.brimelixEditInput) = Me(OGM.sOrgaID) Then
             '入力者が追加される
             linkUrl = "javascript:document.EditList.submit();"
             setReplace_Value("%SYAINNO%", dc_loginADM(ADM.sSyainNo))
@@ -330,7 +330,7 @@ Public Class MenuOrderSystem
 
         ' For this second organization the same switch applies only to competence "0", also
         ' compared as a string.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.DratatiaDirectOrderIppanOrg) = Me(OGM.sOrgaID) Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.DratatiaDirectOrderIppanOrg) = Me(OGM.sOrgaID) Then
             If dc_loginADM(ADM.iCompetence).Equals("0") Then
                 '入力者が追加される
                 linkUrl = "javascript:document.EditList.submit();"
@@ -365,7 +365,7 @@ Public Class MenuOrderSystem
 
 
                 Case 1
-                    If (clsSettingXML.get__dcXMLValue(ConfigKeys.ShoninSyainShoninMenuHide).Equals("ON")) Then
+                    If (clsSettingXML._dcXMLValue(ConfigKeys.ShoninSyainShoninMenuHide).Equals("ON")) Then
                         Return
 
                     End If
@@ -458,7 +458,7 @@ Public Class MenuOrderSystem
                     End If
 
                 Case 4  '代理店が見れるように制御（可制御）入れ込む
-                    If clsSettingXML.get__dcXMLValue(ConfigKeys.ADM_DairiShinseiSyainMaster).Equals("ON") Then
+                    If clsSettingXML._dcXMLValue(ConfigKeys.ADM_DairiShinseiSyainMaster).Equals("ON") Then
                         If Not ((Me(OGM.ShoninCheck_ADM).Equals("1")) Or (Me(OGM.ShoninCheck_ADM).Equals("2"))) Then
                             Exit Sub
                         End If
@@ -562,7 +562,7 @@ Public Class MenuOrderSystem
         If isMobile() Then Exit Sub
 
         '利用できない場合は表示しない
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.AutoInsert).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.AutoInsert).Equals("ON") Then
             ' And parses iCompetence twice whatever the flag is, and nothing catches a parse
             ' error. The link is shown only for flag "1" with competence 2 or 3.
             If dc_loginOGM(OGM.iAutoInsertFlg).Equals("1") And
@@ -582,7 +582,7 @@ Public Class MenuOrderSystem
         If isMobile() Then Exit Sub
 
         '利用できない場合は表示しない
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.LoginUserEdit).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.LoginUserEdit).Equals("ON") Then
             ' VB cases do not fall through. 0, 1 and 4 have empty bodies and go on to build the
             ' link, as does any number not listed; 2, 3 and 5 exit. There is no Try, so a
             ' non-numeric competence throws.
@@ -623,7 +623,7 @@ Public Class MenuOrderSystem
         'メニュー非表示処理
         Dim HideFlag As String
         'オンデマンド対応　メニュー非表示処理
-        HideFlag = clsSettingXML.get__dcXMLValue(ConfigKeys.HideChangePassword)
+        HideFlag = clsSettingXML._dcXMLValue(ConfigKeys.HideChangePassword)
         ' Each step below can only clear CHNGPASSWORD, never restore it, so the link survives only
         ' if no step hides it. HideFlag "1" hides it for every organization; any other value goes
         ' to gf_FlagCheck with the organization ID.
@@ -638,7 +638,7 @@ Public Class MenuOrderSystem
         End If
 
         '利用できない場合表示しない
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.LoginUserEdit).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.LoginUserEdit).Equals("ON") Then
 
             ' With LoginUserEdit ON, competences 0, 1 and 4 lose this link; set_LoginUserEditProc
             ' shows those same competences the user-information link instead. There is no Try
@@ -656,7 +656,7 @@ Public Class MenuOrderSystem
 
         '391_汎用的なパスワード変更機能実装のご提案
         If _
-            (clsSettingXML.get__dcXMLValue(ConfigKeys.companyMaster_ChangePass).Equals("ON") _
+            (clsSettingXML._dcXMLValue(ConfigKeys.companyMaster_ChangePass).Equals("ON") _
             ) Then
 
             ' When companyMaster_ChangePass is ON, the per-competence setting below is never
@@ -666,7 +666,7 @@ Public Class MenuOrderSystem
             End If
 
         ElseIf _
-         (clsSettingXML.get__dcXMLValue(ConfigKeys.companyMaster_ChangePassEachCompetence).Equals("ON") _
+         (clsSettingXML._dcXMLValue(ConfigKeys.companyMaster_ChangePassEachCompetence).Equals("ON") _
          ) Then
 
             '権限に応じて非表示
@@ -786,7 +786,7 @@ Public Class MenuOrderSystem
         If isMobile() Then Exit Sub
 
         '  利用できない場合は表示しない
-        If (clsSettingXML.get__dcXMLValue(ConfigKeys.KyotenMasterMode).Equals("ON")) Then
+        If (clsSettingXML._dcXMLValue(ConfigKeys.KyotenMasterMode).Equals("ON")) Then
 
             Try
                 Select Case Integer.Parse(dc_loginADM(ADM.iCompetence))
@@ -825,7 +825,7 @@ Public Class MenuOrderSystem
         Dim IsMF As Boolean = False
         ' Requires DratatiaAgency ON and iGaikinFlg "3" or "4". Otherwise the competence check is
         ' never reached.
-        If (clsSettingXML.get__dcXMLValue(ConfigKeys.DratatiaAgency).Equals("ON")) Then
+        If (clsSettingXML._dcXMLValue(ConfigKeys.DratatiaAgency).Equals("ON")) Then
             ' 代理店専用ONの場合
             If (Me(OGM.iGaikinFlg).Equals("3") Or Me(OGM.iGaikinFlg).Equals("4")) Then
                 ' 4:手渡し対応
@@ -874,7 +874,7 @@ Public Class MenuOrderSystem
         If isMobile() Then Exit Sub
 
         '  利用できない場合は表示しない
-        If (clsSettingXML.get__dcXMLValue(ConfigKeys.MYPlusKyotenMaster).Equals("ON")) Then
+        If (clsSettingXML._dcXMLValue(ConfigKeys.MYPlusKyotenMaster).Equals("ON")) Then
 
             Try
                 Select Case Integer.Parse(dc_loginADM(ADM.iCompetence))
@@ -904,7 +904,7 @@ Public Class MenuOrderSystem
 
         '利用できない場合は表示しない
         If _
-         (clsSettingXML.get__dcXMLValue(ConfigKeys.MYPlusSelectPartsPermission).Equals("ON") _
+         (clsSettingXML._dcXMLValue(ConfigKeys.MYPlusSelectPartsPermission).Equals("ON") _
          ) Then
 
             Try
@@ -934,7 +934,7 @@ Public Class MenuOrderSystem
         If isMobile() Then Exit Sub
 
         '利用できない場合は表示しない
-        If (clsSettingXML.get__dcXMLValue(ConfigKeys.RennotecLife_PaymentMaster).Equals("ON")) Then
+        If (clsSettingXML._dcXMLValue(ConfigKeys.RennotecLife_PaymentMaster).Equals("ON")) Then
 
             Try
                 ' Competences 2, 3 and 5 only.
@@ -976,7 +976,7 @@ Public Class MenuOrderSystem
 
         ' HOLIDAY_S and HOLIDAY_E start empty, and only this step sets the comment markers. Every
         ' earlier Return, including the one on mobile, leaves the holiday block uncommented.
-        If Not (clsSettingXML.get__dcXMLValue(ConfigKeys.Holiday).Equals("ON")) Then
+        If Not (clsSettingXML._dcXMLValue(ConfigKeys.Holiday).Equals("ON")) Then
             ' The block is wrapped in an HTML comment rather than removed, so it still reaches the
             ' browser in the page source.
             HOLIDAY_S = "<!--"
@@ -992,7 +992,7 @@ Public Class MenuOrderSystem
 
 
         ' The key is named OFF, so "ON" here hides the section and any other value shows it.
-        If (clsSettingXML.get__dcXMLValue(ConfigKeys.SeikyuOFF).Equals("ON")) Then
+        If (clsSettingXML._dcXMLValue(ConfigKeys.SeikyuOFF).Equals("ON")) Then
             SEIKYU_S = "<!--"
             SEIKYU_E = "-->"
         End If
@@ -1029,10 +1029,10 @@ Public Class MenuOrderSystem
 
     Protected Sub set_RRKCountProc()
 
-        clsLog.Debug("MakeSideMenu_RRKCount" & clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideMenu_RRKCount), Nothing)
+        clsLog.Debug("MakeSideMenu_RRKCount" & clsSettingXML._dcXMLValue(ConfigKeys.MakeSideMenu_RRKCount), Nothing)
         RRK_COUNT = ""
 
-        Dim TMP As String = clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideMenu_RRKCount)
+        Dim TMP As String = clsSettingXML._dcXMLValue(ConfigKeys.MakeSideMenu_RRKCount)
         ' With MakeSideMenu_RRKCount unset there is no count box and no database query.
         If (TMP = "") Then
             Exit Sub
@@ -1075,7 +1075,7 @@ Public Class MenuOrderSystem
 
         If isMobile() Then Exit Sub
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideADMMente).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideADMMente).Equals("ON") Then
             ADM_S = ""
             ADM_E = ""
         End If
@@ -1087,7 +1087,7 @@ Public Class MenuOrderSystem
 
         If isMobile() Then Exit Sub
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideMSDMente).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideMSDMente).Equals("ON") Then
             MSD_S = ""
             MSD_E = ""
         End If
@@ -1099,7 +1099,7 @@ Public Class MenuOrderSystem
 
         If isMobile() Then Exit Sub
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSidePTMMente).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MakeSidePTMMente).Equals("ON") Then
             PTM_S = ""
             PTM_E = ""
         End If
@@ -1111,7 +1111,7 @@ Public Class MenuOrderSystem
 
         If isMobile() Then Exit Sub
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeSideADDMente).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideADDMente).Equals("ON") Then
             ADD_S = ""
             ADD_E = ""
         End If
@@ -1123,7 +1123,7 @@ Public Class MenuOrderSystem
 
         If isMobile() Then Exit Sub
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.Acceptance).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.Acceptance).Equals("ON") Then
             Delivered_S = ""
             Delivered_E = ""
         End If
@@ -1137,7 +1137,7 @@ Public Class MenuOrderSystem
 
         ' This key is switched on by "1", not "ON". Each setting key has its own on-value, so
         ' compare against the value that key already uses.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.LorsaraSAPUser).Equals("1") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.LorsaraSAPUser).Equals("1") Then
             SAPUser_S = ""
             SAPUser_E = ""
         End If
@@ -1153,7 +1153,7 @@ Public Class MenuOrderSystem
         ' AndAlso skips the key check when the setting is not ON. Without lADMNewADDLink in
         ' dc_loginOGM the item is never shown.
         If _
-         (clsSettingXML.get__dcXMLValue(ConfigKeys.ADMNewAddLink).Equals("ON") _
+         (clsSettingXML._dcXMLValue(ConfigKeys.ADMNewAddLink).Equals("ON") _
          AndAlso dc_loginOGM.ContainsKey(OGM.lADMNewADDLink)) Then
             If Me(OGM.lADMNewADDLink).Equals("1") Then
                 Try
@@ -1195,7 +1195,7 @@ Public Class MenuOrderSystem
             ' Both ContainsKey checks are true before the indexing below runs, so a missing key
             ' keeps the item hidden instead of throwing.
             If _
-             (clsSettingXML.get__dcXMLValue(ConfigKeys.EditChangeSyain).Equals("ON") _
+             (clsSettingXML._dcXMLValue(ConfigKeys.EditChangeSyain).Equals("ON") _
              And _
              dc_loginOGM.ContainsKey(OGM.lEditChangeSyain) _
              And _
@@ -1247,7 +1247,7 @@ Public Class MenuOrderSystem
         Dim rtn As String = ""
 
         '外勤の時のみメニュー右上に戻るボタンを表示
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
             If dc_loginOGM(OGM.iGaikinFlg).Equals("1") _
 Or dc_loginOGM(OGM.iGaikinFlg).Equals("2") Then
                 rtn = "<ul class=""page-breadcrumb"">"
@@ -1270,7 +1270,7 @@ Or dc_loginOGM(OGM.iGaikinFlg).Equals("2") Then
         Dim SyainUpload_E As String = "-->"
 
         If isMobile() Then Exit Sub
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.ADM_AutoInport).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.ADM_AutoInport).Equals("ON") Then
             SyainUpload_S = ""
             SyainUpload_E = ""
         End If
@@ -1287,7 +1287,7 @@ Or dc_loginOGM(OGM.iGaikinFlg).Equals("2") Then
         Dim rtn As String = ""
 
         '利用できない場合は表示しない
-        If (clsSettingXML.get__dcXMLValue(ConfigKeys.BushoMaster_BushoMaster).Equals("1")) Then
+        If (clsSettingXML._dcXMLValue(ConfigKeys.BushoMaster_BushoMaster).Equals("1")) Then
             clsLog.Debug("dc_loginOGM(OGM.iBushoMaster)=" & dc_loginOGM(OGM.iBushoMaster), Nothing)
             clsLog.Debug("dc_loginADM(ADM.iCompetence)=" & dc_loginADM(ADM.iCompetence), Nothing)
 

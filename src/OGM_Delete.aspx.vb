@@ -21,7 +21,7 @@ Public Class OGM_Delete
 
     Public Overrides Sub result_initProc()
         Dim InputHidden As String
-        CheckProductionSide(Me.get__dc_loginADM("sOrgaID"), Response)
+        CheckProductionSide(Me._dc_loginADM("sOrgaID"), Response)
         InputHidden = "<input type=""hidden"" name=""sName"" value=""" & Me("SearchName") & """ />"
         Me.set_PageDataProc("OGM_Search.aspx", IIf(Me("backPage").Equals(""), "OGM_List.aspx", Me("backPage")), "%OGM_Master_Title%", InputHidden)
     End Sub
@@ -49,7 +49,7 @@ Public Class OGM_Delete
                     End If
                 End If
 
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.IPRestrictions) <> "" Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.IPRestrictions) <> "" Then
                     Dim tbl As New clsDataTable(tblOGMAuthoIP.tableName, Me.dbValue.dbconnect)
                     If delete_MainProc Then delete_MainProc = tbl.DBDelete(Me.sWhere)
                 End If
@@ -172,7 +172,7 @@ Public Class OGM_Delete
                 Exit Function
             End If
         Next
-        iLimit = Integer.Parse(clsSettingXML.get__dcXMLValue(ConfigKeys.MASTER_PAGEMAX))
+        iLimit = Integer.Parse(clsSettingXML._dcXMLValue(ConfigKeys.MASTER_PAGEMAX))
         iRecCount = arrOrgaID.Length  ' 選択されたカウント
         'デリートする数がそもそも0個
         Me.dbValue = New clsDataTable(OGM.tableName, Me.DBConnection)

@@ -49,7 +49,7 @@ Public Class OGM_Edit
     'Page mainProc
     Public Overrides Sub mainProc()
 
-        Dim sOrgaID As String = get__dc_loginADM("sOrgaID")
+        Dim sOrgaID As String = _dc_loginADM("sOrgaID")
 
         CheckProductionSide(sOrgaID, Response)  '制作サイドの場合は社管の上位画面を表示させない
 

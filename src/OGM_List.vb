@@ -20,7 +20,7 @@ Public Class OGM_List
     ''' </summary>
     Public Overrides Sub mainProc()
 
-        CheckProductionSide(get__dc_loginADM(ADM.sOrgaID), Response)
+        CheckProductionSide(_dc_loginADM(ADM.sOrgaID), Response)
 
         HTMLFileName = "OGM_List.html"
 
@@ -52,7 +52,7 @@ Public Class OGM_List
 
         ' The API key column is listed only when this setting equals "1"; any other value leaves
         ' it out.
-        If Not clsSettingXML.get__dcXMLValue(ConfigKeys.companyMaster_BizRelate).Equals("1") Then
+        If Not clsSettingXML._dcXMLValue(ConfigKeys.companyMaster_BizRelate).Equals("1") Then
 
         Else
             'ビズリレーションがオンの時、ビズリレアカウントの項目を表示
@@ -83,7 +83,7 @@ Public Class OGM_List
         cols.Add(OGM.iQuotationFlg, "%OGM_List_str_iQuotationFlg%")
         ' This column is added only when the setting is exactly "ON", while the BizRelate check
         ' above compares against "1".
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.KyotenMasterMode).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.KyotenMasterMode).Equals("ON") Then
             cols.Add(OGM.iKyotenMasterFlg, "%OGM_List_str_iKyotenMasterFlg%")
         End If
         cols.Add(OGM.iProductMasterFlg, "%OGM_List_str_iProductMasterFlg%")

@@ -71,7 +71,7 @@ Public Class OGM_Register
     ''' <remarks></remarks>
     Public Overrides Sub result_initProc()
 
-        Dim _iCompetence As String = get__dc_loginADM(ADM.sOrgaID)
+        Dim _iCompetence As String = _dc_loginADM(ADM.sOrgaID)
         CheckProductionSide(_iCompetence, Response)
 
         Dim hiddenValue As String = ""
@@ -125,7 +125,7 @@ Public Class OGM_Register
             Return False
         End If
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.InputRestrictNoEdit).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.InputRestrictNoEdit).Equals("ON") Then
             ' 入力制限をかける場合
             clsLog.Debug("編集画面への制限 : " & Me("iInputRestrictNoEdit"))
             If Me("iInputRestrictNoEdit").Equals("on") Then
@@ -141,7 +141,7 @@ Public Class OGM_Register
             End If
         End If
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.companyMaster_BizRelate).Equals("1") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.companyMaster_BizRelate).Equals("1") Then
             ' 連携用のAPIキーを入力する場合
             ' 入力がない場合、guidを自動生成
             If dbValue.TableValue.Rows(0)(OGM.sBizRelateAPIKey).ToString.Length = 0 Then
@@ -151,7 +151,7 @@ Public Class OGM_Register
         End If
 
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.companyMaster_ChangePassEachCompetence).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.companyMaster_ChangePassEachCompetence).Equals("ON") Then
             ' 権限ごとにパスワード変更頻度設定を変える場合
             wK = ""
             For i As Integer = 0 To 5 ' 権限数
@@ -168,7 +168,7 @@ Public Class OGM_Register
         '企業区分個数ぶんのインスタンスを生成
         dbKGM = set_registerKGM()
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.IPRestrictions) <> "" Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.IPRestrictions) <> "" Then
             dbOGMAuthoIP = set_registerOGMAuthoIP()
         End If
 
@@ -178,7 +178,7 @@ Public Class OGM_Register
         Try
             '必ず企業区分を消し、登録しなおすように(データ上一つも企業区分が登録されていなかった場合、このDBDelete関数を通らなくなる)
             dbKGM.DBDelete("sOrgaID = " & dbKGM.GetColumnSQL(KGM.sOrgaID, Me(KGM.sOrgaID), False, True))
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.IPRestrictions) <> "" Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.IPRestrictions) <> "" Then
                 dbOGMAuthoIP.DBDelete("sOrgaID = " & dbOGMAuthoIP.GetColumnSQL(tblOGMAuthoIP.sOrgaID, Me(tblOGMAuthoIP.sOrgaID), False, True))
             End If
 
@@ -190,14 +190,14 @@ Public Class OGM_Register
                         Register_MainProc = False
                         setMSG("%OGM_Register_str_Msg_Error001%")
                     Else
-                        If clsSettingXML.get__dcXMLValue(ConfigKeys.IPRestrictions) <> "" Then
+                        If clsSettingXML._dcXMLValue(ConfigKeys.IPRestrictions) <> "" Then
                             Register_MainProc = dbValue.DBInsert() And dbADM.DBInsert() And dbKGM.DBInsert() And dbOGMAuthoIP.DBInsert()
                         Else
                             Register_MainProc = dbValue.DBInsert() And dbADM.DBInsert() And dbKGM.DBInsert()
                         End If
 
                         ' 外勤追加機能ON
-                        If clsSettingXML.get__dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
+                        If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
                             Register_MainProc = Register_MainProc And insert_DratatiaMdrt()
                         End If
                     End If
@@ -223,7 +223,7 @@ Public Class OGM_Register
                         dbValue.TableValue.Rows(0).Item("salt") = sRowBefore.Item("salt")
                     End If
 
-                    If clsSettingXML.get__dcXMLValue(ConfigKeys.IPRestrictions) <> "" Then
+                    If clsSettingXML._dcXMLValue(ConfigKeys.IPRestrictions) <> "" Then
                         Register_MainProc = dbValue.DBUpdate("", True) And dbKGM.DBInsert() And dbOGMAuthoIP.DBInsert()
                     Else
                         Register_MainProc = dbValue.DBUpdate("", True) And dbKGM.DBInsert()
@@ -462,7 +462,7 @@ ExitFunction:
             End If
         Next
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.OrderNumNotSort).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.OrderNumNotSort).Equals("ON") Then
             ' 発注数量で昇順ソートしない場合
         Else
             aryHaco.Sort()
@@ -487,7 +487,7 @@ ExitFunction:
             dRow(KGM.lHakoNum) = strHako
 
             '並び順 = 1ずつ足す
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.OrderNumNotSort).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.OrderNumNotSort).Equals("ON") Then
                 dRow(KGM.iSort) = i
             End If
             i += 1
@@ -509,7 +509,7 @@ ExitFunction:
 
         Try
             Dim aryOGMAuthoIP As New List(Of String)
-            Dim AuthoIPNum As String = clsSettingXML.get__dcXMLValue(ConfigKeys.IPRestrictions)
+            Dim AuthoIPNum As String = clsSettingXML._dcXMLValue(ConfigKeys.IPRestrictions)
             aryOGMAuthoIP.Add(tblOGMAuthoIP.sFor) '範囲監視
             aryOGMAuthoIP.Add(tblOGMAuthoIP.sTo) '範囲制限
             Dim dbOGMAuthoIP As New clsDataTable(tblOGMAuthoIP.tableName, dbValue.dbconnect)
@@ -840,7 +840,7 @@ ExitFunction:
             End If
 
             ' 外勤追加機能ON
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
                 If Me(OGM.iGaikinFlg).Equals("1") Or Me(OGM.iGaikinFlg).Equals("1") Then
                     set_OGMProc = set_OGMProc_Dratatia()
                 End If

@@ -5,13 +5,13 @@ Public Class OGM_Search
     Protected OGMName As String = String.Empty
 
     Public Overrides Sub mainProc()
-        CheckProductionSide(get__dc_loginADM(ADM.sOrgaID), Response)
+        CheckProductionSide(_dc_loginADM(ADM.sOrgaID), Response)
 
         Me.HTMLFileName = "OGM_Search.html"
 
         ' Values are HTML-encoded because they are inserted straight into the HTML template.
-        OGMID = System.Web.HttpUtility.HtmlEncode(Me.Item(OGM.sOrgaID))
-        OGMName = System.Web.HttpUtility.HtmlEncode(Me.Item(OGM.sName))
+        OGMID = System.Web.HttpUtility.HtmlEncode(Me(OGM.sOrgaID))
+        OGMName = System.Web.HttpUtility.HtmlEncode(Me(OGM.sName))
 
         Me.setReplace_Value("%COMPANYIDVALUE%", OGMID)
         Me.setReplace_Value("%COMPANYNAMEVALUE%", OGMName)

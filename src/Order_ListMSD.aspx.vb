@@ -91,7 +91,7 @@ Public Class Order_ListMSD
         HiddenFlg = True
         ' With OGMGaikinAdd "ON", the sMeishiNo column is dropped for iGaikinFlg "1" and "2". The
         ' action_change column further down is dropped only for "2".
-        If (clsSettingXML.get__dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON")) Then
+        If (clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON")) Then
             If (Me(OGM.iGaikinFlg).Equals("1") Or Me(OGM.iGaikinFlg).Equals("2")) Then
                 HiddenFlg = False
             End If
@@ -112,7 +112,7 @@ Public Class Order_ListMSD
         End If
 
         '20210818 募集人コード
-        If (clsSettingXML.get__dcXMLValue(ConfigKeys.DratatiaAgency).Equals("ON")) Then
+        If (clsSettingXML._dcXMLValue(ConfigKeys.DratatiaAgency).Equals("ON")) Then
             If (Me(OGM.iGaikinFlg) = "3") Then
                 tempColumns.Clear()
                 ' Because the name contains "action", this column renders without a matching table
@@ -127,7 +127,7 @@ Public Class Order_ListMSD
         tableColumns.Add(New List(Of String)(tempColumns))
 
         '名刺種別追加
-        If (clsSettingXML.get__dcXMLValue(ConfigKeys.PatternMDRT).Equals("ON")) Then
+        If (clsSettingXML._dcXMLValue(ConfigKeys.PatternMDRT).Equals("ON")) Then
             If (Me(OGM.iGaikinFlg) = "2") Then
                 tempColumns.Clear()
                 tempColumns.AddRange(New String() {"action_lPatternMDRT", "名刺種別", clsCommon.ListFlg.spHidden, clsCommon.htmlPosition.left})
@@ -136,14 +136,14 @@ Public Class Order_ListMSD
         End If
 
         '上長を選択させて発注するがONの時、上長列を表示
-        If ((Me(OGM.iSelectShonin).Equals("1")) And (Integer.Parse(get__dc_loginADM(ADM.iCompetence)).Equals(clsCommon.iCompetence.approver))) Then
+        If ((Me(OGM.iSelectShonin).Equals("1")) And (Integer.Parse(_dc_loginADM(ADM.iCompetence)).Equals(clsCommon.iCompetence.approver))) Then
             tempColumns.Clear()
             tempColumns.AddRange(New String() {MSD.sShoninSyainNo, "%Order_str_ShoninSyainNo%", clsCommon.ListFlg.noAction, clsCommon.htmlPosition.left})
             tableColumns.Add(New List(Of String)(tempColumns))
         End If
 
         '申請者を表示させない
-        If (clsSettingXML.get__dcXMLValue(ConfigKeys.OrderListHiddenListShinseiSyain).Equals("ON")) Then
+        If (clsSettingXML._dcXMLValue(ConfigKeys.OrderListHiddenListShinseiSyain).Equals("ON")) Then
 
         Else
             tempColumns.Clear()
@@ -156,7 +156,7 @@ Public Class Order_ListMSD
         tableColumns.Add(New List(Of String)(tempColumns))
 
         HiddenFlg = True
-        If (clsSettingXML.get__dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON")) Then
+        If (clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON")) Then
             If (Me(OGM.iGaikinFlg) = "2") Then
                 HiddenFlg = False
             End If
@@ -168,7 +168,7 @@ Public Class Order_ListMSD
         End If
 
         '20220726 両面
-        If ((clsSettingXML.get__dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON")) AndAlso (Me(OGM.iGaikinFlg).Equals("1"))) Then
+        If ((clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON")) AndAlso (Me(OGM.iGaikinFlg).Equals("1"))) Then
             'マルチオプションON且つ一般金銭の場合は選択形式で表示
             tempColumns.Clear()
             tempColumns.AddRange(New String() {"lPrintSide", "片面/両面", clsCommon.ListFlg.spHidden, clsCommon.htmlPosition.center})
@@ -188,11 +188,11 @@ Public Class Order_ListMSD
         If (Me(OGM.iDirectOrder).Equals("0")) Then dc_FlgMSK = True
 
         '■XMLの制御＞変更
-        If (clsSettingXML.get__dcXMLValue(ConfigKeys.OrderListHiddenListOrderStatus).Equals("ON")) Then
+        If (clsSettingXML._dcXMLValue(ConfigKeys.OrderListHiddenListOrderStatus).Equals("ON")) Then
             dc_FlgMSK = False
         Else
             '組織マスタフラグによる制御
-            dc_FlgMSK = Not (clsWebCommon.gf_FlagCheck(clsSettingXML.get__dcXMLValue(ConfigKeys.OrderListHiddenListOrderStatus), dc_loginOGM(OGM.sOrgaID)))
+            dc_FlgMSK = Not (clsWebCommon.gf_FlagCheck(clsSettingXML._dcXMLValue(ConfigKeys.OrderListHiddenListOrderStatus), dc_loginOGM(OGM.sOrgaID)))
         End If
 
         If (dc_FlgMSK) Then
@@ -202,14 +202,14 @@ Public Class Order_ListMSD
         End If
 
         'XMLの制御
-        If (clsSettingXML.get__dcXMLValue(ConfigKeys.OrderListShowShinseiDate).Equals("ON")) Then
+        If (clsSettingXML._dcXMLValue(ConfigKeys.OrderListShowShinseiDate).Equals("ON")) Then
             tempColumns.Clear()
             tempColumns.AddRange(New String() {"dShinseiDate", "%Edit_ListMSD_str_ShinseiDate%", clsCommon.ListFlg.view, clsCommon.htmlPosition.center})
             tableColumns.Add(New List(Of String)(tempColumns))
         End If
 
         'XMLの制御
-        If (clsSettingXML.get__dcXMLValue(ConfigKeys.OrderListShowApprovalDate).Equals("ON")) Then
+        If (clsSettingXML._dcXMLValue(ConfigKeys.OrderListShowApprovalDate).Equals("ON")) Then
             tempColumns.Clear()
             tempColumns.AddRange(New String() {"dApprovalDate", "%Edit_ListMSD_str_ApprovalDate%", clsCommon.ListFlg.view, clsCommon.htmlPosition.center})
             tableColumns.Add(New List(Of String)(tempColumns))
@@ -218,7 +218,7 @@ Public Class Order_ListMSD
         ' 20220301 INSERT START
         '■XMLの制御＞変更
         '承認確認ダイアログに承認者日付を表示し、ダイアログ問いかけ文言を日付特定にする
-        If (clsSettingXML.get__dcXMLValue(ConfigKeys.OrderListApprovalDisp).Equals("1")) Then
+        If (clsSettingXML._dcXMLValue(ConfigKeys.OrderListApprovalDisp).Equals("1")) Then
             tempColumns.Clear()
             tempColumns.AddRange(New String() {"dApprovalDate", "%Edit_ListMSD_str_ApprovalDate%", clsCommon.ListFlg.view, clsCommon.htmlPosition.center})
             tableColumns.Add(New List(Of String)(tempColumns))
@@ -234,8 +234,8 @@ Public Class Order_ListMSD
         End If
 
         'XMLの制御
-        If (Not clsSettingXML.get__dcXMLValue(ConfigKeys.OrderListGNK).Equals("")) Then
-            clsWebCommon.ShowListGNK(clsSettingXML.get__dcXMLValue(ConfigKeys.OrderListGNK), tableColumns)
+        If (Not clsSettingXML._dcXMLValue(ConfigKeys.OrderListGNK).Equals("")) Then
+            clsWebCommon.ShowListGNK(clsSettingXML._dcXMLValue(ConfigKeys.OrderListGNK), tableColumns)
         End If
 
         tempColumns.Clear()
@@ -248,7 +248,7 @@ Public Class Order_ListMSD
         tableColumns.Add(New List(Of String)(tempColumns))
 
 
-        If (clsSettingXML.get__dcXMLValue(ConfigKeys.OrderListHiddenListMoskmNum).Equals("ON")) Then
+        If (clsSettingXML._dcXMLValue(ConfigKeys.OrderListHiddenListMoskmNum).Equals("ON")) Then
 
         Else
             tempColumns.Clear()
@@ -256,12 +256,12 @@ Public Class Order_ListMSD
             tableColumns.Add(New List(Of String)(tempColumns))
         End If
 
-        If (clsSettingXML.get__dcXMLValue(ConfigKeys.OrderListHiddenListBiko).Equals("ON")) Then
+        If (clsSettingXML._dcXMLValue(ConfigKeys.OrderListHiddenListBiko).Equals("ON")) Then
 
         Else
             '横河も申請時と同じフォーマットにしたいがため
             ''Pickup横河
-            If (clsSettingXML.get__dcXMLValue(ConfigKeys.Welbetor_SelectShonin).Equals("1")) Then
+            If (clsSettingXML._dcXMLValue(ConfigKeys.Welbetor_SelectShonin).Equals("1")) Then
 
             Else
                 tempColumns.Clear()
@@ -274,7 +274,7 @@ Public Class Order_ListMSD
         tempHaisoValue = New Dictionary(Of String, String)
 
         '20190304
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.ADMNewAddLink).Equals("ON") _
+        If clsSettingXML._dcXMLValue(ConfigKeys.ADMNewAddLink).Equals("ON") _
             AndAlso dc_loginOGM.ContainsKey(OGM.lADMNewADDLink) _
             AndAlso Me(OGM.lADMNewADDLink).Equals("1") Then
             ' Dictionary.Add throws on a repeated key, so each detail field may be added only once
@@ -289,12 +289,12 @@ Public Class Order_ListMSD
         ' The lHaisoType field is added only when lHaisoType is "1", this setting is "ON", iHaiso
         ' is "1" and BELNEZA_TokureiShinsei is not "1".
         If Me(OGM.lHaisoType).Equals("1") Then
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.SelectHaisoTypeOnHaisoMaster).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.SelectHaisoTypeOnHaisoMaster).Equals("ON") Then
                 tempFlg = True
             End If
         End If
 
-        Dim dispHaisoColumn As String() = Split(clsSettingXML.get__dcXMLValue(ConfigKeys.HaisoMasterDispColumn), ",")
+        Dim dispHaisoColumn As String() = Split(clsSettingXML._dcXMLValue(ConfigKeys.HaisoMasterDispColumn), ",")
         ' Splitting an empty setting yields one empty element, which means "show every delivery
         ' column". Example: "" gives {""} and all seven fields, while "sYubin,sTel" shows only the
         ' sYubin and sTel fields. Names are matched exactly, so an entry written with a space
@@ -318,7 +318,7 @@ Public Class Order_ListMSD
 
             ' When this setting is "1", all seven delivery fields are shown.
             ' HaisoMasterDispColumn, sHaisoCode and lHaisoType are then ignored.
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.BELNEZA_TokureiShinsei).Equals("1") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.BELNEZA_TokureiShinsei).Equals("1") Then
                 tempHaisoValue.Add(MSD.sHaisoName, "%Edit_ListMSD_str_HaisoName%")
                 tempHaisoValue.Add(MSD.sHaisoAdd1, "%Edit_ListMSD_str_HaisoAddress1%")
                 tempHaisoValue.Add(MSD.sHaisoAdd2, "%Edit_ListMSD_str_HaisoAddress2%")
@@ -362,7 +362,7 @@ Public Class Order_ListMSD
 
         If dc_loginOGM(OGM.iSeikyu).Equals("1") Then
 
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.SAPUserSelectMode).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.SAPUserSelectMode).Equals("ON") Then
                 tempHaisoValue.Add(MSD.sGenkaCode, "原価コード")
                 tempHaisoValue.Add(MSD.sSeikyuSyainNo, "請求先担当者")
             End If
@@ -371,7 +371,7 @@ Public Class Order_ListMSD
 
 
         '配送項目を動的置換
-        If (clsSettingXML.get__dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON")) Then
+        If (clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON")) Then
             ' For iGaikinFlg "1" or "2" the result is a new dictionary, so every office code,
             ' billing and delivery entry added above is dropped. For other values the same
             ' dictionary comes back unchanged. This call must stay after all the Add calls for
@@ -391,7 +391,7 @@ Public Class Order_ListMSD
 
         ' Pickup brarara
         ' 20190510 Adds Start
-        If (clsSettingXML.get__dcXMLValue(ConfigKeys.Welbetor_SelectShonin).Equals("1")) Then
+        If (clsSettingXML._dcXMLValue(ConfigKeys.Welbetor_SelectShonin).Equals("1")) Then
             ' When this setting is "1", every column chosen above is discarded and replaced by the
             ' fixed set from DispSet_Welbetor.
             tableColumns.Clear()
@@ -400,7 +400,7 @@ Public Class Order_ListMSD
         ' 20190510 Adds End
 
         '20210818
-        If (clsSettingXML.get__dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON")) Then
+        If (clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON")) Then
             ' This runs after the block above, so when both settings are on, this column set is
             ' the one rendered, and everything added before this point is dropped.
             tableColumns.Clear()
@@ -412,8 +412,8 @@ Public Class Order_ListMSD
         ' Inserting "//" comments out the rest of the template script line where the placeholder
         ' sits, so script touching a hidden column does not run. An empty string leaves that line
         ' active.
-        setReplace_Value("%SCRIPT_MOSKMNUM%", IIf(clsSettingXML.get__dcXMLValue(ConfigKeys.OrderListHiddenListMoskmNum).Equals("ON"), "//", ""))
-        setReplace_Value("%SCRIPT_BIKO%", IIf(clsSettingXML.get__dcXMLValue(ConfigKeys.OrderListHiddenListBiko).Equals("ON"), "//", ""))
+        setReplace_Value("%SCRIPT_MOSKMNUM%", IIf(clsSettingXML._dcXMLValue(ConfigKeys.OrderListHiddenListMoskmNum).Equals("ON"), "//", ""))
+        setReplace_Value("%SCRIPT_BIKO%", IIf(clsSettingXML._dcXMLValue(ConfigKeys.OrderListHiddenListBiko).Equals("ON"), "//", ""))
 
         ' POSTデータがあれば変換（X・O・R 等）
         Call setReplace_Value("%Search_OrderStatus%", Me("lOrderStatus"))
@@ -431,7 +431,7 @@ Public Class Order_ListMSD
 
         ' The reject button is left out for the dairiShinsei role, compared as its numeric string,
         ' and also when iDirectOrder is "2".
-        If (Not (get__dc_loginADM(ADM.iCompetence).Equals(CInt(clsCommon.iCompetence.dairiShinsei).ToString()) Or Me(OGM.iDirectOrder).Equals("2"))) Then
+        If (Not (_dc_loginADM(ADM.iCompetence).Equals(CInt(clsCommon.iCompetence.dairiShinsei).ToString()) Or Me(OGM.iDirectOrder).Equals("2"))) Then
             '(▲)却下※却下は操作者除く、代理申請以外のエンティティに表示
             '直接発注(2)の時は表示しない
             sBtnReject = sBtnReject & "<input id=""btnReject"" class=""btn btn-main btn-sub disabled"" type=""button"" value=""却下"" name=""btnReject"" onclick=""JavaScript:EditProcMulti('R');"" />"
@@ -443,9 +443,9 @@ Public Class Order_ListMSD
         '一般ユーザー
         '代理発注者（マルチ「承認不要」）
         '  の時のみ、発注データのみを社員に表示させるか
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.EditMyDataOnly).Equals("ON") _
-            And (get__dc_loginADM(ADM.iCompetence).Equals("1") Or get__dc_loginADM(ADM.iCompetence).Equals("4")) _
-            And (get__dc_loginADM(ADM.lApproval).Equals("0") Or get__dc_loginADM(ADM.lApproval).Equals("1")) Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.EditMyDataOnly).Equals("ON") _
+            And (_dc_loginADM(ADM.iCompetence).Equals("1") Or _dc_loginADM(ADM.iCompetence).Equals("4")) _
+            And (_dc_loginADM(ADM.lApproval).Equals("0") Or _dc_loginADM(ADM.lApproval).Equals("1")) Then
             sBtnReject = ""
         End If
         Call setReplace_Value("%REJECT_BUTTON%", sBtnReject)
@@ -458,9 +458,9 @@ Public Class Order_ListMSD
         Dim sHidden_E As String = ""
         ' When true, the template content between the two markers becomes an HTML comment, so both
         ' markers must always be set together.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.EditMyDataOnly).Equals("ON") _
-            And (get__dc_loginADM(ADM.iCompetence).Equals("1") Or get__dc_loginADM(ADM.iCompetence).Equals("4")) _
-            And (get__dc_loginADM(ADM.lApproval).Equals("0") Or get__dc_loginADM(ADM.lApproval).Equals("1")) Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.EditMyDataOnly).Equals("ON") _
+            And (_dc_loginADM(ADM.iCompetence).Equals("1") Or _dc_loginADM(ADM.iCompetence).Equals("4")) _
+            And (_dc_loginADM(ADM.lApproval).Equals("0") Or _dc_loginADM(ADM.lApproval).Equals("1")) Then
             sHidden_S = "<!--"
             sHidden_E = "-->"
         End If
@@ -479,9 +479,9 @@ Public Class Order_ListMSD
         ' An empty setting emits no check. The value is inserted into the script unquoted, so it
         ' must be a number. Example: "50" yields "if (chkCnt.length > 50)", which rejects 51 or
         ' more selected rows.
-        If Not clsSettingXML.get__dcXMLValue(ConfigKeys.OrderApprovalMax) = "" Then
-            sScript = "if (chkCnt.length > " & clsSettingXML.get__dcXMLValue(ConfigKeys.OrderApprovalMax) & ") {" & vbCrLf
-            sScript = sScript & Space(16) & "alert('一度に注文できる件数は" & clsSettingXML.get__dcXMLValue(ConfigKeys.OrderApprovalMax) & "件までです。\n選択されている件数：' + chkCnt.length );" & vbCrLf
+        If Not clsSettingXML._dcXMLValue(ConfigKeys.OrderApprovalMax) = "" Then
+            sScript = "if (chkCnt.length > " & clsSettingXML._dcXMLValue(ConfigKeys.OrderApprovalMax) & ") {" & vbCrLf
+            sScript = sScript & Space(16) & "alert('一度に注文できる件数は" & clsSettingXML._dcXMLValue(ConfigKeys.OrderApprovalMax) & "件までです。\n選択されている件数：' + chkCnt.length );" & vbCrLf
             sScript = sScript & Space(16) & "return;" & vbCrLf
             sScript = sScript & Space(12) & "}" & vbCrLf
         End If
@@ -692,11 +692,11 @@ Public Class Order_ListMSD
         If (sDirectOrder = "0") Then dc_FlgMSK = True
 
         '■XMLの制御＞変更
-        If (clsSettingXML.get__dcXMLValue(ConfigKeys.OrderListHiddenListOrderStatus).Equals("ON")) Then
+        If (clsSettingXML._dcXMLValue(ConfigKeys.OrderListHiddenListOrderStatus).Equals("ON")) Then
             dc_FlgMSK = False
         Else
             '組織マスタフラグによる制御
-            dc_FlgMSK = Not (clsWebCommon.gf_FlagCheck(clsSettingXML.get__dcXMLValue(ConfigKeys.OrderListHiddenListOrderStatus), sOrgaID))
+            dc_FlgMSK = Not (clsWebCommon.gf_FlagCheck(clsSettingXML._dcXMLValue(ConfigKeys.OrderListHiddenListOrderStatus), sOrgaID))
         End If
 
         If (dc_FlgMSK) Then
@@ -715,7 +715,7 @@ Public Class Order_ListMSD
         lstMSDDisp.Add(New List(Of String)(lstMSDDispColumn))
 
 
-        If (clsSettingXML.get__dcXMLValue(ConfigKeys.OrderListHiddenListMoskmNum).Equals("ON")) Then
+        If (clsSettingXML._dcXMLValue(ConfigKeys.OrderListHiddenListMoskmNum).Equals("ON")) Then
 
         Else
             '横河もシップマネージャ番号必要ー
@@ -762,7 +762,7 @@ Public Class Order_ListMSD
         ' field name with one element returns that element rather than a collection. The first row
         ' whose W500check is "0" stops the approval and shows its dec_sSyainNo and dec_sMeishiNo
         ' values.
-        If (clsSettingXML.get__dcXMLValue(ConfigKeys.W500).Equals("ON")) Then
+        If (clsSettingXML._dcXMLValue(ConfigKeys.W500).Equals("ON")) Then
             sScript += "if (mode == ""O"") {" & vbCrLf
             sScript += clsCommon.gTab(3) & "var sMsg;" & vbCrLf
             sScript += clsCommon.gTab(3) & "sMsg = ""以下のデータは両面にホワイト５００が指定されているため、\n"";" & vbCrLf

@@ -19,7 +19,7 @@ Public Class Order_RejectOrCancel : Inherits RegisterApplyMSD_PageBase
         rejectCause = clsCommon.decodeEscapeComma(splitBrowserData(MSK.sBikoHacchu))
         SetRejectCause(rejectCause, rowMSK)
         If Me(OGM.lMultiApproval).Equals("1") Then
-            If Integer.Parse(get__dc_loginADM(ADM.iCompetence)).Equals(3) = False Then
+            If Integer.Parse(_dc_loginADM(ADM.iCompetence)).Equals(3) = False Then
                 approval = clsCommon.getApprovalLevel(Me.dc_loginADM, Me.dc_loginOGM, dcmsdADM, True, DBConnection)
             End If
         End If
@@ -45,15 +45,15 @@ SkipResultMail:
             shinseiSyainNo = rowMSK(MSK.sShinseiSyainNo)
             rowMSK(MSK.sShinseiSyainNo) = ""
             rowMSK(MSK.sApprovalSyainNo) = ""
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.MYPlusHiyoFutan).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.MYPlusHiyoFutan).Equals("ON") Then
                 rowMSK(MSK.lHiyoFutan) = "0"
             End If
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.MYPlusKyotenMaster).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.MYPlusKyotenMaster).Equals("ON") Then
                 rowMSK(MSK.sKyotenCode) = ""
                 rowMSK(MSK.sKyotenName) = ""
             End If
             'TempFile削除
-            If (clsSettingXML.get__dcXMLValue(ConfigKeys.Order_InputTempFile).Equals("1")) Then
+            If (clsSettingXML._dcXMLValue(ConfigKeys.Order_InputTempFile).Equals("1")) Then
                 Dim file As String = ""
                 Dim path As String = ""
                 Dim filename As String = ""
@@ -71,7 +71,7 @@ SkipResultMail:
                     End Try
                 End If
             End If
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.Order_SaveApprovalSyainWhenMultiApproval).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.Order_SaveApprovalSyainWhenMultiApproval).Equals("ON") Then
                 rowMSK(MSK.sMiddleApprovalSyainNo) = ""
             End If
             rowMSK(MSK.sShoninSyainNo) = ""
@@ -115,7 +115,7 @@ SkipResultMail:
                 Dim bMultiMail As Boolean = True
                 If Me(OGM.iSelectShonin).Equals("1") Then bMultiMail = False
                 '最初に承認者を選択してもらうため、通常１人のみ
-                If Me(OGM.iSelectShonin).Equals("1") And clsSettingXML.get__dcXMLValue(ConfigKeys.DratatiaShoninShitei).Equals("1") Then
+                If Me(OGM.iSelectShonin).Equals("1") And clsSettingXML._dcXMLValue(ConfigKeys.DratatiaShoninShitei).Equals("1") Then
                     If rowMSK(MSK.sShoninSyainNo).ToString.Length = 0 Then
                         bMultiMail = True
                     End If
@@ -141,7 +141,7 @@ SkipResultMail:
                     clsLog.Debug("bMultiMail:True　送信対象者は複数名")
                     'サービスセンター使用しない場合
                     Dim iApprovalOnlyOwnShinsei As Boolean = False
-                    If clsSettingXML.get__dcXMLValue(ConfigKeys.ApprovalOnlyOwnShinsei).Equals("ON") Then
+                    If clsSettingXML._dcXMLValue(ConfigKeys.ApprovalOnlyOwnShinsei).Equals("ON") Then
                         If dc_loginOGM(OGM.iApprovalOnlyOwnShinsei).Equals("1") Then
                             iApprovalOnlyOwnShinsei = True
                         End If
@@ -254,7 +254,7 @@ SkipResultMail:
         End If
 
         '申請受付メール送信先設定が(2)かつ申請者、名刺持ち主両方にメールを送信する場合は申請者にも送信する
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.SendMailToShinseiUketsukeBoth).Equals("ON") And
+        If clsSettingXML._dcXMLValue(ConfigKeys.SendMailToShinseiUketsukeBoth).Equals("ON") And
                 Me(OGM.iSendMailToShinseiUketsuke).Equals("2") Then
             clsLog.Debug("申請者と名刺持ち主両方にメール送信する。名刺持ち主は送信先対象に追加済のため、申請者を送信対象に追加する")
             '申請者にメール送信
@@ -275,7 +275,7 @@ SkipResultMail:
         SendRejectMail_MakeTo(rowMSK, dbMSD, dcmsdADM, errMSG, toAddress)
 
         '却下時、制作サイドにもメールを送信する設定の場合
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.SendRejectMailToSeisakuSide).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.SendRejectMailToSeisakuSide).Equals("ON") Then
 
             Dim dbSeisakuADM As New clsDataTable(ADM.tableName)
             Dim dcSeisaku As New Dictionary(Of String, String)
@@ -308,8 +308,8 @@ SkipResultMail:
         msgBody = msgBody.Replace("%MSDVALUE%", msgInfo)
 
         '変更者と申請者の情報を差し込み(イニシャル:社員番号)
-        msgBody = msgBody.Replace("%TANTOAPP%", get__dc_loginADM(ADM.sNameSei) & " " & get__dc_loginADM(ADM.sNameMei)) '申込者は登録を行う管理者（この場合、ログイン者）
-        msgBody = msgBody.Replace("%TANTOSYAIN%", get__dc_loginADM(ADM.sSyainNo))
+        msgBody = msgBody.Replace("%TANTOAPP%", _dc_loginADM(ADM.sNameSei) & " " & _dc_loginADM(ADM.sNameMei)) '申込者は登録を行う管理者（この場合、ログイン者）
+        msgBody = msgBody.Replace("%TANTOSYAIN%", _dc_loginADM(ADM.sSyainNo))
 
         Try
             msgBody = msgBody.Replace("%LOGINNAME%", String.Join(",", dc_loginADM(ADM.sNameSei) & " " & dc_loginADM(ADM.sNameMei)))
@@ -321,14 +321,14 @@ SkipResultMail:
         msgBody = msgBody.Replace("%CANCEL_REASON%", rejectCause)
 
         ''外金対応
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
             If Me(OGM.iGaikinFlg).Equals("1") Or Me(OGM.iGaikinFlg).Equals("2") Then
                 '置換対象が2か所あるため個々に設定はしない
                 msgBody = msgBody.Replace("社員番号", "募集人コード")
             End If
         End If
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.demoMode).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.demoMode).Equals("ON") Then
             'デモ用で申請メールを送らないために追加
             Return True
         Else
@@ -338,25 +338,25 @@ SkipResultMail:
 
     Public Sub SendRejectMail_MakeTo(rowMSK As DataRow, dbMSD As clsMSDTable, dcmsdADM As Dictionary(Of String, String), ByRef errMSG As StringBuilder,
                                      ByRef toAddress As List(Of String))
-        Dim MailToMode As String = clsSettingXML.get__dcXMLValue(ConfigKeys.Mail_RejectToMode)
+        Dim MailToMode As String = clsSettingXML._dcXMLValue(ConfigKeys.Mail_RejectToMode)
         If MailToMode = "" Then
             Exit Sub
         End If
         Dim toAddressList As New List(Of String)
         Dim bRecvApplyMail As Integer = 0
 
-        If get__dc_loginADM(ADM.iRecvAplyMail).ToString = "1" Then
+        If _dc_loginADM(ADM.iRecvAplyMail).ToString = "1" Then
             bRecvApplyMail = 1
         End If
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.Mail_RejectToMode).Equals("ON2") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.Mail_RejectToMode).Equals("ON2") Then
             bRecvApplyMail = 1
         End If
 
-        clsLog.Debug("_dc_loginADM(ADM.sEMail)=" & get__dc_loginADM(ADM.sEMail))
+        clsLog.Debug("_dc_loginADM(ADM.sEMail)=" & _dc_loginADM(ADM.sEMail))
         clsLog.Debug("iApplyMail=" & bRecvApplyMail)
         '申請実施者
-        If get__dc_loginADM(ADM.sEMail).Length > 0 And bRecvApplyMail = 1 Then
-            toAddressList.Add(get__dc_loginADM(ADM.sEMail))
+        If _dc_loginADM(ADM.sEMail).Length > 0 And bRecvApplyMail = 1 Then
+            toAddressList.Add(_dc_loginADM(ADM.sEMail))
         End If
 
         bRecvApplyMail = 0
@@ -373,7 +373,7 @@ SkipResultMail:
             If dbShinseiADM.TableValue.Rows(0)(ADM.iRecvAplyMail).ToString = "1" Then
                 bRecvApplyMail = 1
             End If
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.Mail_RejectToMode).Equals("ON2") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.Mail_RejectToMode).Equals("ON2") Then
                 bRecvApplyMail = 1
             End If
 
@@ -400,7 +400,7 @@ SkipResultMail:
                     If dbApprovalADM.TableValue.Rows(0)(ADM.iRecvAplyMail).ToString = "1" Then
                         bRecvApplyMail = 1
                     End If
-                    If clsSettingXML.get__dcXMLValue(ConfigKeys.Mail_RejectToMode).Equals("ON2") Then
+                    If clsSettingXML._dcXMLValue(ConfigKeys.Mail_RejectToMode).Equals("ON2") Then
                         bRecvApplyMail = 1
                     End If
                     clsLog.Debug("dbApprovalADM.TableValue.Rows(0).Item(ADM.sEMail)=" & dbApprovalADM.TableValue.Rows(0)(ADM.sEMail).ToString)
@@ -417,7 +417,7 @@ SkipResultMail:
         End If
 
         '起債　改修8277 ExcelIO出力時にメール送信対象としている社員に変更 23/09/19
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.Welbetor_SelectShonin).Equals("1") And Me("mode") <> "reject" Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.Welbetor_SelectShonin).Equals("1") And Me("mode") <> "reject" Then
 
             Dim dbShoninADM As New clsDataTable(ADM.tableName)
             Dim dcWhereADMShonin As New Dictionary(Of String, String)
@@ -428,7 +428,7 @@ SkipResultMail:
                 If dbShoninADM.TableValue.Rows(0)(ADM.iRecvAplyMail).ToString = "1" Then
                     bRecvApplyMail = 1
                 End If
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.Mail_RejectToMode).Equals("ON2") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.Mail_RejectToMode).Equals("ON2") Then
                     bRecvApplyMail = 1
                 End If
                 If dbShoninADM.TableValue.Rows(0)(ADM.sEMail).ToString.Length > 0 And bRecvApplyMail = 1 Then

@@ -56,7 +56,7 @@ Public Class Order_SearchMSD : Inherits MasterSearch_pageBase
 
     Protected Sub set_sSyainNo()
 
-        Dim sSyainNo_Length As String = get__dcXMLValue(ConfigKeys.SYAINNO_LENGTH)
+        Dim sSyainNo_Length As String = clsSettingXML._dcXMLValue(ConfigKeys.SYAINNO_LENGTH)
         ' These values come from the request and are echoed into the page, so they are
         ' HTML-encoded.
         Dim sSyainNoValue As String = System.Web.HttpUtility.HtmlEncode(Me(MSD.sSyainNo))
@@ -79,7 +79,7 @@ Public Class Order_SearchMSD : Inherits MasterSearch_pageBase
         Dim sKanri_S As String = "<!--"
         Dim sKanri_E As String = "-->"
 
-        If get__dcXMLValue(ConfigKeys.OrderSearchKanriID).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.OrderSearchKanriID).Equals("ON") Then
             sKanri_S = ""
             sKanri_E = ""
         End If
@@ -143,7 +143,7 @@ Public Class Order_SearchMSD : Inherits MasterSearch_pageBase
         End If
 
         ' 状態ラジオボタンの選択と発注時表示設定 2023/03/22
-        If Me(OGM.iSelectShonin).Equals("1") And get__dcXMLValue(ConfigKeys.SearchOrderStatusOnOrder_SearchMSD).Equals("ON") Then
+        If Me(OGM.iSelectShonin).Equals("1") And clsSettingXML._dcXMLValue(ConfigKeys.SearchOrderStatusOnOrder_SearchMSD).Equals("ON") Then
             sInputOrderStatusNoTouched_S = "<!--"
             sInputOrderStatusNoTouched_E = "-->"
             sHiddenOrderStatus_Start_yet = "<!--"     ' 2024/07/24
@@ -161,9 +161,9 @@ Public Class Order_SearchMSD : Inherits MasterSearch_pageBase
         sOrderStatusValue = CStr(1)
 
         ' オーダー状態検索固定値設定  2021/04/27 非表示状態
-        If Not (get__dcXMLValue(ConfigKeys.OrderSearchHiddenOrderStatus).Equals(String.Empty)) Then
+        If Not (clsSettingXML._dcXMLValue(ConfigKeys.OrderSearchHiddenOrderStatus).Equals(String.Empty)) Then
             Dim Flag As Boolean = True
-            Dim setting As String = get__dcXMLValue(ConfigKeys.OrderSearchHiddenOrderStatus)
+            Dim setting As String = clsSettingXML._dcXMLValue(ConfigKeys.OrderSearchHiddenOrderStatus)
             sOrderStatusValue = setting
             ' Status "2" is sent as an empty value. The check is repeated after the split because
             ' there the status is only the part before "|".
@@ -199,7 +199,7 @@ Public Class Order_SearchMSD : Inherits MasterSearch_pageBase
         End If
 
         '  MYPLUSオーダーではオーダー状態に対し推奨機能を呼ぶため、オーダー状態検索値を指定不可に対応する。 2022/06/15
-        If get__dcXMLValue(ConfigKeys.MYPlusHiyoFutan).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MYPlusHiyoFutan).Equals("ON") Then
             sInputOrderStatusAll_S = "<!--"
             sInputOrderStatusAll_E = "-->"
             sInputOrderStatusNoTouched_S = "<!--"
@@ -213,7 +213,7 @@ Public Class Order_SearchMSD : Inherits MasterSearch_pageBase
         End If
 
         ' オーダー状態検索値を指定不可に対応する。
-        If get__dcXMLValue(ConfigKeys.NorrarixOrderSearchStatus).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.NorrarixOrderSearchStatus).Equals("ON") Then
             sInputOrderStatusNoTouched_S = "<!--"
             sInputOrderStatusNoTouched_E = "-->"
             sInputOrderStatusAll_S = "<!--"
@@ -245,7 +245,7 @@ Public Class Order_SearchMSD : Inherits MasterSearch_pageBase
         Dim lvCheck As String = ""
         Dim lvCheckScrpt As String = ""
         If Me(OGM.lMultiApproval).Equals("1") And Me(OGM.iSelectShonin).Equals("0") Then
-            If Not (get__dc_loginADM(ADM.iCompetence).Equals("3")) Then
+            If Not (_dc_loginADM(ADM.iCompetence).Equals("3")) Then
                 ' Any non-empty posted lvCheck keeps the box checked.
                 Dim lvChecked = CStr(IIf(Me("lvCheck").Equals(""), "", "checked"))
                 lvCheck = "<label class=""label-radio"" for=""lvCheck""><input type=""checkbox"" name=""lvCheck"" id=""lvCheck"" value=""1"" " & lvChecked & ">%Order_SearchMSD_str_checkApLv%</label>"
@@ -262,7 +262,7 @@ Public Class Order_SearchMSD : Inherits MasterSearch_pageBase
         Dim input_sShoninSyainNo = ""
         Dim onSubmit_sShoninSyainNo = ""
         If Me(OGM.iSelectShonin).Equals("1") Then
-            input_sShoninSyainNo = "<input type=""hidden"" name=""sShoninSyainNo"" value=""" & get__dc_loginADM(ADM.sSyainNo) & """ />"
+            input_sShoninSyainNo = "<input type=""hidden"" name=""sShoninSyainNo"" value=""" & _dc_loginADM(ADM.sSyainNo) & """ />"
             ' On submit, an empty or "0" status clears the approver employee number before
             ' sending.
             onSubmit_sShoninSyainNo = "if(document.frm.lOrderStatus.value == """" || document.frm.lOrderStatus.value == ""0""){ document.frm.sShoninSyainNo.value = """"; }"
@@ -276,8 +276,8 @@ Public Class Order_SearchMSD : Inherits MasterSearch_pageBase
 
         ' 承認レベル
         Dim approvalLevel = ""
-        If Me(OGM.lMultiApproval).Equals("1") And Not (get__dc_loginADM(ADM.iCompetence).Equals("3")) Then
-            approvalLevel = get__dc_loginADM(ADM.lApproval)
+        If Me(OGM.lMultiApproval).Equals("1") And Not (_dc_loginADM(ADM.iCompetence).Equals("3")) Then
+            approvalLevel = _dc_loginADM(ADM.lApproval)
         End If
         setReplace_Value("%APPROVALLEVEL%", approvalLevel)
 

@@ -110,7 +110,7 @@ Public Class PTM_Delete
             End If
         Next
 
-        Dim iDelete_PageMAX As Integer = Integer.Parse(clsSettingXML.get__dcXMLValue(ConfigKeys.MASTER_PAGEMAX))
+        Dim iDelete_PageMAX As Integer = Integer.Parse(clsSettingXML._dcXMLValue(ConfigKeys.MASTER_PAGEMAX))
         Dim idmax As Integer = sOrgaIDList.Length
         If sIDList.Length > idmax Then
             idmax = sIDList.Length
@@ -142,7 +142,7 @@ Public Class PTM_Delete
 
                 bResult = dbValue.DBDelete(sWhere)
                 If bResult Then
-                    If clsSettingXML.get__dcXMLValue(ConfigKeys.DisabledGenkoColumn).Equals("ON") Or clsSettingXML.get__dcXMLValue(ConfigKeys.RequiredGenkoColumn).Equals("ON") Then
+                    If clsSettingXML._dcXMLValue(ConfigKeys.DisabledGenkoColumn).Equals("ON") Or clsSettingXML._dcXMLValue(ConfigKeys.RequiredGenkoColumn).Equals("ON") Then
                         Dim dbPTMEnColumn As New clsDataTable(tblPTMEnableGenkoColumn.tablename, DBConnection)
                         bResult = dbPTMEnColumn.DBDelete(sWhere)
                     End If

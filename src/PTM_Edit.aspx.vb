@@ -532,7 +532,7 @@ Public Class PTM_Edit
         If clsSettingXML._dcXMLValue(ConfigKeys.PatternMDRT).Equals("ON") Then
             ' Exactly one of the three blocks is uncommented when PatternMDRT is ON. All three
             ' stay commented out when it is OFF.
-            Select Case Me.Item(OGM.iGaikinFlg)
+            Select Case Me(OGM.iGaikinFlg)
                 Case "1"        '外勤
 
                     sOptionGaiken_S = ""
@@ -609,7 +609,7 @@ Public Class PTM_Edit
         If clsSettingXML._dcXMLValue(ConfigKeys.PatternBunrui).Equals("ON") Then
             ' Pattern classification needs both the config flag and the OGM flag. The key itself
             ' is seeded by the config flag alone.
-            If Me.Item(OGM.lPtnBunrui).Equals("1") Then
+            If Me(OGM.lPtnBunrui).Equals("1") Then
                 'OGM.lPtnBunruiが1ならパターン分類をON
                 sPtnBunrui_S = ""
                 sPtnBunrui_E = ""

@@ -64,6 +64,12 @@ Public MustInherit Class PageBase
         End Get
     End Property
 
+    Public ReadOnly Property Item(key As String) As String
+        Get
+            Return _browserData(key)
+        End Get
+    End Property
+
     ''' <summary>ブラウザに持たせているデータにアクセスするため用(HTMLEncode前のデータを返す)</summary>
     Public ReadOnly Property _browserData2(key As String) As String
         Get
@@ -279,7 +285,7 @@ Public MustInherit Class PageBase
 
     ''' <summary>ヘルプを使うか初期設定</summary>
     Protected Sub isHELP_OPEN()
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.DEFAULT_HELPOPEN).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.DEFAULT_HELPOPEN).Equals("ON") Then
             HELPOPEN = "HelpOpen(0);"
         Else
             HELPOPEN = ""
@@ -356,7 +362,7 @@ Public MustInherit Class PageBase
 
         '''' SAMLログアウトURL　短縮処理
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.Saml_SLO).Equals("1") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.Saml_SLO).Equals("1") Then
             HTML = clsSamlConnect.SamlLogoutChange(HTML, Session.SessionID)
         End If
 
@@ -451,8 +457,8 @@ Public MustInherit Class PageBase
         Dim language As String = ""
 
 
-        If Not clsSettingXML.get__dcXMLValue(ConfigKeys.Resouce_Language).Equals("") Then
-            language &= "." & clsSettingXML.get__dcXMLValue(ConfigKeys.Resouce_Language)
+        If Not clsSettingXML._dcXMLValue(ConfigKeys.Resouce_Language).Equals("") Then
+            language &= "." & clsSettingXML._dcXMLValue(ConfigKeys.Resouce_Language)
         End If
 
         Dim resourceFileName As String = clsCommon.getBaseDirectory() & "resource\LocalizedText" & language & ".resx"

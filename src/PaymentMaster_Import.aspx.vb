@@ -22,7 +22,7 @@ Public Class PaymentMaster_Import
         'アクセス制限チェック
         Dim HaveCompetence As Boolean = False
         Try
-            Select Case Integer.Parse(Me.get__dc_loginADM(ADM.iCompetence))
+            Select Case Integer.Parse(Me._dc_loginADM(ADM.iCompetence))
                 Case ADMIN_levelINF.ROOT, ADMIN_levelINF.AGENT, ADMIN_levelINF.ADMIN, ADMIN_levelINF.AuthADMIN
                     HaveCompetence = True
                 Case Else

@@ -18,7 +18,7 @@ Public Class PaymentMaster_Register
 
             Try
                 Dim comp As Integer
-                comp = Integer.Parse(Me.get__dc_loginADM(ADM.iCompetence))
+                comp = Integer.Parse(Me._dc_loginADM(ADM.iCompetence))
                 Select Case comp
                     Case 0
                         b_competence = True

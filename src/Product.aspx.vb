@@ -88,7 +88,7 @@ Public Class Product_Export
         Dim ProductCode As String = "sOrgaID = '" & clsCommon.EncryptSQLValue(dc_loginOGM("sOrgaID"), "sOrgaID") & "' AND sProductCode in (select sProductCode from " & "tblProduct" & " where " & dcp_where & ")"
         clsLog.Debug("tblProductの取得 end")
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.FennevanProduct).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.FennevanProduct).Equals("ON") Then
         Else
             clsLog.Debug("tblProductPTMの取得 start")
             Dim tblProductPTM As clsDataTable = New clsDataTable("tblProductPTM", DBConnection)
@@ -227,7 +227,7 @@ Public Class Product_Delete
         Next
 
 
-        Dim maxPage As Integer = Integer.Parse(clsSettingXML.get__dcXMLValue(ConfigKeys.MASTER_PAGEMAX))
+        Dim maxPage As Integer = Integer.Parse(clsSettingXML._dcXMLValue(ConfigKeys.MASTER_PAGEMAX))
         Dim targetCnt As Integer = lOrgaIDA.Length
         If lProductCodeA.Length > targetCnt Then targetCnt = lProductCodeA.Length
         dbValue = New clsDataTable(tblProduct.tableName, DBConnection)
@@ -262,7 +262,7 @@ Public Class Product_Import
             Dim ImportFiles As String = importFolder & FennevanImportFile
             uploadedFile.SaveAs(ImportFiles)
 
-            Dim sep As String = clsSettingXML.get__dcXMLValue(ConfigKeys.SEPARATE_STR)
+            Dim sep As String = clsSettingXML._dcXMLValue(ConfigKeys.SEPARATE_STR)
 
             Dim importCSV As String = clsCommon.OpenFile_getString(ImportFiles, FileShare.ReadWrite, Nothing)
             Dim lines As New List(Of String)

@@ -139,7 +139,7 @@ Public Class Product_Search
         Dim fennevan_s As String = "<!--"
         Dim fennevan_e As String = "-->"
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.FennevanMode).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.FennevanMode).Equals("ON") Then
             fennevan_s = ""
             fennevan_e = ""
 

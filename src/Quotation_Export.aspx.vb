@@ -28,8 +28,8 @@ Public Class Quotation_Export
         Dim blCheck As Boolean
 
         '「擬音設定」が「両方」If sDoubleLine ="ON"の場合
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.DoubleLine).Equals("ON") Then
-            Select Case Me.Item(OGM.iGaikinFlg)
+        If clsSettingXML._dcXMLValue(ConfigKeys.DoubleLine).Equals("ON") Then
+            Select Case Me(OGM.iGaikinFlg)
                 Case "1", "2" 'ベトナムとフィリピン
                     Exit Select
                 Case Else 'その他　デフォルトは日本
@@ -39,7 +39,7 @@ Public Class Quotation_Export
         End If
 
         'ロゴ枠追加がOFFの場合、sLogoFileAddをエクスポート対象外にする。
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.LogoAdd).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.LogoAdd).Equals("ON") Then
         Else
             ReDim Preserve sExclusionList(4)
             '見積書レイアウト、ロゴファイル（画像）拡張をエクスポート対象外

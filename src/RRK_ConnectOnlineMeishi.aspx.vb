@@ -53,11 +53,11 @@ Public Class RRK_ConnectOnlineMeishi
 
     Protected Sub setValue()
         '★ユーザー登録処理セット
-        Dim sOrgaIDA = clsSettingXML.get__dcXMLValue(ConfigKeys.PBPlusConnectOrgaID)
+        Dim sOrgaIDA = clsSettingXML._dcXMLValue(ConfigKeys.PBPlusConnectOrgaID)
         ' The configured organisation ID may contain "%sOrgaID%", which is replaced by the order's
         ' own organisation ID.
         setReplace_Value("%sOrgaID%", sOrgaIDA.Replace("%sOrgaID%", dcRRK(RRK_EX.sOrgaID))) 'PBPlusCONNECT取得の団体ID
-        setReplace_Value("%sOrgaPass%", clsSettingXML.get__dcXMLValue(ConfigKeys.PBPlusConnectOrgaPass))
+        setReplace_Value("%sOrgaPass%", clsSettingXML._dcXMLValue(ConfigKeys.PBPlusConnectOrgaPass))
         setReplace_Value("%sOrderNo%", dcRRK(RRK_EX.sOrderNo)) '注文番号
         setReplace_Value("%sOrderDate%", dcRRK(RRK_EX.dMoskmDate)) '注文日付
         setReplace_Value("%sSyainNo%", dcRRK(RRK_EX.sSyainNo)) '社員番号
@@ -73,7 +73,7 @@ Public Class RRK_ConnectOnlineMeishi
         setReplace_Value("%sUraPatternID%", dcRRK(RRK_EX.ura_lPatternID)) 'パターンID
         setReplace_Value("%sUraPatternName%", dcRRK(RRK_EX.ura_sPatternName)) 'パターン名
         '表があればプレビューのURLの生成
-        Dim PreUrl As String = clsSettingXML.get__dcXMLValue(ConfigKeys.SiteURL) &
+        Dim PreUrl As String = clsSettingXML._dcXMLValue(ConfigKeys.SiteURL) &
                                "Online/" &
                                Format(CDate(dcRRK(RRK_EX.dMoskmDate)), "yyyyMM") & "/" &
                                dcRRK(RRK_EX.nRowNo) & "/" &
@@ -90,7 +90,7 @@ Public Class RRK_ConnectOnlineMeishi
         setReplace_Value("%sUraPreviewURL%", URAPreUrl)
         setReplace_Value("%sDataNo%", dcRRK(RRK_EX.sMeishiNo)) 'データNo
         setReplace_Value("%sData%", gPBPlusGNKDataMake()) 'データ
-        setReplace_Value("%ACTION%", clsSettingXML.get__dcXMLValue(ConfigKeys.PBPlusConnectURL)) '送信用URL（問合せ）
+        setReplace_Value("%ACTION%", clsSettingXML._dcXMLValue(ConfigKeys.PBPlusConnectURL)) '送信用URL（問合せ）
     End Sub
 
 

@@ -42,7 +42,7 @@ Public Class RRK_Delete
     Public Overrides Sub result_initProc()
         ' Only users with competence 3, or logged in with organisation ID "0", may continue;
         ' iCompetence must parse as an integer.
-        If Integer.Parse(get__dc_loginADM(ADM.iCompetence)).Equals(3) Or dc_loginOGM(OGM.sOrgaID).Equals("0") Then
+        If Integer.Parse(_dc_loginADM(ADM.iCompetence)).Equals(3) Or dc_loginOGM(OGM.sOrgaID).Equals("0") Then
         Else
             Response.Redirect(clsWebCommon.SendErrPage("%Common_Msg_Err004%", "", Nothing, Nothing, "", "")) 'アクセス権ありません
         End If
@@ -141,7 +141,7 @@ Public Class RRK_Delete
         Next
 
         '一度に削除できる件数をチェックする(Config.XML)
-        Dim ncnt As Integer = Integer.Parse(clsSettingXML.get__dcXMLValue(ConfigKeys.RRKListMax))
+        Dim ncnt As Integer = Integer.Parse(clsSettingXML._dcXMLValue(ConfigKeys.RRKListMax))
         ' sCount is the number of posted IDs; "3,7,9" gives 3.
         Dim sCount As Integer = arrValue.Length
         Dim iCount As Integer

@@ -65,9 +65,9 @@ Public Class RRK_Export
         Dim MakeLink As String
         Dim chkFlag As Boolean
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.DratatiaFuto).Equals("ON") _
-            And clsSettingXML.get__dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
-            If Me.Item(OGM.iGaikinFlg).Equals("4") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.DratatiaFuto).Equals("ON") _
+            And clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
+            If Me(OGM.iGaikinFlg).Equals("4") Then
                 ' The labels go into a new dictionary because assigning values while enumerating
                 ' sortKeys would invalidate the enumerator. Key order is kept, so column order
                 ' stays the same.
@@ -82,8 +82,8 @@ Public Class RRK_Export
             End If
         End If
         '2020/10/30 ADD 名刺なしの場合sSyainNo⇒アカウントコードに表示変更する S ---------------------------------------------------
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
-            If Me.Item(OGM.iGaikinFlg).Equals("1") Or Me.Item(OGM.iGaikinFlg).Equals("2") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
+            If Me(OGM.iGaikinFlg).Equals("1") Or Me(OGM.iGaikinFlg).Equals("2") Then
                 ' The indexer adds sSyainNo when the header file does not list it. The column is
                 ' then exported and placed last, because createDataTable_ExportRRK keeps only keys
                 ' present in this dictionary.
@@ -96,10 +96,10 @@ Public Class RRK_Export
         dcDBData_ExportRRK = createDataTable_ExportRRK(db, sortKeys)
 
         '拡張子を設定ファイルから取得（CSV or XLSX）
-        exportEx = clsSettingXML.get__dcXMLValue(ConfigKeys.ExportExtension)
+        exportEx = clsSettingXML._dcXMLValue(ConfigKeys.ExportExtension)
         'RRK専用の拡張子確認
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.ExportExtensionRRK) <> "" Then
-            exportEx = clsSettingXML.get__dcXMLValue(ConfigKeys.ExportExtensionRRK)
+        If clsSettingXML._dcXMLValue(ConfigKeys.ExportExtensionRRK) <> "" Then
+            exportEx = clsSettingXML._dcXMLValue(ConfigKeys.ExportExtensionRRK)
         End If
 
         'ExportファイルパスMappingから取得
@@ -144,7 +144,7 @@ Public Class RRK_Export
                 RRK_EX.sPTorderNo, RRK_EX.sPTorderSEQ, RRK_EX.iPTOrderNum, RRK_EX.dPTOrderTanka, RRK_EX.iPTOrderPrice
             })
 
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.RirekiForJR).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.RirekiForJR).Equals("ON") Then
                 RRKExclusionList.AddRange(New String() {
                      RRK_EX.dLastPrintDate,
                      RRK_EX.dSCDAY,
@@ -175,7 +175,7 @@ Public Class RRK_Export
                     })
 
             End If
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.ProductMaster_NotShowPrice).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.ProductMaster_NotShowPrice).Equals("ON") Then
                 If Not RRKExclusionList.Contains(RRK_EX.lPrice) Then
                     RRKExclusionList.Add(RRK_EX.lPrice)
                 End If
@@ -199,7 +199,7 @@ Public Class RRK_Export
                     }
 
                     exportCSV = clsAboutCSV.ListDictionary2ExportCSV(dcDBData_ExportRRK,
-                                                                 clsSettingXML.get__dcXMLValue(ConfigKeys.SEPARATE_STR),
+                                                                 clsSettingXML._dcXMLValue(ConfigKeys.SEPARATE_STR),
                                                                  RRKExclusionList,
                                                                  sortKeys,
                                                             addHeaderList,
@@ -207,7 +207,7 @@ Public Class RRK_Export
                 Else
                     ' 2016/12/15 修正 End ---------------------------------------------------------
                     Dim AddHeaderList As List(Of String) = New List(Of String)
-                    If clsSettingXML.get__dcXMLValue(ConfigKeys.RirekiForJR).Equals("ON") Then
+                    If clsSettingXML._dcXMLValue(ConfigKeys.RirekiForJR).Equals("ON") Then
                         AddHeaderList.AddRange(New String() {
                                            RRK_EX.dMoskmDate,
                                            RRK_EX.lMoskmNum,
@@ -216,7 +216,7 @@ Public Class RRK_Export
                         })
                     End If
                     exportCSV = clsAboutCSV.ListDictionary2ExportCSV(dcDBData_ExportRRK,
-                                                                clsSettingXML.get__dcXMLValue(ConfigKeys.SEPARATE_STR),
+                                                                clsSettingXML._dcXMLValue(ConfigKeys.SEPARATE_STR),
                                                                 RRKExclusionList,
                                                                 sortKeys,
                                                                 AddHeaderList,
@@ -233,7 +233,7 @@ Public Class RRK_Export
 
                 ' RirekiForJR output uses code page 932 (Shift_JIS). All other delimited output is
                 ' UTF-8.
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.RirekiForJR).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.RirekiForJR).Equals("ON") Then
                     '専用処理
                     IO.File.AppendAllText(FilePath & FileName, exportCSV, System.Text.Encoding.GetEncoding(932))
                 Else
@@ -249,7 +249,7 @@ Public Class RRK_Export
         'MakeLinkタグの生成
         MakeLink = "<A HREF=""" & downPath & FileName & """>" & FileName & "</A>" & vbCrLf
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MYPlusSeikyuCSV).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MYPlusSeikyuCSV).Equals("ON") Then
             chkFlag = False
             ' Only competence 2 or 3 receives the MY_SEIKYU file. Any other value, including a
             ' missing one, produces only the main export.
@@ -273,8 +273,8 @@ Public Class RRK_Export
                 Dim str_enc As System.Text.Encoding = System.Text.Encoding.GetEncoding("utf-8")
                 ' Only a value equal to "shift-jis", ignoring case, switches to code page 932. Any
                 ' other non-empty value keeps UTF-8.
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.MYPlusSeikyuCSVCharCode) <> "" Then
-                    If clsSettingXML.get__dcXMLValue(ConfigKeys.MYPlusSeikyuCSVCharCode).ToString().ToLower = "shift-jis" Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.MYPlusSeikyuCSVCharCode) <> "" Then
+                    If clsSettingXML._dcXMLValue(ConfigKeys.MYPlusSeikyuCSVCharCode).ToString().ToLower = "shift-jis" Then
                         str_enc = System.Text.Encoding.GetEncoding(932)
                     End If
                 End If
@@ -283,7 +283,7 @@ Public Class RRK_Export
             End If
         End If
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MelrevanSeikyuExport).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MelrevanSeikyuExport).Equals("ON") Then
             ' SuperAdmin
             If Me.dc_loginADM.Item(ADM.sOrgaID).Equals("0") Then
                 ' This file is produced by ListDictionary2xlsx whatever exportEx is. Only
@@ -296,7 +296,7 @@ Public Class RRK_Export
         End If
 
         '20170420 請求書作成メニューを追加 -------------------------------start
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.SeikyuExp).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.SeikyuExp).Equals("ON") Then
             ' SuperAdmin
             '2017/11/05 共通管理者修正 Start -----------------------------------------------------
             If Me.dc_loginOGM.Item(OGM.iSeikyuExp).Equals("1") _
@@ -326,7 +326,7 @@ Public Class RRK_Export
     '2017/12/28 デフォルトコード対応 ---------------------------------
 #Region "2018/12/28 Add Start"
     Function DataTable2ProImportCSV(dt As DataTable, Optional separate_str As String = ",") As String
-        Return clsAboutCSV.DataTable2ExportCSV(dt, clsSettingXML.get__dcXMLValue(ConfigKeys.SEPARATE_STR), Nothing, Nothing, True)
+        Return clsAboutCSV.DataTable2ExportCSV(dt, clsSettingXML._dcXMLValue(ConfigKeys.SEPARATE_STR), Nothing, Nothing, True)
     End Function
 #End Region
 
@@ -343,7 +343,7 @@ Public Class RRK_Export
 
         'ハッシュテーブルに変換
         ' 権限によってはlKigawari列を削除
-        Dim intCompetence As Integer = Integer.Parse(Me.get__dc_loginADM(ADM.iCompetence))
+        Dim intCompetence As Integer = Integer.Parse(Me._dc_loginADM(ADM.iCompetence))
         ' Competence 0, 1 and 4 lose the lKigawari column. The column is removed from befDB's own
         ' DataTable, so the MY, Melrevan and SeikyuExp builders that later read the same db also
         ' lack it. DataColumnCollection.Remove throws for a column that is already gone, so this
@@ -362,7 +362,7 @@ Public Class RRK_Export
             ' absent from the row are tolerated.
             Try
                 ' 2016/02/04 業務連絡対応 STA ===========================================
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.NOHIKANRIIDMODE).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.NOHIKANRIIDMODE).Equals("ON") Then
                     ' 2016/02/04 業務連絡対応 END ===========================================
                     rec.Remove(RRK_EX.sApp_HiKanriID)
                     rec.Remove(RRK_EX.sOwn_HiKanriID)
@@ -439,8 +439,8 @@ Public Class RRK_Export
                 Case Else
                     rec(RRK_EX.lState) = getMessage("RRK_str_State0")
             End Select
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
-                If Me.Item(OGM.iGaikinFlg).Equals("0") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
+                If Me(OGM.iGaikinFlg).Equals("0") Then
                     Select Case rec(RRK_EX.lHaisoType)
                         Case "0"
                             rec(RRK_EX.lHaisoType) = "通常"
@@ -449,9 +449,9 @@ Public Class RRK_Export
 
                 ' With the flag at 1–3, "0" and "1" get fixed labels. With flag 0, only "0" is
                 ' relabelled. Any other flag leaves the code unchanged.
-                If Me.Item(OGM.iGaikinFlg).Equals("1") _
-                    Or Me.Item(OGM.iGaikinFlg).Equals("2") _
-                    Or Me.Item(OGM.iGaikinFlg).Equals("3") _
+                If Me(OGM.iGaikinFlg).Equals("1") _
+                    Or Me(OGM.iGaikinFlg).Equals("2") _
+                    Or Me(OGM.iGaikinFlg).Equals("3") _
                     Then
                     Select Case rec(RRK_EX.lHaisoType)
                         Case "0"
@@ -461,7 +461,7 @@ Public Class RRK_Export
                     End Select
                 End If
             Else
-                Dim strHaisoTypeStrList As String = clsSettingXML.get__dcXMLValue(ConfigKeys.HaisoTypeStr)
+                Dim strHaisoTypeStrList As String = clsSettingXML._dcXMLValue(ConfigKeys.HaisoTypeStr)
                 If strHaisoTypeStrList.Equals("") Then
                     Select Case rec(RRK_EX.lHaisoType)
                         Case "0"
@@ -516,7 +516,7 @@ Public Class RRK_Export
                 rec(RRK_EX.iAcceptance) = "2"
             End If
             ' 2016/12/15 追加 End -------------------------------------------------------------
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.Welbetor_SelectShonin).Equals("1") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.Welbetor_SelectShonin).Equals("1") Then
                 Dim seikyu_list As String() = Nothing
                 ' sSeikyuName holds "code<TAB>name". For example, "A01<TAB>Head" gives code "A01"
                 ' and name "Head", and code "-1" becomes "その他". Without a tab, the code is still
@@ -530,7 +530,7 @@ Public Class RRK_Export
                 End Try
             End If
             ' 2016/04/06 OUTPUT Add Start ===========================================
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.MYPlusHiyoFutan).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.MYPlusHiyoFutan).Equals("ON") Then
                 Select Case rec(RRK_EX.lHiyoFutan)
                     Case "1"
                         rec(RRK_EX.lHiyoFutan) = getMessage("RRK_str_HiyoFutan0")
@@ -541,7 +541,7 @@ Public Class RRK_Export
             ' 2016/04/06 OUTPUT Add End =============================================
 
             '2020/02/05 速達区分Exp対応 Start ----------------------------------------------------
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.Haiso_HaisoTypeExpAndExtraExp).Equals("1") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.Haiso_HaisoTypeExpAndExtraExp).Equals("1") Then
                 If Not IsDBNull(row(RRK_EX.dHasoLimitDate)) Then
                     If CBool(Format(row(RRK_EX.dHasoLimitDate), "yyyy/MM/dd HH:mm:ss") = DATE_INT) Or CBool(Format(row(RRK_EX.dHasoLimitDate), "yyyy/MM/dd HH:mm:ss") = DATE_INT2) Then
                         rec(RRK_EX.dHasoLimitDate) = ""
@@ -569,7 +569,7 @@ Public Class RRK_Export
                 Next
             End If
             ' 2017/10/10 オフィスコード連動改修 START
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.ADMNewAddLink).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.ADMNewAddLink).Equals("ON") Then
                 ' Office-code address columns are added after sorting, so columns that were not
                 ' already present land at the end of the row. This runs several queries per
                 ' exported row.
@@ -594,7 +594,7 @@ Public Class RRK_Export
     Private Function calcTotalMoskmNumCsv(ByVal dcDBData As List(Of Dictionary(Of String, String))) As String
         Dim retCsv As String = ""
         Dim moskmTotalColumnStr As New System.Text.StringBuilder
-        Dim separate_str As String = clsSettingXML.get__dcXMLValue(ConfigKeys.SEPARATE_STR)
+        Dim separate_str As String = clsSettingXML._dcXMLValue(ConfigKeys.SEPARATE_STR)
 
         ' With no rows there is no key order to measure, so no total line is produced.
         If dcDBData.Count = 0 Then
@@ -640,7 +640,7 @@ Public Class RRK_Export
     ''' <returns>設定ファイルにファイル名なし・ファイル読み込みがエラーの時、空ハッシュを返す。</returns>
     ''' <remarks></remarks>
     Public Shared Function LoadRrkExHeaderInfo() As Dictionary(Of String, String)
-        Dim headerFilePath As String = clsSettingXML.get__dcXMLValue(ConfigKeys.RRK_HEADERINFO_FILEPATH)
+        Dim headerFilePath As String = clsSettingXML._dcXMLValue(ConfigKeys.RRK_HEADERINFO_FILEPATH)
         Dim ex As Exception = Nothing
         ' An empty path returns an empty dictionary, which later means all columns pass through
         ' unsorted.
@@ -731,7 +731,7 @@ Public Class RRK_Export
     ''' <history></history>
     Protected Sub getOfficeCodeValues(dbRRK As clsDataTable, ByRef dcOfficeCodeMasterRRK As Dictionary(Of String, String))
         Dim tableString As String = String.Empty
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.ADMNewAddLink).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.ADMNewAddLink).Equals("ON") Then
             ' sOrgaID is read from the row after sorting, so the header file must list sOrgaID, or
             ' be absent, or this lookup throws KeyNotFoundException. Rows(0) below also throws
             ' when no organisation record matches.
@@ -1032,7 +1032,7 @@ Public Class RRK_Export
                     ' 費用負担ユーザー負担◆Add Start 2017/06/05
                     '本人の場合、設定値をセット(なければ空白)
                     If list_OGMkeys.Contains(rec(RRK_EX.sOrgaID)) Then
-                        tmpDataItemCode = clsSettingXML.get__dcXMLValue(ConfigKeys.MelrevanKanjoKamokuCode)
+                        tmpDataItemCode = clsSettingXML._dcXMLValue(ConfigKeys.MelrevanKanjoKamokuCode)
                     End If
                     ' 勘定費目・細目コード◆Add End 2017/06/05
                     retDic.Add("勘定費目・細目コード", tmpDataItemCode)
@@ -1188,10 +1188,10 @@ Public Class RRK_Export
                             strSearch += "片面"
                             ' The unit price is per box and comes from settings according to the
                             ' print side. Any mode other than "0" uses the double-sided price.
-                            ProductNum1 = CLng(clsSettingXML.get__dcXMLValue(ConfigKeys.SeikyuExpPriceKatamen))
+                            ProductNum1 = CLng(clsSettingXML._dcXMLValue(ConfigKeys.SeikyuExpPriceKatamen))
                         Else
                             strSearch += "両面 ＋ "
-                            ProductNum1 = CLng(clsSettingXML.get__dcXMLValue(ConfigKeys.SeikyuExpPriceRyomen))
+                            ProductNum1 = CLng(clsSettingXML._dcXMLValue(ConfigKeys.SeikyuExpPriceRyomen))
                         End If
                         If rec.Item(RRK_EX.ura_sPatternName) <> "" Then
                             strSearch += rec.Item(RRK_EX.ura_sPatternName)
@@ -1301,7 +1301,7 @@ Public Class RRK_Export
         Dim tax_num As Double
         ' Fix truncates toward zero. For example, a total of 12345 at Tax "10" gives 1234, and the
         ' grand total is 13579. A non-numeric Tax setting makes CDbl throw.
-        tax_num = Fix(ProductTotal * CDbl(clsSettingXML.get__dcXMLValue(ConfigKeys.Tax)) / 100)
+        tax_num = Fix(ProductTotal * CDbl(clsSettingXML._dcXMLValue(ConfigKeys.Tax)) / 100)
         retDic = New Dictionary(Of String, String)
         retDic.Add("所属", "")
         retDic.Add("氏名", "")
@@ -1310,7 +1310,7 @@ Public Class RRK_Export
         retDic.Add("箱", "")
         retDic.Add("注文番号", "")
         retDic.Add("社員ID", "")
-        retDic.Add("単価", clsSettingXML.get__dcXMLValue(ConfigKeys.Tax) & "%")
+        retDic.Add("単価", clsSettingXML._dcXMLValue(ConfigKeys.Tax) & "%")
         retDic.Add("金額", CStr(tax_num))
         retDic.Add("発注日", "円")
         retDic.Add("出荷日", "")

@@ -61,7 +61,7 @@ Public Class RRK_OrderDownload
 
 
     Public Function ExportLink_set(ByVal db As clsDataTable) As String
-        If (clsSettingXML.get__dcXMLValue(ConfigKeys.OrderDataDownloadMode).Equals("1") Or clsSettingXML.get__dcXMLValue(ConfigKeys.OrderDataDownloadMode).Equals("2")) _
+        If (clsSettingXML._dcXMLValue(ConfigKeys.OrderDataDownloadMode).Equals("1") Or clsSettingXML._dcXMLValue(ConfigKeys.OrderDataDownloadMode).Equals("2")) _
                 And dc_loginOGM(OGM.sOrgaID).Equals("0") And Integer.Parse(dc_loginADM(ADM.iCompetence)).Equals(3) Then
             ''機能権限が代理作業の場合
         Else
@@ -92,10 +92,10 @@ Public Class RRK_OrderDownload
         For Each row As DataRow In db.TableValue.Rows
             l_OrderNo.Add(row(RRK_EX.sOrderNo))
             '出力実行時にステータスを変更する
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.LorsaraRRKStatus).Equals("1") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.LorsaraRRKStatus).Equals("1") Then
                 '代理処理のみ、発注者を変更する
-                row(RRK_EX.sUketsukeNameSei) = get__dc_loginADM(ADM.sNameSei)
-                row(RRK_EX.sUketsukeNameMei) = get__dc_loginADM(ADM.sNameMei)
+                row(RRK_EX.sUketsukeNameSei) = _dc_loginADM(ADM.sNameSei)
+                row(RRK_EX.sUketsukeNameMei) = _dc_loginADM(ADM.sNameMei)
             Else
                 row(RRK_EX.sUketsukeNameSei) = Me.Item(RRK_EX.sUketsukeNameSei)
                 row(RRK_EX.sUketsukeNameMei) = Me.Item(RRK_EX.sUketsukeNameMei)
@@ -110,7 +110,7 @@ Public Class RRK_OrderDownload
     End Function
 
     Public Function ExportTransferDataLink_set(ByVal db As clsDataTable) As String
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.AddDeliveryRecord).Equals("1") And dc_loginOGM(OGM.sOrgaID).Equals("0") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.AddDeliveryRecord).Equals("1") And dc_loginOGM(OGM.sOrgaID).Equals("0") Then
             ''機能権限が代理作業の場合
         Else
             setMSG("")

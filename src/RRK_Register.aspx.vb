@@ -90,13 +90,13 @@ Public Class RRK_Register
             Dim dcOption As String = String.Empty
             Dim iAcceptance As String
             For Each row As DataRow In dbValue.TableValue.Rows
-                If row(RRK_EX.sOrgaID).Equals(Me.Item(OGM.sOrgaID)) Or Me.Item(OGM.sOrgaID).Equals("0") Then
+                If row(RRK_EX.sOrgaID).Equals(Me(OGM.sOrgaID)) Or Me(OGM.sOrgaID).Equals("0") Then
                     dcOption = dcOption & "nRowNo='" & row(RRK_EX.nRowNo) & "'"
                     iAcceptance = Me.Item(RRK_EX.iAcceptance)
                     Select Case iAcceptance
                         Case "1"
                             '検収処理
-                            updData = updData + "sAcceptanceSyainNo='" & get__dc_loginADM(ADM.sSyainNo) & "' ,"
+                            updData = updData + "sAcceptanceSyainNo='" & _dc_loginADM(ADM.sSyainNo) & "' ,"
                             updData = updData + "dAcceptanceDate='" & Now.ToString() & "' ,"
                             updData = updData + "dCancelAcceptanceDate='1990/01/01 0:00:00' ,"
                         Case Else
@@ -128,9 +128,9 @@ Public Class RRK_Register
         Else
             dbValue.DBSelect(where, "", "", Nothing, 0, True)
             For Each row As DataRow In dbValue.TableValue.Rows
-                If row(RRK_EX.sOrgaID).Equals(Me.Item(OGM.sOrgaID)) Or Me.Item(OGM.sOrgaID).Equals("0") Then
+                If row(RRK_EX.sOrgaID).Equals(Me(OGM.sOrgaID)) Or Me(OGM.sOrgaID).Equals("0") Then
                     row(RRK_EX.dLastPrintDate) = Me.Item(RRK_EX.dLastPrintDate)
-                    If clsSettingXML.get__dcXMLValue(ConfigKeys.LorsaraRRKStatus).Equals("1") Then
+                    If clsSettingXML._dcXMLValue(ConfigKeys.LorsaraRRKStatus).Equals("1") Then
                     Else
                         '発注完了
                         row(RRK_EX.lState) = Integer.Parse(CStr(5L))
@@ -172,7 +172,7 @@ Public Class RRK_Register
     Protected Function sendNohinNotificationMail() As Boolean
         Dim result As Boolean = False
         Dim syainNo As String
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.demoMode).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.demoMode).Equals("ON") Then
             'DEMOモードの時、メール送信しない
             result = True
         Else

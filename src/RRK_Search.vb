@@ -62,7 +62,7 @@ Public Class RRK_Search
 
         ' When this is ON, the applicant employee-number block in the template is uncommented. Its
         ' value is filled in set_backValue under the same setting.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.RirekiShinseiSyainNo).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.RirekiShinseiSyainNo).Equals("ON") Then
             sSS = ""
             sSE = ""
         End If
@@ -126,7 +126,7 @@ Public Class RRK_Search
             sOrgaID = sOrgaID & clsCommon.gTab(6) & "<label class=""col-md-3 control-label""></label>" & vbCrLf
             sOrgaID = sOrgaID & clsCommon.gTab(6) & "<div class=""col-md-9"">" & vbCrLf
             sOrgaID = sOrgaID & clsCommon.gTab(7) & "<input type=""text"" class=""form-control ime_off"" maxlength=""16"" name=""sOrgaID"" value=""%ORGAIDVALUE%""onFocus=""JavaScript:OrgaIDTextOnProc();"">" & vbCrLf
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.RirekiExceptOrgaID).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.RirekiExceptOrgaID).Equals("ON") Then
                 sOrgaID = sOrgaID & clsCommon.gTab(7) & "<input type=""checkbox"" name=""chkExceptOrgaID"" id=""chkExceptOrgaID"" value=""1"" %EXCEPTORGAIDCHECK%> 除く" & vbCrLf
             End If
             sOrgaID = sOrgaID & clsCommon.gTab(6) & "</div>" & vbCrLf
@@ -155,14 +155,14 @@ Public Class RRK_Search
         Dim bTime As Boolean = False
         ' Any non-empty setting turns on the hour and minute selects and the narrower "shortdate"
         ' inputs. The setting's content is parsed later in set_OrderDateTime.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.RirekiOrderDateAddTime) <> "" Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.RirekiOrderDateAddTime) <> "" Then
             bTime = True
         End If
 
         Dim sDateS As String = Me.Item("selOrderDateS")
         Dim sDateE As String = Me.Item("selOrderDateE")
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.RirekiOrderDateSetToday).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.RirekiOrderDateSetToday).Equals("ON") Then
             ' The default is applied only on a first GET with both dates empty. After a post,
             ' empty fields stay empty so that an open range is kept. The range is yesterday to
             ' today; run on the 1st, it starts on the last day of the previous month.
@@ -175,7 +175,7 @@ Public Class RRK_Search
 
         ' This is checked after the "today" default and again needs both dates empty. With both
         ' settings ON, the yesterday-to-today range wins.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.RirekiOrderDateSetDay1ToToday).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.RirekiOrderDateSetDay1ToToday).Equals("ON") Then
             If sDateS = "" And sDateE = "" And bPost = False Then
                 Dim tmpDate As DateTime = DateTime.Now()
                 Dim beforeDate As New DateTime(tmpDate.Year, tmpDate.Month, 1)
@@ -269,7 +269,7 @@ Public Class RRK_Search
         Dim sE As String = "*/"
         ' This is shown only when the setting is ON and the user's competence is "3". Every other
         ' user gets no markup.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.Rireki_SearchLastPrintDate).Equals("ON") AndAlso Me.dc_loginADM.Item(ADM.iCompetence).Equals("3") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.Rireki_SearchLastPrintDate).Equals("ON") AndAlso Me.dc_loginADM.Item(ADM.iCompetence).Equals("3") Then
             sS = ""
             sE = ""
             sScript &= clsCommon.gTab(0) & "<div class=""form-group"" id=""group-datepicker"">" & vbCrLf
@@ -304,7 +304,7 @@ Public Class RRK_Search
         ' RirekiOrderDateAddTime is read as "HH:mm,HH:mm", with the start default before the comma
         ' and the end default after it. For example, "09:00,18:00" preselects 09:00 in the start
         ' selects and 18:00 in the end selects.
-        Dim sStartEnd As String() = clsSettingXML.get__dcXMLValue(ConfigKeys.RirekiOrderDateAddTime).Split(",")
+        Dim sStartEnd As String() = clsSettingXML._dcXMLValue(ConfigKeys.RirekiOrderDateAddTime).Split(",")
         Dim sDate As String()
         If iStart = 0 Then
             sDate = sStartEnd(0).Split(":")
@@ -348,9 +348,9 @@ Public Class RRK_Search
     Protected Sub sel_OrderDate()
         Dim sScript As String = String.Empty
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.OrderDateIni).Equals("OFF") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.OrderDateIni).Equals("OFF") Then
             Me.setReplace_Value("%ORDERDATE_INI%", sScript)
-        ElseIf clsSettingXML.get__dcXMLValue(ConfigKeys.OrderDateIni).Equals("Type1") Then
+        ElseIf clsSettingXML._dcXMLValue(ConfigKeys.OrderDateIni).Equals("Type1") Then
             sScript &= clsCommon.gTab(0) & vbCrLf
             ' An error from the datepicker call is swallowed so that the rest of the page script
             ' keeps running.
@@ -368,7 +368,7 @@ Public Class RRK_Search
             sScript &= clsCommon.gTab(3) & "catch(e){" & vbCrLf
             sScript &= clsCommon.gTab(3) & "}" & vbCrLf
             Me.setReplace_Value("%ORDERDATE_INI%", sScript)
-        ElseIf clsSettingXML.get__dcXMLValue(ConfigKeys.OrderDateIni).Equals("Type2") Then
+        ElseIf clsSettingXML._dcXMLValue(ConfigKeys.OrderDateIni).Equals("Type2") Then
 
             sScript &= clsCommon.gTab(0) & vbCrLf
             ' This builds yyyy/MM/01 for the current month on the client, padding the month to two
@@ -418,11 +418,11 @@ Public Class RRK_Search
 
 
         'Field値　承認者 = 1 and 一般者 = 1 and 複数承認機能有り
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.Lorsara_ShoninSyainLevel1_RirekiSearchMyselfOnly).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.Lorsara_ShoninSyainLevel1_RirekiSearchMyselfOnly).Equals("ON") Then
             ' This applies to an approver at level 1 in an organisation with multi-step approval.
             ' Such a user is held to their own employee number, like a competence-0 user.
-            If get__dc_loginADM(ADM.iCompetence) = "1" And
-                    get__dc_loginADM(ADM.lApproval) = "1" And
+            If _dc_loginADM(ADM.iCompetence) = "1" And
+                    _dc_loginADM(ADM.lApproval) = "1" And
                     (Me.dc_loginOGM.Item(OGM.lMultiApproval) = "1") Then
                 bPatchPQ = True
 
@@ -433,7 +433,7 @@ Public Class RRK_Search
         ' Competence 0, or the self-only case above, gets no employee-number field or check. The
         ' user's own number is posted in a hidden field instead, so they search only their own
         ' orders.
-        If Integer.Parse(get__dc_loginADM(ADM.iCompetence)).Equals(0) Then
+        If Integer.Parse(_dc_loginADM(ADM.iCompetence)).Equals(0) Then
 
             sSyainNo = ""
             sSyainNoHidden = "<INPUT TYPE=""hidden"" NAME=""sSyainNo"" VALUE=""" & System.Web.HttpUtility.HtmlEncode(Me.dc_loginADM(ADM.sSyainNo)) & """>"
@@ -480,15 +480,15 @@ Public Class RRK_Search
 
     Protected Sub set_maxLen()
         ' The same maximum is used for both the family name and the given name.
-        Me.setReplace_Value("%NAMESEI_MAXLEN%", clsSettingXML.get__dcXMLValue(ConfigKeys.NAMEMAXLEN))
-        Me.setReplace_Value("%NAMEMEI_MAXLEN%", clsSettingXML.get__dcXMLValue(ConfigKeys.NAMEMAXLEN))
-        Me.setReplace_Value("%SYAINNO_LENGTH%", clsSettingXML.get__dcXMLValue(ConfigKeys.SYAINNO_LENGTH))
+        Me.setReplace_Value("%NAMESEI_MAXLEN%", clsSettingXML._dcXMLValue(ConfigKeys.NAMEMAXLEN))
+        Me.setReplace_Value("%NAMEMEI_MAXLEN%", clsSettingXML._dcXMLValue(ConfigKeys.NAMEMAXLEN))
+        Me.setReplace_Value("%SYAINNO_LENGTH%", clsSettingXML._dcXMLValue(ConfigKeys.SYAINNO_LENGTH))
     End Sub
 
     Protected Sub set_backValue()
 
         ' An organisation ID of "0" is shown as an empty box rather than as "0".
-        Me.setReplace_Value("%ORGAIDVALUE%", IIf(Me.Item(OGM.sOrgaID).Equals("0"), "", System.Web.HttpUtility.HtmlEncode(Me.Item(OGM.sOrgaID))))
+        Me.setReplace_Value("%ORGAIDVALUE%", IIf(Me(OGM.sOrgaID).Equals("0"), "", System.Web.HttpUtility.HtmlEncode(Me(OGM.sOrgaID))))
         Me.setReplace_Value("%ORDERNOVALUE%", System.Web.HttpUtility.HtmlEncode(Me.Item(RRK_EX.sOrderNo)))
 
         Me.setReplace_Value("%BUSHOCODEVALUE%", System.Web.HttpUtility.HtmlEncode(Me.Item("sBushoCode")))
@@ -542,7 +542,7 @@ Public Class RRK_Search
 
         ' With this sort enabled it becomes the default (6), but a posted rdoSort still overrides
         ' it below.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.RirekiSortMoskmKaisyaNmHaiso).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.RirekiSortMoskmKaisyaNmHaiso).Equals("ON") Then
             iSort = 6
         End If
         ' A non-numeric posted value makes Integer.Parse throw, and the same holds for each radio
@@ -560,27 +560,27 @@ Public Class RRK_Search
         End If
         ' %sortchecked2% and %sortchecked6% follow the same settings that set_Sort uses to render
         ' their radios.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.RirekiSortBushoCode).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.RirekiSortBushoCode).Equals("ON") Then
             Me.setReplace_Value("%sortchecked2%", sSortRdo(2))
         End If
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.RirekiSortMoskmKaisyaNmHaiso).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.RirekiSortMoskmKaisyaNmHaiso).Equals("ON") Then
             Me.setReplace_Value("%sortchecked6%", sSortRdo(6))
         End If
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.Rireki_SearchMoskmNum).Equals("1") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.Rireki_SearchMoskmNum).Equals("1") Then
             Me.setReplace_Value("%lMoskmNum_Value%", System.Web.HttpUtility.HtmlEncode(Me.Item(RRK_EX.lMoskmNum)))
         End If
 
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.Rireki_SearchHasoLimitDate).Equals("1") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.Rireki_SearchHasoLimitDate).Equals("1") Then
         End If
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.Rireki_SearchUketsukeTanto).Equals("1") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.Rireki_SearchUketsukeTanto).Equals("1") Then
             Me.setReplace_Value("%sUketsukeNameSei_Value%", System.Web.HttpUtility.HtmlEncode(Me.Item(RRK_EX.sUketsukeNameSei)))
             Me.setReplace_Value("%sUketsukeNameMei_Value%", System.Web.HttpUtility.HtmlEncode(Me.Item(RRK_EX.sUketsukeNameMei)))
         End If
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.Rireki_SearchHaisoType).Equals("1") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.Rireki_SearchHaisoType).Equals("1") Then
             ' The three delivery boxes are worth 1, 2 and 4, and set_HaisoType's script posts
             ' their sum in chkHaisoType. Every box starts ticked and is cleared for each bit
             ' missing from that sum. For example, "5" (1 + 4) leaves the first and third ticked.
@@ -615,7 +615,7 @@ Public Class RRK_Search
             Me.setReplace_Value("%HaisoTypeCheck2%", sHaisoTypeChk(2))
         End If
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.Rireki_SearchTempFile).Equals("1") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.Rireki_SearchTempFile).Equals("1") Then
             Dim sRdo4(2) As String
             sRdo4(0) = ""
             sRdo4(1) = ""
@@ -630,7 +630,7 @@ Public Class RRK_Search
             Me.setReplace_Value("%TmpeFileCheck2%", sRdo4(2))
         End If
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.Rireki_SearchSentakuParts).Equals("1") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.Rireki_SearchSentakuParts).Equals("1") Then
             Dim sRdo5(2) As String
             sRdo5(0) = ""
             sRdo5(1) = ""
@@ -645,7 +645,7 @@ Public Class RRK_Search
             Me.setReplace_Value("%SentakuPartsCheck2%", sRdo5(2))
         End If
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.Rireki_SearchOrderBiko).Equals("1") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.Rireki_SearchOrderBiko).Equals("1") Then
             Dim sRdo5(2) As String
             sRdo5(0) = ""
             sRdo5(1) = ""
@@ -675,10 +675,10 @@ Public Class RRK_Search
 
         ' The exclude checkbox exists only when set_Orga rendered it under this same setting, and
         ' it is ticked again only for a posted "1".
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.RirekiExceptOrgaID).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.RirekiExceptOrgaID).Equals("ON") Then
             Me.setReplace_Value("%EXCEPTORGAIDCHECK%", IIf(Me.Item("chkExceptOrgaID") = "1", "checked", ""))
         End If
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.RirekiShinseiSyainNo).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.RirekiShinseiSyainNo).Equals("ON") Then
             Me.setReplace_Value("%SHINSEISYAINNOVALUE%", System.Web.HttpUtility.HtmlEncode(Me.Item(RRK_EX.sShinseiSyainNo)))
         End If
 
@@ -731,7 +731,7 @@ Public Class RRK_Search
         sRes_Stasus = ""
         Dim sChk() As String
         sChk = New String() {"", "", "", "", "", "", ""}
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.RirekiNohinNotification).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.RirekiNohinNotification).Equals("ON") Then
             ' Index 7 exists only when RirekiNohinNotification is ON. It backs the bit-32 box,
             ' which is rendered only under the same setting.
             ReDim Preserve sChk(7)
@@ -757,7 +757,7 @@ Public Class RRK_Search
 
         ' Radio mode offers only three choices (bit 1, bit 4, all), so the bit mask decoded above
         ' is overridden. The "all" flag is cleared first and set again only for an explicit "-1".
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.LorsaraRRKStatus).Equals("1") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.LorsaraRRKStatus).Equals("1") Then
 
             sChk(6) = ""
 
@@ -801,11 +801,11 @@ Public Class RRK_Search
             sHtml = sHtml & clsCommon.gTab(3) & "<label class=""label-radio"" for=""rdoState-1""><input type=""checkbox"" name=""lState_1"" id=""chkState_1"" value=""-1"" " & sChk(6) & ">%RRK_Search_str_All%</label>"
             sHtml = sHtml & clsCommon.gTab(3) & "<label class=""label-radio"" for=""rdoState1""><input type=""checkbox"" name=""lState1"" id=""chkState1"" value=""1"" " & sChk(0) & ">" & clsCommon.RRK_lStateStr(0) & "</label>"
             sHtml = sHtml & clsCommon.gTab(3) & "<label class=""label-radio"" for=""rdoState2""><input type=""checkbox"" name=""lState2"" id=""chkState2"" value=""2"" " & sChk(1) & ">" & clsCommon.RRK_lStateStr(1) & "</label>"
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.OrderDataDownloadMode).Equals("1") Or clsSettingXML.get__dcXMLValue(ConfigKeys.OrderDataDownloadMode).Equals("2") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.OrderDataDownloadMode).Equals("1") Or clsSettingXML._dcXMLValue(ConfigKeys.OrderDataDownloadMode).Equals("2") Then
                 sHtml = sHtml & clsCommon.gTab(3) & "<label class=""label-radio"" for=""rdoState3""><input type=""checkbox"" name=""lState3"" id=""chkState3"" value=""4"" " & sChk(3) & ">" & clsCommon.RRK_lStateStr(3) & "</label>"
                 sHtml = sHtml & clsCommon.gTab(3) & "<label class=""label-radio"" for=""rdoState5""><input type=""checkbox"" name=""lState5"" id=""chkState5"" value=""16"" " & sChk(5) & ">" & clsCommon.RRK_lStateStr(5) & "</label>"
             End If
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.RirekiNohinNotification).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.RirekiNohinNotification).Equals("ON") Then
                 sHtml = sHtml & clsCommon.gTab(3) & "<label class=""label-radio"" for=""rdoState6""><input type=""checkbox"" name=""lState6"" id=""chkState6"" value=""32"" " & sChk(7) & ">" & clsCommon.RRK_lStateStr(6) & "</label>"
             End If
             sHtml = sHtml & clsCommon.gTab(2) & "</div>"
@@ -823,13 +823,13 @@ Public Class RRK_Search
             sJS &= "$(""#chkState5"").prop('checked',false);" & vbCrLf
             ' chkState6 exists only when notification is ON, so its reset line is added under the
             ' same condition.
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.RirekiNohinNotification).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.RirekiNohinNotification).Equals("ON") Then
                 sJS &= "$(""#chkState6"").prop('checked',false);" & vbCrLf
             End If
 
             ' This mode throws away the checkbox markup built above and offers three radios named
             ' rdoState. Their values -1, 1 and 2 reuse sChk(6), sChk(0) and sChk(1).
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.Rireki_StatausUketsukeModeOnly).Equals("1") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.Rireki_StatausUketsukeModeOnly).Equals("1") Then
                 sHtml = ""
                 sHtml = sHtml & clsCommon.gTab(0) & "<div class=""form-group"">" & vbCrLf
                 sHtml = sHtml & clsCommon.gTab(1) & "<label class=""col-md-3 control-label"">%RRK_str_OrderStatus%</label>" & vbCrLf
@@ -864,7 +864,7 @@ Public Class RRK_Search
         ' The delivery-record block and its script appear only when the setting is "1" and the
         ' login organisation is "0". Otherwise the HTML block is commented out and the script line
         ' is disabled with "//".
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.AddDeliveryRecord).Equals("1") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.AddDeliveryRecord).Equals("1") Then
             If Me.dc_loginOGM.Item("sOrgaID").Equals("0") Then
                 sS = ""
                 sE = ""
@@ -884,7 +884,7 @@ Public Class RRK_Search
 
         ' The three %hiyofutancheck% values are set only here, under the same setting that
         ' uncomments the block that uses them.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.ZenlaFenHiyoFutan).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.ZenlaFenHiyoFutan).Equals("ON") Then
             sS = ""
             sE = ""
 
@@ -914,7 +914,7 @@ Public Class RRK_Search
 
         ' The value is filled only when the block is shown. Otherwise the block stays inside an
         ' HTML comment.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.ZenlaFenKyotenMaster).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.ZenlaFenKyotenMaster).Equals("ON") Then
             sS = ""
             sE = ""
             Me.setReplace_Value("%KYOTENCODEVALUE%", System.Web.HttpUtility.HtmlEncode(Me.Item(RRK_EX.sKyotenCode)))
@@ -927,13 +927,13 @@ Public Class RRK_Search
 
     Protected Sub set_Sort()
         Dim sRadio As String = ""
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.RirekiSortBushoCode).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.RirekiSortBushoCode).Equals("ON") Then
             sRadio = "<label class=""label-radio"" for=""rdoSort2""><input type=""radio"" name=""rdoSort"" id=""rdoSort2"" value=""2"" %sortchecked2%>%RRK_str_BusyoCode%</label>"
         End If
         Me.setReplace_Value("%SORT_BushoCode%", sRadio)
 
         sRadio = ""
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.RirekiSortMoskmKaisyaNmHaiso).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.RirekiSortMoskmKaisyaNmHaiso).Equals("ON") Then
             sRadio = "<label class=""label-radio"" for=""rdoSort6""><input type=""radio"" name=""rdoSort"" id=""rdoSort6"" value=""6"" %sortchecked6%>Pro納品書と同じ※申込会社＋配送先</label>"
         End If
         Me.setReplace_Value("%SORT_MoskmKaisyaNm_Haiso%", sRadio)
@@ -946,7 +946,7 @@ Public Class RRK_Search
 
         ' This follows the same pattern as set_KyotenCode: the block is uncommented and its last
         ' value is filled only when the setting is ON.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.AddRirekiSearchBikoHacchu).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.AddRirekiSearchBikoHacchu).Equals("ON") Then
             sS = ""
             sE = ""
             Me.setReplace_Value("%BIKOHACCHUVALUE%", System.Web.HttpUtility.HtmlEncode(Me.Item(RRK_EX.sBikoHacchu)))
@@ -961,7 +961,7 @@ Public Class RRK_Search
         Dim sHtml As String = ""
         Dim sScript As String = ""
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.Rireki_SearchMoskmNum).Equals("1") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.Rireki_SearchMoskmNum).Equals("1") Then
             sHtml = sHtml & clsCommon.gTab(2) & "<div class=""form-group"">" & vbCrLf
             sHtml = sHtml & clsCommon.gTab(2) & "    <label class=""col-md-3 control-label"">%Order_str_MoskmNum%</label>" & vbCrLf
             sHtml = sHtml & clsCommon.gTab(2) & "    <div class=""col-md-2"">" & vbCrLf
@@ -987,7 +987,7 @@ Public Class RRK_Search
         Dim sScript As String = ""
         Dim sHaisoLimitDate As String = ""
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.Rireki_SearchHasoLimitDate).Equals("1") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.Rireki_SearchHasoLimitDate).Equals("1") Then
             ' The mobile layout gets native date inputs and no client-side date check.
             If Me.isMobile Then
                 sHaisoLimitDate &= clsCommon.gTab(0) & "<div class=""form-group"" id=""group-type-date"">" + vbCrLf
@@ -1076,7 +1076,7 @@ Public Class RRK_Search
 
         ' The last entered values fill %sUketsukeNameSei_Value% and %sUketsukeNameMei_Value% in
         ' set_backValue under the same setting.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.Rireki_SearchUketsukeTanto).Equals("1") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.Rireki_SearchUketsukeTanto).Equals("1") Then
             sHtml = sHtml & clsCommon.gTab(2) & "<div class=""form-group"">" & vbCrLf
             sHtml = sHtml & clsCommon.gTab(2) & "    <label class=""col-md-3 control-label"">%RRK_str_Uketsuke%</label>" & vbCrLf
             sHtml = sHtml & clsCommon.gTab(2) & "    <div class=""col-md-3"">" & vbCrLf
@@ -1096,12 +1096,12 @@ Public Class RRK_Search
         Dim sHtml As String = ""
         Dim sScript As String = ""
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.Rireki_SearchHaisoType).Equals("1") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.Rireki_SearchHaisoType).Equals("1") Then
             Dim sHaisoType = New String() {"%Edit_str_DeliveryNormal%", "%Edit_str_DeliveryUrgent%", "%Edit_str_DeliveryExpress%"}
             ' HaisoTypeStr, when set, is split on commas. Indices 0 to 2 are read below, so it
             ' must hold at least three labels, and any beyond the third are ignored.
-            If (clsSettingXML.get__dcXMLValue(ConfigKeys.HaisoTypeStr).ToString.Length > 0) Then
-                sHaisoType = Split(clsSettingXML.get__dcXMLValue(ConfigKeys.HaisoTypeStr), ",")
+            If (clsSettingXML._dcXMLValue(ConfigKeys.HaisoTypeStr).ToString.Length > 0) Then
+                sHaisoType = Split(clsSettingXML._dcXMLValue(ConfigKeys.HaisoTypeStr), ",")
             End If
             If sHaisoType.Count = 0 Then
                 sHaisoType = New String() {"%Edit_str_DeliveryNormal%", "%Edit_str_DeliveryUrgent%", "%Edit_str_DeliveryExpress%"}
@@ -1143,7 +1143,7 @@ Public Class RRK_Search
         Dim sHtml As String = ""
         Dim sReset As String = ""
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.Rireki_SearchTempFile).Equals("1") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.Rireki_SearchTempFile).Equals("1") Then
             Dim sRdo(2) As String
             sRdo(0) = "checked"
             sRdo(1) = ""
@@ -1174,7 +1174,7 @@ Public Class RRK_Search
         Dim sHtml As String = ""
         Dim sReset As String = ""
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.Rireki_SearchSentakuParts).Equals("1") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.Rireki_SearchSentakuParts).Equals("1") Then
             Dim sRdo(2) As String
             sRdo(0) = "checked"
             sRdo(1) = ""
@@ -1202,7 +1202,7 @@ Public Class RRK_Search
         Dim sHtml As String = ""
         Dim sReset As String = ""
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.Rireki_SearchOrderBiko).Equals("1") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.Rireki_SearchOrderBiko).Equals("1") Then
             Dim sRdo(2) As String
             sRdo(0) = "checked"
             sRdo(1) = ""

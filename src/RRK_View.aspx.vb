@@ -137,7 +137,7 @@ Public Class RRK_View
         ' With the feature on, either branch opens the acceptance section exactly when the
         ' organisation's iAcceptance is "1". With the feature off, the section always stays
         ' hidden.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.Acceptance).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.Acceptance).Equals("ON") Then
             If dc_loginOGM(OGM.sOrgaID).Equals("0") And dcOGM(OGM.iAcceptance).Equals("1") Then
                 acceptance_S = ""
                 acceptance_E = ""
@@ -175,7 +175,7 @@ Public Class RRK_View
                         strValue = dcRRK(key).Replace(" 0:00:00", "")
                     End If
                 Case RRK_EX.dLastPrintDate
-                    If clsSettingXML.get__dcXMLValue(ConfigKeys.RRKMakeDate).Equals("ON") Then
+                    If clsSettingXML._dcXMLValue(ConfigKeys.RRKMakeDate).Equals("ON") Then
                         If dcRRK(key).Equals(DATE_INT) Or dcRRK(key).Equals(DATE_INT2) Then
                             strValue = "　"
                         Else
@@ -331,7 +331,7 @@ Public Class RRK_View
         Dim strkey_S = "<!--"
         Dim strKey_E = "-->"
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MelrevanHiyoCode).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MelrevanHiyoCode).Equals("ON") Then
             If Me(OGM.sOrgaID) = "0" Or Me(OGM.iHiyoCode).Equals("1") Then
                 strkey_S = ""
                 strKey_E = ""
@@ -383,7 +383,7 @@ Public Class RRK_View
             strPrice_S = ""
             strPrice_E = ""
         End If
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.ProductMaster_NotShowPrice).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.ProductMaster_NotShowPrice).Equals("ON") Then
             strTitle = ""
             strPrice = ""
             strPrice_S = "<!--"
@@ -432,7 +432,7 @@ Public Class RRK_View
         Dim key_S As String = "<!--"
         Dim key_E As String = "-->"
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.ZenlaFenKyotenMaster).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.ZenlaFenKyotenMaster).Equals("ON") Then
             key_S = ""
             key_E = ""
         End If
@@ -446,7 +446,7 @@ Public Class RRK_View
         Dim key_S As String = "<!--"
         Dim key_E As String = "-->"
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.ZenlaFenHiyoFutan).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.ZenlaFenHiyoFutan).Equals("ON") Then
             key_S = ""
             key_E = ""
         End If
@@ -481,7 +481,7 @@ Public Class RRK_View
         Else
             ' The stored number is still shown only when AddDeliveryRecord is "1". This setting is
             ' compared with "1", not "ON".
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.AddDeliveryRecord).Equals("1") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.AddDeliveryRecord).Equals("1") Then
                 dcTable.Add("%RRK_str_Shinsei% %RRK_str_SyainNo%", HttpUtility.HtmlEncode(dcRRK(RRK_EX.sShinseiSyainNo)))
             Else
                 dcTable.Add("%RRK_str_Shinsei% %RRK_str_SyainNo%", "")
@@ -508,7 +508,7 @@ Public Class RRK_View
         Dim key_S As String = ""
         Dim key_E As String = ""
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.Order_SaveApprovalSyainWhenMultiApproval).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.Order_SaveApprovalSyainWhenMultiApproval).Equals("ON") Then
             Dim dcTable As Dictionary(Of String, String) = New Dictionary(Of String, String)
             Dim cnt As Integer = 1
 
@@ -609,7 +609,7 @@ Public Class RRK_View
 
         ' This setting is compared with "1". When both flags are set, the department-master
         ' delivery block replaces the normal one.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.BushoMaster_BushoMaster).Equals("1") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.BushoMaster_BushoMaster).Equals("1") Then
 
             If dcOGM(OGM.iBushoMaster).Equals("1") Then
                 '配送先の電話と郵便番号・住所は、部所マスタを使用する場合は表示しない
@@ -646,7 +646,7 @@ Public Class RRK_View
         '任意請求書宛先機能
         strkey_S = "<!--"
         strKey_E = "-->"
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.NorrarixSeikyu).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.NorrarixSeikyu).Equals("ON") Then
             strkey_S = ""
             strKey_E = ""
         End If
@@ -901,18 +901,18 @@ Public Class RRK_View
             deliverKey_S = "<!--"
             deliverKey_E = "-->"
 
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.NorrarixHaisoSelect).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.NorrarixHaisoSelect).Equals("ON") Then
                 deliverKey_S = ""
                 deliverKey_E = ""
 
                 '配送先選択処理
                 strvalue = ""
-                If Not clsSettingXML.get__dcXMLValue(ConfigKeys.NorrarixHaisoSelectType).Equals("") Then
+                If Not clsSettingXML._dcXMLValue(ConfigKeys.NorrarixHaisoSelectType).Equals("") Then
                     ' Entries are separated by "|", and each is "deliveryTypeNo,text". The first
                     ' entry whose number matches the order's lDeliveryType supplies
                     ' %sDeliveryType%, so "1,Office|2,Home" with type "2" gives "Home". The
                     ' matching entry must contain a comma.
-                    Dim dcXML() = clsSettingXML.get__dcXMLValue(ConfigKeys.NorrarixHaisoSelectType).Split("|")
+                    Dim dcXML() = clsSettingXML._dcXMLValue(ConfigKeys.NorrarixHaisoSelectType).Split("|")
                     Dim deliveryTypeNo As String = dcRRK(MSD.lDeliveryType)
 
                     Dim itemList As List(Of String) = New List(Of String)
@@ -946,16 +946,16 @@ Public Class RRK_View
                     ' field blocks stay open.
                     Select Case dcRRK(MSD.lDeliveryType)
                         Case "1"
-                            somestring = clsSettingXML.get__dcXMLValue(ConfigKeys.NorrarixDeliveryType1)
+                            somestring = clsSettingXML._dcXMLValue(ConfigKeys.NorrarixDeliveryType1)
                             SetFlg = True
                         Case "2"
-                            somestring = clsSettingXML.get__dcXMLValue(ConfigKeys.NorrarixDeliveryType2)
+                            somestring = clsSettingXML._dcXMLValue(ConfigKeys.NorrarixDeliveryType2)
                             SetFlg = True
                         Case "3"
-                            somestring = clsSettingXML.get__dcXMLValue(ConfigKeys.NorrarixDeliveryType3)
+                            somestring = clsSettingXML._dcXMLValue(ConfigKeys.NorrarixDeliveryType3)
                             SetFlg = True
                         Case "4"
-                            somestring = clsSettingXML.get__dcXMLValue(ConfigKeys.NorrarixDeliveryType4)
+                            somestring = clsSettingXML._dcXMLValue(ConfigKeys.NorrarixDeliveryType4)
                             SetFlg = True
                         Case Else
                             '何もしない
@@ -1037,7 +1037,7 @@ Public Class RRK_View
 
         ' The department master reopens the delivery-type section even when iHaiso is not "1" or
         ' the select setting is off.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.BushoMaster_BushoMaster).Equals("1") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.BushoMaster_BushoMaster).Equals("1") Then
             If dcOGM(OGM.iBushoMaster).Equals("1") Then
                 deliverKey_S = ""
                 deliverKey_E = ""

@@ -44,7 +44,7 @@ Public MustInherit Class ResultMSD_PageBase
         '戻るボタン制御
         setBackURL()
 
-        setReplace_Value("%sOrgaID%", get__dc_loginADM("sOrgaID"))
+        setReplace_Value("%sOrgaID%", _dc_loginADM("sOrgaID"))
         '二重編集チェック
         check_EditToken()
 
@@ -55,8 +55,8 @@ Public MustInherit Class ResultMSD_PageBase
         Dim dbEditChangeSyainList As clsDataTable = Nothing
         ' The history table is opened only when both the setting and the organisation flag are on.
         ' Otherwise it stays Nothing, and every later use checks for that.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.EditChangeSyain).Equals("ON") Then
-            If Me.Item(OGM.lEditChangeSyain).Equals("1") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.EditChangeSyain).Equals("ON") Then
+            If Me(OGM.lEditChangeSyain).Equals("1") Then
                 dbEditChangeSyainList = New clsDataTable(tblEditChangeSyainList.tablename, DBConnection)
             End If
         End If
@@ -87,7 +87,7 @@ Public MustInherit Class ResultMSD_PageBase
 
             ' In demo mode no mailer is created, and sendMail is never called, so mailer stays
             ' Nothing.
-            If Not clsSettingXML.get__dcXMLValue(ConfigKeys.demoMode).Equals("ON") Then
+            If Not clsSettingXML._dcXMLValue(ConfigKeys.demoMode).Equals("ON") Then
                 mailer = New clsMailer
                 If Not mailer.isConnect Then
                     clsLog.Debug("メールサーバの接続に失敗しました。")
@@ -149,10 +149,10 @@ Public MustInherit Class ResultMSD_PageBase
                 ' VB And binds tighter than Or, and neither short-circuits. This reads as
                 ' (iSelectShonin is "1" And the key exists) Or the setting is "1". The approver is
                 ' taken from the first line only and used for every line.
-                If dc_loginOGM(OGM.iSelectShonin).Equals("1") And countEdit(0).ContainsKey(MSK.sShoninSyainNo) Or clsSettingXML.get__dcXMLValue(ConfigKeys.Welbetor_SelectShonin).Equals("1") Then
+                If dc_loginOGM(OGM.iSelectShonin).Equals("1") And countEdit(0).ContainsKey(MSK.sShoninSyainNo) Or clsSettingXML._dcXMLValue(ConfigKeys.Welbetor_SelectShonin).Equals("1") Then
                     '選択承認者フラグを利用している場合
                     Dim temp As String = ""
-                    If clsSettingXML.get__dcXMLValue(ConfigKeys.Welbetor_SelectShonin).Equals("1") Then
+                    If clsSettingXML._dcXMLValue(ConfigKeys.Welbetor_SelectShonin).Equals("1") Then
 
                         ' selHikanriID is preferred, with sShoninSyainNo as the fallback. If both
                         ' are missing, the approver stays "".
@@ -183,8 +183,8 @@ Public MustInherit Class ResultMSD_PageBase
                     msdResult = False
                 End If
 
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.EditChangeSyain).Equals("ON") Then
-                    If Me.Item(OGM.lEditChangeSyain).Equals("1") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.EditChangeSyain).Equals("ON") Then
+                    If Me(OGM.lEditChangeSyain).Equals("1") Then
                         ' Stale edit history is cleared only for a line that succeeded. A failure
                         ' here is only logged and never stops the commit.
                         If msdResult Then
@@ -196,8 +196,8 @@ Public MustInherit Class ResultMSD_PageBase
                                 Dim resultDeleteTblEditChangeSyainList As Boolean
                                 Dim keyEditChangeSyainList As New Dictionary(Of String, String)
                                 Dim whereEditChangeSyainList As String = String.Empty
-                                keyEditChangeSyainList.Add(tblEditChangeSyainList.sOrgaID, Me.Item(OGM.sOrgaID))
-                                keyEditChangeSyainList.Add(tblEditChangeSyainList.sSyainNo, get__dc_loginADM(ADM.sSyainNo))
+                                keyEditChangeSyainList.Add(tblEditChangeSyainList.sOrgaID, Me(OGM.sOrgaID))
+                                keyEditChangeSyainList.Add(tblEditChangeSyainList.sSyainNo, _dc_loginADM(ADM.sSyainNo))
                                 keyEditChangeSyainList.Add(tblEditChangeSyainList.sEdit_OrgaID, CStr(row(MSK.sOrgaID)))
                                 keyEditChangeSyainList.Add(tblEditChangeSyainList.sEdit_MeishiNo, CStr(row(MSK.sMeishiNo)))
 
@@ -210,8 +210,8 @@ Public MustInherit Class ResultMSD_PageBase
                                 If dbEditChangeSyainList.TableValue.Rows.Count > 0 Then
                                     Dim dcSelectTblEditSyainList As Dictionary(Of String, String) = dbEditChangeSyainList.getRow2dc
                                     keyEditChangeSyainList.Clear()
-                                    keyEditChangeSyainList.Add(tblEditChangeSyainList.sOrgaID, Me.Item(OGM.sOrgaID))
-                                    keyEditChangeSyainList.Add(tblEditChangeSyainList.sSyainNo, get__dc_loginADM(ADM.sSyainNo))
+                                    keyEditChangeSyainList.Add(tblEditChangeSyainList.sOrgaID, Me(OGM.sOrgaID))
+                                    keyEditChangeSyainList.Add(tblEditChangeSyainList.sSyainNo, _dc_loginADM(ADM.sSyainNo))
                                     keyEditChangeSyainList.Add(tblEditChangeSyainList.lNo, dcSelectTblEditSyainList(tblEditChangeSyainList.lNo))
 
                                     whereEditChangeSyainList = dbEditChangeSyainList.createWhere(keyEditChangeSyainList)
@@ -254,7 +254,7 @@ Public MustInherit Class ResultMSD_PageBase
                     resultMSG.AppendLine("%ResultMSD_PageBase_str_SyainNo% " & row("sSyainNo") & "<br>")
                     resultMSG.AppendLine("%ResultMSD_PageBase_str_MeishiNo% " & row("sMeishiNo") & "<br>")
                     resultMSG.AppendLine("%ResultMSD_PageBase_str_MoskmNum% " & iCount & "<br>")
-                    If clsSettingXML.get__dcXMLValue(ConfigKeys.EditResultApply_ShowOrderNo).Equals("ON") Then
+                    If clsSettingXML._dcXMLValue(ConfigKeys.EditResultApply_ShowOrderNo).Equals("ON") Then
                         resultMSG.AppendLine("%ResultMSD_PageBase_str_OrderNo% " & sOrderNo & "<br>")
                     End If
                     resultMSG.AppendLine("<br>")
@@ -270,7 +270,7 @@ Public MustInherit Class ResultMSD_PageBase
 
             Dim noMailAddUser As New List(Of String)
 
-            If Not clsSettingXML.get__dcXMLValue(ConfigKeys.demoMode).Equals("ON") Then
+            If Not clsSettingXML._dcXMLValue(ConfigKeys.demoMode).Equals("ON") Then
                 '社員でMSD情報があれば続ける
                 If msdResult Then
                     'MSD完了時のメール
@@ -356,7 +356,7 @@ Public MustInherit Class ResultMSD_PageBase
                 Dim tantoApp = New Dictionary(Of String, String)
                 ' Read for each group, and a non-integer setting throws. With a cap of 2 and three
                 ' addresses, the first two are mailed and the third is only logged.
-                Dim maxsendcnt As Integer = Integer.Parse(clsSettingXML.get__dcXMLValue(ConfigKeys.MAIL_SENDMAXCNT))
+                Dim maxsendcnt As Integer = Integer.Parse(clsSettingXML._dcXMLValue(ConfigKeys.MAIL_SENDMAXCNT))
                 Dim sendcnt As Integer = 0
                 For Each item In keyInfoMSD
 
@@ -412,7 +412,7 @@ Public MustInherit Class ResultMSD_PageBase
 
                 MailText = MailText.Replace("%MSDVALUE%", meishiInfo)
                 MailText = MailText.Replace("%ORDERNO%", ordernos)
-                MailText = MailText.Replace("%SHONINSYAINNAME%", Me.get__dc_loginADM(ADM.sNameSei) & " " & Me.get__dc_loginADM(ADM.sNameMei))
+                MailText = MailText.Replace("%SHONINSYAINNAME%", Me._dc_loginADM(ADM.sNameSei) & " " & Me._dc_loginADM(ADM.sNameMei))
                 MailText = MailText.Replace("%TANTOAPP%", String.Join(",", tantoApp.Values))
                 MailText = MailText.Replace("%TANTOSYAIN%", String.Join(",", tantoApp.Keys))
 
@@ -440,13 +440,13 @@ Public MustInherit Class ResultMSD_PageBase
 
                 ' This runs after all substitutions, so it also rewrites the label inside values
                 ' that were already inserted.
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
-                    If Me.Item(OGM.iGaikinFlg).Equals("1") Or Me.Item(OGM.iGaikinFlg).Equals("2") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
+                    If Me(OGM.iGaikinFlg).Equals("1") Or Me(OGM.iGaikinFlg).Equals("2") Then
                         MailText = MailText.Replace("社員番号", "募集人コード")
                     End If
                 End If
 
-                If Not clsSettingXML.get__dcXMLValue(ConfigKeys.demoMode).Equals("ON") Then
+                If Not clsSettingXML._dcXMLValue(ConfigKeys.demoMode).Equals("ON") Then
                     result = mailer.SendMail(toList, bunmen, MailText, "")
                 Else
                     result = True
@@ -481,11 +481,11 @@ Public MustInherit Class ResultMSD_PageBase
         mailMsg = mailMsg.Replace("%PRINTSIDE%", getMessage(CStr(IIf(dcMSD("lPAPR_MODE").Equals("1"), "ResultMSD_PageBase_str_PrintSide0", "ResultMSD_PageBase_str_PrintSide1"))))
         mailMsg = mailMsg.Replace("%HAKO%", dcMSD("lMoskmNum"))
         mailMsg = mailMsg.Replace("%BIKO%", dcMSD("sBikoHacchu"))
-        mailMsg = mailMsg.Replace("%SHINSEISYAINNO%", get__dc_loginADM("sSyainNo"))
-        mailMsg = mailMsg.Replace("%SHINSEISYAINNAME%", get__dc_loginADM("sNameSei") & " " & get__dc_loginADM("sNameMei"))
+        mailMsg = mailMsg.Replace("%SHINSEISYAINNO%", _dc_loginADM("sSyainNo"))
+        mailMsg = mailMsg.Replace("%SHINSEISYAINNAME%", _dc_loginADM("sNameSei") & " " & _dc_loginADM("sNameMei"))
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
-            If Me.Item(OGM.iGaikinFlg).Equals("1") Or Me.Item(OGM.iGaikinFlg).Equals("2") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
+            If Me(OGM.iGaikinFlg).Equals("1") Or Me(OGM.iGaikinFlg).Equals("2") Then
                 mailMsg = mailMsg.Replace("社員番号", "募集人コード")
             End If
         End If
@@ -551,7 +551,7 @@ Public MustInherit Class ResultMSD_PageBase
             Next
 
             Dim dcSelectUniform As Dictionary(Of String, String)
-            dcSelectUniform = clsWebCommon.getProductRow(get__dc_loginADM("sOrgaID"), ProductPat, UniformPat, Nothing, Nothing, DBConnection)
+            dcSelectUniform = clsWebCommon.getProductRow(_dc_loginADM("sOrgaID"), ProductPat, UniformPat, Nothing, Nothing, DBConnection)
 
             If dcSelectUniform("sProductCode").Equals("") Then
                 errmsg.AppendLine("%Edit_ResultApply_Msg_Err004%")

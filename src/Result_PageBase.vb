@@ -57,8 +57,8 @@ Public MustInherit Class Result_PageBase
     ''' </summary>
     Public Function getDownLoadBaseURL() As String
         Dim uploadFileURL As String = Me.Page.Request.Url.Scheme & "://" & Request.Url.Authority
-        If Not clsSettingXML.get__dcXMLValue(ConfigKeys.ExportURL) = "" Then
-            uploadFileURL = clsSettingXML.get__dcXMLValue(ConfigKeys.ExportURL)
+        If Not clsSettingXML._dcXMLValue(ConfigKeys.ExportURL) = "" Then
+            uploadFileURL = clsSettingXML._dcXMLValue(ConfigKeys.ExportURL)
         End If
         Dim listpath = New List(Of String)
         listpath.AddRange(Request.Url.LocalPath.Split(New Char() {"/"c}))
@@ -80,7 +80,7 @@ Public MustInherit Class Result_PageBase
     Protected Sub setOrgaID(ByVal sOrgaID As String)
         '置換設定(現在の所属)
         If sOrgaID.Equals("") Then
-            Me.setReplace_Value("%sOrgaID%", Me.Item(OGM.sOrgaID))
+            Me.setReplace_Value("%sOrgaID%", Me(OGM.sOrgaID))
         Else
             Dim arrsOrga = sOrgaID.Split(","c)
             Dim top As String = ""
@@ -90,10 +90,10 @@ Public MustInherit Class Result_PageBase
                 top = sOrgaID
             End If
 
-            If Me.Item(OGM.sOrgaID).ToLower.Equals(top.ToLower) Or Me.Item(OGM.sOrgaID).Equals("0") Then
+            If Me(OGM.sOrgaID).ToLower.Equals(top.ToLower) Or Me(OGM.sOrgaID).Equals("0") Then
 
             Else
-                Response.Redirect(clsWebCommon.SendErrPage("%DataCheck_Msg_Err005%" & Me.Item(OGM.sOrgaID)))
+                Response.Redirect(clsWebCommon.SendErrPage("%DataCheck_Msg_Err005%" & Me(OGM.sOrgaID)))
             End If
             Me.setReplace_Value("%sOrgaID%", top)
         End If

@@ -39,7 +39,7 @@ Public Class SAPUserADM_List
     Protected Overrides Sub setBackValue()
         '   パラメータで受け取った条件を設定し、画面表示時は、初期表示する 
         setReplace_Value(tblSAPUser.sSeikyuCode & MV_BACK_VALUE, HttpUtility.HtmlEncode(Me(tblSAPUser.sSeikyuCode)))
-        setReplace_Value(tblSAPUser.sOrgaID & MV_BACK_VALUE, get__dc_loginADM(OGM.sOrgaID))
+        setReplace_Value(tblSAPUser.sOrgaID & MV_BACK_VALUE, _dc_loginADM(OGM.sOrgaID))
         setReplace_Value(tblSAPUser.sSyainNo & MV_BACK_VALUE, HttpUtility.HtmlEncode(Me(tblSAPUser.sSyainNo)))
         setReplace_Value(tblSAPUser.sNameSei & MV_BACK_VALUE, HttpUtility.HtmlEncode(Me(tblSAPUser.sNameSei)))
         setReplace_Value(tblSAPUser.sNameMei & MV_BACK_VALUE, HttpUtility.HtmlEncode(Me(tblSAPUser.sNameMei)))

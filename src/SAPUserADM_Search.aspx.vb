@@ -73,7 +73,7 @@ Public Class SAPUserADM_Search
         setReplace_Value(tblSAPUser.sSyainNo & MV_VALUE, HttpUtility.HtmlEncode(SyainNo))
         setReplace_Value(tblSAPUser.sNameSei & MV_VALUE, HttpUtility.HtmlEncode(NameSei))
         setReplace_Value(tblSAPUser.sNameMei & MV_VALUE, HttpUtility.HtmlEncode(NameMei))
-        setReplace_Value(MV_ORGAIDVALUE, get__dc_loginADM(OGM.sOrgaID))
+        setReplace_Value(MV_ORGAIDVALUE, _dc_loginADM(OGM.sOrgaID))
         setReplace_Value(tblSAPUser.sSyainNo & "login" & MV_VALUE, HttpUtility.HtmlEncode(Me(tblSAPUser.sSyainNo & "login")))
         setReplace_Value(MV_TOKEN, HttpUtility.HtmlEncode(Me(MV_TOKEN)))
         setReplace_Value(MV_INDEX, HttpUtility.HtmlEncode(Me("i")))

@@ -2,7 +2,7 @@ Public Class SAPUser_Delete
     Inherits Delete_PageBase
 
     Public Overrides Sub result_initProc()
-        CheckProductionSide(get__dc_loginADM(ADM.sOrgaID), Response)
+        CheckProductionSide(_dc_loginADM(ADM.sOrgaID), Response)
         ' ページセット（受取ページ名, 戻りページ名, メインタイトル, サブタイトル)
         Me.set_PageDataProc(DtsPageCost.SAPUser_Search,
                             IIf(Me(DtsPageCost.MV_BACKPAGE).Equals(""),

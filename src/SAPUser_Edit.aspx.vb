@@ -11,7 +11,7 @@ Public Class SAPUser_Edit
     Private dc_EditSAPUser As Dictionary(Of String, String)
 
     Public Overrides Sub mainProc()
-        CheckProductionSide(get__dc_loginADM(ADM.sOrgaID), Response)
+        CheckProductionSide(_dc_loginADM(ADM.sOrgaID), Response)
         HTMLFileName = master_HTMLFileName
         set_Value()
     End Sub

@@ -2,7 +2,7 @@ Public Class SAPUser_Export
     Inherits Export_PageBase
 
     Public Overrides Sub result_initProc()
-        CheckProductionSide(get__dc_loginADM(ADM.sOrgaID), Response)
+        CheckProductionSide(_dc_loginADM(ADM.sOrgaID), Response)
         ' ページセットアップ（前画面URL, 戻るボタン,title, subTitle)
         Me.set_PageDataProc(DtsPageCost.SAPUser_Search,
                             Me(DtsPageCost.MV_BACKPAGE),

@@ -28,7 +28,7 @@ Public Class SAPUser_Import
         Dim objErr As Exception = Nothing
         Dim dc_File As String = clsCommon.OpenFile_getString(ReadFileName, IO.FileShare.ReadWrite, objErr, True)
         ' The saved copy is parsed by file name and folder, using the configured separator.
-        Dim lst_Dic As List(Of Dictionary(Of String, String)) = clsAboutCSV.csv2List_Dictionary(FileName, FolderPath, clsSettingXML.get__dcXMLValue(ConfigKeys.SEPARATE_STR), "")                         'Seikyu_Import_page_load参考
+        Dim lst_Dic As List(Of Dictionary(Of String, String)) = clsAboutCSV.csv2List_Dictionary(FileName, FolderPath, clsSettingXML._dcXMLValue(ConfigKeys.SEPARATE_STR), "")                         'Seikyu_Import_page_load参考
         Dim iCounter As Integer = 0
         For Each lstData In lst_Dic
             iCounter += 1
@@ -56,7 +56,7 @@ Public Class SAPUser_Import
     'Web画面初期化
     Public Overrides Sub result_initProc()
 
-        Dim LoginID As String = get__dc_loginADM(ADM.sOrgaID)
+        Dim LoginID As String = _dc_loginADM(ADM.sOrgaID)
 
         '本番・開発の切り分け
         CheckProductionSide(LoginID, Response)

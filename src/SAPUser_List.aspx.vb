@@ -8,7 +8,7 @@ Public Class SAPUser_List
     Public Overrides Sub mainProc()
 
         'ログインIDチェック
-        Dim LogINID As String = get__dc_loginADM(ADM.sOrgaID)
+        Dim LogINID As String = _dc_loginADM(ADM.sOrgaID)
         '本番・開発の切り分け
         CheckProductionSide(LogINID, Response)
         'HTML読込

@@ -10,7 +10,7 @@ Public Class SAPUser_Register
     ''' </summary>
     Public Overrides Sub result_initProc()
 
-        Dim LoginID As String = get__dc_loginADM(ADM.sOrgaID)
+        Dim LoginID As String = _dc_loginADM(ADM.sOrgaID)
 
         '本番・開発の切り分け
         CheckProductionSide(LoginID, Response)

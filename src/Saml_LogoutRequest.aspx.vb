@@ -30,7 +30,7 @@ Public Class Saml_LogoutRequest
     ''' </summary>
     Public Overrides Sub mainProc()
         HTMLFileName = "Saml_LogoutRequest.html"
-        Dim IDPurl As String = clsSettingXML.get__dcXMLValue(ConfigKeys.Saml_SLO_RequestURL)
+        Dim IDPurl As String = clsSettingXML._dcXMLValue(ConfigKeys.Saml_SLO_RequestURL)
         Dim sqlccommand As String = ""
         Dim samlRequestStr As String = ""
         Dim relayState As String = ""
@@ -42,14 +42,14 @@ Public Class Saml_LogoutRequest
         samlRequestStr = SAML_SLORequst_SAMLRequest_Make()
 
         relayState = Session.SessionID
-        sigAlg = clsSettingXML.get__dcXMLValue(ConfigKeys.Saml_SLO_SigAlg)
-        signature = clsSettingXML.get__dcXMLValue(ConfigKeys.Saml_SLO_Signature)
+        sigAlg = clsSettingXML._dcXMLValue(ConfigKeys.Saml_SLO_SigAlg)
+        signature = clsSettingXML._dcXMLValue(ConfigKeys.Saml_SLO_Signature)
 
         'Requestをdeflate処理後Base64変換
         samlRequestStr = MakeResponseString(samlRequestStr)
 
         'HTML側書き換え
-        setReplace_Value("%JUMPURL%", clsSettingXML.get__dcXMLValue(ConfigKeys.Saml_SLO_RequestURL))
+        setReplace_Value("%JUMPURL%", clsSettingXML._dcXMLValue(ConfigKeys.Saml_SLO_RequestURL))
         setReplace_Value("%SAMLRequest_Value%", samlRequestStr)
     End Sub
 
@@ -90,9 +90,9 @@ Public Class Saml_LogoutRequest
         Dim dt As DateTime = DateTime.UtcNow
         Dim IssueInstant As String = Format(dt, "yyyy-MM-ddTHH:mm:ssZ")
         'Samlリクエストを受ける契約先のSAML SP PATH	契約先のSAML SP URL
-        Dim RequestUUrl_Dist As String = clsSettingXML.get__dcXMLValue(ConfigKeys.Saml_SLO_RequestURL_Destination)
+        Dim RequestUUrl_Dist As String = clsSettingXML._dcXMLValue(ConfigKeys.Saml_SLO_RequestURL_Destination)
         'Issuerへの属性	IdP のエンティティID
-        Dim issuer As String = clsSettingXML.get__dcXMLValue(ConfigKeys.Saml_SLO_Issuer)
+        Dim issuer As String = clsSettingXML._dcXMLValue(ConfigKeys.Saml_SLO_Issuer)
 
         'パラメータ置き換え
         'Response --->

@@ -46,15 +46,15 @@ Public Class Saml_OrgaSelect
         If System.IO.File.Exists(checkFile) Then
             Dim htmlWIDTH As String = "80%"
             Dim htmlHIGH As String = "250"
-            If Not clsSettingXML.get__dcXMLValue(ConfigKeys.LOGININFO_WIDTH).Equals("") Then htmlWIDTH = clsSettingXML.get__dcXMLValue(ConfigKeys.LOGININFO_WIDTH)
-            If Not clsSettingXML.get__dcXMLValue(ConfigKeys.LOGININFO_HEIGHT).Equals("") Then htmlHIGH = clsSettingXML.get__dcXMLValue(ConfigKeys.LOGININFO_HEIGHT)
+            If Not clsSettingXML._dcXMLValue(ConfigKeys.LOGININFO_WIDTH).Equals("") Then htmlWIDTH = clsSettingXML._dcXMLValue(ConfigKeys.LOGININFO_WIDTH)
+            If Not clsSettingXML._dcXMLValue(ConfigKeys.LOGININFO_HEIGHT).Equals("") Then htmlHIGH = clsSettingXML._dcXMLValue(ConfigKeys.LOGININFO_HEIGHT)
 
             LOGIN_INFO &= vbCrLf & "<object type=""text/html"" data=""./html/Login_Info.htm?" & Format(Now, "yyyymmddhhnnss") & """ " _
                                     & "height=""" & htmlHIGH & """  >" & vbCrLf _
                                     & "</object>" & vbCrLf
         End If
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.Login_InfoTop).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.Login_InfoTop).Equals("ON") Then
             LOGIN_INFO_TOP = LOGIN_INFO
             LOGIN_INFO = ""
         End If
@@ -103,7 +103,7 @@ Public Class Saml_OrgaSelect
             Dim where As String = ""
             Dim order As String = "sOrgaID DESC"
             where = "sOrgaID <> '0'"
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
                 where &= " and iGaikinFlg <> 2"
             End If
             table2.DBSelect(where, order)

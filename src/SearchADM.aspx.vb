@@ -23,7 +23,7 @@ Public Class Edit_SearchADM
         setCOMPETENCE()
         setBackURL()                    '戻り値処理チェック
 
-            If get__dc_loginADM(iCompetence).Equals("0") Then
+            If _dc_loginADM(iCompetence).Equals("0") Then
                 Response.Redirect("Edit_ListADM.aspx?Search=")
             End If
 
@@ -54,11 +54,11 @@ Public Class Edit_SearchADM
 
         '自分のデータの時は、社員番号をreadonlyにする
         Dim strReadonly As String = ""
-        If clsCommon.get__dcXMLValue(ConfigKeys.EditMyDataOnly).Equals("ON") Then
-            If get__dc_loginADM(iCompetence).Equals("0") _
-               Or get__dc_loginADM(iCompetence).Equals("1") _
-            Or get__dc_loginADM(iCompetence).Equals("4") Then
-                SYAINNOVALUE = get__dc_loginADM(sSyainNo)
+        If clsSettingXML._dcXMLValue(ConfigKeys.EditMyDataOnly).Equals("ON") Then
+            If _dc_loginADM(iCompetence).Equals("0") _
+               Or _dc_loginADM(iCompetence).Equals("1") _
+            Or _dc_loginADM(iCompetence).Equals("4") Then
+                SYAINNOVALUE = _dc_loginADM(sSyainNo)
                 strReadonly = "readonly"
             End If
         End If
@@ -79,7 +79,7 @@ Public Class Edit_SearchADM
         Dim copy_lPrintSide As String = ""
         Dim copy_lKigawari As String = ""
 
-        If clsCommon.get__dcXMLValue(ConfigKeys.EditFormCopyNew).Equals("ON") AndAlso Me(OGM.iMSDListCopyNew) = "1" Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.EditFormCopyNew).Equals("ON") AndAlso Me(OGM.iMSDListCopyNew) = "1" Then
             copy_sOrgaID = Me("Copy_sOrgaID")
             copy_sSyainNo = Me("Copy_sSyainNo")
             copy_sMeishiNo = Me("Copy_sMeishiNo")

@@ -8,7 +8,7 @@ Public Class Seikyu_Delete
     'Web画面初期化
     Public Overrides Sub result_initProc()
 
-        Dim LoginID As String = get__dc_loginADM("sOrgaID")
+        Dim LoginID As String = _dc_loginADM("sOrgaID")
 
         '本番・開発の切り分け
         CheckProductionSide(LoginID, Response)
@@ -70,7 +70,7 @@ Public Class Seikyu_Delete
         Next
 
         'Where文生成
-        Dim iDeleteMax As Integer = Integer.Parse(clsSettingXML.get__dcXMLValue(ConfigKeys.MASTER_PAGEMAX))
+        Dim iDeleteMax As Integer = Integer.Parse(clsSettingXML._dcXMLValue(ConfigKeys.MASTER_PAGEMAX))
 
         ' The requested row count is the longer of the two lists; 3 organisation IDs and 2 codes
         ' give 3.

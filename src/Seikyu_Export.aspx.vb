@@ -4,7 +4,7 @@ Public Class Seikyu_Export
     Public Overrides Sub result_initProc()
         'Add 2022/11/07
         '本番・開発の切り分け
-        CheckProductionSide(get__dc_loginADM(ADM.sOrgaID), Response)
+        CheckProductionSide(_dc_loginADM(ADM.sOrgaID), Response)
 
         ' The back target is taken from backPage as is, with no fallback to the list page.
         set_PageDataProc("Seikyu_Search.aspx", Me("backPage"), "%Seikyu_Master_Title%", "")

@@ -26,7 +26,7 @@ Public Class Seikyu_Import
         Dim ReadFileName As String = FolderPath & FileName
         Dim objErr As Exception = Nothing
         Dim dc_File As String = clsCommon.OpenFile_getString(ReadFileName, IO.FileShare.ReadWrite, objErr, True)
-        Dim lst_Dic As List(Of Dictionary(Of String, String)) = clsAboutCSV.csv2List_Dictionary(FileName, FolderPath, clsSettingXML.get__dcXMLValue(ConfigKeys.SEPARATE_STR), "")
+        Dim lst_Dic As List(Of Dictionary(Of String, String)) = clsAboutCSV.csv2List_Dictionary(FileName, FolderPath, clsSettingXML._dcXMLValue(ConfigKeys.SEPARATE_STR), "")
         Dim iCounter As Integer = 0
         For Each lstData In lst_Dic
             iCounter += 1
@@ -56,7 +56,7 @@ Public Class Seikyu_Import
     'Web画面初期化
     Public Overrides Sub result_initProc()
 
-        Dim LoginID As String = get__dc_loginADM(ADM.sOrgaID)
+        Dim LoginID As String = _dc_loginADM(ADM.sOrgaID)
 
         '本番・開発の切り分け
         CheckProductionSide(LoginID, Response)

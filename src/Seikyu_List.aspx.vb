@@ -9,7 +9,7 @@ Public Class Seikyu_List
 
         '値取得
         'ログインIDチェック
-        Dim LogINID As String = get__dc_loginADM(ADM.sOrgaID)
+        Dim LogINID As String = _dc_loginADM(ADM.sOrgaID)
         '本番・開発の切り分け
         CheckProductionSide(LogINID, Response)
 

@@ -29,7 +29,7 @@ Public Class SelectPartsPermission_Import
             ' ログインユーザーの権限をオブジェクトにセット
             Try
                 Dim comp As Integer
-                comp = Integer.Parse(Me.get__dc_loginADM(ADM.iCompetence))
+                comp = Integer.Parse(Me._dc_loginADM(ADM.iCompetence))
                 Select Case comp
                     Case 2
                     Case 4

@@ -17,7 +17,7 @@ Public Class SelectPartsPermission_List
         'アクセス制限チェック
         Dim HaveCompetence As Boolean = False
         Try
-            Select Case Integer.Parse(Me.get__dc_loginADM(ADM.iCompetence))
+            Select Case Integer.Parse(Me._dc_loginADM(ADM.iCompetence))
                 Case ADMIN_levelINF.ROOT, ADMIN_levelINF.AGENT, ADMIN_levelINF.ADMIN, ADMIN_levelINF.COMPMANAGER, ADMIN_levelINF.AuthADMIN
                     HaveCompetence = True
                 Case Else

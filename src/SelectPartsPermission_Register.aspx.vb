@@ -16,7 +16,7 @@ Public Class SelectPartsPermission_Register
 
             Try
                 Dim comp As Integer
-                comp = Integer.Parse(Me.get__dc_loginADM(ADM.iCompetence))
+                comp = Integer.Parse(Me._dc_loginADM(ADM.iCompetence))
                 Select Case comp
                     Case 0
                     Case 1

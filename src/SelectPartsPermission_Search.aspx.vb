@@ -13,7 +13,7 @@ Public Class SelectPartsPermission_Search
             'ログインユーザーの権限をオブジェクトにセット
             Try
                 Dim comp As Integer
-                comp = Integer.Parse(Me.get__dc_loginADM(ADM.iCompetence))
+                comp = Integer.Parse(Me._dc_loginADM(ADM.iCompetence))
                 Select Case comp
                     Case 2
                     Case 4

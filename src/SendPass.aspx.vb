@@ -38,7 +38,7 @@ Public Class SendPass
         sEMail = Me(ADM.sEMail)
         Dim msg As String = ""
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.LoginOrgaList).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.LoginOrgaList).Equals("ON") Then
             sOrgaID = Me("selOrgaID")
         End If
 
@@ -52,9 +52,9 @@ Public Class SendPass
         If Not dcOGM.Count > 0 Then
             msg = "%SendPass_Msg_Result02%" : setMSG(msg) : Exit Sub
         Else
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.ForgetPassHiddenOrgaPass).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.ForgetPassHiddenOrgaPass).Equals("ON") Then
                 'パスワードの入力欄は非表示で表示なしだったので、何もせず次の処理へ進める。
-            ElseIf clsSettingXML.get__dcXMLValue(ConfigKeys.LoginOrgaList).Equals("ON") Then
+            ElseIf clsSettingXML._dcXMLValue(ConfigKeys.LoginOrgaList).Equals("ON") Then
                 dcValue.Add(OGM.sPassword, dcOGM(OGM.sPassword))
             Else
                 dcValue.Add(OGM.sPassword, cKey.HashPassword(sOrgaPass, dcOGM(OGM.salt)))
@@ -65,7 +65,7 @@ Public Class SendPass
             dbADM = New clsDataTable(ADM.tableName, DBConnection)
             dcValue_ADM = New Dictionary(Of String, String)()
             dcValue_ADM.Add(ADM.sSyainNo, sSyainNo)
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.ForgetPassHiddenEmail).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.ForgetPassHiddenEmail).Equals("ON") Then
                 'メールアドレスを表示せず、パスワードを忘れた場合にパスワードを変更する。
             Else
             If clsCommon.CheckEncryptDecrypt(ADM.tableName, ADM.sEMail) Then
@@ -78,10 +78,10 @@ Public Class SendPass
             '検索件数が1件の場合に、ADMのパスワードの登録と配信処理を行う
             If dbOGM.DBSelectCount(dbOGM.createWhere(dcValue)) = 1 And dbADM.DBSelectCount(dbADM.createWhere(dcValue_ADM)) = 1 Then
                 dbADM.DBSelect(dbADM.createWhere(dcValue_ADM))
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.ForgetPassHiddenEmail).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.ForgetPassHiddenEmail).Equals("ON") Then
                     sEMail = dbADM.TableValue.Rows(0).Item(ADM.sEMail)
                     If (sEMail.Trim = "") Then
-                        If (clsSettingXML.get__dcXMLValue(ConfigKeys.ForgetPassResetEvenEmailNotRegistered).Equals("ON")) Then
+                        If (clsSettingXML._dcXMLValue(ConfigKeys.ForgetPassResetEvenEmailNotRegistered).Equals("ON")) Then
                             'メールアドレスが登録されていない場合にもパスワードをリセットする。
                         Else
                             msg = "%SendPass_Msg_Result03%" : setMSG(msg) : Exit Sub
@@ -122,8 +122,8 @@ Public Class SendPass
     ''' <remarks></remarks>
     Public Function changePassword_Random(ByVal dbADM As clsDataTable, ByVal dbOGM As clsDataTable) As String
         Dim password As String = ""
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.ForgetPassPasswordFixed) <> "" Then
-            password = clsSettingXML.get__dcXMLValue(ConfigKeys.ForgetPassPasswordFixed)
+        If clsSettingXML._dcXMLValue(ConfigKeys.ForgetPassPasswordFixed) <> "" Then
+            password = clsSettingXML._dcXMLValue(ConfigKeys.ForgetPassPasswordFixed)
         Else
             Dim paraLengthMin As Integer = Integer.Parse(CStr(dbOGM.TableValue.Rows(0).Item(OGM.Password_Length_min)))
             Dim paraLengthMax As Integer = Integer.Parse(CStr(dbOGM.TableValue.Rows(0).Item(OGM.Password_Length_max)))

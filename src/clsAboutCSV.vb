@@ -62,7 +62,7 @@ Public Class clsAboutCSV
         If TableName.Equals(PTM.tableName) Then
             ' These columns are added to the target table before cloning, so a passed-in DataTable
             ' gains them too.
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.DisabledGenkoColumn).Equals("ON") Or clsSettingXML.get__dcXMLValue(ConfigKeys.RequiredGenkoColumn).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.DisabledGenkoColumn).Equals("ON") Or clsSettingXML._dcXMLValue(ConfigKeys.RequiredGenkoColumn).Equals("ON") Then
                 dataTableValue.TableValue.Columns.Add(PTM.sDisableCol)
                 dataTableValue.TableValue.Columns.Add(PTM.sNeedCol)
             End If
@@ -103,11 +103,11 @@ Public Class clsAboutCSV
                 ''フォーム入力を商品マスタ出力連動する
                 Row(MSD.lSeiOut) = "1"
                 Row(MSD.lMeiOut) = "1"
-                clsLog.Debug("clsSettingXML._dcXMLValue(ConfigKeys.GenkoMaster_EnforceUpSCDay)=" & clsSettingXML.get__dcXMLValue(ConfigKeys.GenkoMaster_EnforceUpSCDay), Nothing)
+                clsLog.Debug("clsSettingXML._dcXMLValue(ConfigKeys.GenkoMaster_EnforceUpSCDay)=" & clsSettingXML._dcXMLValue(ConfigKeys.GenkoMaster_EnforceUpSCDay), Nothing)
                 clsLog.Debug("row(MSD.dSCDAY)=" & Row(MSD.dSCDAY), Nothing)
 
                 ''全体公開日の更新
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.GenkoMaster_EnforceUpSCDay).Equals("1") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.GenkoMaster_EnforceUpSCDay).Equals("1") Then
                     '全体公開日時を取込の日付にする
                     Row(MSD.dSCDAY) = Now
                 End If
@@ -220,7 +220,7 @@ Public Class clsAboutCSV
 
         ' An empty separator means the configured SEPARATE_STR.
         If separate_str.Equals("") Then
-            separate_str = clsSettingXML.get__dcXMLValue(ConfigKeys.SEPARATE_STR)
+            separate_str = clsSettingXML._dcXMLValue(ConfigKeys.SEPARATE_STR)
         End If
 
         If ExclusionList Is Nothing Then
@@ -324,7 +324,7 @@ Public Class clsAboutCSV
         clsLog.Debug("ListDictionary2ExportCSV start", Nothing)
 
         If separate_str.Equals("") Then
-            separate_str = clsSettingXML.get__dcXMLValue(ConfigKeys.SEPARATE_STR)
+            separate_str = clsSettingXML._dcXMLValue(ConfigKeys.SEPARATE_STR)
         End If
 
         If ExclusionList Is Nothing Then
@@ -354,7 +354,7 @@ Public Class clsAboutCSV
             End If
 
             ' Unlike DataTable2ExportCSV, dcHeader renames headers only when RirekiForJR is ON.
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.RirekiForJR).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.RirekiForJR).Equals("ON") Then
                 '─────────────────────────────────────
                 '　ヘッダー名称置き換え処理　
                 '─────────────────────────────────────
@@ -401,7 +401,7 @@ Public Class clsAboutCSV
                         Case "srubisei", "srubimei" '名前はルビ分離指定なら、名前を配列にする
                             ' In this case dc_loginOGM must be passed and must hold iModeOfRubi,
                             ' where the value 1 selects ruby mode.
-                            If clsSettingXML.get__dcXMLValue(ConfigKeys.RirekiForJR).Equals("ON") And sTableName = "RRK_EX" Then
+                            If clsSettingXML._dcXMLValue(ConfigKeys.RirekiForJR).Equals("ON") And sTableName = "RRK_EX" Then
                                 Dim bModeOfRubi As Boolean = IIf(dc_loginOGM("iModeOfRubi") = 1, True, False)
 
                                 clsCommon.unFormatRubi(bModeOfRubi, sTD, "", Nothing)
@@ -440,7 +440,7 @@ Public Class clsAboutCSV
                                                    , Optional ByVal sAddHeader As String = "") As List(Of Dictionary(Of String, String))
         ''引数がない場合初期値を設定
         If separate_str.Equals("") Then
-            separate_str = clsSettingXML.get__dcXMLValue(ConfigKeys.SEPARATE_STR)
+            separate_str = clsSettingXML._dcXMLValue(ConfigKeys.SEPARATE_STR)
         End If
         '引数をログ出力
         clsLog.Debug("引数： ", Nothing)
@@ -520,8 +520,8 @@ Public Class clsAboutCSV
                         ' so commas inside a quoted field stay put and spaces around each
                         ' separating comma are dropped. Example: a, "b,c" ,d gives a / "b,c" / d.
                         Dim separatePatern As String = "\s*,\s*(?=(?:[^""]*""[^""]*"")*[^""]*$)"
-                        If clsSettingXML.get__dcXMLValue(ConfigKeys.ImportRegSplitFmt).Length > 0 Then
-                            separatePatern = clsSettingXML.get__dcXMLValue(ConfigKeys.ImportRegSplitFmt)
+                        If clsSettingXML._dcXMLValue(ConfigKeys.ImportRegSplitFmt).Length > 0 Then
+                            separatePatern = clsSettingXML._dcXMLValue(ConfigKeys.ImportRegSplitFmt)
                         End If
                         rowStingFields = Regex.Split(strLine, separatePatern)
                     End If
@@ -536,7 +536,7 @@ Public Class clsAboutCSV
                         ' Otherwise the import stops, and the message holds lRowCount, the 1-based
                         ' count of non-blank data lines.
                         If cntColumn >= lstColumns.Count Then
-                            If clsSettingXML.get__dcXMLValue(ConfigKeys.Import_NotCheckHeaderDataColumnNum) = "ON" Then
+                            If clsSettingXML._dcXMLValue(ConfigKeys.Import_NotCheckHeaderDataColumnNum) = "ON" Then
                                 ''警告検出時実行止処理を行わない場合抜ける
                                 Exit For
                             Else
@@ -577,7 +577,7 @@ Public Class clsAboutCSV
                     If lstColumns.Count = DcDataRow.Count Then
 
                     Else
-                        If clsSettingXML.get__dcXMLValue(ConfigKeys.Import_NotCheckHeaderDataColumnNum) = "ON" Then
+                        If clsSettingXML._dcXMLValue(ConfigKeys.Import_NotCheckHeaderDataColumnNum) = "ON" Then
                             '警告検出時実行止処理を行わない場合そのまま追加
                         Else
                             Dim erMsg As String = lRowCount.ToString & "%ImportLog_msg_Error005%"
@@ -606,7 +606,7 @@ Public Class clsAboutCSV
 
         ''引数がない場合初期値を設定
         If separate_str.Equals("") Then
-            separate_str = clsSettingXML.get__dcXMLValue(ConfigKeys.SEPARATE_STR)
+            separate_str = clsSettingXML._dcXMLValue(ConfigKeys.SEPARATE_STR)
         End If
 
         Dim allStr As String
@@ -1170,7 +1170,7 @@ Public Class clsAboutCSV
         lstExclusion.Add("")
 
         '商品マスタEXCEL作成時不要なカラムを削除
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.GenkoCSV1Row).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.GenkoCSV1Row).Equals("ON") Then
             befDT.Columns.Remove("omote_lSeiOut")
             befDT.Columns.Remove("omote_lMeiOut")
             befDT.Columns.Remove("ura_lSeiOut")

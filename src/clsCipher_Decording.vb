@@ -10,7 +10,7 @@ Public Class clsCipher_Decording
 
 
     Public Sub ini()
-        Dim tmp = clsSettingXML.get__dcXMLValue(ConfigKeys.CipherKey)
+        Dim tmp = clsSettingXML._dcXMLValue(ConfigKeys.CipherKey)
         tmp = DecryptString(tmp, clsCipher_Decording.C_CIPHER_KEY)
         GenerateKeyFromPassword(tmp, 256, key, 128, iv)
     End Sub

@@ -24,10 +24,10 @@ Public Class clsCommon
     End Sub
 
     Public Shared Function getBaseDirectory()
-        If clsSettingXML.__dcXMLValue(ConfigKeys.BASE_PATH).Equals("") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.BASE_PATH).Equals("") Then
             Return System.AppDomain.CurrentDomain.BaseDirectory
         Else
-            Return clsSettingXML.__dcXMLValue(ConfigKeys.BASE_PATH)
+            Return clsSettingXML._dcXMLValue(ConfigKeys.BASE_PATH)
         End If
     End Function
 
@@ -188,7 +188,7 @@ Public Class clsCommon
                 lst.AddRange({clsCommon.iCompetence.ippan, clsCommon.iCompetence.shonin, clsCommon.iCompetence.kanri, clsCommon.iCompetence.seisaku, clsCommon.iCompetence.dairiShinsei, clsCommon.iCompetence.dairiKanri})
             Case clsCommon.iCompetence.dairiShinsei '代理発注申請権限
                 lst.AddRange({clsCommon.iCompetence.ippan, clsCommon.iCompetence.dairiShinsei})
-                If clsSettingXML.__dcXMLValue(ConfigKeys.MSDKanri_DairiImportOnly).Equals("1") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.MSDKanri_DairiImportOnly).Equals("1") Then
                     lst.Clear()
                     lst.AddRange({clsCommon.iCompetence.ippan, clsCommon.iCompetence.shonin, clsCommon.iCompetence.dairiShinsei})
                 End If
@@ -414,11 +414,11 @@ Public Class clsCommon
 
         Dim bRet = System.Text.RegularExpressions.Regex.IsMatch(checkStr, "^[ -~|ｦ-ﾟ]+$")
 
-        If clsSettingXML.__dcXMLValue(ConfigKeys.System_NewHankakuCheck).Equals("1") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.System_NewHankakuCheck).Equals("1") Then
             If checkStr.Length > 0 Then '入力文字がある場合
                 bRet = True
-                If clsSettingXML.__dcXMLValue(ConfigKeys.System_NewHankakuString).Length > 0 Then
-                    suji = clsSettingXML.__dcXMLValue(ConfigKeys.System_NewHankakuString)
+                If clsSettingXML._dcXMLValue(ConfigKeys.System_NewHankakuString).Length > 0 Then
+                    suji = clsSettingXML._dcXMLValue(ConfigKeys.System_NewHankakuString)
                 End If
                 Dim n As Long
                 Dim iKanaSuji As Integer
@@ -661,7 +661,7 @@ Public Class clsCommon
 
         Dim csvMonoRubi As New List(Of String)
 
-        Dim c_MonoRubiAdderss = Integer.Parse(clsSettingXML.__dcXMLValue(ConfigKeys.NumOfMonoRubi))
+        Dim c_MonoRubiAdderss = Integer.Parse(clsSettingXML._dcXMLValue(ConfigKeys.NumOfMonoRubi))
         Dim isClosed As Boolean = False
 
         If Not strMono = "" Then
@@ -1037,7 +1037,7 @@ Public Class clsCommon
 
     Public Shared Function hyphen2WideOrOnbiki(ByVal inHyphenStr As String) As String
 
-        If clsSettingXML.__dcXMLValue(ConfigKeys.HyphenToOnbiki).Equals("1") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.HyphenToOnbiki).Equals("1") Then
             '半角番地ハイフンはOnbikiに統一する
             inHyphenStr = inHyphenStr.Replace("-", "ー")
             inHyphenStr = inHyphenStr.Replace("－", "ー")
@@ -2179,7 +2179,7 @@ Public Class clsCommon
         '被管理IDのKanriID検索除外
         '登録・更新
         '閲覧権限＝「部長承認＆１００人削減」で、「承認専任にする」がＯＦＦの会社の場合
-        If clsSettingXML.__dcXMLValue(ConfigKeys.ApprovalOnlyOwnShinsei).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.ApprovalOnlyOwnShinsei).Equals("ON") Then
             If dc_loginOGM(OGM.iApprovalOnlyOwnShinsei).Equals("1") Then
                 Select Case dcloginADM(ADM.iCompetence)
                     Case "0", "4", "5" '一般(ippan)、代理者(dairi)
@@ -2208,7 +2208,7 @@ Public Class clsCommon
         'and ADM.sOrgaID = ログイン者のsOrgaID
         'and ADM.sSyainNo <> ログイン者のsSyainNo（本人を除く）
         'AND (ADM.iCompetence=2 or (ADM.iCompetence=1 and ADM.sHikanriID='ログイン者のsHikanriID') )
-        If clsSettingXML.__dcXMLValue(ConfigKeys.DratatiaShoninShitei).Equals("1") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.DratatiaShoninShitei).Equals("1") Then
 
             If dc_loginOGM(OGM.iGaikinFlg).Equals("3") Or dc_loginOGM(OGM.iGaikinFlg).Equals("4") Then
 
@@ -2252,7 +2252,7 @@ Public Class clsCommon
 
 
         '独自設定の場合
-        If clsSettingXML.__dcXMLValue(ConfigKeys.ShoninMyMeishiData).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.ShoninMyMeishiData).Equals("ON") Then
             '対象に自分自身の名刺も表示する
         Else
 
@@ -2269,7 +2269,7 @@ Public Class clsCommon
 
         wherestr &= " AND "
         '独自設定の場合
-        If clsSettingXML.__dcXMLValue(ConfigKeys.ShoninMyShinseiData).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.ShoninMyShinseiData).Equals("ON") Then
             '対象に自分の申請データを含める
 
         Else
@@ -2289,9 +2289,9 @@ Public Class clsCommon
                 '利用者の時は「自分の段階」＆「自分より一つ上の段階」のレコードを表示する
                 wherestr &= " (( "
                 wherestr &= " iCompetence = 1 "
-                If clsSettingXML.__dcXMLValue(ConfigKeys.SendApplyMailOnlyToApproversWithSameKanriID).Equals("ON") And bRequestAcceptMail Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.SendApplyMailOnlyToApproversWithSameKanriID).Equals("ON") And bRequestAcceptMail Then
                     wherestr &= " OR iCompetence = 2 ) "
-                ElseIf clsSettingXML.__dcXMLValue(ConfigKeys.SendApplyMailOnlyToApproversWithSameKanriIDAddSeisaku).Equals("1") And bRequestAcceptMail Then
+                ElseIf clsSettingXML._dcXMLValue(ConfigKeys.SendApplyMailOnlyToApproversWithSameKanriIDAddSeisaku).Equals("1") And bRequestAcceptMail Then
                     wherestr &= " OR iCompetence = 2  OR iCompetence = 3 ) "
                 End If
 
@@ -2302,13 +2302,13 @@ Public Class clsCommon
                 Catch ex As Exception
                 End Try
 
-                If clsSettingXML.__dcXMLValue(ConfigKeys.ExclusionKanriID).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.ExclusionKanriID).Equals("ON") Then
                     'KanriIDの指定を行わない
                 Else
 
-                    If clsSettingXML.__dcXMLValue(ConfigKeys.DratatiaSelectShohin_CheckOrSearch).Equals("1") And (iGaikinFlg = 1 Or iGaikinFlg = 2 Or iGaikinFlg = 3 Or iGaikinFlg = 4) Then
+                    If clsSettingXML._dcXMLValue(ConfigKeys.DratatiaSelectShohin_CheckOrSearch).Equals("1") And (iGaikinFlg = 1 Or iGaikinFlg = 2 Or iGaikinFlg = 3 Or iGaikinFlg = 4) Then
                         '外勤フラグ 1～4 の場合は条件を追加しない
-                    ElseIf clsSettingXML.__dcXMLValue(ConfigKeys.DratatiaSelectShohin_CheckOrSearch).Equals("1") And iGaikinFlg = 0 And bRequestAcceptMail = False Then
+                    ElseIf clsSettingXML._dcXMLValue(ConfigKeys.DratatiaSelectShohin_CheckOrSearch).Equals("1") And iGaikinFlg = 0 And bRequestAcceptMail = False Then
                         '外勤フラグ 0 で申請メール送信以外の場合は条件を追加しない
                     Else
                         wherestr &= " AND "
@@ -2319,7 +2319,7 @@ Public Class clsCommon
                 Dim strKanriID As String
 
                 '判定ID(被管理ID)の指定方法を設定で切り替える
-                If clsSettingXML.__dcXMLValue(ConfigKeys.NOHIKANRIIDMODE) = "ON" Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.NOHIKANRIIDMODE) = "ON" Then
                     strKanriID = msdADM(ADM.sKanriID)
                 Else
                     strKanriID = msdADM(ADM.sHiKanriID)
@@ -2329,15 +2329,15 @@ Public Class clsCommon
                 Dim bApplyKanriID As Boolean = False
 
                 'KanriIDの指定を行う
-                If clsSettingXML.__dcXMLValue(ConfigKeys.ExclusionKanriID).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.ExclusionKanriID).Equals("ON") Then
                     'KanriIDの指定を行わない
                 Else
-                    If clsSettingXML.__dcXMLValue(ConfigKeys.DratatiaSelectShohin_CheckOrSearch).Equals("1") And (iGaikinFlg = 1 Or iGaikinFlg = 2 Or iGaikinFlg = 3 Or iGaikinFlg = 4) Then
-                    ElseIf clsSettingXML.__dcXMLValue(ConfigKeys.DratatiaSelectShohin_CheckOrSearch).Equals("1") And iGaikinFlg = 0 And bRequestAcceptMail = False Then
+                    If clsSettingXML._dcXMLValue(ConfigKeys.DratatiaSelectShohin_CheckOrSearch).Equals("1") And (iGaikinFlg = 1 Or iGaikinFlg = 2 Or iGaikinFlg = 3 Or iGaikinFlg = 4) Then
+                    ElseIf clsSettingXML._dcXMLValue(ConfigKeys.DratatiaSelectShohin_CheckOrSearch).Equals("1") And iGaikinFlg = 0 And bRequestAcceptMail = False Then
                     Else
                         'アプリ側のフラグの設定を検索条件に含むかのチェック
 
-                        If clsSettingXML.__dcXMLValue(ConfigKeys.ApplyKanriID).Equals("ON") Then
+                        If clsSettingXML._dcXMLValue(ConfigKeys.ApplyKanriID).Equals("ON") Then
                             If dcloginOGM(OGM.lApplyKanriID).Equals("1") Then
                                 bApplyKanriID = True
                             End If
@@ -2352,16 +2352,16 @@ Public Class clsCommon
                 End If
 
                 '申請者の管理責任者IDを検索条件に含まないフラグがONの時にフラグの条件を指定
-                If clsSettingXML.__dcXMLValue(ConfigKeys.Mail_NotSendShinseiOrderMail_Comp2).Equals("1") And bApplyKanriID = False Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.Mail_NotSendShinseiOrderMail_Comp2).Equals("1") And bApplyKanriID = False Then
                     wherestr &= ")"
                 Else
-                    If clsSettingXML.__dcXMLValue(ConfigKeys.SendApplyMailOnlyToApproversWithSameKanriID).Equals("ON") And bRequestAcceptMail Then
-                    ElseIf clsSettingXML.__dcXMLValue(ConfigKeys.SendApplyMailOnlyToApproversWithSameKanriIDAddSeisaku).Equals("1") And bRequestAcceptMail Then
+                    If clsSettingXML._dcXMLValue(ConfigKeys.SendApplyMailOnlyToApproversWithSameKanriID).Equals("ON") And bRequestAcceptMail Then
+                    ElseIf clsSettingXML._dcXMLValue(ConfigKeys.SendApplyMailOnlyToApproversWithSameKanriIDAddSeisaku).Equals("1") And bRequestAcceptMail Then
                     Else
 
-                        If clsSettingXML.__dcXMLValue(ConfigKeys.DratatiaSelectShohin_CheckOrSearch).Equals("1") And iGaikinFlg = 0 Then
+                        If clsSettingXML._dcXMLValue(ConfigKeys.DratatiaSelectShohin_CheckOrSearch).Equals("1") And iGaikinFlg = 0 Then
                             wherestr &= " or iCompetence = 2 or  iCompetence = 3 )"
-                        ElseIf clsSettingXML.__dcXMLValue(ConfigKeys.DratatiaSelectShohin_CheckOrSearch).Equals("1") Then
+                        ElseIf clsSettingXML._dcXMLValue(ConfigKeys.DratatiaSelectShohin_CheckOrSearch).Equals("1") Then
                             wherestr &= ") OR "
                             wherestr &= " iCompetence = 2 "
                         Else
@@ -2398,7 +2398,7 @@ Public Class clsCommon
         End Select
 
         '承認者指定モードの場合、外勤フラグにより抽出条件を変更する
-        If clsSettingXML.__dcXMLValue(ConfigKeys.DratatiaShoninShitei).Equals("1") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.DratatiaShoninShitei).Equals("1") Then
 
             Select Case (dcloginOGM(OGM.iGaikinFlg))
 
@@ -2434,7 +2434,7 @@ Public Class clsCommon
 
         Dim bRtn = True
 
-        If clsSettingXML.__dcXMLValue(ConfigKeys.DratatiaAgency).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.DratatiaAgency).Equals("ON") Then
             Return bRtn
         End If
 
@@ -2741,7 +2741,7 @@ Public Class clsCommon
         End If
 
         If Not System.IO.File.Exists(PTMFilePath & lofFileName & LOF) Then
-            If clsSettingXML.__dcXMLValue(ConfigKeys.MakeInputForm_checkCode).Equals("1") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.MakeInputForm_checkCode).Equals("1") Then
                 Return lofFileName
             End If
         Else
@@ -2803,7 +2803,7 @@ Public Class clsCommon
         'ターゲットのテーブルであれば暗号化／復号を行う
         If bTargetTable Then
             'ターゲットのテーブル＆カラムを確認
-            Dim strUseEncryptDBItems As String = clsSettingXML.__dcXMLValue(ConfigKeys.EncryptDBColumn)
+            Dim strUseEncryptDBItems As String = clsSettingXML._dcXMLValue(ConfigKeys.EncryptDBColumn)
             For Each val As String In strUseEncryptDBItems.Split(",")
                 If val.ToLower = sColumnName.ToLower Then
                     Return True
@@ -2845,7 +2845,7 @@ Public Class clsCommon
 
             If InStr(sChkStr, sChar) <> 0 Then
                 Dim sgToukouErrMsg = ""
-                If clsSettingXML.__dcXMLValue(ConfigKeys.Welbetor_SelectShonin).Equals("1") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.Welbetor_SelectShonin).Equals("1") Then
                     Dim tmpTitle As String = ""
                     tmpTitle = dcMakeInputColumnRow(MakeInputForm.sGroupName)
                     If dcMakeInputColumnRow(MakeInputForm.sGroupName).ToString.Length > 0 And dcMakeInputColumnRow(MakeInputForm.sViewName).ToString.Length > 0 Then
@@ -2890,7 +2890,7 @@ Public Class clsCommon
 
         Dim bEnable As Boolean = False
 
-        If clsSettingXML.__dcXMLValue(ConfigKeys.IppanSyainSelectApplyFlow).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.IppanSyainSelectApplyFlow).Equals("ON") Then
             If DirectOrder = "2" And MultiApproval = "1" Then
                 bEnable = True
             End If
@@ -3064,13 +3064,13 @@ Public Class clsCommon
         Dim oneDaySpan2 As New TimeSpan(2, 0, 0, 0) '2日宣言
         Dim flgholidayOnlyDay = Val(dcOGM(OGM.sEigyoDate)) '0:通算 saturday 1:weekDay
 
-        If clsSettingXML.__dcXMLValue(ConfigKeys.Haiso_LimitDateEachRegist).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.Haiso_LimitDateEachRegist).Equals("ON") Then
 
             If lHaisoType = 0 Then
                 dShimeDate = CDate(Format(dOrderDate, "yyyy/MM/dd") & " " & dcOGM(OGM.sShimeHour) & ":" & dcOGM(OGM.sShimeMinute) & ":00")
-            ElseIf lHaisoType = 1 And clsSettingXML.__dcXMLValue(ConfigKeys.Haiso_HaisoTypeExpAndExtraExp).Equals("ON") Then
+            ElseIf lHaisoType = 1 And clsSettingXML._dcXMLValue(ConfigKeys.Haiso_HaisoTypeExpAndExtraExp).Equals("ON") Then
                 dShimeDate = CDate(Format(dOrderDate, "yyyy/MM/dd") & " " & dcOGM(OGM.sShimeHourExp) & ":" & dcOGM(OGM.sShimeMinuteExp) & ":00") '速
-            ElseIf lHaisoType = 2 And clsSettingXML.__dcXMLValue(ConfigKeys.Haiso_HaisoTypeExpAndExtraExp).Equals("ON") Then
+            ElseIf lHaisoType = 2 And clsSettingXML._dcXMLValue(ConfigKeys.Haiso_HaisoTypeExpAndExtraExp).Equals("ON") Then
                 dShimeDate = CDate(Format(dOrderDate, "yyyy/MM/dd") & " " & dcOGM(OGM.sShimeHourExtraExp) & ":" & dcOGM(OGM.sShimeMinuteExtraExp) & ":00") '速
             End If
 
@@ -3080,7 +3080,7 @@ Public Class clsCommon
 
         dCompareDate = CDate(Format(dOrderDate, "yyyy/MM/dd HH:mm:ss"))
 
-        If clsSettingXML.__dcXMLValue(ConfigKeys.Holiday).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.Holiday).Equals("ON") Then
             Dim dbHoliday As New clsDataTable(tblHoliday.tableName)
 
             iHoliDayCnt = dbHoliday.DBSelectCount("")
@@ -3171,11 +3171,11 @@ Public Class clsCommon
 
     Public Shared Function set_KeywordCheck(dbMSD As clsMSDTable, rowMSD As DataRow, ByRef dcLoginOGM As Dictionary(Of String, String), Optional ByRef bListMode As Boolean = False)
         Dim sKeyworCheckDisp As String = ""
-        clsLog.Debug("clsSettingXML._dcXMLValue(ConfigKeys.EditFormKeywordCheck)=" & clsSettingXML.__dcXMLValue(ConfigKeys.EditFormKeywordCheck))
-        If clsSettingXML.__dcXMLValue(ConfigKeys.EditFormKeywordCheck).ToString.Length = 0 Then
+        clsLog.Debug("clsSettingXML._dcXMLValue(ConfigKeys.EditFormKeywordCheck)=" & clsSettingXML._dcXMLValue(ConfigKeys.EditFormKeywordCheck))
+        If clsSettingXML._dcXMLValue(ConfigKeys.EditFormKeywordCheck).ToString.Length = 0 Then
             Return sKeyworCheckDisp
         End If
-        Dim accountKeywords() As String = Split(clsSettingXML.__dcXMLValue(ConfigKeys.EditFormKeywordCheck).ToString, "|")
+        Dim accountKeywords() As String = Split(clsSettingXML._dcXMLValue(ConfigKeys.EditFormKeywordCheck).ToString, "|")
 
         Dim i As Integer = -1
         For i = 0 To accountKeywords.Count - 1
@@ -3283,6 +3283,12 @@ Public Class clsCommon
         Return sKeyworCheckDisp
     End Function
 
+    Public Enum boxState As Integer
+        [Single] = 0
+        Multi = 1
+        None = 2
+        Noraml = 1
+    End Enum
     Public Enum direction As Integer
         horizontal
         vertical

@@ -35,14 +35,14 @@ Public Class clsDBConnection
     End Sub
 
     Sub DB_Init()
-        sDSN = clsSettingXML.get__dcXMLValue(ConfigKeys.DSN)
+        sDSN = clsSettingXML._dcXMLValue(ConfigKeys.DSN)
         Try
-            ConnectionTimeout = Integer.Parse(clsSettingXML.get__dcXMLValue(ConfigKeys.CONNECTION_TIMEOUT))
+            ConnectionTimeout = Integer.Parse(clsSettingXML._dcXMLValue(ConfigKeys.CONNECTION_TIMEOUT))
         Catch ex As Exception
         End Try
 
         Try
-            CommandTimeout = Integer.Parse(clsSettingXML.get__dcXMLValue(ConfigKeys.COMMAND_TIMEOUT))
+            CommandTimeout = Integer.Parse(clsSettingXML._dcXMLValue(ConfigKeys.COMMAND_TIMEOUT))
         Catch ex As Exception
         End Try
     End Sub

@@ -321,7 +321,7 @@ Public Class clsDataTable
         End If
         If hasEncrypt Then
             Dim sBuf As String
-            sBuf = clsSettingXML.get__dcXMLValue(ConfigKeys.EncryptDBColumn)
+            sBuf = clsSettingXML._dcXMLValue(ConfigKeys.EncryptDBColumn)
             Dim ArrCols As String() = sBuf.Split(",")
             For Each column As String In ArrCols
                 For Each dbcolumn As DataColumn In arColumn

@@ -58,7 +58,7 @@ Public Class clsDratatia
 	Public Shared Function CheckDoubleLinePTMColumn(ByVal sOrgaID As String, ByVal sPatternID As String) As String
 		'Web.configのDoubleLinePTMColumn取得
 		Dim sPTM As String
-		sPTM = clsSettingXML.get__dcXMLValue(ConfigKeys.DoubleLinePTMColumn)
+		sPTM = clsSettingXML._dcXMLValue(ConfigKeys.DoubleLinePTMColumn)
 		' An empty setting, or no matching entry, returns an empty string, so no script is
 		' emitted.
 		CheckDoubleLinePTMColumn = ""
@@ -69,7 +69,7 @@ Public Class clsDratatia
 		Dim sArray2() As String
 		' Line limit used when no exception entry matches the same org and pattern.
 		Dim iMax As Integer = 4
-		Dim sPTM2Line As String = clsSettingXML.get__dcXMLValue(ConfigKeys.DoubleLineExceptionPTM)
+		Dim sPTM2Line As String = clsSettingXML._dcXMLValue(ConfigKeys.DoubleLineExceptionPTM)
 		' Exception entries have the form org,pattern,limit and are separated by '|'.
 		Dim sExceptionPTM() As String = sPTM2Line.Split("|")
 		' Entries have the form org,pattern,column,column,... and are separated by '|'.
@@ -275,7 +275,7 @@ Public Class clsDratatia
 		lstMSDDisp.Add(New List(Of String)(dispLst))
 		' The online column is added only when Online is exactly "ON" and Online_OnlineMode is
 		' exactly "1". Both comparisons are case-sensitive.
-		If clsSettingXML.get__dcXMLValue(ConfigKeys.Online).Equals("ON") And clsSettingXML.get__dcXMLValue(ConfigKeys.Online_OnlineMode).Equals("1") Then
+		If clsSettingXML._dcXMLValue(ConfigKeys.Online).Equals("ON") And clsSettingXML._dcXMLValue(ConfigKeys.Online_OnlineMode).Equals("1") Then
 			dispLst.Clear()
 			dispLst.AddRange({"action_OnlineMode", "%OnlineMode_Title%", clsCommon.ListFlg.view, clsCommon.htmlPosition.center})
 			lstMSDDisp.Add(New List(Of String)(dispLst))
@@ -327,7 +327,7 @@ Public Class clsDratatia
 		lstMSDDisp.Add(New List(Of String)(dispLst))
 		' Here the online entry comes before the MoskmNum entry. In the Naikin and Dairiten lists
 		' it follows HaisoType, which comes after MoskmNum.
-		If clsSettingXML.get__dcXMLValue(ConfigKeys.Online).Equals("ON") And clsSettingXML.get__dcXMLValue(ConfigKeys.Online_OnlineMode).Equals("1") Then
+		If clsSettingXML._dcXMLValue(ConfigKeys.Online).Equals("ON") And clsSettingXML._dcXMLValue(ConfigKeys.Online_OnlineMode).Equals("1") Then
 			dispLst.Clear()
 			dispLst.AddRange({"action_OnlineMode", "%OnlineMode_Title%", clsCommon.ListFlg.view, clsCommon.htmlPosition.center})
 			lstMSDDisp.Add(New List(Of String)(dispLst))
@@ -382,7 +382,7 @@ Public Class clsDratatia
 		dispLst.Clear()
 		dispLst.AddRange({"action_HaisoType", "%Order_str_HaisoType%", clsCommon.ListFlg.view, clsCommon.htmlPosition.center})
 		lstMSDDisp.Add(New List(Of String)(dispLst))
-		If clsSettingXML.get__dcXMLValue(ConfigKeys.Online).Equals("ON") And clsSettingXML.get__dcXMLValue(ConfigKeys.Online_OnlineMode).Equals("1") Then
+		If clsSettingXML._dcXMLValue(ConfigKeys.Online).Equals("ON") And clsSettingXML._dcXMLValue(ConfigKeys.Online_OnlineMode).Equals("1") Then
 			dispLst.Clear()
 			dispLst.AddRange({"action_OnlineMode", "%OnlineMode_Title%", clsCommon.ListFlg.view, clsCommon.htmlPosition.center})
 			lstMSDDisp.Add(New List(Of String)(dispLst))
@@ -452,7 +452,7 @@ Public Class clsDratatia
 		dispLst.Clear()
 		dispLst.AddRange({"action_HaisoType", "%Order_str_HaisoType%", clsCommon.ListFlg.view, clsCommon.htmlPosition.center})
 		lstMSDDisp.Add(New List(Of String)(dispLst))
-		If clsSettingXML.get__dcXMLValue(ConfigKeys.Online).Equals("ON") And clsSettingXML.get__dcXMLValue(ConfigKeys.Online_OnlineMode).Equals("1") Then
+		If clsSettingXML._dcXMLValue(ConfigKeys.Online).Equals("ON") And clsSettingXML._dcXMLValue(ConfigKeys.Online_OnlineMode).Equals("1") Then
 			dispLst.Clear()
 			dispLst.AddRange({"action_OnlineMode", "%OnlineMode_Title%", clsCommon.ListFlg.view, clsCommon.htmlPosition.center})
 			lstMSDDisp.Add(New List(Of String)(dispLst))

@@ -123,8 +123,8 @@ Public Class clsImportLog
 
         Dim prosenc As String = ""
         Try
-            If Not clsSettingXML.get__dcXMLValue(ConfigKeys.Resouce_Language).Equals("") Then
-                prosenc &= "." & clsSettingXML.get__dcXMLValue(ConfigKeys.Resouce_Language)
+            If Not clsSettingXML._dcXMLValue(ConfigKeys.Resouce_Language).Equals("") Then
+                prosenc &= "." & clsSettingXML._dcXMLValue(ConfigKeys.Resouce_Language)
             End If
             Dim resName As String = clsCommon.getBaseDirectory & "resource\LocalizedText" & prosenc & ".resx"
             clsLog.Debug("読み込みリソース名：" + resName)

@@ -77,7 +77,7 @@ Public Class clsLog
         ' Lazy init reuses the stored AppName, which is Nothing until init has run with a name.
         If Not isInit Then init(AppName)
         ' Debug output needs LOG_OUT to equal "ON" exactly; the other levels always write.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.LOG_OUT).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.LOG_OUT).Equals("ON") Then
             BCPLog.Debug(set_messeage(messeage), ex)
         End If
 

@@ -9,17 +9,17 @@ Public Class clsLorsara
         clsLog.info("sSessionID               =" & sSessionID)
         clsLog.info("oDBConnectionsDSN        =" & oDBConnection.sDSN)
         '====================================================================
-        Dim sSSOSyaniNo As String = clsSettingXML.get__dcXMLValue(ConfigKeys.LorsaraSSOSyainNO)
+        Dim sSSOSyaniNo As String = clsSettingXML._dcXMLValue(ConfigKeys.LorsaraSSOSyainNO)
         clsLog.info("sSSOSyainNo              =" & sSSOSyaniNo)
         '====================================================================
         ' 認証モードの名前の方法により、取得する変数の名前が異なる
         Dim lsSyainNo As String = ""
-        clsLog.info("clsSettingXML._dcXMLValue(ConfigKeys.LorsaraSSOServerVariables)=" & clsSettingXML.get__dcXMLValue(ConfigKeys.LorsaraSSOServerVariables))
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.LorsaraSSOServerVariables).Equals("1") Then
+        clsLog.info("clsSettingXML._dcXMLValue(ConfigKeys.LorsaraSSOServerVariables)=" & clsSettingXML._dcXMLValue(ConfigKeys.LorsaraSSOServerVariables))
+        If clsSettingXML._dcXMLValue(ConfigKeys.LorsaraSSOServerVariables).Equals("1") Then
             clsLog.Debug("system.Web.HttpContext.Current.Request.ServerVariables=" & System.Web.HttpContext.Current.Request.ServerVariables.ToString(), Nothing)
         End If
-        clsLog.info("clsSettingXML._dcXMLValue(ConfigKeys.LorsaraSSOMode)=" & clsSettingXML.get__dcXMLValue(ConfigKeys.LorsaraSSOMode))
-        Select Case clsSettingXML.get__dcXMLValue(ConfigKeys.LorsaraSSOMode)
+        clsLog.info("clsSettingXML._dcXMLValue(ConfigKeys.LorsaraSSOMode)=" & clsSettingXML._dcXMLValue(ConfigKeys.LorsaraSSOMode))
+        Select Case clsSettingXML._dcXMLValue(ConfigKeys.LorsaraSSOMode)
             Case String.Empty, "0"
                 lsSyainNo = System.Web.HttpContext.Current.Request.Headers(sSSOSyaniNo)
             Case Else

@@ -81,7 +81,7 @@ Public Class clsMSD1RowTable
         dbconnect.QueryExecuteReader(sqlstr, Me.TableValue, arView, Me.bDBClose, bLogOut)
 
 
-        Dim encryptColumn As String = clsSettingXML.get__dcXMLValue(ConfigKeys.EncryptDBColumn)
+        Dim encryptColumn As String = clsSettingXML._dcXMLValue(ConfigKeys.EncryptDBColumn)
 
         If encryptColumn <> "" Then
             Dim arEncryptColumn As String() = encryptColumn.Split(",")
@@ -297,7 +297,7 @@ Public Class clsMSD1RowTable
 
             Dim isGenerateDefaultPass As Boolean = True
 
-            If Not clsSettingXML.get__dcXMLValue(ConfigKeys.MSDImportNewADMPasswordPrefix) = "" Then
+            If Not clsSettingXML._dcXMLValue(ConfigKeys.MSDImportNewADMPasswordPrefix) = "" Then
                 If ogmRow(OGM.iMSDImportNewADMPasswordPrefix) = "1" Then
                     isGenerateDefaultPass = False
                 End If
@@ -313,7 +313,7 @@ Public Class clsMSD1RowTable
 
                     MakeExclusionList(ExclusionList)
 
-                    Dim SEPARATE_STR As String = clsSettingXML.get__dcXMLValue(ConfigKeys.ExportExtension)
+                    Dim SEPARATE_STR As String = clsSettingXML._dcXMLValue(ConfigKeys.ExportExtension)
                     Dim arrFileName As New List(Of String)
                     arrFileName.AddRange(FileName.Split("_"))
                     exportDir = clsCommon.getBaseDirectory() & "\export\"
@@ -340,7 +340,7 @@ Public Class clsMSD1RowTable
 
                         Case Else
 
-                            strCsvCont = clsAboutCSV.DataTable2ExportCSV(dbcon.TableValue, clsSettingXML.get__dcXMLValue(ConfigKeys.SEPARATE_STR), ExclusionList, , True)
+                            strCsvCont = clsAboutCSV.DataTable2ExportCSV(dbcon.TableValue, clsSettingXML._dcXMLValue(ConfigKeys.SEPARATE_STR), ExclusionList, , True)
 
                             exportFileName = "ExportADM_" & arrFileName(2) & ".csv"
 
@@ -451,7 +451,7 @@ Public Class clsMSD1RowTable
             End If
         End If
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.NOHIKANRIIDMODE).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.NOHIKANRIIDMODE).Equals("ON") Then
             ExclusionList.Add(ADM.sHiKanriID)
         End If
 
@@ -623,10 +623,10 @@ Public Class clsMSD1RowTable
             sPassword = msdRow(ADM.sSyainNo)
         End If
 
-        If Not clsSettingXML.get__dcXMLValue(ConfigKeys.MSDImportNewADMPasswordPrefix) = "" Then
+        If Not clsSettingXML._dcXMLValue(ConfigKeys.MSDImportNewADMPasswordPrefix) = "" Then
             If ogmRow(OGM.iMSDImportNewADMPasswordPrefix) = "1" Then
                 admRow(ADM.changePass) = "0"
-                sPassword = clsSettingXML.get__dcXMLValue(ConfigKeys.MSDImportNewADMPasswordPrefix) & msdRow(ADM.sSyainNo)
+                sPassword = clsSettingXML._dcXMLValue(ConfigKeys.MSDImportNewADMPasswordPrefix) & msdRow(ADM.sSyainNo)
             End If
         End If
 

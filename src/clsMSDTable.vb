@@ -79,7 +79,7 @@ Public Class clsMSDTable
         dbconnect.QueryExecuteReader(buff, TableValue, arView, bDBClose, bLogOut)
 
         '復号対象のカラムがある場合
-        Dim sEncryptDBColumn As String = clsSettingXML.get__dcXMLValue(ConfigKeys.EncryptDBColumn)
+        Dim sEncryptDBColumn As String = clsSettingXML._dcXMLValue(ConfigKeys.EncryptDBColumn)
         If sEncryptDBColumn <> "" Then
             Dim arEncryptDBColumn() As String = sEncryptDBColumn.Split(",")
             Dim arDecordingColumn As New List(Of String)
@@ -369,7 +369,7 @@ Public Class clsMSDTable
 
             ' Prefix mode applies only when the prefix setting is non-empty and the organisation's
             ' flag is "1". In that mode no export file is written.
-            If Not clsSettingXML.get__dcXMLValue(ConfigKeys.MSDImportNewADMPasswordPrefix) = "" Then
+            If Not clsSettingXML._dcXMLValue(ConfigKeys.MSDImportNewADMPasswordPrefix) = "" Then
                 If drOGM(OGM.iMSDImportNewADMPasswordPrefix) = "1" Then
                     isADMRandomPassword = False
                 End If
@@ -382,7 +382,7 @@ Public Class clsMSDTable
                     Dim exclusionCols As List(Of String) = Nothing
                     MakeExclusionList(exclusionCols)
 
-                    Dim exportExtension As String = clsSettingXML.get__dcXMLValue(ConfigKeys.ExportExtension)
+                    Dim exportExtension As String = clsSettingXML._dcXMLValue(ConfigKeys.ExportExtension)
 
                     '出力ファイル名を部分分け
                     Dim arrFiles As New List(Of String)
@@ -409,7 +409,7 @@ Public Class clsMSDTable
                             System.IO.File.AppendAllText(ExportFolder & exportEncordFileName, strPassword, System.Text.Encoding.GetEncoding("utf-8"))
 
                         Case Else
-                            Dim strExportData As String = clsAboutCSV.DataTable2ExportCSV(dbADM.TableValue, clsSettingXML.get__dcXMLValue(ConfigKeys.SEPARATE_STR), exclusionCols, Nothing, True)
+                            Dim strExportData As String = clsAboutCSV.DataTable2ExportCSV(dbADM.TableValue, clsSettingXML._dcXMLValue(ConfigKeys.SEPARATE_STR), exclusionCols, Nothing, True)
                             Dim exportFileName As String = "ExportADM_" & arrFiles(2) & ".csv"
 
                             clsLog.Debug("exportFileName : " & exportFileName, Nothing)
@@ -449,7 +449,7 @@ Public Class clsMSDTable
             End If
         End If
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.NOHIKANRIIDMODE).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.NOHIKANRIIDMODE).Equals("ON") Then
             ExclusionList.Add(ADM.sHiKanriID)
         End If
 
@@ -717,12 +717,12 @@ Public Class clsMSDTable
             sPassword = msdRow(ADM.sSyainNo)
         End If
 
-        If Not clsSettingXML.get__dcXMLValue(ConfigKeys.MSDImportNewADMPasswordPrefix) = "" Then
+        If Not clsSettingXML._dcXMLValue(ConfigKeys.MSDImportNewADMPasswordPrefix) = "" Then
             If ogmRow(OGM.iMSDImportNewADMPasswordPrefix) = "1" Then
                 admRow(ADM.changePass) = "0"
                 ' For example, prefix "ab" and employee "1234" give password "ab1234". changePass
                 ' is then "0" instead of "1".
-                sPassword = clsSettingXML.get__dcXMLValue(ConfigKeys.MSDImportNewADMPasswordPrefix) & msdRow(ADM.sSyainNo)
+                sPassword = clsSettingXML._dcXMLValue(ConfigKeys.MSDImportNewADMPasswordPrefix) & msdRow(ADM.sSyainNo)
             End If
         End If
 

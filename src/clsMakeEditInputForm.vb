@@ -62,7 +62,7 @@ Public Class clsMakeEditInputForm
         dbQuotation = New clsDataTable("QuotationTable", DBConnection)
         ' dbKyotenMaster stays Nothing unless KyotenMasterMode is ON. makeKyotenMasterHTML reads
         ' it, so Kyoten items need that mode on.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.KyotenMasterMode).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.KyotenMasterMode).Equals("ON") Then
             dbKyotenMaster = New clsDataTable("KyotenMaster", DBConnection)
         End If
 
@@ -114,7 +114,7 @@ Public Class clsMakeEditInputForm
         ' the remaining single-valued keys. makeQuotationHTML and makeKyotenMasterHTML narrow them
         ' again in memory.
         Call dbQuotation.DBSelect(dbQuotation.createWhere(dcWhere, False, True, True, False), "lSort", "", Nothing, 0, True)
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.KyotenMasterMode).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.KyotenMasterMode).Equals("ON") Then
             Call dbKyotenMaster.DBSelect(dbKyotenMaster.createWhere(dcWhere, False, True, True, False), "lSort", "", Nothing, 0, True)
         End If
 
@@ -169,7 +169,7 @@ Public Class clsMakeEditInputForm
                                 And makeInputForm(orgaid, printside, DBConnection, "S")
 
                         'ダブルライン設定
-                        If bRtn And clsSettingXML.get__dcXMLValue(ConfigKeys.DoubleLine).Equals("ON") Then
+                        If bRtn And clsSettingXML._dcXMLValue(ConfigKeys.DoubleLine).Equals("ON") Then
                             If printside = "0" Then
                                 Dim iGaikinFlg As String = dcOGM(OGM.iGaikinFlg)
                                 Select Case iGaikinFlg
@@ -252,7 +252,7 @@ Public Class clsMakeEditInputForm
         groupName = "" '名称を保持する
         groupFlg = False 'グループ配置フラグ
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.ADMNewAddLink).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.ADMNewAddLink).Equals("ON") Then
             htmlBuilder.Append("%OFFICE_CODE%")
         End If
 
@@ -338,7 +338,7 @@ Public Class clsMakeEditInputForm
 
         ' @INPUTCHECKCODE_PROC@ is left inside the check script as a marker. Nothing in this class
         ' replaces it.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeInputForm_checkCode).Equals("1") Then vbsBuilder.Append("@INPUTCHECKCODE_PROC@")
+        If clsSettingXML._dcXMLValue(ConfigKeys.MakeInputForm_checkCode).Equals("1") Then vbsBuilder.Append("@INPUTCHECKCODE_PROC@")
 
         ' Items are inserted only after the loop, because pattern and gaiji rows edit HtmlString
         ' itself while the loop runs.
@@ -446,9 +446,9 @@ Public Class clsMakeEditInputForm
         Dim ConfCountColumns As String = ""
 
         If iPrintSide = "0" Then
-            ConfCountColumns = clsSettingXML.get__dcXMLValue(ConfigKeys.WordCountColumnOmote)
+            ConfCountColumns = clsSettingXML._dcXMLValue(ConfigKeys.WordCountColumnOmote)
         Else
-            ConfCountColumns = clsSettingXML.get__dcXMLValue(ConfigKeys.WordCountColumnUra)
+            ConfCountColumns = clsSettingXML._dcXMLValue(ConfigKeys.WordCountColumnUra)
         End If
 
         '間違った設定や未設定の場合処理から外す
@@ -512,7 +512,7 @@ Public Class clsMakeEditInputForm
         Dim stralertFocus As String = ""
         ' The focus alert text is attached only to the plain text input outside the share-code
         ' case, and to the text part of domain, TextSelect and SelectText items.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeInputForm_AlertOnFocus).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MakeInputForm_AlertOnFocus).Equals("ON") Then
             stralertFocus = rowMakeInput("AlertOnFocus")
             If stralertFocus <> "" Then
                 stralertFocus = " OnClick=""javascript:alert('" + stralertFocus + "');"" "
@@ -630,12 +630,12 @@ Public Class clsMakeEditInputForm
                         HtmlString = HtmlString.Replace("@@GAIJI_DISABLE@@", "disabled")
 
                     Case Else
-                        If clsSettingXML.get__dcXMLValue(ConfigKeys.DratatiaAgency).Equals("ON") Then
+                        If clsSettingXML._dcXMLValue(ConfigKeys.DratatiaAgency).Equals("ON") Then
                             ' When DratatiaAgency is ON, the share-code column on side "0" with
                             ' iGaikinFlg "3" or "4" keeps the OnChangeShareCode handler. This
                             ' holds in both locked and editable form.
                             If (dcOGM(OGM.iGaikinFlg) = "3" Or dcOGM(OGM.iGaikinFlg) = "4") _
-                                 And sColumn = clsSettingXML.get__dcXMLValue(ConfigKeys.DratatiaAgency_ShareCode) _
+                                 And sColumn = clsSettingXML._dcXMLValue(ConfigKeys.DratatiaAgency_ShareCode) _
                                  And printside = "0" Then
                                 sb.AppendLine((clsCommon.gTab(tabCount) & "<input type=""text"" name=""" & sColumn & """ id=""ID_" & sColumn & """ value="""" readonly tabindex=""-1"" OnKeyUp=""OnChangeShareCode();"" style=border:none;background-color:transparent; >"))
                             Else
@@ -670,9 +670,9 @@ Public Class clsMakeEditInputForm
                                 Case "3"
                             End Select
 
-                            If clsSettingXML.get__dcXMLValue(ConfigKeys.DratatiaAgency).Equals("ON") Then
+                            If clsSettingXML._dcXMLValue(ConfigKeys.DratatiaAgency).Equals("ON") Then
                                 If (dcOGM(OGM.iGaikinFlg) = "3" Or dcOGM(OGM.iGaikinFlg) = "4") _
-                                    And sColumn = clsSettingXML.get__dcXMLValue(ConfigKeys.DratatiaAgency_ShareCode) _
+                                    And sColumn = clsSettingXML._dcXMLValue(ConfigKeys.DratatiaAgency_ShareCode) _
                                     And printside = "0" Then
                                     sb.AppendLine((clsCommon.gTab(tabCount) & "<input type=""" & InputTag & """ class=""form-control"" id=""ID_" & sColumn _
                                    & """ name=""" & sColumn _
@@ -812,9 +812,9 @@ End_Of_Sub:
 
 
         If PrintSide = "0" Then
-            ConfCountColumns = clsSettingXML.get__dcXMLValue(ConfigKeys.WordCountColumnOmote)
+            ConfCountColumns = clsSettingXML._dcXMLValue(ConfigKeys.WordCountColumnOmote)
         Else
-            ConfCountColumns = clsSettingXML.get__dcXMLValue(ConfigKeys.WordCountColumnUra)
+            ConfCountColumns = clsSettingXML._dcXMLValue(ConfigKeys.WordCountColumnUra)
         End If
 
         '間違った設定や未設定の場合処理から外す
@@ -879,7 +879,7 @@ End_Of_Sub:
         Dim strHankakuCheck As String = ""
         ' HankakuCheck is read only when the setting is ON. Otherwise it stays empty and no
         ' half-width alphanumeric check is written.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeInputForm_HankakuCheckAlphabetNumberSymbol).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MakeInputForm_HankakuCheckAlphabetNumberSymbol).Equals("ON") Then
             strHankakuCheck = CStr(rowMakeInput("HankakuCheck"))
         End If
 
@@ -958,7 +958,7 @@ End_Of_Sub:
                 sb.AppendLine(clsCommon.gTab(iCount + 1) & "sNeedMsg += ""[" & sViewName & "]"";" & vbCrLf)
                 sReturn = sb.ToString
             End If
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeInputForm_HankakuCheckAlphabetNumberSymbol).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.MakeInputForm_HankakuCheckAlphabetNumberSymbol).Equals("ON") Then
                 '2018/02/28 姓名追加
                 If strHankakuCheck = "1" Then
                     '半角英数記号の場合
@@ -1034,7 +1034,7 @@ End_Of_Sub:
                 sb.AppendLine(" sInputHanMsg += ""[" & sViewName & "]"";" & vbCrLf)
             End If
 
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeInputForm_HankakuCheckAlphabetNumberSymbol).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.MakeInputForm_HankakuCheckAlphabetNumberSymbol).Equals("ON") Then
                 '2018/02/28 姓名追加
                 If rowMakeInput("HankakuCheck") = "1" Then
                     '半角英数記号の場合
@@ -1110,7 +1110,7 @@ End_Of_Sub:
         Select Case iRubiMode
             Case 1
 
-                Dim iRubiMax As Integer = Integer.Parse(clsSettingXML.get__dcXMLValue(ConfigKeys.RubiMax))
+                Dim iRubiMax As Integer = Integer.Parse(clsSettingXML._dcXMLValue(ConfigKeys.RubiMax))
 
                 'ルビ1のみチェック
                 sb.Append(clsCommon.gTab(jsTabCount) & " var checkRubistr = ")
@@ -1140,7 +1140,7 @@ End_Of_Sub:
             sb.AppendLine(" sInputHanMsg += ""[" & sViewName & "]"";" & vbCrLf)
         End If
 
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MakeInputForm_HankakuCheckAlphabetNumberSymbol).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MakeInputForm_HankakuCheckAlphabetNumberSymbol).Equals("ON") Then
             '2018/02/28 姓名追加
             If HankakuCheck <> "0" Then
                 '半角英数記号の場合
@@ -1175,7 +1175,7 @@ End_Of_Sub:
         sb.AppendLine((clsCommon.gTab(tabCount) & "<div class=""col-md-6"">"))
         tabCount += 1
         sb.AppendLine((clsCommon.gTab(tabCount) _
-                        & "<input type=""text"" class=""form-control"" id=""ID_sNameSei"" name=""sNameSei"" id="""" placeholder=""姓"" maxlength=""" & clsSettingXML.get__dcXMLValue(ConfigKeys.NAMEMAXLEN) & """ " & strReadOnly & ">"))
+                        & "<input type=""text"" class=""form-control"" id=""ID_sNameSei"" name=""sNameSei"" id="""" placeholder=""姓"" maxlength=""" & clsSettingXML._dcXMLValue(ConfigKeys.NAMEMAXLEN) & """ " & strReadOnly & ">"))
 
         wordcount = makeEditHtmlLINE_WordCount("sNameSei", printside)
 
@@ -1188,7 +1188,7 @@ End_Of_Sub:
         sb.AppendLine(clsCommon.gTab(tabCount) & "<div class=""col-md-6"">")
         tabCount += 1
         sb.AppendLine((clsCommon.gTab(tabCount) _
-                        & "<input type=""text"" class=""form-control"" id=""ID_sNameMei"" name=""sNameMei"" id="""" placeholder=""名"" maxlength=""" & clsSettingXML.get__dcXMLValue(ConfigKeys.NAMEMAXLEN) & """ " & strReadOnly & ">"))
+                        & "<input type=""text"" class=""form-control"" id=""ID_sNameMei"" name=""sNameMei"" id="""" placeholder=""名"" maxlength=""" & clsSettingXML._dcXMLValue(ConfigKeys.NAMEMAXLEN) & """ " & strReadOnly & ">"))
 
         wordcount = makeEditHtmlLINE_WordCount("sNameMei", printside)
 
@@ -1314,7 +1314,7 @@ End_Of_Sub:
         ' label and an extra input-pair-group div around a text box and the list. The same
         ' condition near the end closes that extra div, so the two checks must stay identical or
         ' the divs no longer balance.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.DratatiaFuto).Equals("ON") And clsSettingXML.get__dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.DratatiaFuto).Equals("ON") And clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
             'パターン入力の場合
             If dcOGM(OGM.iGaikinFlg) = "4" Then
                 SbPatternHTML.AppendLine(clsCommon.gTab(tabCount) & "<label class=""col-md-3 control-label"">フォームNo.</label>")
@@ -1339,7 +1339,7 @@ End_Of_Sub:
             SbPatternHTML.AppendLine((clsCommon.gTab(tabCount) & "<input type=""hidden"" name=""" & sColumn & """ id=""ID_" & sColumn & " "" value="""" readonly style=border:none;background-color:transparent;>"))
             SbPatternHTML.AppendLine(clsCommon.gTab(tabCount) & "<input type=""text"" name=""sPatternName"" id=""ID_sPatternName"" value=""%sPatternName%"" readonly style=border:none;background-color:transparent;>")
         Else
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.DratatiaFuto).Equals("ON") And clsSettingXML.get__dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.DratatiaFuto).Equals("ON") And clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
                 If dcOGM(OGM.iGaikinFlg) = "4" Then
                     SbPatternHTML.AppendLine(clsCommon.gTab(tabCount) & "<div class=""col-md-6"">")
                     SbPatternHTML.AppendLine(clsCommon.gTab(tabCount) & "<input type=""text"" class=""form-control"" name=""txtPatternName"" id=""txtPatternID"">")
@@ -1355,7 +1355,7 @@ End_Of_Sub:
                     SbPatternHTML.AppendLine(clsCommon.gTab(tabCount) & "</select>")
                 End If
             Else
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.PatternBunrui).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.PatternBunrui).Equals("ON") Then
                     ' A category list is added before the pattern list only when PatternBunrui is
                     ' ON and the organisation's lPtnBunrui is "1".
                     If dcOGM(OGM.lPtnBunrui).Equals("1") Then
@@ -1382,7 +1382,7 @@ End_Of_Sub:
         SbPatternHTML.AppendLine((clsCommon.gTab(tabCount) & "<div class = ""underdiv""><FONT SIZE=""2"">%JTFPATTERN%</FONT></div>"))
 
         ' Closes the extra input-pair-group opened above under the same condition.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.DratatiaFuto).Equals("ON") And clsSettingXML.get__dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.DratatiaFuto).Equals("ON") And clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
 
             If dcOGM(OGM.iGaikinFlg) = "4" Then
 
@@ -1436,7 +1436,7 @@ End_Of_Sub:
         If rowQuotation.Count <= 0 Then
             '選択リスト
             sb.AppendLine(clsCommon.gTab(tabCount) & "%S_FilterEditDdl%")
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.FilterEditDdl).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.FilterEditDdl).Equals("ON") Then
                 ' Same Int32 rule as iNeed: filterEditDdlFlg must come back as an Int32 1 for the
                 ' filter box to appear.
                 If rowMakeInput("filterEditDdlFlg").Equals(1) Then
@@ -1473,7 +1473,7 @@ End_Of_Sub:
                 iLevelCount += 1
                 Dim iLevel As String = rowLevel("lLevel")
                 sb.AppendLine(clsCommon.gTab(tabCount) & "%S_FilterEditDdl%")
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.FilterEditDdl).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.FilterEditDdl).Equals("ON") Then
                     If rowMakeInput("filterEditDdlFlg").Equals(1) Then
                         sb.AppendLine(clsCommon.gTab(tabCount) & "<input type=""text""  class=""form-control"" id=""txt_combo_" & sColumn & "_" & iLevel & """ placeholder=""絞込検索"">")
                         If iLevelCount = dtLevel.Rows.Count Then
@@ -1593,7 +1593,7 @@ End_Of_Sub:
             sb.AppendLine(clsCommon.gTab(tabCount) & "</select>")
 
             sb.AppendLine(clsCommon.gTab(tabCount) & "%S_FilterEditDdl%")
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.FilterEditDdl).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.FilterEditDdl).Equals("ON") Then
                 If rowMakeInput("filterEditDdlFlg").Equals(1) Then
                     sb.AppendLine(clsCommon.gTab(tabCount) & "<input type=""text""  class=""form-control"" style=""width:125px"" id=""txt_" & sColumn & "_00"">")
                 End If
@@ -1638,7 +1638,7 @@ End_Of_Sub:
                 sb.AppendLine(clsCommon.gTab(tabCount) & "</select>")
 
                 sb.AppendLine(clsCommon.gTab(tabCount) & "%S_FilterEditDdl%")
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.FilterEditDdl).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.FilterEditDdl).Equals("ON") Then
                     If rowMakeInput("filterEditDdlFlg").Equals(1) Then
                         sb.AppendLine(clsCommon.gTab(tabCount) & "<input type=""text""  class=""form-control"" style=""width:125px"" id=""txt_combo_" & sColumn & "_" & iLevel & """  data-ddltype=""kyoten" & iLevel & """>")
                         If iLevelCount = dtLevel.Rows.Count Then
@@ -1682,12 +1682,12 @@ End_Of_Sub:
         'ルビ文字数制御
         Dim strMonoRubiMaxLength As String = "6" 'これまでの処理を踏襲
         ' MonoRubiMaxLength overrides the default of 6 only when it is not empty.
-        If clsSettingXML.get__dcXMLValue(ConfigKeys.MonoRubiMaxLength) <> "" Then strMonoRubiMaxLength = clsSettingXML.get__dcXMLValue(ConfigKeys.MonoRubiMaxLength)
+        If clsSettingXML._dcXMLValue(ConfigKeys.MonoRubiMaxLength) <> "" Then strMonoRubiMaxLength = clsSettingXML._dcXMLValue(ConfigKeys.MonoRubiMaxLength)
 
         Select Case iRubiMode
             Case 1
 
-                Dim iRubiMax As Integer = Integer.Parse(clsSettingXML.get__dcXMLValue(ConfigKeys.RubiMax))
+                Dim iRubiMax As Integer = Integer.Parse(clsSettingXML._dcXMLValue(ConfigKeys.RubiMax))
 
                 sbRubi.AppendLine((clsCommon.gTab(tabCount) & "<div id=""rubi-bar"">"))
                 tabCount += 1
@@ -1732,7 +1732,7 @@ End_Of_Sub:
         Select Case iRubiMode
             Case 1
 
-                Dim iRubiMax As Integer = Integer.Parse(clsSettingXML.get__dcXMLValue(ConfigKeys.RubiMax))
+                Dim iRubiMax As Integer = Integer.Parse(clsSettingXML._dcXMLValue(ConfigKeys.RubiMax))
 
                 For iCount As Integer = 1 To iRubiMax
                     sbRubiJS.AppendLine("if(document.frm.Rubi" & iCount.ToString & ".value.split("","").length != 1){")
@@ -1781,7 +1781,7 @@ End_Of_Sub:
         sbGaiji.AppendLine(clsCommon.gTab(tabCount) & "<ul>")
         tabCount += 1
         ' GaijiMax must be an integer, or Integer.Parse throws and the page is not written.
-        Dim iGaijiMax As Integer = Integer.Parse(clsSettingXML.get__dcXMLValue(ConfigKeys.GaijiMax))
+        Dim iGaijiMax As Integer = Integer.Parse(clsSettingXML._dcXMLValue(ConfigKeys.GaijiMax))
         For iCount As Integer = 1 To iGaijiMax
 
             sbGaiji.AppendLine(clsCommon.gTab(tabCount) _

@@ -132,7 +132,7 @@ Public Class clsMakeVCard
                 ' The comparison is case-sensitive, so only "ON" switches the card file to
                 ' Shift_JIS. The template was already read as UTF-8, and the QR code still encodes
                 ' UTF-8. The switch stays on the enc field for the rest of this instance.
-                If clsSettingXML.get__dcXMLValue(ConfigKeys.vCard_ShiftJIS).Equals("ON") = True Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.vCard_ShiftJIS).Equals("ON") = True Then
                     enc = System.Text.Encoding.GetEncoding("Shift_JIS")
                 End If
 

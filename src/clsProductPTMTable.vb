@@ -99,7 +99,7 @@ Public Class clsProductPTMTable
             '--------------------------------
             '削除処理
             '--------------------------------
-            If clsSettingXML.get__dcXMLValue(ConfigKeys.FennevanProduct).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.FennevanProduct).Equals("ON") Then
 
                 Dim dbProduct As New clsDataTable(tblProduct.tableName, dbconnect)
 
@@ -177,7 +177,7 @@ Public Class clsProductPTMTable
 
                     ' The setting is read again for each row; when ON, only dbProduct is used, so
                     ' the other two may be Nothing, as passed from the parameterless delete path.
-                    If clsSettingXML.get__dcXMLValue(ConfigKeys.FennevanProduct).Equals("ON") Then
+                    If clsSettingXML._dcXMLValue(ConfigKeys.FennevanProduct).Equals("ON") Then
 
                         Dim drProduct As DataRow = dbProduct.TableValue.NewRow
 

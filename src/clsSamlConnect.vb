@@ -103,19 +103,19 @@ E999:
         bRes = False
 
 
-        stIni.gIni_JumpURL = clsSettingXML.get__dcXMLValue(ConfigKeys.Saml_JumpUrl)
-        stIni.gIni_sOrgaID = clsSettingXML.get__dcXMLValue(ConfigKeys.Saml_OrgaID)
-        stIni.gIni_sOrgaPass = clsSettingXML.get__dcXMLValue(ConfigKeys.Saml_OrgaPass)
-        stIni.gIniVerify_Issuer = clsSettingXML.get__dcXMLValue(ConfigKeys.Saml_VerifyIssuer)
+        stIni.gIni_JumpURL = clsSettingXML._dcXMLValue(ConfigKeys.Saml_JumpUrl)
+        stIni.gIni_sOrgaID = clsSettingXML._dcXMLValue(ConfigKeys.Saml_OrgaID)
+        stIni.gIni_sOrgaPass = clsSettingXML._dcXMLValue(ConfigKeys.Saml_OrgaPass)
+        stIni.gIniVerify_Issuer = clsSettingXML._dcXMLValue(ConfigKeys.Saml_VerifyIssuer)
         If Len(Trim(stIni.gIniVerify_Issuer)) > 0 Then
             stIni.viniVerify_Issuer = stIni.gIniVerify_Issuer.Split(vbTab)
         End If
 
-        stIni.gIniVerify_x509Certificate = clsSettingXML.get__dcXMLValue(ConfigKeys.Saml_VerifyX509Certificate)
+        stIni.gIniVerify_x509Certificate = clsSettingXML._dcXMLValue(ConfigKeys.Saml_VerifyX509Certificate)
         If Len(Trim(stIni.gIniVerify_x509Certificate)) > 0 Then
             stIni.viniVerify_x509Certificate = stIni.gIniVerify_x509Certificate.Split(vbTab)
         End If
-        stIni.gIniVerify_ExpirationDate = clsSettingXML.get__dcXMLValue(ConfigKeys.Saml_VerifyExpirationDate)
+        stIni.gIniVerify_ExpirationDate = clsSettingXML._dcXMLValue(ConfigKeys.Saml_VerifyExpirationDate)
 
         clsLog.Debug("gIni_JumpURL              =" + stIni.gIni_JumpURL)
         clsLog.Debug("gIni_sOrgaID              =" + stIni.gIni_sOrgaID)
@@ -299,8 +299,8 @@ endline:
     Private Shared Function SamlTagConvert(ByRef sDefTag As String, sConfigTag As String) As String
         Dim sTag As String = sDefTag
 
-        If clsSettingXML.get__dcXMLValue(sConfigTag).ToString().Length > 0 Then
-            sTag = clsSettingXML.get__dcXMLValue(sConfigTag)
+        If clsSettingXML._dcXMLValue(sConfigTag).ToString().Length > 0 Then
+            sTag = clsSettingXML._dcXMLValue(sConfigTag)
         End If
         clsLog.Debug(sDefTag & "->" & sTag)
 

@@ -8,6 +8,7 @@ Imports System.Reflection
 ''' them.
 ''' </summary>
 Public Class clsWebCommon
+    Inherits clsCommon
     ''' <summary>
     ''' In Format and ToString the "/" is the current culture's date separator, not a fixed slash.
     ''' The holiday lookups below replace "/" with "-" to build yyyy-MM-dd literals for

@@ -32,11 +32,11 @@ Public Class ADD_Edit
         Dim bcheck As Boolean = False
         Try
             Select Case Integer.Parse(_dc_loginADM(ADM.iCompetence))
-                Case ADM_KENGEN.Master
+                Case clsCommon.iCompetence.ippan
                     bcheck = True
-                Case ADM_KENGEN.Syain_Admin, ADM_KENGEN.Oganaizer_Admin
+                Case clsCommon.iCompetence.shonin, clsCommon.iCompetence.dairiShinsei
                     bcheck = True
-                Case ADM_KENGEN.Organaizer_Syain, ADM_KENGEN.Syain
+                Case clsCommon.iCompetence.kanri, clsCommon.iCompetence.dairiKanri
                     If (Not Me(OGM.iAddMasterFlg).Equals("1")) Then
                         bcheck = True
                     End If

@@ -21,13 +21,13 @@ Public Class ADD_List
                 ' notCompetenceError below. For 一般管理者 and リセラー the result depends on whether the
                 ' organisation's iAddMasterFlg is "1".
                 Select Case Integer.Parse(_dc_loginADM(ADM.iCompetence))
-                    Case clsCommon.Competence.システム管理者
+                    Case clsCommon.iCompetence.ippan
                         competencecheck = True
                         Exit Select
-                    Case clsCommon.Competence.ADM管理者, clsCommon.Competence.一般使用者
+                    Case clsCommon.iCompetence.shonin, clsCommon.iCompetence.dairiShinsei
                         competencecheck = True
                         Exit Select
-                    Case clsCommon.Competence.一般管理者, clsCommon.Competence.リセラー
+                    Case clsCommon.iCompetence.kanri, clsCommon.iCompetence.dairiKanri
                         If Not Me(OGM.iAddMasterFlg).Equals("1") Then
                             competencecheck = True
                         End If
@@ -151,9 +151,9 @@ Public Class ADD_List
         Select Case ColumnName
             Case tblAddMaster.lPrintSide
                 Dim i As String = clsCommon.DBNull2String(row(ColumnName))
-                If i = clsCommon.PrintSide.PrintOne Then
+                If i = clsCommon.PrintSide.Omote Then
                     strAns = "%ADD_str_printSide0%"
-                ElseIf i = clsCommon.PrintSide.PrintAll Then
+                ElseIf i = clsCommon.PrintSide.Ura Then
                     strAns = "%ADD_str_printSide1%"
                 Else
                     strAns = ""

@@ -17,13 +17,13 @@ Public Class ADD_Register
                 ' A True flag leads to notCompetenceError. The role rule is the same as on
                 ' ADD_List.
                 Select Case Integer.Parse(_dc_loginADM(ADM.iCompetence))
-                    Case clsCommon.Competence.システム管理者
+                    Case clsCommon.iCompetence.ippan
                         competencecheck = True
                         Exit Select
-                    Case clsCommon.Competence.ADM管理者, clsCommon.Competence.一般使用者
+                    Case clsCommon.iCompetence.shonin, clsCommon.iCompetence.dairiShinsei
                         competencecheck = True
                         Exit Select
-                    Case clsCommon.Competence.一般管理者, clsCommon.Competence.リセラー
+                    Case clsCommon.iCompetence.kanri, clsCommon.iCompetence.dairiKanri
                         If Not Me(OGM.iAddMasterFlg).Equals("1") Then
                             competencecheck = True
                         End If
@@ -178,11 +178,11 @@ Public Class ADD_Register
             If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideADDMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
                 dispOrgaID = db__ADDlis(tblAddMaster.sOrgaID)
             End If
-            If clsWebCommon.create_js_AddMaster(dispOrgaID, clsCommon.PrintSide.PrintOne) Then
+            If clsWebCommon.create_js_AddMaster(dispOrgaID, clsCommon.PrintSide.Omote) Then
             Else
                 Response.Redirect(clsWebCommon.SendErrPage("%ADD_Msg_Error002%", "ADD_Search.aspx", Nothing, Nothing, "", ""))
             End If
-            If clsWebCommon.create_js_AddMaster(dispOrgaID, clsCommon.PrintSide.PrintAll) Then
+            If clsWebCommon.create_js_AddMaster(dispOrgaID, clsCommon.PrintSide.Ura) Then
             Else
                 Response.Redirect(clsWebCommon.SendErrPage("%ADD_Msg_Error002%", "ADD_Search.aspx", Nothing, Nothing, "", ""))
             End If
@@ -208,11 +208,11 @@ Public Class ADD_Register
 
                     If dc_checkMDRTADD.DBSelectCount(dc_checkMDRTADD.createWhere(tvPK, False, True, True, False), True) > 0 Then
                         Dim dispOrgaIDadd As String = ogaID
-                        If clsWebCommon.create_js_AddMaster(dispOrgaIDadd, clsCommon.PrintSide.PrintOne) Then
+                        If clsWebCommon.create_js_AddMaster(dispOrgaIDadd, clsCommon.PrintSide.Omote) Then
                         Else
                             Response.Redirect(clsWebCommon.SendErrPage("%ADD_Msg_Error002%", "ADD_Search.aspx", Nothing, Nothing, "", ""))
                         End If
-                        If clsWebCommon.create_js_AddMaster(dispOrgaIDadd, clsCommon.PrintSide.PrintAll) Then
+                        If clsWebCommon.create_js_AddMaster(dispOrgaIDadd, clsCommon.PrintSide.Ura) Then
                         Else
                             Response.Redirect(clsWebCommon.SendErrPage("%ADD_Msg_Error002%", "ADD_Search.aspx", Nothing, Nothing, "", ""))
                         End If

@@ -30,13 +30,13 @@ Public Class ADM_DelImport
             Dim competencecheck As Boolean = False
             'アクセス許可チェック
             Select Case Integer.Parse(dc_loginADM(ADM.iCompetence))
-                Case clsCommon.Competence.システム管理者
+                Case clsCommon.iCompetence.ippan
                     competencecheck = True
                     Exit Select
-                Case clsCommon.Competence.ADM管理者
+                Case clsCommon.iCompetence.shonin
                     competencecheck = True
                     Exit Select
-                Case clsCommon.Competence.一般管理者, clsCommon.Competence.リセラー
+                Case clsCommon.iCompetence.kanri, clsCommon.iCompetence.dairiKanri
                     If Not Me(OGM.iSyainFlg).Equals("1") Then
                         competencecheck = True
                     Else
@@ -45,7 +45,7 @@ Public Class ADM_DelImport
                         End If
                     End If
                     Exit Select
-                Case clsCommon.Competence.一般使用者
+                Case clsCommon.iCompetence.dairiShinsei
                     competencecheck = True
                     Exit Select
             End Select

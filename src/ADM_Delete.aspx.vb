@@ -40,21 +40,21 @@ Public Class ADM_Delete
             Dim competencecheck As Boolean = False
             'アクセス許可チェック
             Select Case Integer.Parse(dc_loginADM(ADM.iCompetence))
-                Case clsCommon.Competence.システム管理者
+                Case clsCommon.iCompetence.ippan
                     competencecheck = True
                     Exit Select
-                Case clsCommon.Competence.ADM管理者
+                Case clsCommon.iCompetence.shonin
                     If Me(OGM.ShoninCheck_ADM).Equals("1") Or Me(OGM.ShoninCheck_ADM).Equals("2") Then
                     Else
                         competencecheck = True
                     End If
                     Exit Select
-                Case clsCommon.Competence.一般管理者, clsCommon.Competence.リセラー
+                Case clsCommon.iCompetence.kanri, clsCommon.iCompetence.dairiKanri
                     If Not Me(OGM.iSyainFlg).Equals("1") Then
                         competencecheck = True
                     End If
                     Exit Select
-                Case clsCommon.Competence.一般使用者
+                Case clsCommon.iCompetence.dairiShinsei
                     If clsSettingXML._dcXMLValue(ConfigKeys.ADM_DairiShinseiSyainMaster).Equals("ON") Then
                         If Me(OGM.ShoninCheck_ADM).Equals("1") Or Me(OGM.ShoninCheck_ADM).Equals("2") Then
                         Else

@@ -490,7 +490,7 @@ Public Class ADM_Edit
                 ORGAID_CHECK = "if (rtn){if ( document.frm.sOrgaID.value== '0'){alert('%ADM_Msg_alert003%');rtn=false;}}"
                 ORGAID_CHECK &= vbCrLf & "if (rtn){rtn = OrgaIDCheck(document.frm.sOrgaID.value);}"
             End If
-            sCheckOrgaIDStr = clsWebCommon.makeOrgaList(False, , DBConnection)
+            sCheckOrgaIDStr = clsWebCommon.makeOrgaList(False, "", DBConnection)
         End If
 
         setReplace_Value("%ORGAID_S%", ORGAID_S)
@@ -925,7 +925,7 @@ Public Class ADM_Edit
         Dim buf_Contact As String = ""
         Dim buf_check As String = ""
 
-        If clsSettingXML._dcXMLValue(ConfigKeys.ZenlaFenKyotenMaster).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MYPlusKyotenMaster).Equals("ON") Then
 
             buf_Contact &= clsCommon.gTab(9) & "<div class=""form-group"" id=""tr_windowsid"">" & vbCrLf
             buf_Contact &= clsCommon.gTab(10) & "<label class=""col-md-3 control-label"" for=""radius"">%ADM_str_KyotenCode%</label>" & vbCrLf
@@ -955,7 +955,7 @@ Public Class ADM_Edit
 
         Dim buf_Contact As String = ""
 
-        If clsSettingXML._dcXMLValue(ConfigKeys.ZenlaFenMobile).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MYPlusMobile).Equals("ON") Then
 
             buf_Contact &= clsCommon.gTab(9) & "<div class=""form-group"" id=""tr_mobile"">" & vbCrLf
             buf_Contact &= clsCommon.gTab(10) & "<label class=""col-md-3 control-label"" for=""radius"">%ADM_str_Keitai%</label>" & vbCrLf
@@ -973,7 +973,7 @@ Public Class ADM_Edit
         Dim buf_Contact As String = ""
         Dim flagShow As Boolean = False
 
-        If clsSettingXML._dcXMLValue(ConfigKeys.ZenlaFenLINEID).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MYPlusLINEID).Equals("ON") Then
             flagShow = True
         End If
 

@@ -33,16 +33,16 @@ Public Class ADMExport
                 ' ADM管理者 passes only when ShoninCheck_ADM is "2". 一般管理者 and リセラー need both
                 ' iSyainFlg and iSyainImportFlg to be "1".
                 Select Case Integer.Parse(dc_loginADM(ADM.iCompetence))
-                    Case clsCommon.Competence.システム管理者
+                    Case clsCommon.iCompetence.ippan
                         competencecheck = True
                         Exit Select
-                    Case clsCommon.Competence.ADM管理者
+                    Case clsCommon.iCompetence.shonin
                         If Me(OGM.ShoninCheck_ADM).Equals("2") Then
                         Else
                             competencecheck = True
                         End If
                         Exit Select
-                    Case clsCommon.Competence.一般管理者, clsCommon.Competence.リセラー
+                    Case clsCommon.iCompetence.kanri, clsCommon.iCompetence.dairiKanri
                         If Not Me(OGM.iSyainFlg).Equals("1") Then
                             competencecheck = True
                         Else
@@ -51,7 +51,7 @@ Public Class ADMExport
                             End If
                         End If
                         Exit Select
-                    Case clsCommon.Competence.一般使用者
+                    Case clsCommon.iCompetence.dairiShinsei
                         If clsSettingXML._dcXMLValue(ConfigKeys.ADM_DairiShinseiSyainMaster).Equals("ON") Then
                             If Me(OGM.ShoninCheck_ADM).Equals("2") Then
                             Else

@@ -265,7 +265,7 @@ Exit_Fnc:
             '--既に登録されたか確認
             clsLog.Debug("URL二重クリックをチェック")
             If dbADMTmpRegist.DBSelectCount(where) = 0 Then
-                setMSG(stringResources.getValue("Register_Msg_AlreadyRegist"))
+                setMSG(stringResources.GetString("Register_Msg_AlreadyRegist"))
                 bResult = False
                 clsLog.Debug("URLが二重クリックされました")
                 Exit Function
@@ -279,7 +279,7 @@ Exit_Fnc:
             '--登録日の取得・有効期限のチェック
             clsLog.Debug("URLの有効期限をチェック")
             If Not checkExpDate(dcValueADM.Item(tblADMTmpRegist.registDate)) Then
-                setMSG(stringResources.getValue("Register_Msg_ExpDate_False"))
+                setMSG(stringResources.GetString("Register_Msg_ExpDate_False"))
                 bResult = False
                 clsLog.Debug("URLの有効期限切れ")
                 Exit Function
@@ -297,7 +297,7 @@ Exit_Fnc:
                 '--Insert失敗
                 bResult = False
                 clsLog.Debug("社員マスタへのInsert失敗")
-                setMSG(stringResources.getValue("Register_Msg_SignUpFalse"))
+                setMSG(stringResources.GetString("Register_Msg_SignUpFalse"))
                 Exit Function
             End If
 

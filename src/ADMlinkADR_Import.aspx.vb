@@ -26,14 +26,14 @@ Partial Public Class ADMlinkADR_Import
             Dim competence As Boolean = False
             Try
                 Select Case Integer.Parse(dc_loginADM.Item(ADM.iCompetence))
-                    Case OgmType.All
+                    Case clsCommon.iCompetence.ippan
                         competence = True
-                    Case OgmType.Group
+                    Case clsCommon.iCompetence.shonin
                         competence = True
-                    Case OgmType.Syain
-                    Case OgmType.MDRT
+                    Case clsCommon.iCompetence.kanri
+                    Case clsCommon.iCompetence.dairiKanri
                         competence = True
-                    Case OgmType.GroupMDRT
+                    Case clsCommon.iCompetence.dairiShinsei
                         competence = True
                 End Select
             Catch ex As Exception

@@ -48,14 +48,14 @@ Partial Public Class ADMlinkADR_List
             clsLog.Debug("dc_loginADM(ADM.iCompetence) : " & dc_loginADM.Item(ADM.iCompetence), Nothing)
             Dim competence As Boolean = False
             Select Case Integer.Parse(dc_loginADM.Item(ADM.iCompetence))
-                Case OgmType.All
+                Case clsCommon.iCompetence.ippan
                     competence = True
-                Case OgmType.Group
+                Case clsCommon.iCompetence.shonin
                     competence = True
-                Case OgmType.Syain
-                Case OgmType.MDRT
+                Case clsCommon.iCompetence.kanri
+                Case clsCommon.iCompetence.dairiKanri
                     competence = True
-                Case OgmType.GroupMDRT
+                Case clsCommon.iCompetence.dairiShinsei
                     competence = True
             End Select
             If competence = True Then

@@ -19,11 +19,11 @@ Partial Public Class ADMlinkADR_Register
             Dim competence As Boolean = False
             Try
                 Select Case Integer.Parse(_dc_loginADM(ADM.iCompetence))
-                    Case OgmType.All
+                    Case clsCommon.iCompetence.ippan
                         competence = True
-                    Case OgmType.Group, OgmType.GroupMDRT
+                    Case clsCommon.iCompetence.shonin, clsCommon.iCompetence.dairiShinsei
                         competence = True
-                    Case OgmType.Syain, OgmType.MDRT
+                    Case clsCommon.iCompetence.kanri, clsCommon.iCompetence.dairiKanri
                         If Not dc_loginOGM.Item(OGM.iAddMasterFlg).Equals("1") Then
                             competence = True
                         End If

@@ -131,7 +131,7 @@ Public Class ApplyADM_List
         Dim R_Start As String = ""
         Dim R_End As String = ""
 
-        If _dcXMLValue(ConfigKeys.DirectJumpToApplayADMList).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.DirectJumpToApplayADMList).Equals("ON") Then
             If browserData.ContainsKey("isDirect") AndAlso browserData("isDirect").Equals("1") Then
                 B_Start = "<!--"
                 B_End = "-->"

@@ -313,7 +313,7 @@ Public Class ApplyADM_Search
 
     Protected Sub setTokurei()
         '特例申請
-        If clsSettingXML._dcXMLValue(ConfigKeys.TGS_TokureiShinsei).Equals("1") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.BELNEZA_TokureiShinsei).Equals("1") Then
             setReplace_Value("%TokureiValue%", HttpUtility.HtmlEncode(browserData("Tokurei")))
 
         End If

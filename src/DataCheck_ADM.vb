@@ -261,7 +261,7 @@ Public Class DataCheck_ADM
                             If tmpDic(ADM.iCompetence).Equals("") Then
                             Else
                                 Select Case tmpDic(ADM.iCompetence)
-                                    Case iCompetence.nomal
+                                    Case iCompetence.ippan
                                         If clsSettingXML._dcXMLValue(ConfigKeys.IPPAN_REQUIRED).Equals("ON") Then
                                             '一般社員必須項目チェックONの場合
                                             'Nullチェック
@@ -269,7 +269,7 @@ Public Class DataCheck_ADM
                                                 errText = "%DataCheck_Msg_Err006%"
                                             End If
                                         End If
-                                    Case iCompetence.sec_Add, iCompetence.sadmin, iCompetence.cls, iCompetence.cls_aipr, iCompetence.ClsNoApproval
+                                    Case iCompetence.shonin, iCompetence.kanri, iCompetence.seisaku, iCompetence.dairiShinsei, iCompetence.dairiKanri
                                         'Nullチェック
                                         If tmpDic(key).Equals("") Then
                                             errText = "%DataCheck_Msg_Err013%"
@@ -574,7 +574,7 @@ Public Class DataCheck_ADM
                 AndAlso (dc_loginADM(ADM.iCompetence).Equals("1") Or dc_loginADM(ADM.iCompetence).Equals("4")) Then
                 where_approval = dc_loginADM(ADM.lApproval)
             Else
-                where_approval = getApprovalLevel(dc_loginADM, dc_loginOGM, dc_loginADM, , dbList.dbconnect).ToString
+                where_approval = getApprovalLevel(dc_loginADM, dc_loginOGM, dc_loginADM, False, dbList.dbconnect).ToString
             End If
         End If
 
@@ -624,7 +624,7 @@ Public Class DataCheck_ADM
         Dim returnBool As Boolean = True
 
         Dim ImportLog As clsImportLog = AbstractSingletonClass(Of clsImportLog).GetInstance()
-        ImportLog.importLog("%ImportLog_msg_DataCheck001%")
+        ImportLog.importLog("%ImportLog_msg_DataCheck001%", 0, False)
 
         clsLog.Debug("deleteDataChek開始")
 
@@ -777,7 +777,7 @@ Public Class DataCheck_ADM
 
                 ErrCsv = clsAboutCSV.ListDictionary2ExportCSV(RectiefilelList, clsSettingXML._dcXMLValue(ConfigKeys.SEPARATE_STR))
                 clsLog.Err("ErrMSG = " & ErrMSG)
-                ImportLog.importLog(ErrMSG)
+                ImportLog.importLog(ErrMSG, 0, False)
                 Exit Try
             End If
 
@@ -941,8 +941,8 @@ Public Class DataCheck_ADM
             errmsg = "%DataCheck_Msg_Err006%"
         Else
             Select Case checkStr
-                Case iCompetence.Recv
-                Case iCompetence.NoRecv
+                Case "1"
+                Case "0"
                 Case Else
                     errmsg = "%DataCheck_Msg_Err020%"
                     bRet = False

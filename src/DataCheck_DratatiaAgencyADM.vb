@@ -73,13 +73,13 @@ Public Class DataCheck_DratatiaAgencyADM
                         Case tblDratatiaAgency.sOrgaID
                             '営業部コードチェック（登録処理と同じチェック）()
                             If csvData.Item(key) = "0" Then
-                                strErrReason_EachData = DataCheck_Msg_Err127
+                                strErrReason_EachData = "%DataCheck_Msg_Err127%"
                             End If
 
                             '単一ログインアカウント以外のOrgaIDの場合はエラー
                             If Not csvData.Item(key).ToLower.Equals(dc_loginADM(key).ToLower) Then
                                 '単一ログインアカウントのOrgaID(小文字)
-                                strErrReason_EachData = DataCheck_Msg_Err005 & "(" & dc_loginADM(key) & ")"
+                                strErrReason_EachData = "%DataCheck_Msg_Err005%(" & dc_loginADM(key) & ")"
                             End If
 
                         Case tblDratatiaAgency.sShareCode
@@ -105,23 +105,23 @@ Public Class DataCheck_DratatiaAgencyADM
                     If Not strErrReason_EachData.Equals("") Then
                         strErrReason = strErrReason & vbCrLf
                         strErrReason = strErrReason & clsCommon.gTab(0) & clsCommon.convertCommaToHtmlString(strErrReason_EachData) & "<br/>" & vbCrLf
-                        strErrReason = strErrReason & clsCommon.gTab(0) & DataCheck_str_ColumnTitle & key & "<br/>" & vbCrLf
-                        strErrReason = strErrReason & clsCommon.gTab(0) & DataCheck_str_ColumnLogicalTitle & clsCommon.getLogicalName("ADM", key) & "<br/>" & vbCrLf
+                        strErrReason = strErrReason & clsCommon.gTab(0) & "%DataCheck_str_ColumnTitle%" & key & "<br/>" & vbCrLf
+                        strErrReason = strErrReason & clsCommon.gTab(0) & "%DataCheck_str_ColumnLogicalTitle%" & clsCommon.getLogicalName("ADM", key) & "<br/>" & vbCrLf
                         ' The cell value is HTML-encoded before commas are converted. The message
                         ' text from the checks is not encoded.
-                        strErrReason = strErrReason & clsCommon.gTab(0) & DataCheck_str_ValueTitle & clsCommon.convertCommaToHtmlString(HttpUtility.HtmlEncode(csvData.Item(key))) & "<br/>" & vbCrLf
+                        strErrReason = strErrReason & clsCommon.gTab(0) & "%DataCheck_str_ValueTitle%" & clsCommon.convertCommaToHtmlString(HttpUtility.HtmlEncode(csvData.Item(key))) & "<br/>" & vbCrLf
                     End If
 
                 Next
 
                 ' エラーメッセージにまとめる
                 If strErrReason.Length > 0 Then
-                    ErrMSG = ErrMSG & rowIdx.ToString & DataCheck_str_RowNum & strErrReason
+                    ErrMSG = ErrMSG & rowIdx.ToString & "%DataCheck_str_RowNum%" & strErrReason
                     rtRSLT = False
                 Else
                     ' Logged once for each row that passes, including duplicate rows that are
                     ' dropped.
-                    Call InportLogclass.importLog(ImportLog_msg_DataCheck002, 0, True)
+                    Call InportLogclass.importLog("%ImportLog_msg_DataCheck002%", 0, True)
                     Call clsLog.Debug("ImportDataのチェックを行っています。", Nothing)
                     If dupOK Then
                         lstImportData.Add(csvData)
@@ -194,7 +194,7 @@ Public Class DataCheck_DratatiaAgencyADM
         ' later message, because errmsg is overwritten. The result is always True; callers must
         ' read errmsg.
         If checkStr.Length > 100 Then
-            errmsg = "100" & DataCheck_Msg_Err107
+            errmsg = "100%DataCheck_Msg_Err107%"
         End If
 
         If checkStr.Equals("") Then
@@ -202,9 +202,9 @@ Public Class DataCheck_DratatiaAgencyADM
             ' The semicolon check runs only when there is no space. An empty code skips both
             ' checks.
             If clsCommon.isInStr_Space(checkStr) Then
-                errmsg = DataCheck_Msg_Err015
+                errmsg = "%DataCheck_Msg_Err015%"
             ElseIf clsCommon.isInStr_Semicolon(checkStr) Then
-                errmsg = DataCheck_Msg_Err004
+                errmsg = "%DataCheck_Msg_Err004%"
             End If
         End If
 
@@ -235,7 +235,7 @@ Public Class DataCheck_DratatiaAgencyADM
                 {tblDratatiaAgency.sCol6, False}
             } '作りたくないから必要な属性(項目)だけ持った空のDictionary作ってる
 
-            For Each item In lstHeader
+            For Each item As String In lstHeader
                 Select Case item
                     Case tblDratatiaAgency.sOrgaID
                         '処理は空

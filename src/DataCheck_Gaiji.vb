@@ -167,7 +167,7 @@ Public Class DataCheck_Gaiji
                 Next
 
                 ' The CSV holds copies of the failed rows, taken before removal.
-                ErrCsv = ListDictionary2ExportCSV(delErrDBList, ",", Nothing, Nothing, Nothing, "", Nothing)
+                ErrCsv = clsAboutCSV.ListDictionary2ExportCSV(delErrDBList, ",", Nothing, Nothing, Nothing, "", Nothing)
                 clsLog.Err("ErrMSG = " & ErrMSG, Nothing)
                 Exit Try
             End If

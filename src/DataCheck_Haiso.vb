@@ -152,7 +152,7 @@ Public Class DataCheck_Haiso
                     dbList.RemoveAt(delRow)
                 Next
 
-                ErrCsv = ListDictionary2ExportCSV(delErrDBList, ",", Nothing, Nothing, Nothing, "", Nothing)
+                ErrCsv = clsAboutCSV.ListDictionary2ExportCSV(delErrDBList, ",", Nothing, Nothing, Nothing, "", Nothing)
                 clsLog.Err("ErrMSG = " & ErrMSG, Nothing)
                 Exit Try
             End If

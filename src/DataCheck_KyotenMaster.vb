@@ -143,7 +143,7 @@ Public Class DataCheck_KyotenMaster
                     registerDataChecklist = False
                 Else
                     'ログにとりこみ
-                    ImportLog.importLog("%ImportLog_msg_DataCheck002%", clsImportLog.LogKbn.NML, True)
+                    ImportLog.importLog("%ImportLog_msg_DataCheck002%", clsCommon.ImportStatus.import_Progress, True)
                 End If
             Next
 
@@ -155,14 +155,14 @@ Public Class DataCheck_KyotenMaster
                 'エラーログ
                 clsLog.Err("ErrMSG = " & ErrMSG, Nothing)
                 'importLogを出力してインポートを停止
-                ImportLog.importLog(ErrMSG, clsImportLog.LogKbn.ERR, False)
+                ImportLog.importLog(ErrMSG, clsCommon.ImportStatus.import_Error, False)
             End If
 
         Catch ex As Exception
             clsLog.Err(ex.Message, ex)
             ErrMSG = ex.Message
             'importLogを出力してインポートを停止
-            ImportLog.importLog(ErrMSG, clsImportLog.LogKbn.ERR, False)
+            ImportLog.importLog(ErrMSG, clsCommon.ImportStatus.import_Error, False)
             registerDataChecklist = False
         Finally
             clsLog.info("registerDataChecklist end")
@@ -261,7 +261,7 @@ Public Class DataCheck_KyotenMaster
         deleteDataCheck = True
 
         Dim ImportLog As clsImportLog = clsImportLog.GetInstance 'devではImport時出ないと、クライアント側(ブラウザ)にログが出力できない
-        ImportLog.importLog("%ImportLog_msg_DataCheck001%", clsImportLog.LogKbn.NML, False)
+        ImportLog.importLog("%ImportLog_msg_DataCheck001%", clsCommon.ImportStatus.import_Progress, False)
 
         clsLog.Debug("deleteDataChek開始", Nothing)
         clsLog.info("渡されたリスト内のデータのチェックを行います。")
@@ -352,7 +352,7 @@ Public Class DataCheck_KyotenMaster
                 ' *************************
                 ' * ログのとりこみ
                 ' *************************
-                ImportLog.importLog("%ImportLog_msg_DataCheck003%", clsImportLog.LogKbn.NML, True)
+                ImportLog.importLog("%ImportLog_msg_DataCheck003%", clsCommon.ImportStatus.import_Progress, True)
                 'データエラーがある場合
                 If ErrDetailStr.Length > 0 Then
                     '結果の確定(行単位＆項目単位)
@@ -386,13 +386,13 @@ Public Class DataCheck_KyotenMaster
                 'エラーログ
                 clsLog.Err("ErrMSG = " & ErrMSG, Nothing)
                 'importLogを出力してインポートを停止
-                ImportLog.importLog(ErrMSG, clsImportLog.LogKbn.NML, False)
+                ImportLog.importLog(ErrMSG, clsCommon.ImportStatus.import_Progress, False)
             End If
         Catch ex As Exception
             clsLog.Err(ex.Message, ex)
             ErrMSG = ex.Message
             'importLogを出力してインポートを停止
-            ImportLog.importLog(ErrMSG, clsImportLog.LogKbn.ERR, False)
+            ImportLog.importLog(ErrMSG, clsCommon.ImportStatus.import_Error, False)
             deleteDataCheck = False
         Finally
             clsLog.info("deleteDataCheck end")

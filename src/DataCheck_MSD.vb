@@ -195,7 +195,7 @@ Public Class DataCheck_MSD
         ' is not numeric.
         If Not strSearchPartOfShoninSyainNo = "" Then
             clsLog.Debug("dc_loginADM(ADM.iCompetence)=" & dc_loginADM(ADM.iCompetence), Nothing)
-            If Not Integer.Parse(dc_loginADM(ADM.iCompetence)).Equals(CInt(clsCommon.iCompetence.refernce)) Then
+            If Not Integer.Parse(dc_loginADM(ADM.iCompetence)).Equals(CInt(clsCommon.iCompetence.dairiShinsei)) Then
                 Dim BoolShoninSyainADD As Boolean = True
                 If clsSettingXML._dcXMLValue(ConfigKeys.Solnero_ExclusionKanriID).Equals("1") And
                    dc_loginADM(ADM.iCompetence).Equals("2") Then
@@ -294,11 +294,11 @@ Public Class DataCheck_MSD
 
         '権限による着せ替えの条件
         Try
-            ' syainUser, kanri and timeUser see only kigawari 0 rows. If the competence cannot be
+            ' ippan, kanri and shonin see only kigawari 0 rows. If the competence cannot be
             ' parsed, the error is logged and no kigawari condition is added.
             Dim iCompet As Integer = Integer.Parse(dc_loginADM.Item(ADM.iCompetence))
             Select Case iCompet
-                Case clsCommon.iCompetence.syainUser, clsCommon.iCompetence.kanri, clsCommon.iCompetence.timeUser
+                Case clsCommon.iCompetence.ippan, clsCommon.iCompetence.kanri, clsCommon.iCompetence.shonin
                     dcWhere.Add(MSD.lKigawari, "0")
             End Select
         Catch ex As Exception
@@ -1053,7 +1053,7 @@ Public Class DataCheck_MSD
             ' If the competence cannot be parsed, the Catch leaves only the organization/employee
             ' join. An exception inside a branch keeps only the conditions added before it.
             Select Case Integer.Parse(dc_loginADM.Item(ADM.iCompetence))
-                Case clsCommon.iCompetence.refernce
+                Case clsCommon.iCompetence.dairiShinsei
                     'A-9-2-2
                     'リファレンスの誤表示不具合
                     If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideMSDMente).Equals("ON") And dc_loginADM.Item(ADM.sOrgaID).Equals("0") Then
@@ -1064,12 +1064,12 @@ Public Class DataCheck_MSD
                         strAdmWhere &= " OR( MSD." & MSD.sOrgaID & " = '" & dc_loginADM.Item(ADM.sOrgaID) & "' AND MSD." & MSD.sSyainNo & " like 'reference' )"
                     End If
                 ' Plain users see only their own rows.
-                Case clsCommon.iCompetence.syainUser
+                Case clsCommon.iCompetence.ippan
                     'A-1-11 ユーザにリファレンス表示を妨げるための措置
                     strAdmWhere &= " AND MSD." & MSD.sSyainNo & " = '" & dc_loginADM.Item(ADM.sSyainNo) & "'"
 
                 Case clsCommon.iCompetence.kanri,
-                     clsCommon.iCompetence.timeUser
+                     clsCommon.iCompetence.shonin
                     If clsSettingXML._dcXMLValue(ConfigKeys.MSDDelLVL2NoKanri).Equals("ON") Then
                         ' With MSDDelLVL2NoKanri on, an approval level of 2 or more lifts the
                         ' managed-ID limit.
@@ -1134,7 +1134,7 @@ Public Class DataCheck_MSD
                         End If
                     End If
 
-                    ' kanri and timeUser see employees with competence 0, 1 or 4, and kigawari 0
+                    ' kanri and shonin see employees with competence 0, 1 or 4, and kigawari 0
                     ' rows only.
                     strAdmWhere &= " AND ADM.iCompetence in (0,1,4) "
 
@@ -1318,7 +1318,7 @@ Public Class DataCheck_MSD
         prnSide = "%Edit_str_PrintSideOmote%："
 
         ' Messages start with the side label, and back is used only for side_Ura.
-        If row(MSD.lPrintSide) = clsCommon.iPrintSide.side_Ura Then
+        If row(MSD.lPrintSide) = clsCommon.PrintSide.Ura Then
             prnSide = "%Edit_str_PrintSideUra%："
         End If
 
@@ -1985,10 +1985,10 @@ Public Class DataCheck_MSD
                     dbADM.DBSelect(selectADMWhere, "", "", Nothing, 0, True)
                     Dim dcCheckShonin As Dictionary(Of String, String) = dbADM.getRow2dc(Nothing)
 
-                    ' An applicant not yet in ADM is treated as timeUser. The dictionary is new
+                    ' An applicant not yet in ADM is treated as shonin. The dictionary is new
                     ' for each row, so Add does not clash.
                     If CheckADMFlg = False Then
-                        dcCheckADM.Add(ADM.iCompetence, CStr(clsCommon.iCompetence.timeUser))
+                        dcCheckADM.Add(ADM.iCompetence, CStr(clsCommon.iCompetence.shonin))
                     End If
                     ' The approver's competence must allow operating on the applicant's
                     ' competence.
@@ -2192,7 +2192,7 @@ Public Class DataCheck_MSD
         'ルビの調整
         Select Case intModeOfRubi
             ' In normal mode, ruby is cleared unless it is in single-ruby format.
-            Case clsCommon.iModeOfRubi.normal
+            Case clsCommon.RUBI_MODE.MONO
 
                 If boolMono = True Then
                     '単一ルビ使用なので処理なし

@@ -366,12 +366,12 @@ Public Class DataCheck_MSD1Row
                     ' omotePatternCode holds an error message, so an empty value means the pattern
                     ' passed and the side's LOF items can be loaded.
                     If omotePatternCode = "" Then
-                        CopyDataRowFrom1MSDTo2MSD(row, omoteRow, clsCommon.iPrintSide.omote)
+                        CopyDataRowFrom1MSDTo2MSD(row, omoteRow, clsCommon.PrintSide.Omote)
                         lofFile = clsCommon.getLOF(patternPath, omoteRow)
                         ' A missing LOF file ends the whole row loop through Exit For. Later rows
                         ' are not checked, and the message carries no row number.
                         If lofFile.Length = 0 Then
-                            tempColumnMSG = tempColumnMSG & vbNewLine & "%DataCheck_Msg_Err130%" & vbNewLine & "刷り面:" & clsCommon.iPrintSide.omote & " パターンID:" & omoteRow(MSD.lPatternID)
+                            tempColumnMSG = tempColumnMSG & vbNewLine & "%DataCheck_Msg_Err130%" & vbNewLine & "刷り面:" & clsCommon.PrintSide.Omote & " パターンID:" & omoteRow(MSD.lPatternID)
                             '対象のパターンIDがLOF配下に存在しない
                             ErrMSG &= tempColumnMSG
                             Exit For
@@ -389,10 +389,10 @@ Public Class DataCheck_MSD1Row
                             checkSeisakuPatternID(uraPatternCode, dbList, row, "ura_lSeisakuPatternID", rowcount)
                         End If
                         If uraPatternCode = "" Then
-                            CopyDataRowFrom1MSDTo2MSD(row, uraRow, clsCommon.iPrintSide.ura)
+                            CopyDataRowFrom1MSDTo2MSD(row, uraRow, clsCommon.PrintSide.Ura)
                             lofFile = clsCommon.getLOF(patternPath, uraRow)
                             If lofFile.Length = 0 Then
-                                tempColumnMSG = tempColumnMSG & vbNewLine & "%DataCheck_Msg_Err130%" & vbNewLine & "刷り面:" & clsCommon.iPrintSide.ura & " パターンID:" & uraRow(MSD.lPatternID)
+                                tempColumnMSG = tempColumnMSG & vbNewLine & "%DataCheck_Msg_Err130%" & vbNewLine & "刷り面:" & clsCommon.PrintSide.Ura & " パターンID:" & uraRow(MSD.lPatternID)
                                 '対象のパターンIDがLOF配下に存在しない
                                 ErrMSG &= tempColumnMSG
                                 Exit For
@@ -493,9 +493,9 @@ Public Class DataCheck_MSD1Row
                     Next
                     '共通処理の棲み分け
                     '組織によっては1種類の比率が多い場合があるため、独自設定
-                    settingRubi(dbList, omoteRow, clsCommon.iPrintSide.omote, rowcount)
+                    settingRubi(dbList, omoteRow, clsCommon.PrintSide.Omote, rowcount)
                     If row("lPrintSide") = "1" Then
-                        settingRubi(dbList, uraRow, clsCommon.iPrintSide.ura, rowcount)
+                        settingRubi(dbList, uraRow, clsCommon.PrintSide.Ura, rowcount)
                     End If
                     ' rowcount is raised before the error branch's Continue For. This keeps it
                     ' equal to the dbList index of the next staging row, which every check routine
@@ -540,7 +540,7 @@ Public Class DataCheck_MSD1Row
         ' unchanged. Both tests look for the prefix anywhere in the key, and Replace removes every
         ' occurrence.
         Dim IgnoreStr As String
-        If iPrintSide = clsCommon.iPrintSide.omote Then
+        If iPrintSide = clsCommon.PrintSide.Omote Then
             CopyKeyName = "ura_"
             IgnoreStr = "omote_"
         Else
@@ -728,7 +728,7 @@ Public Class DataCheck_MSD1Row
                         tempWhere &= " OR( MSD1Row.sOrgaID = '" & dc_loginADM(ADM.sOrgaID) &
                         "' AND MSD1Row.sSyainNo like 'reference' )"
                     End If
-                Case clsCommon.iCompetence.sendTeacher '送信教師は自身のみ
+                Case clsCommon.iCompetence.ippan '送信教師は自身のみ
                     tempWhere &= " AND MSD1Row.sSyainNo = '" & dc_loginADM.Item(ADM.sSyainNo) & "'"
                 Case clsCommon.iCompetence.kanri, clsCommon.iCompetence.seisaku '組織全体
                     'admin用
@@ -737,9 +737,9 @@ Public Class DataCheck_MSD1Row
                     'ユーザー端末では 表示制限の対象となる忌み枠が選択できない
                     '通常忌み枠を新規登録は出来ないが　設定忌み枠の印刷画面で使用する
                     tempWhere &= " AND  (lKigawari = 0) " ''設定忌み枠で表示
-                Case clsCommon.iCompetence.kaihatsu  '全組織
+                Case clsCommon.iCompetence.dairiShinsei  '全組織
                     tempWhere &= " AND ADM.iCompetence in (0,1,2,4,5) "
-                Case clsCommon.iCompetence.smartPhone
+                Case clsCommon.iCompetence.shonin
                     tempWhere &= " AND ADM.iCompetence in (0,1,4,5) "
             End Select
         Catch ex As Exception
@@ -787,9 +787,9 @@ Public Class DataCheck_MSD1Row
         ' or for a hidden field, the column passes unchecked.
         Dim resultMsg As String = ""
         Dim tempMsg As String = ""
-        Dim iPrintSide As Integer = clsCommon.iPrintSide.omote
+        Dim iPrintSide As Integer = clsCommon.PrintSide.Omote
         If column.Contains("ura_") Then
-            iPrintSide = clsCommon.iPrintSide.ura
+            iPrintSide = clsCommon.PrintSide.Ura
         End If
         Dim columnName As String = column
         columnName = columnName.Replace("omote_", "")
@@ -973,7 +973,7 @@ Public Class DataCheck_MSD1Row
         ''印刷面
         Select Case clsCommon.DBNull2String(row(column))
             ''同じ受付がある場合エラー
-            Case clsCommon.iPrintSide.omote, clsCommon.iPrintSide.ura
+            Case clsCommon.PrintSide.Omote, clsCommon.PrintSide.Ura
                 Dim wheredc As New Dictionary(Of String, String)
                 wheredc.Add(MSD.sOrgaID, row.Item(MSD.sOrgaID))
                 wheredc.Add(MSD.sSyainNo, row.Item(MSD.sSyainNo))
@@ -1515,7 +1515,7 @@ Public Class DataCheck_MSD1Row
         Dim ismono As Boolean = False
         Dim sColloSei As String
         Dim sColloMei As String
-        If iPrintSide = clsCommon.iPrintSide.omote Then
+        If iPrintSide = clsCommon.PrintSide.Omote Then
             sColloSei = "omote_sRubiSei"
             sColloMei = "omote_sRubiMei"
         Else

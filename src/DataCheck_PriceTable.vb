@@ -9,6 +9,10 @@ Public Class DataCheck_PriceTable
 
     Inherits DataCheck_base
 
+    ' clsImportLog.importLog の state
+    Private Const TYPE_INFORMATION As Integer = clsCommon.ImportStatus.import_Progress
+    Private Const TYPE_ERR_DETAIL As Integer = clsCommon.ImportStatus.import_Error
+
     ' シングルトンにするために、コンストラクタをprotectedに示す
     Protected Sub New()
     End Sub

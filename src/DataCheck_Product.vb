@@ -247,7 +247,7 @@ Public Class DataCheck_Product
 
         Dim clsImportLog As clsImportLog = AbstractSingletonClass(Of clsImportLog).GetInstance()
 
-        clsImportLog.importLog("%ImportLog_msg_DataCheck001%")
+        clsImportLog.importLog("%ImportLog_msg_DataCheck001%", 0, False)
         clsLog.Debug("deleteDataChek開始")
         clsLog.info("渡されたリスト内のデータのチェックを行います。")
         Try
@@ -357,7 +357,7 @@ Public Class DataCheck_Product
 
 
                 clsLog.Err("ErrMSG = " & ErrMSG)
-                clsImportLog.importLog(ErrMSG)
+                clsImportLog.importLog(ErrMSG, 0, False)
 
                 Return bIsNotError
             End If

@@ -185,7 +185,7 @@ NEXT_COLUMN:
                     registerDataChecklist = False
                 Else
                     ' One info entry is logged for each row that passes.
-                    importLog.importLog("%ImportLog_msg_DataCheck002%", EnumImportLogState.iINFO, True)
+                    importLog.importLog("%ImportLog_msg_DataCheck002%", clsCommon.ImportStatus.import_Progress, True)
                     clsLog.Debug("ImportDataのチェックを行っています。")
                 End If
 
@@ -199,7 +199,7 @@ NEXT_COLUMN:
                 ' also fails the check.
                 registerDataChecklist = False
                 clsLog.Err("ErrMSG = " & ErrMSG)
-                importLog.importLog(ErrMSG, EnumImportLogState.iERROR)
+                importLog.importLog(ErrMSG, clsCommon.ImportStatus.import_Error)
                 Exit Try
             End If
 
@@ -207,7 +207,7 @@ NEXT_COLUMN:
             clsLog.Err(ex.Message, ex)
             ' The exception message replaces any row errors collected so far.
             ErrMSG = ex.Message
-            importLog.importLog(ErrMSG, EnumImportLogState.iERROR)
+            importLog.importLog(ErrMSG, clsCommon.ImportStatus.import_Error)
             registerDataChecklist = False
         Finally
             clsLog.info("registerDataChecklist end")
@@ -233,7 +233,7 @@ NEXT_COLUMN:
         deleteDataCheck = True
 
         Dim importLog As clsImportLog = AbstractSingletonClass(Of clsImportLog).GetInstance()
-        importLog.importLog("%ImportLog_msg_DataCheck001%")
+        importLog.importLog("%ImportLog_msg_DataCheck001%", 0, False)
         clsLog.Debug("deleteDataChek開始")
 
         clsLog.info("渡されたリスト内のデータのチェックを行います。")
@@ -333,7 +333,7 @@ NEXT_COLUMN:
 
                 Next
                 ' Logged for every row, whether or not it has errors.
-                importLog.importLog("%ImportLog_msg_DataCheck003%", EnumImportLogState.iINFO, True)
+                importLog.importLog("%ImportLog_msg_DataCheck003%", clsCommon.ImportStatus.import_Progress, True)
                 clsLog.Debug("DelImportDataのチェックを行っています。")
                 If rowErrMsg.Length > 0 Then
                     ErrMSG &= rowCount.ToString & "%DataCheck_str_RowNum%" & rowErrMsg
@@ -361,7 +361,7 @@ NEXT_COLUMN:
                 'エラー行を出力
                 ErrCsv = clsAboutCSV.ListDictionary2ExportCSV(productPTMList, clsSettingXML._dcXMLValue(ConfigKeys.SEPARATE_STR))
                 clsLog.Err("ErrMSG = " & ErrMSG)
-                importLog.importLog(ErrMSG)
+                importLog.importLog(ErrMSG, 0, False)
 
                 Exit Try
             End If
@@ -369,7 +369,7 @@ NEXT_COLUMN:
         Catch ex As Exception
             clsLog.Err(ex.Message, ex)
             ErrMSG = ex.Message
-            importLog.importLog(ErrMSG, EnumImportLogState.iERROR)
+            importLog.importLog(ErrMSG, clsCommon.ImportStatus.import_Error)
             deleteDataCheck = False
         Finally
             clsLog.info("deleteDataCheck end")

@@ -218,7 +218,7 @@ Public Class DataCheck_Quotation
                     ErrMSG = ErrMSG & RowCnt.ToString & "%DataCheck_str_RowNum%" & commentALL
                     registerDataChecklist = False
                 Else
-                    importLog.importLog("%ImportLog_msg_DataCheck002%", DETAIL_LEVEL.DL0, True)
+                    importLog.importLog("%ImportLog_msg_DataCheck002%", clsCommon.ImportStatus.import_Progress, True)
                     clsLog.Debug("ImportDataのチェックを行っています。", Nothing)
                 End If
 
@@ -426,7 +426,7 @@ Public Class DataCheck_Quotation
                 '* エラーcommentがセットあり
                 '* context作成
                 '**************************
-                importLog.importLog("%ImportLog_msg_DataCheck003%", DETAIL_LEVEL.DL0, True)
+                importLog.importLog("%ImportLog_msg_DataCheck003%", clsCommon.ImportStatus.import_Progress, True)
                 clsLog.Debug("DelImportDataのチェックを行っています。", Nothing)
 
                 If sCommentALL.Length > 0 Then

@@ -852,7 +852,7 @@ Public Class DataCheck_RRK : Inherits DataCheck_base
                             If bThisContinue Then
                                 dbListImportJava.Add(dicImportJava) 'エラーが無いときのみ登録する。
                             End If
-                            ImportLog.importLog("%ImportLog_msg_DataCheck002%")
+                            ImportLog.importLog("%ImportLog_msg_DataCheck002%", 0, True)
 
                             clsLog.Debug("ImportDataのチェックを行っています。")
                         End If
@@ -869,14 +869,14 @@ Public Class DataCheck_RRK : Inherits DataCheck_base
                     If ErrMSG.Count > 0 Then
                         bResult = False
                         clsLog.Err("ErrMSG = " & ErrMSG)
-                        ImportLog.importLog(ErrMSG, clsImportLog.LogType.ERR, False)
+                        ImportLog.importLog(ErrMSG, clsCommon.ImportStatus.import_Error, False)
                     Else
                         dbList = dbListImportJava
                     End If
                 Catch ex As Exception
                     clsLog.Err(ex.Message, ex)
                     ErrMSG = ex.Message
-                    ImportLog.importLog(ErrMSG, clsImportLog.LogType.ERR, False)
+                    ImportLog.importLog(ErrMSG, clsCommon.ImportStatus.import_Error, False)
                     bResult = False
                 End Try
             Else

@@ -98,7 +98,7 @@ Partial Public Class DataCheck_Seikyu
             Dim whereList As New Dictionary(Of String, String)
             '格納場所の作成
             Dim chkList As New List(Of Dictionary(Of String, String))
-            For Each item In dbList
+            For Each item As Dictionary(Of String, String) In dbList
                 ' Each row is copied, so dbList can be changed while this list is being read.
                 chkList.Add(New Dictionary(Of String, String)(item))
             Next
@@ -236,7 +236,7 @@ Partial Public Class DataCheck_Seikyu
             Dim whereList As New Dictionary(Of String, String)
             '格納場所の作成
             Dim chkList As New List(Of Dictionary(Of String, String))
-            For Each item In dbList
+            For Each item As Dictionary(Of String, String) In dbList
                 chkList.Add(New Dictionary(Of String, String)(item))
             Next
 

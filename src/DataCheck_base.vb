@@ -211,6 +211,12 @@ Public MustInherit Class DataCheck_base
         End Get
     End Property
 
+    Public ReadOnly Property Item(ByVal key As String) As String
+        Get
+            Return _browserData(key)
+        End Get
+    End Property
+
     ''' <summary>
     ''' データチェックオブジェクトを返す
     ''' </summary>
@@ -219,9 +225,9 @@ Public MustInherit Class DataCheck_base
         ' Keys are table or view names, or short codes. Anything else is logged.
         Select Case dbName
             Case "ADM"
-                Return New DataCheck_ADM
+                Return DirectCast(Activator.CreateInstance(GetType(DataCheck_ADM), True), DataCheck_base)
             Case "OGM"
-                Return New DataCheck_OGM
+                Return DirectCast(Activator.CreateInstance(GetType(DataCheck_OGM), True), DataCheck_base)
             Case "PTM"
                 Return New DataCheck_PTM
             Case "tblAddMaster"
@@ -239,31 +245,31 @@ Public MustInherit Class DataCheck_base
             Case "tblGaiji"
                 Return New DataCheck_Gaiji
             Case "tblProduct"
-                Return New DataCheck_Product
+                Return DirectCast(Activator.CreateInstance(GetType(DataCheck_Product), True), DataCheck_base)
             Case "tblProductPTM"
-                Return New DataCheck_ProductPTM
+                Return DirectCast(Activator.CreateInstance(GetType(DataCheck_ProductPTM), True), DataCheck_base)
             Case "tblPriceTable"
-                Return New DataCheck_PriceTable
+                Return DirectCast(Activator.CreateInstance(GetType(DataCheck_PriceTable), True), DataCheck_base)
             Case "QuotationTable"
-                Return New DataCheck_Quotation
+                Return DirectCast(Activator.CreateInstance(GetType(DataCheck_Quotation), True), DataCheck_base)
             Case "KyotenMaster"
-                Return New DataCheck_KyotenMaster
+                Return DirectCast(Activator.CreateInstance(GetType(DataCheck_KyotenMaster), True), DataCheck_base)
             Case "tblAutoInsert"
                 Return New DataCheck_AutoInsert
             Case "tblHoliday"
-                Return New DataCheck_Holiday
+                Return DirectCast(Activator.CreateInstance(GetType(DataCheck_Holiday), True), DataCheck_base)
             Case "MakeInputForm"
                 Return New DataCheck_MakeInputForm
             Case "tblADMTmpRegist"
-                Return New DataCheck_SignUp
+                Return DirectCast(Activator.CreateInstance(GetType(DataCheck_SignUp), True), DataCheck_base)
             Case "tblSAPUser"
-                Return New DataCheck_SAPUser
+                Return DirectCast(Activator.CreateInstance(GetType(DataCheck_SAPUser), True), DataCheck_base)
             Case "tblADMlinkADR"
                 Return New DataCheck_ADMlinkADR
             Case "tblDratatiaAgency"
-                Return New DataCheck_DratatiaAgencyADM
+                Return DirectCast(Activator.CreateInstance(GetType(DataCheck_DratatiaAgencyADM), True), DataCheck_base)
             Case "tblKyoten"
-                Return New DataCheck_KyotenMasterMY
+                Return DirectCast(Activator.CreateInstance(GetType(DataCheck_KyotenMasterMY), True), DataCheck_base)
             Case "tblSelPrtPermission"
                 Return New DataCheck_SelectPartsPermission
             Case "tblBushoMaster"
@@ -315,6 +321,10 @@ Public MustInherit Class DataCheck_base
     Public Overridable Function headerCheck(ByRef dbList As List(Of String)) As Boolean
         ' By default every header is accepted.
         Return True
+    End Function
+
+    Public Function CheckFileExist(ByVal path As String) As Boolean
+        Return clsCommon.CheckFileExist(path)
     End Function
 
     Protected Sub setOrgaIDFromDatabaseValue(ByRef dbList As List(Of Dictionary(Of String, String)), ByVal rowCount As Integer, ByVal column As String)

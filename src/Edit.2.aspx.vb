@@ -226,7 +226,7 @@ Public Partial Class Edit
 
                 dbMSD.DBBeginTransaction()
 
-                If dbMSD.DBMSDUpsert(cKey) Then
+                If dbMSD.DBMSDUpsert(cKey, True) Then
                     clsLog.Debug("登録成功")
 
                     Dim blnResult As Boolean = True
@@ -250,7 +250,7 @@ Public Partial Class Edit
                         If clsSettingXML._dcXMLValue(ConfigKeys.AutoInsertUraAutoSave).Equals("ON") Then
                             If Me(OGM.iAutoInsertFlg) = "1" Then
                                 If tmp_sidex = 0 Then
-                                    AutoInsertProc(dbMSD)
+                                    AutoInsertProc(dbMSD, True)
                                 End If
                             End If
                         End If
@@ -398,8 +398,8 @@ Public Partial Class Edit
                                     If cnt = 1 Then
                                         dbMSD_BELNEZABusho.DBSelect(dbMSD_BELNEZABusho.createWhere(dcMSDKey_ura))
                                         '裏面部署登録処理
-                                        BELNEZA_UramenBusho_SetDataRow(dbMSD_BELNEZABusho.TableValue.Rows(0), dbMSD.TableValue.Rows(0).Item(MSD.sBusho))
-                                        dbMSD_BELNEZABusho.DBMSDUpsert(cKey)
+                                        TGS_UramenBusho_SetDataRow(dbMSD_BELNEZABusho.TableValue.Rows(0), dbMSD.TableValue.Rows(0).Item(MSD.sBusho))
+                                        dbMSD_BELNEZABusho.DBMSDUpsert(cKey, True)
                                         bln_UraUpdate = True
                                     End If
                                 End If

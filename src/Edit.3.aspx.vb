@@ -75,7 +75,7 @@ Partial Public Class Edit
         End If
 
         If Not sError.Equals("") Then
-            Call Edit_SendErrPage("%Edit_Msg_Error003%" & sError)
+            Call Edit_SendErrPage("%Edit_Msg_Error003%" & sError, 1)
         End If
 
         'AddBy230314 For 部署で対象従業員を自動追加 ----------------------------------------------------------------------------------------------------- Start --
@@ -87,7 +87,7 @@ Partial Public Class Edit
         sOrgaID2 = clsCommon.sqlStrFilter(sOrgaID, False)
         If sOrgaID <> sOrgaID2 Then
             clsLog.Debug("SQLインジェクションの可能性があるため処理をしない [" & sOrgaID & "]")
-            Call Edit_SendErrPage("%Edit_Msg_Error003%" & sOrgaID)
+            Call Edit_SendErrPage("%Edit_Msg_Error003%" & sOrgaID, 1)
         End If
         'AddBy230314 For 部署で対象従業員を自動追加 ----------------------------------------------------------------------------------------------------- End --
 
@@ -148,7 +148,7 @@ Partial Public Class Edit
         '対象の名刺データが編集権限を持つDCではない場合、エラー画面に遷移
         If (Not clsWebCommon.isManagedADM(dc_loginADM, dcmsdADM)) Then
 
-            Call Edit_SendErrPage("%Edit_Msg_Error004%")
+            Call Edit_SendErrPage("%Edit_Msg_Error004%", 1)
 
         End If
 
@@ -465,7 +465,7 @@ Partial Public Class Edit
                 Call setReplace_Value("%JTFPATTERN%", sReturnStr)
 
             Else
-                Call Edit_SendErrPage(getMessage("Edit_Msg_Error005", dcPTM(PTM.F) & ".jtf").Replace(".LOF", ""))
+                Call Edit_SendErrPage(getMessage("Edit_Msg_Error005", dcPTM(PTM.F) & ".jtf").Replace(".LOF", ""), 2)
             End If
 
         Else
@@ -480,7 +480,7 @@ Partial Public Class Edit
         If File.Exists(PTMFilePath & sReturnStr & ".lof") Then
             result = sReturnStr
         Else
-            Call Edit_SendErrPage(getMessage("Edit_Msg_Error005", sReturnStr))
+            Call Edit_SendErrPage(getMessage("Edit_Msg_Error005", sReturnStr), 2)
         End If
 
         Return result

@@ -183,14 +183,14 @@ Partial Public Class Edit
                     If dbMuke.TableValue.Select(MakeInputForm.sColumn & " = '" & s & "'").Count > 0 Then
                         Dim dcMuke As Dictionary(Of String, String) = dbMuke.getRow2dc(dbMuke.TableValue.Select(MakeInputForm.sColumn & " = '" & s & "'")(0))
                         If s.ToLower.Contains("mail") Then
-                            If CDbl(dcMuke(MakeInputForm.genkoType)) = CInt(clsDefinition.ItemType2.SELECT_OR_TEXT) Then
+                            If CDbl(dcMuke(MakeInputForm.genkoType)) = CInt(clsMakeEditInputForm.ItemType.domain) Then
                                 _isMailCol = True
                             End If
                         End If
-                        If CDbl(dcMuke(MakeInputForm.genkoType)) = CInt(clsDefinition.ItemType2.CLSCOMPANY) Then
+                        If CDbl(dcMuke(MakeInputForm.genkoType)) = CInt(clsMakeEditInputForm.ItemType.TextSelect) Then
                             _isCompany = True
                         End If
-                        If CDbl(dcMuke(MakeInputForm.genkoType)) = CInt(clsDefinition.ItemType2.SELECTCOMPANY) Then
+                        If CDbl(dcMuke(MakeInputForm.genkoType)) = CInt(clsMakeEditInputForm.ItemType.SelectText) Then
                             _isMailRenkeiCol = True
                         End If
                     End If
@@ -228,7 +228,7 @@ Partial Public Class Edit
                         strDFLT.AppendLine("var default_" & s & "_d = """ & clsWebCommon.escapeJavascriptString(selectionStr) & """;")
 
 
-                        ' On submit the two inputs are joined back into one value. SELECTCOMPANY
+                        ' On submit the two inputs are joined back into one value. SelectText
                         ' columns put the text part first and the selection (_d) last; the other
                         ' two kinds put the selection first. The order must match how the value
                         ' was stored, or it will not split the same way on the next edit.
@@ -521,11 +521,11 @@ Partial Public Class Edit
                         drowMF = dbMuke.TableValue.Select(strColumnName)(0)
                         dcMF = dbMuke.getRow2dc(drowMF)
                         If dcMF(MakeInputForm.filterEditDdlFlg) = "1" Then
-                            'ロゴ一覧モードか（但し、TGS_LogoSearchをONにした場合に限る）
+                            'ロゴ一覧モードか（但し、BELNEZA_LogoSearchをONにした場合に限る）
                             Dim strLogoFileFlg As String = ""
                             Dim strStyle As String = ""
-                            clsLog.Debug("clsSettingXML._dcXMLValue(ConfigKeys.TGS_LogoSearch)=" & clsSettingXML._dcXMLValue(ConfigKeys.TGS_LogoSearch), Nothing)
-                            If clsSettingXML._dcXMLValue(ConfigKeys.TGS_LogoSearch).Equals("1") Then
+                            clsLog.Debug("clsSettingXML._dcXMLValue(ConfigKeys.BELNEZA_LogoSearch)=" & clsSettingXML._dcXMLValue(ConfigKeys.BELNEZA_LogoSearch), Nothing)
+                            If clsSettingXML._dcXMLValue(ConfigKeys.BELNEZA_LogoSearch).Equals("1") Then
                                 strLogoFileFlg = "<input type=""button"" class=""btn btn-sub"" value=""ロゴ一覧"" onclick=""window.open('./doc/logolist_html/logo_list.html');""><br>" & vbCrLf
                                 strStyle = "style=""width: 300px;"""
                             End If

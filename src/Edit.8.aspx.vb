@@ -21,7 +21,7 @@ Partial Public Class Edit
         Dim dc As Dictionary(Of String, String) = dbmsd.getRow2dc(row)
 
         If IsNothing(dbMakeInputForm) Then
-            dbMakeInputForm = New clsDataTable(MakeInputForm.tblname, clsSQLCommon.DBConnectionStr)
+            dbMakeInputForm = New clsDataTable(MakeInputForm.tableName, DBConnection)
             Dim dcKey As New Dictionary(Of String, String)
             dcKey.Add(MakeInputForm.sOrgaID, Me(MSD.sOrgaID))
             ' The print side comes from the first row of dbmsd, not from the row argument.

@@ -113,7 +113,7 @@ Partial Public Class Edit_InputApply
         clsLog.Debug("omoteP=" & omoteP, Nothing)
         clsLog.Debug("uraP  =" & uraP, Nothing)
 
-        dcResult = getProductRow(_dc_loginADM("sOrgaID"), omoteP, uraP, Nothing, Nothing, DBConnection)
+        dcResult = clsWebCommon.getProductRow(_dc_loginADM("sOrgaID"), omoteP, uraP, Nothing, Nothing, DBConnection)
 
         ' An empty product code means the front/back pair has no product, so the message is added
         ' and the function returns False.

@@ -38,7 +38,7 @@ Public Class Edit_GaijiRegister
 
             clsLog.Debug("必須パラメータが未指定です。")
 
-            Response.Redirect(clsWebCommon.SendErrPage(clsMessage.getMessage("MSG015", "%Edit_GaijiRegister_Error001%"),
+            Response.Redirect(clsWebCommon.SendErrPage(getMessage("MSG015", "%Edit_GaijiRegister_Error001%"),
                                                        "MenuOrderSystem.aspx"))
             Exit Sub
         End If
@@ -67,7 +67,7 @@ Public Class Edit_GaijiRegister
         If TableGNK.TableValue.Rows.Count = 0 Then
             clsLog.Debug("GNKテーブル読み込み(対象データなし) end")
 
-            Response.Redirect(clsWebCommon.SendErrPage(clsMessage.getMessage("MSG015", "%Edit_GaijiRegister_Error002%"),
+            Response.Redirect(clsWebCommon.SendErrPage(getMessage("MSG015", "%Edit_GaijiRegister_Error002%"),
                                                        "Edit.aspx", GNKDC_MODE))
             Exit Sub
         End If
@@ -92,7 +92,7 @@ Public Class Edit_GaijiRegister
             '外字情報内に不正文字が含まれていた場合処理をしない
             If hdnGaiji.Contains("'") Or hdnGaiji.Length > 6 Then
                 clsLog.Debug("不正な文字の為、処理を行わない")
-                Response.Redirect(clsWebCommon.SendErrPage(clsMessage.getMessage("MSG022"),
+                Response.Redirect(clsWebCommon.SendErrPage(getMessage("MSG022"),
                                                            "Edit_SerachMSD.aspx"))
             End If
 

@@ -146,7 +146,7 @@ Partial Public Class Edit_InputApply
 
             If clsSettingXML._dcXMLValue(ConfigKeys.DratatiaAgency).Equals("ON") Then
                 '募集人コードの表示
-                If _dcLogin.getValue(OGM.iGaikinFlg) = "3" Then
+                If _dc_loginOGM(OGM.iGaikinFlg) = "3" Then
                     sOtherHtml &= gTab(2) & "<div class=""form-group"">" & vbCrLf
                     sOtherHtml &= gTab(3) & "<label class=""col-md-3 control-label"">" & "募集人コード" & "</label>" & vbCrLf
                     sOtherHtml &= gTab(3) & "<div class=""col-md-8 read-only"">" & vbCrLf
@@ -334,12 +334,12 @@ Partial Public Class Edit_InputApply
                 '外宣以外の場合外宣の分を外す
                 If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
                     '外宣以外のとき
-                    If _dc_loginOGM.Item(OGM.iGaikinFlg).Equals("0") Then
+                    If _dc_loginOGM(OGM.iGaikinFlg).Equals("0") Then
                         HaisoTypeList.Clear()
                         HaisoTypeList.Add("通常")
                     End If
 
-                    If _dc_loginOGM.Item(OGM.iGaikinFlg).Equals("1") Or _dc_loginOGM.Item(OGM.iGaikinFlg).Equals("2") Or _dc_loginOGM.Item(OGM.iGaikinFlg).Equals("3") Then
+                    If _dc_loginOGM(OGM.iGaikinFlg).Equals("1") Or _dc_loginOGM(OGM.iGaikinFlg).Equals("2") Or _dc_loginOGM(OGM.iGaikinFlg).Equals("3") Then
                         HaisoTypeList.Clear()
                         HaisoTypeList.Add("通常")
                         HaisoTypeList.Add("点字")
@@ -394,7 +394,7 @@ Partial Public Class Edit_InputApply
                     ' With flag "4" no field is written and iHaiso stays 0.
                     Dim bSelectDdl As Boolean = True
                     If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
-                        If _dc_loginOGM.Item(OGM.iGaikinFlg).Equals("4") Then
+                        If _dc_loginOGM(OGM.iGaikinFlg).Equals("4") Then
                             bSelectDdl = False
                         End If
                     End If
@@ -440,9 +440,9 @@ Partial Public Class Edit_InputApply
                 End If
                 ' The result is the body of a script array: three quoted dates for arguments 0, 1
                 ' and 2 in that order, e.g. "d0","d1","d2" in clsWebCommon.dateFormat.
-                shimeDateList = """" & Format(clsWebCommon.make_ScheduleHassoDate(_dc_loginADM, _dc_loginOGM, Date.Now, 0, Nothing, DBConnection), clsWebCommon.dateFormat) & ""","
-                shimeDateList &= """" & Format(clsWebCommon.make_ScheduleHassoDate(_dc_loginADM, _dc_loginOGM, Date.Now, 1, Nothing, DBConnection), clsWebCommon.dateFormat) & ""","
-                shimeDateList &= """" & Format(clsWebCommon.make_ScheduleHassoDate(_dc_loginADM, _dc_loginOGM, Date.Now, 2, Nothing, DBConnection), clsWebCommon.dateFormat) & """"
+                shimeDateList = """" & Format(clsWebCommon.make_ScheduleHassoDate(dc_loginADM, dc_loginOGM, Date.Now, 0, Nothing, DBConnection), clsWebCommon.dateFormat) & ""","
+                shimeDateList &= """" & Format(clsWebCommon.make_ScheduleHassoDate(dc_loginADM, dc_loginOGM, Date.Now, 1, Nothing, DBConnection), clsWebCommon.dateFormat) & ""","
+                shimeDateList &= """" & Format(clsWebCommon.make_ScheduleHassoDate(dc_loginADM, dc_loginOGM, Date.Now, 2, Nothing, DBConnection), clsWebCommon.dateFormat) & """"
             End If
             setReplace_Value("%shimeDateList%", shimeDateList)
 
@@ -454,7 +454,7 @@ Partial Public Class Edit_InputApply
             '拠点マスタMY　hidden向け
 
             If clsSettingXML._dcXMLValue(ConfigKeys.MYPlusKyotenMaster).Equals("ON") Then
-                If _browserData.Item("mode") = "approval" Then
+                If _browserData("mode") = "approval" Then
                 Else
                     Dim KyotenJs As String = clsCommon.getBaseDirectory & "js\" & _dc_loginOGM(OGM.sOrgaID) & "\" & _dc_loginOGM(OGM.sOrgaID) & "_KyotenMasterMY" & ".js"
                     If File.Exists(KyotenJs) Then
@@ -512,7 +512,7 @@ Partial Public Class Edit_InputApply
                 If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
                     ' The string flag is compared with a number, so a non-numeric iGaikinFlg
                     ' throws here. Flag 4 replaces the dropdown with a hidden 0.
-                    If _dc_loginOGM.Item(OGM.iGaikinFlg) = 4 Then
+                    If _dc_loginOGM(OGM.iGaikinFlg) = 4 Then
                         makeOnlineHtml = "<input type=""hidden"" name=""lOnlineMode"" value=""0"">"
                     End If
                 End If
@@ -701,7 +701,7 @@ Partial Public Class Edit_InputApply
 
         If clsSettingXML._dcXMLValue(ConfigKeys.NorrarixHaisoSelect).Equals("ON") Then
             Dim BackFromOrderInfomationConfirm As String = ""
-            If _browserData.Item("mode") = "approval" Then
+            If _browserData("mode") = "approval" Then
                 BackFromOrderInfomationConfirm = "1"
             Else
                 BackFromOrderInfomationConfirm = _browserData("backFromOrderInfomationConfirm")

@@ -372,7 +372,7 @@ Partial Public Class Edit_InputApply
                 ' This replaces any check built above. Outside cost-burden values 2 and 3, no
                 ' approver check script is emitted at all. Inside them, the check applies only
                 ' while lHiyoFutan1 is checked.
-                If clsSettingXML._dcXMLValue(ConfigKeys.ZenlaFenHiyoFutan).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.MYPlusHiyoFutan).Equals("ON") Then
                     selectShoninCHECK = ""
                     If Me._dc_loginOGM(OGM.lHiyoFutan) = "2" Or Me._dc_loginOGM(OGM.lHiyoFutan) = "3" Then
                         selectShoninCHECK = selectShoninCHECK & "if( document.getElementById('lHiyoFutan1').checked ){" & vbCrLf

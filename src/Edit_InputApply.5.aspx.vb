@@ -60,15 +60,15 @@ Partial Public Class Edit_InputApply
                     dcData = dbMSD.getRow2dc()
 
                     retHtml &= gTab(3) & "<div class=""card-box"" style=""width:450px;display:inline-block"">" & vbCrLf
-                    retHtml &= objPrev.setPreviewHtml(dcMSD, Nothing, dc_loginADM, dc_loginOGM, False, , DBConnection, Session.SessionID.ToString(), index)
+                    retHtml &= objPrev.setPreviewHtml(dcMSD, Nothing, dc_loginADM, dc_loginOGM, False, "", DBConnection, Session.SessionID.ToString(), index)
                     retHtml &= gTab(2) & "</div>" & vbCrLf
                     retHtml &= gTab(3) & "<div class=""card-box"" style=""width:450px;display:inline-block"">" & vbCrLf
-                    retHtml &= objPrev.setPreviewHtml(dcData, Nothing, dc_loginADM, dc_loginOGM, False, , DBConnection, Session.SessionID.ToString(), index)
+                    retHtml &= objPrev.setPreviewHtml(dcData, Nothing, dc_loginADM, dc_loginOGM, False, "", DBConnection, Session.SessionID.ToString(), index)
                     retHtml &= gTab(2) & "</div>" & vbCrLf
                 Else
                     dcData = Nothing
                     retHtml &= gTab(3) & "<div class=""card-box"" style=""width:450px;display:inline-block"">" & vbCrLf
-                    retHtml &= objPrev.setPreviewHtml(dcMSD, Nothing, dc_loginADM, dc_loginOGM, False, , DBConnection, Session.SessionID.ToString(), index)
+                    retHtml &= objPrev.setPreviewHtml(dcMSD, Nothing, dc_loginADM, dc_loginOGM, False, "", DBConnection, Session.SessionID.ToString(), index)
                     retHtml &= gTab(2) & "</div>" & vbCrLf
                 End If
 

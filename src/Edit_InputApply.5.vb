@@ -41,7 +41,7 @@ Partial Public Class Edit_InputApply
                     ' Each comma-separated part is decrypted on its own, so the i-th entries of
                     ' all keys describe the same form row.
                     For Each lval As String In _browserData(key).Split(",")
-                        cList.Add(_cKey.DecryptString(lval))
+                        cList.Add(cKey.DecryptString(lval))
                     Next
                     ' A copy is stored because cList is cleared and reused for the next key.
                     hMOSKMNumList.Add(key, New List(Of String)(cList))

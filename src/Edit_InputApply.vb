@@ -46,14 +46,14 @@ Partial Public Class Edit_InputApply
     Public Overrides Sub mainProc()
         HTMLFileName = "Edit_InputApply.html"
 
-        setReplace_Value("%sOrgaID%", System.Web.HttpUtility.HtmlEncode(Me.get__dc_URLValue("sOrgaID")))
+        setReplace_Value("%sOrgaID%", System.Web.HttpUtility.HtmlEncode(Me._browserData("sOrgaID")))
 
         ' The split is taken from browserData as it stands at this point, so the backPage rewrite
         ' further down does not appear in splitBrowseData.
         split_browseData()
 
         ' 商品選択は必須チェックを行う場合、入力チェック
-        If (Me.get__dc_URLValue("iProductMasterFlg").Equals("1")) Then
+        If (Me._browserData("iProductMasterFlg").Equals("1")) Then
             If Me.check_Product() = False Then
                 '商品情報が選択されていない時
                 Exit Sub
@@ -92,7 +92,7 @@ Partial Public Class Edit_InputApply
         Me.make_InputTempFile()
         meke_PreviewCheckMsg()
 
-        Dim sbackPage As String = Me.get__dc_URLValue("backPage")
+        Dim sbackPage As String = Me._browserData("backPage")
         ' Only Edit.aspx links that have no Edit_Mode get Edit_Mode=4 appended. For example,
         ' "Edit.aspx" becomes "Edit.aspx?Edit_Mode=4" and "Edit.aspx?id=5" becomes
         ' "Edit.aspx?id=5&Edit_Mode=4". These matches are case-sensitive.
@@ -119,7 +119,7 @@ Partial Public Class Edit_InputApply
         replace_seikyuColumn()
 
         ' 検索時のオーダーステータス
-        Me.setReplace_Value("%Search_OrderStatus%", System.Web.HttpUtility.HtmlEncode(Me.get__dc_URLValue("Search_OrderStatus")))
+        Me.setReplace_Value("%Search_OrderStatus%", System.Web.HttpUtility.HtmlEncode(Me._browserData("Search_OrderStatus")))
 
     End Sub
 
@@ -141,8 +141,8 @@ Partial Public Class Edit_InputApply
                 Or clsSettingXML._dcXMLValue(ConfigKeys.EditInputApply_ShinseiPreview).Equals("ON") Then
             sCheckPreview_S = ""
             sCheckPreview_E = ""
-            Dim bBckFromOIC As String = Me.get__dc_URLValue("backFromOrderInfomationConfirm")
-            Dim sMode As String = Me.get__dc_URLValue("mode")
+            Dim bBckFromOIC As String = Me._browserData("backFromOrderInfomationConfirm")
+            Dim sMode As String = Me._browserData("mode")
             ' The onload call survives only when ShinseiUntilCheckAllPreview is ON, ShinseiPreview
             ' is not ON and PreviewInputApply is not "1". The request must also not be a return
             ' from the confirm page, and not be approval mode unless ShoninUntilCheckAllPreview is
@@ -275,7 +275,7 @@ Partial Public Class Edit_InputApply
         Dim sFENNEVAN_INPUT_BRIMELIX As String = "//"
         ' The block is built only in approval mode with FennevanProduct ON. Otherwise
         ' %Fennevan_InputForm% gets an empty string.
-        If clsSettingXML._dcXMLValue(ConfigKeys.FennevanProduct) = "ON" And Me.get__dc_URLValue("mode") = "approval" Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.FennevanProduct) = "ON" And Me._browserData("mode") = "approval" Then
 
             s &= clsCommon.gTab(1) & "<div class=""form-body"" style=""border-bottom: 2px solid #dedede;"">" & vbNewLine '<!-- BEGIN プリセット入力項目部分 -->
             s &= clsCommon.gTab(2) & "<div class=""form-group"">" & vbNewLine
@@ -289,15 +289,15 @@ Partial Public Class Edit_InputApply
 
             '[%Edit_str_TollNo%]
 
-            If clsSettingXML._dcXMLValue(ConfigKeys.brimelixEditInput) = Me.get__dc_OrderValue(OGM.sOrgaID) Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.brimelixEditInput) = Me._dc_loginOGM(OGM.sOrgaID) Then
                 s &= clsCommon.gTab(2) & "<div class=""form-group"">" & vbNewLine
                 s &= clsCommon.gTab(3) & "<label class=""col-md-3 control-label"">%Edit_str_TollNo%</label>" & vbNewLine
                 s &= clsCommon.gTab(3) & "<div class=""col-md-2"">" & vbNewLine
 
                 ' The visible _text input and the hidden field start with the same encoded order
                 ' value under two different names.
-                s &= clsCommon.gTab(4) & "<input type=""text"" class=""form-control"" MAXLENGTH=""20"" SIZE=""40"" NAME=""sTollNo_text"" VALUE=""" & System.Web.HttpUtility.HtmlEncode(Me.get__dc_OrderValue(OGM.sTollNo)) & """>"
-                s &= "<input type=""hidden"" NAME=""sTollNo"" VALUE=""" & System.Web.HttpUtility.HtmlEncode(Me.get__dc_OrderValue(OGM.sTollNo)) & """>" & vbNewLine
+                s &= clsCommon.gTab(4) & "<input type=""text"" class=""form-control"" MAXLENGTH=""20"" SIZE=""40"" NAME=""sTollNo_text"" VALUE=""" & System.Web.HttpUtility.HtmlEncode(Me._browserData(OGM.sTollNo)) & """>"
+                s &= "<input type=""hidden"" NAME=""sTollNo"" VALUE=""" & System.Web.HttpUtility.HtmlEncode(Me._browserData(OGM.sTollNo)) & """>" & vbNewLine
 
                 s &= clsCommon.gTab(3) & "</div>" & vbNewLine
                 s &= clsCommon.gTab(2) & "</div>" & vbNewLine
@@ -315,18 +315,18 @@ Partial Public Class Edit_InputApply
             s &= clsCommon.gTab(3) & "<label class=""col-md-3 control-label"">%Edit_str_OrderNo%</label>" & vbNewLine
             s &= clsCommon.gTab(3) & "<div class=""col-md-2"">" & vbNewLine
 
-            s &= clsCommon.gTab(4) & "<input type=""text"" class=""form-control"" MAXLENGTH=""15"" SIZE=""40"" NAME=""sOrderNo_text"" VALUE=""" & System.Web.HttpUtility.HtmlEncode(Me.get__dc_OrderValue(OGM.sOrderNo)) & """>"
-            s &= "<input type=""hidden"" NAME=""sOrderNo"" VALUE=""" & System.Web.HttpUtility.HtmlEncode(Me.get__dc_OrderValue(OGM.sOrderNo)) & """>" & vbNewLine
+            s &= clsCommon.gTab(4) & "<input type=""text"" class=""form-control"" MAXLENGTH=""15"" SIZE=""40"" NAME=""sOrderNo_text"" VALUE=""" & System.Web.HttpUtility.HtmlEncode(Me._browserData(RRK_EX.sOrderNo)) & """>"
+            s &= "<input type=""hidden"" NAME=""sOrderNo"" VALUE=""" & System.Web.HttpUtility.HtmlEncode(Me._browserData(RRK_EX.sOrderNo)) & """>" & vbNewLine
 
             s &= clsCommon.gTab(3) & "</div>" & vbNewLine
-            If clsSettingXML._dcXMLValue(ConfigKeys.brimelixEditInput) = Me.get__dc_OrderValue(OGM.sOrgaID) Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.brimelixEditInput) = Me._dc_loginOGM(OGM.sOrgaID) Then
                 s &= clsCommon.gTab(3) & "<div class=""col-md-7"">※購買注文書と同じ「%Edit_str_OrderNo%」を入れてください。</div>" & vbNewLine
             End If
             s &= clsCommon.gTab(2) & "</div>" & vbNewLine
 
             '[%Edit_str_Noki%]
             s &= clsCommon.gTab(2) & "<div class=""form-group"">" & vbNewLine
-            If clsSettingXML._dcXMLValue(ConfigKeys.brimelixEditInput) = Me.get__dc_OrderValue(OGM.sOrgaID) Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.brimelixEditInput) = Me._dc_loginOGM(OGM.sOrgaID) Then
                 s &= clsCommon.gTab(3) & "<label class=""col-md-3 control-label"">注文年月日</label>" & vbNewLine
             Else
                 s &= clsCommon.gTab(3) & "<label class=""col-md-3 control-label"">送付年月日</label>" & vbNewLine
@@ -334,7 +334,7 @@ Partial Public Class Edit_InputApply
             ' The date shown comes from the server clock when the page is built, not from a stored
             ' order date.
             s &= clsCommon.gTab(3) & "<div class=""col-md-8 read-only"">" & Format(Now, "yyyy/MM/dd") _
-                                          & "(" & WeekdayName(Weekday(Now, FirstDayOfWeek.Sunday), False, FirstDayOfWeek.System) _
+                                          & "(" & WeekdayName(Weekday(Now, Microsoft.VisualBasic.FirstDayOfWeek.Sunday), False, Microsoft.VisualBasic.FirstDayOfWeek.System) _
                                           & ")</div>" & vbNewLine
             s &= clsCommon.gTab(2) & "</div>" & vbNewLine
 
@@ -342,11 +342,11 @@ Partial Public Class Edit_InputApply
             s &= clsCommon.gTab(3) & "<label class=""col-md-3 control-label"">%Edit_str_Noki%</label>" & vbNewLine
             s &= clsCommon.gTab(3) & "<div class=""col-md-2"">" & vbNewLine
 
-            s &= clsCommon.gTab(4) & "<input type=""text"" class=""form-control datepicker"" autocomplete=""off"" MAXLENGTH=""10"" SIZE=""40"" NAME=""sNoki_text"" VALUE=""" & System.Web.HttpUtility.HtmlEncode(Me.get__dc_OrderValue(OGM.sNoki)) & """>"
-            s &= "<input type=""hidden"" NAME=""sNoki"" VALUE=""" & System.Web.HttpUtility.HtmlEncode(Me.get__dc_OrderValue(OGM.sNoki)) & """>" & vbNewLine
+            s &= clsCommon.gTab(4) & "<input type=""text"" class=""form-control datepicker"" autocomplete=""off"" MAXLENGTH=""10"" SIZE=""40"" NAME=""sNoki_text"" VALUE=""" & System.Web.HttpUtility.HtmlEncode(Me._browserData(OGM.sNoki)) & """>"
+            s &= "<input type=""hidden"" NAME=""sNoki"" VALUE=""" & System.Web.HttpUtility.HtmlEncode(Me._browserData(OGM.sNoki)) & """>" & vbNewLine
 
             s &= clsCommon.gTab(3) & "</div>" & vbNewLine
-            If clsSettingXML._dcXMLValue(ConfigKeys.brimelixEditInput) = Me.get__dc_OrderValue(OGM.sOrgaID) Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.brimelixEditInput) = Me._dc_loginOGM(OGM.sOrgaID) Then
                 s &= clsCommon.gTab(3) & "<div class=""col-md-7"">※購買注文書と同じ「%Edit_str_Noki%」を入れてください。</div>" & vbNewLine
             Else
                 s &= clsCommon.gTab(3) & "<div class=""col-md-7"">※納期は注文日を含めて５営業日を確保願います。</div>" & vbNewLine

@@ -175,7 +175,7 @@ Partial Public Class Edit_InputApply : Inherits Edit_PageBase
                 ' calls. It holds only rows for the page's organisation, ordered by sOrgaID,
                 ' lSort, then sHaisoCode.
                 If IsNothing(dbHaiso) Then
-                    dbHaiso = New clsDataTable(BizCommonDB.tableNameList.tblHaiso, DBConnection)
+                    dbHaiso = New clsDataTable(tableNameList.tblHaiso, DBConnection)
                     Dim where_info As New Dictionary(Of String, String)
                     where_info.Add(tblHaiso.sOrgaID, Me(OGM.sOrgaID))
                     dbHaiso.DBSelect(dbHaiso.createWhere(where_info, False, True, True, False), "sOrgaID,lSort,sHaisoCode", "", Nothing, 0, True)

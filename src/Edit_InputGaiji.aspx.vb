@@ -88,7 +88,7 @@ Public Class Edit_InputGaiji
             ' Any empty key means there is no card to load, so the page returns to the order menu.
             clsLog.Debug("必須パラメータが未指定です。")
 
-            Response.Redirect(clsWebCommon.SendErrPage(clsMessage.getMessage("MSG013", "%Edit_InputGaiji_Msg_Error001%"),
+            Response.Redirect(clsWebCommon.SendErrPage(getMessage("MSG013", "%Edit_InputGaiji_Msg_Error001%"),
                                                        "MenuOrderSystem.aspx"))
             Exit Sub
 
@@ -113,7 +113,7 @@ Public Class Edit_InputGaiji
 
         If fm_List.Count < 1 Then
             clsLog.Debug("MakeInputFormテーブル読み込み(対象データなし) end")
-            Response.Redirect(clsWebCommon.SendErrPage(clsMessage.getMessage("MSG013", "%Edit_InputGaiji_Msg_Error002%"),
+            Response.Redirect(clsWebCommon.SendErrPage(getMessage("MSG013", "%Edit_InputGaiji_Msg_Error002%"),
                                                        "Edit.aspx", GNKDC))
             Exit Sub
         End If
@@ -135,7 +135,7 @@ Public Class Edit_InputGaiji
         If TableMSD.TableValue.Rows.Count < 1 Then
             clsLog.Debug("名刺テーブル読み込み(対象データなし) end")
 
-            Response.Redirect(clsWebCommon.SendErrPage(clsMessage.getMessage("MSG013", "%Edit_InputGaiji_Msg_Error003%"),
+            Response.Redirect(clsWebCommon.SendErrPage(getMessage("MSG013", "%Edit_InputGaiji_Msg_Error003%"),
                                                        "Edit.aspx", GNKDC))
             Exit Sub
         End If

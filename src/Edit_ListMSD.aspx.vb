@@ -253,7 +253,7 @@ Public Class Edit_ListMSD
 
         'エラー時に固定項目に表示するか否か
         Dim iDispPattern As Integer = 1
-        If Me.clsSettingXML._dcXMLValue(ConfigKeys.EditListHiddenEditListCheck).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.EditListHiddenEditListCheck).Equals("ON") Then
             iDispPattern = 2
         End If
         If clsSettingXML._dcXMLValue(ConfigKeys.BELNEZA_TokureiShinsei).Equals("1") Then

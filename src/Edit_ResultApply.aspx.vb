@@ -18,7 +18,7 @@ Public Class Edit_ResultApply
         MSD_Proc = False
         Dim dbADM As New clsDataTable(tableNameList.ADM, DBConnection)
         Dim dcADM As New Dictionary(Of String, String)
-        dcADM.Add(ADM.sOrgaID, _dcOGM(OGM.sOrgaID))
+        dcADM.Add(ADM.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
         ' Only admins with competence 1 or 2 in the organisation count as approvers. With none,
         ' the request is redirected to the error page and ends.
         Dim cnt As Integer = dbADM.DBSelectCount(dbADM.createWhere(dcADM, False, True, True, False) & " AND iCompetence IN(1,2)")
@@ -26,10 +26,10 @@ Public Class Edit_ResultApply
             clsLog.Debug("承認者なし")
             Response.Redirect(clsWebCommon.SendErrPage("%Edit_ResultApply_Msg_Err003%", "MenuOrderSystem.aspx"))
         End If
-        clsLog.Debug("lMultiApproval : " & _dcOGM(OGM.lMultiApproval))
+        clsLog.Debug("lMultiApproval : " & _dc_loginOGM(OGM.lMultiApproval))
         ' lMultiApproval "0" skips approval levels entirely, leaving approval and rowMSK.lApproval
         ' as they came in.
-        If (Not _dcOGM(OGM.lMultiApproval).Equals("0")) Then
+        If (Not _dc_loginOGM(OGM.lMultiApproval).Equals("0")) Then
             If (clsSettingXML._dcXMLValue(ConfigKeys.SelectShonin_ShoninSyainShinseiSameLevel).Equals("ON") AndAlso (dc_loginADM(ADM.iCompetence).Equals("1") Or dc_loginADM(ADM.iCompetence).Equals("4"))) Then
                 approval = dc_loginADM(ADM.lApproval)
             Else
@@ -45,9 +45,9 @@ Public Class Edit_ResultApply
         End If
         ' When an approver is chosen and this exclusion setting is "1", the chosen approver's own
         ' level replaces the level worked out above. If no row is found, the earlier level stays.
-        If (Not _dcOGM(OGM.lMultiApproval).Equals("0")) And _dcOGM(OGM.iSelectShonin).Equals("1") And clsSettingXML._dcXMLValue(ConfigKeys.Solnero_ExclusionKanriID).Equals("1") Then
+        If (Not _dc_loginOGM(OGM.lMultiApproval).Equals("0")) And _dc_loginOGM(OGM.iSelectShonin).Equals("1") And clsSettingXML._dcXMLValue(ConfigKeys.Solnero_ExclusionKanriID).Equals("1") Then
             dcADM = New Dictionary(Of String, String)
-            dcADM.Add(ADM.sOrgaID, _dcOGM(OGM.sOrgaID))
+            dcADM.Add(ADM.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
             dcADM.Add(ADM.sSyainNo, sSyonin)
             dbADM.DBSelect(dbADM.createWhere(dcADM, False, True, True, False))
             If dbADM.TableValue.Rows.Count > 0 Then
@@ -114,11 +114,11 @@ Public Class Edit_ResultApply
         Dim bOneMail As Boolean = True
         ' bOneMail True means approvers come from the approval level. False means a single named
         ' approver is looked up.
-        If Not _dcOGM(OGM.iSelectShonin).Equals("0") Or clsSettingXML._dcXMLValue(ConfigKeys.Welbetor_SelectShonin).Equals("1") Then
+        If Not _dc_loginOGM(OGM.iSelectShonin).Equals("0") Or clsSettingXML._dcXMLValue(ConfigKeys.Welbetor_SelectShonin).Equals("1") Then
             bOneMail = False
         End If
         ' In named-approver mode with no approver entered, the level-based list is used instead.
-        If (_dcOGM(OGM.iSelectShonin).Equals("1") Or clsSettingXML._dcXMLValue(ConfigKeys.DratatiaShoninShitei).Equals("1")) AndAlso _dcBrowser(MSK.sShoninSyainNo).Length = 0 Then
+        If (_dc_loginOGM(OGM.iSelectShonin).Equals("1") Or clsSettingXML._dcXMLValue(ConfigKeys.DratatiaShoninShitei).Equals("1")) AndAlso _browserData(MSK.sShoninSyainNo).Length = 0 Then
             bOneMail = True
         End If
         clsLog.Debug("bOneMail=" & CStr(bOneMail))
@@ -128,9 +128,9 @@ Public Class Edit_ResultApply
             If clsSettingXML._dcXMLValue(ConfigKeys.Welbetor_SelectShonin).Equals("1") Then
                 ' Single quotes are doubled because these browser values are placed inside SQL
                 ' string literals.
-                wherestr &= "sOrgaID = '" & Replace(dc_loginADM("sOrgaID"), "'", "''") & "' AND sSyainNo = '" & Replace(Me._dcBrowser("selHikanriID"), "'", "''") & "'"
+                wherestr &= "sOrgaID = '" & Replace(dc_loginADM("sOrgaID"), "'", "''") & "' AND sSyainNo = '" & Replace(Me._browserData("selHikanriID"), "'", "''") & "'"
             Else
-                wherestr &= "sOrgaID = '" & Replace(dc_loginADM("sOrgaID"), "'", "''") & "' AND sSyainNo = '" & Replace(_dcBrowser(MSK.sShoninSyainNo), "'", "''") & "'"
+                wherestr &= "sOrgaID = '" & Replace(dc_loginADM("sOrgaID"), "'", "''") & "' AND sSyainNo = '" & Replace(_browserData(MSK.sShoninSyainNo), "'", "''") & "'"
             End If
 
             dbADM.DBSelect(wherestr)
@@ -140,28 +140,28 @@ Public Class Edit_ResultApply
             If clsSettingXML._dcXMLValue(ConfigKeys.Welbetor_SelectShonin).Equals("1") Then
                 ' The stored approver is the same one queried above, so the row and the mail list
                 ' agree.
-                rowMSK(MSK.sShoninSyainNo) = Me._dcBrowser("selHikanriID")
+                rowMSK(MSK.sShoninSyainNo) = Me._browserData("selHikanriID")
             Else
-                rowMSK(MSK.sShoninSyainNo) = _dcBrowser(MSK.sShoninSyainNo)
+                rowMSK(MSK.sShoninSyainNo) = _browserData(MSK.sShoninSyainNo)
             End If
         Else
             lstdcShoninADM = clsCommon.getApplyADMListDictionary(dc_loginADM, dc_loginOGM, dcmsdADM, "", approval, DBConnection)
         End If
         If clsSettingXML._dcXMLValue(ConfigKeys.Welbetor_SelectShonin).Equals("1") Then
             Dim sBikoSeisaku As String = ""
-            clsLog.Debug("_browserData(""selYosanCode"")=" & _dcBrowser("selYosanCode"))
+            clsLog.Debug("_browserData(""selYosanCode"")=" & _browserData("selYosanCode"))
             ' "-1" means a free-text code. For example, "-1" with txtYosanCode "X9" gives
             ' "-1<TAB>X9", while "A10" gives "A10<TAB>A10". The same value goes to both
             ' sBikoSeisaku and sSeikyuCode.
-            If _dcBrowser("selYosanCode") = "-1" Then
-                sBikoSeisaku = _dcBrowser("selYosanCode") & vbTab & _dcBrowser("txtYosanCode")
+            If _browserData("selYosanCode") = "-1" Then
+                sBikoSeisaku = _browserData("selYosanCode") & vbTab & _browserData("txtYosanCode")
             Else
-                sBikoSeisaku = _dcBrowser("selYosanCode") & vbTab & _dcBrowser("selYosanCode")
+                sBikoSeisaku = _browserData("selYosanCode") & vbTab & _browserData("selYosanCode")
             End If
             rowMSK(MSK.sBikoSeisaku) = sBikoSeisaku
             rowMSK(MSK.sSeikyuCode) = sBikoSeisaku
-            rowMSK(MSK.sHaisoName) = _dcBrowser("sHaisoName")
-            rowMSK(MSK.sHaisoSendName) = _dcBrowser("selHikanriID")
+            rowMSK(MSK.sHaisoName) = _browserData("sHaisoName")
+            rowMSK(MSK.sHaisoSendName) = _browserData("selHikanriID")
         End If
         If clsSettingXML._dcXMLValue(ConfigKeys.Welbetor_OrderListApprovalDisp).Equals("1") Or clsSettingXML._dcXMLValue(ConfigKeys.OrderListApprovalDisp).Equals("1") Then
             ' 1900-01-01 is kept as the approval date unless the applicant has a nonzero
@@ -175,7 +175,7 @@ Public Class Edit_ResultApply
             End If
         End If
         If clsSettingXML._dcXMLValue(ConfigKeys.MYPlusHiyoFutan).Equals("ON") Then
-            rowMSK(MSK.lHiyoFutan) = _dcBrowser("lHiyoFutan")
+            rowMSK(MSK.lHiyoFutan) = _browserData("lHiyoFutan")
         End If
         'オンライン名刺
         If clsSettingXML._dcXMLValue(ConfigKeys.Online).Equals("ON") And clsSettingXML._dcXMLValue(ConfigKeys.Online_OnlineMode).Equals("1") Then
@@ -186,7 +186,7 @@ Public Class Edit_ResultApply
             Try
                 ' A missing or non-numeric iGaikinFlg leaves -1, so the override below cannot
                 ' apply.
-                gaikinFlg = CInt(Me._dcOGM(OGM.iGaikinFlg))
+                gaikinFlg = CInt(Me._dc_loginOGM(OGM.iGaikinFlg))
             Catch ex As Exception
 
             End Try
@@ -299,11 +299,11 @@ Public Class Edit_ResultApply
             Dim lstDcADM As New List(Of Dictionary(Of String, String))
             Dim dcADM As New Dictionary(Of String, String)
             Dim bOneMail As Boolean = True
-            If Me._dcOGM(OGM.iSelectShonin).Equals("1") Or clsSettingXML._dcXMLValue(ConfigKeys.Welbetor_SelectShonin).Equals("1") Then
+            If Me._dc_loginOGM(OGM.iSelectShonin).Equals("1") Or clsSettingXML._dcXMLValue(ConfigKeys.Welbetor_SelectShonin).Equals("1") Then
                 '選択して承認者送信
                 bOneMail = False
             End If
-            If _dcOGM(OGM.iSelectShonin).Equals("1") And clsSettingXML._dcXMLValue(ConfigKeys.DratatiaShoninShitei).Equals("1") _
+            If _dc_loginOGM(OGM.iSelectShonin).Equals("1") And clsSettingXML._dcXMLValue(ConfigKeys.DratatiaShoninShitei).Equals("1") _
                 AndAlso rowMSK(MSK.sShoninSyainNo).ToString.Length = 0 Then
                 bOneMail = True
             End If
@@ -322,7 +322,7 @@ Public Class Edit_ResultApply
                 End If
             Else '複数承認者
                 Dim wMultiApproval As Boolean = False
-                If (Not _dcOGM(OGM.lMultiApproval).Equals("0")) Then
+                If (Not _dc_loginOGM(OGM.lMultiApproval).Equals("0")) Then
                     wMultiApproval = True
                 End If
 
@@ -384,7 +384,7 @@ Public Class Edit_ResultApply
         'メール通知
         Dim email As New List(Of String)
         'システム管理者にもメールを通知する(営業所計画)かどうかの判定
-        If clsSettingXML._dcXMLValue(ConfigKeys.SendMailToShinseiUketsukeBoth).Equals("ON") And Me._dcOGM(OGM.iSendMailToShinseiUketsuke).Equals("2") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.SendMailToShinseiUketsukeBoth).Equals("ON") And Me._dc_loginOGM(OGM.iSendMailToShinseiUketsuke).Equals("2") Then
             ' In the "both" mode, the applicant and the order's admin are each included if their
             ' settings allow mail. A shared address is added only once.
             Dim bIsSendMailToOwner As Boolean = clsWebCommon.isSendMailADM(dc_loginADM, dc_loginOGM)
@@ -426,7 +426,7 @@ Public Class Edit_ResultApply
         Dim body As String = clsWebCommon.getMailTemplate(templateName, stringResources, subject)
         body = body.Replace("%APP%",
                             dcMSDADM(ADM.sNameSei) & " " & dcMSDADM(ADM.sNameMei))
-        body = body.Replace("%ORGAID%", Me._dcOGM(OGM.sOrgaID))
+        body = body.Replace("%ORGAID%", Me._dc_loginOGM(OGM.sOrgaID))
         body = body.Replace("%SYAIN%", dcMSDADM(ADM.sSyainNo))
         body = body.Replace("%MEISHINO%", CStr(rowMSK(MSK.sMeishiNo)))
         body = body.Replace("%PRINTSIDE%",
@@ -453,7 +453,7 @@ Public Class Edit_ResultApply
         body = body.Replace("%SHONIN%", String.Join(",", nameList))
         body = body.Replace("%SHONINSYAINNO%", String.Join(",", syainNoList))
         If (clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON")) Then
-            If (Me._dcOGM(OGM.iGaikinFlg).Equals("1") Or Me._dcOGM(OGM.iGaikinFlg).Equals("2")) Then
+            If (Me._dc_loginOGM(OGM.iGaikinFlg).Equals("1") Or Me._dc_loginOGM(OGM.iGaikinFlg).Equals("2")) Then
                 ' 外務 募集人, メールの社員番号を募集人コードに置換
                 body = body.Replace("社員番号", "募集人コード")
             End If
@@ -467,7 +467,7 @@ Public Class Edit_ResultApply
             If (clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON")) Then
                 ' iGaikinFlg 4 blanks the online card text, and below it changes 名刺 to 封筒 in the
                 ' subject and the body.
-                If Me._dcOGM(OGM.iGaikinFlg) = 4 Then
+                If Me._dc_loginOGM(OGM.iGaikinFlg) = 4 Then
                     OnlineModeStr = ""
                 End If
             End If
@@ -475,7 +475,7 @@ Public Class Edit_ResultApply
         body = body.Replace("%ONLINEMEISHI%", OnlineModeStr)
         '外勤封筒追加
         If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
-            If Me._dcOGM(OGM.iGaikinFlg) = 4 Then
+            If Me._dc_loginOGM(OGM.iGaikinFlg) = 4 Then
                 subject = subject.Replace("名刺", "封筒")
                 body = body.Replace("名刺", "封筒")
             End If

@@ -3,6 +3,13 @@ Public MustInherit Class Export_PageBase
 	Inherits Result_PageBase
 	Protected ExclusionList As List(Of String) = Nothing
 
+	''' <summary>
+	''' DBに保存されているセッション情報（getDBsessionDataで取得済み）から値を返す
+	''' </summary>
+	Protected Function getSesseionValue(ByVal key As String) As String
+		Return DBsessionData(key)
+	End Function
+
 	Public Overrides Sub set_PageDataProc(ByVal backUrlSearch As String, ByVal backUrlList As String, ByVal menuIndex As String, Optional ByVal hiddenValue As String = "")
 
 		clsLog.Debug("backUrlSearch : " & backUrlSearch)

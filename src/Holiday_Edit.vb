@@ -126,7 +126,7 @@ Public Class Holiday_Edit
         ' 1日の日付データ作成
         tDay = DateSerial(iYear, iMonth, 1)
         ' 月初の曜日を取得（０～６）
-        iWeek = Weekday(tDay, FirstDayOfWeek.Sunday) - 1
+        iWeek = Weekday(tDay, Microsoft.VisualBasic.FirstDayOfWeek.Sunday) - 1
         ' 月初の曜日の位置から日付を表示
         iChkDay = iWeek
 
@@ -242,7 +242,7 @@ Public Class Holiday_Edit
 
         If bIsNew Then
             ' 新規の場合、土日を自動ON
-            iWeek = Weekday(tDate, FirstDayOfWeek.Sunday)
+            iWeek = Weekday(tDate, Microsoft.VisualBasic.FirstDayOfWeek.Sunday)
             Select Case iWeek
                 Case 1, 7 '日（1）、土（7）の場合
                     bRet = True
@@ -252,7 +252,7 @@ Public Class Holiday_Edit
         Else
             bRet = True
             'interなし拡張メソッド使用不可のため一時対応
-            For Each data In EditHoliday.TableValue.Rows
+            For Each data As DataRow In EditHoliday.TableValue.Rows
                 ' For Eachの中でReturnを実行すればFunction全体を抜けて戻り値を返す
                 If data("dDayOff") = tDate Then Return bRet
             Next

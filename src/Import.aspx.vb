@@ -27,7 +27,7 @@ Public Class Import
 
 	Protected Overrides Function checkFile() As Boolean
 		'ファイルが存在するかチェックする
-		Dim mydb As New DataCheck_base
+		Dim mydb As DataCheck_base = DataCheck_base.GetInstance(tableName)
 		If Not mydb.CheckFileExist(appName) Then
 			Return False
 		End If

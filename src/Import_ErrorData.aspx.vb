@@ -18,14 +18,14 @@ Public Class Import_ErrorData
 	Protected Overrides Function checkFile() As Boolean
 		'ファイルが存在するかチェックする
 		Dim path As String
-		path = clsCommon.getBaseDirectory() & "work\" & stringResources.filedata & "_error_b.csv"
+		path = clsCommon.getBaseDirectory() & "work\" & stringResources.GetString("filedata") & "_error_b.csv"
 
 		Dim result As Boolean = clsCommon.CheckFileExist(path)
 		If result Then
 			Return True
 		End If
 
-		path = clsCommon.getBaseDirectory() & "work\" & stringResources.filedata & "_error_b.txt"
+		path = clsCommon.getBaseDirectory() & "work\" & stringResources.GetString("filedata") & "_error_b.txt"
 
 		result = clsCommon.CheckFileExist(path)
 		If result Then

@@ -729,7 +729,7 @@ Public Class ItemChange_List
 
         ' The limit is inclusive. With a maximum of 500, 500 rows are shown and 501 are refused.
         If SelectCount > ExportMaxCount Then
-            setMSG("<BR><DIV ALIGN=""center""><FONT COLOR=""#a20000"">" & getMessage("Export_PageBase_Msg_Error002", {ExportMaxCount}) & "</FONT></DIV>")
+            setMSG("<BR><DIV ALIGN=""center""><FONT COLOR=""#a20000"">" & getMessage("Export_PageBase_Msg_Error002", CStr(ExportMaxCount)) & "</FONT></DIV>")
             setReplace_Value("%LIST_ROWS%", "")
             setReplace_Value("%SELECTPAGE%", "")
             rtnVal = False

@@ -37,9 +37,9 @@ Public Class KyotenMasterMY_Edit
         Dim chkComp As Boolean = False
         Try
             Select Case Integer.Parse(dc_loginADM(ADM.iCompetence))
-                Case ADM.iComp.status.admin
+                Case clsCommon.iCompetence.seisaku
                     '処理なし
-                Case ADM.iComp.status.master, ADM.iComp.status.shisya
+                Case clsCommon.iCompetence.kanri, clsCommon.iCompetence.dairiKanri
                     '処理なし
                 Case Else
                     chkComp = True
@@ -103,8 +103,6 @@ Public Class KyotenMasterMY_Edit
         Dim row As DataRow
 
         Dim Kyoten As String = String.Empty
-        Dim KyotenCode As String = String.Empty
-        Dim KyotenName As String = String.Empty
 
 
         'XML対応 始め

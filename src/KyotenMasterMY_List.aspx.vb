@@ -25,9 +25,9 @@ Public Class KyotenMasterMY_List
         Dim chkComp As Boolean = False
         Try
             Select Case Integer.Parse(dc_loginADM(ADM.iCompetence))
-                Case ADM.iComp.status.admin
+                Case clsCommon.iCompetence.seisaku
                     '処理なし
-                Case ADM.iComp.status.master, ADM.iComp.status.shisya
+                Case clsCommon.iCompetence.kanri, clsCommon.iCompetence.dairiKanri
                     '処理なし
                 Case Else
                     chkComp = True

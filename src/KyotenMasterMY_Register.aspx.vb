@@ -71,7 +71,7 @@ Public Class KyotenMasterMY_Register
         clsLog.Debug("register_MainProc start")
         Dim blnRet As Boolean = False
         Dim dcWhere As New Dictionary(Of String, String)
-        Dim clDb As New clsDataTable(tableName:=KyotenMasterMYTable.tableName, db:=DBConnection)
+        Dim clDb As New clsDataTable(sTableName:=KyotenMasterMYTable.tableName, bydbcon:=DBConnection)
 
         '値セット
         For Each key As String In dbValue.GetTableKey '条件指定
@@ -149,7 +149,7 @@ Public Class KyotenMasterMY_Register
                     dcWhereU.Add(KyotenMasterMYTable.sOrgaID, Me(OGM.sOrgaID))
                     dcWhereU.Add(KyotenMasterMYTable.sKyotenCode, sKyotenCode)
                     Dim sWhere As String = dbValue.createWhere(dcWhereU)
-                    blnRet = dbValue.DBUpdate(sWhere)
+                    blnRet = dbValue.DBUpdate(sWhere, False)
             End Select
 
         Catch ex As Exception

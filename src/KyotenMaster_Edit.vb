@@ -35,16 +35,16 @@ Public Class KyotenMaster_Edit
         Try
 
             Select Case Integer.Parse(dc_loginADM.Item(ADM.iCompetence))
-                Case clsCommon.Competence.Zero
+                Case clsCommon.iCompetence.ippan
                     isCompeError = True
-                Case clsCommon.Competence.Admin
+                Case clsCommon.iCompetence.shonin
                     isCompeError = True
-                Case clsCommon.Competence.MGR,
-                         clsCommon.Competence.groupMGR
+                Case clsCommon.iCompetence.kanri,
+                         clsCommon.iCompetence.dairiKanri
                     If Not (dc_loginOGM.Item(OGM.iKyotenMasterFlg).Equals("1")) Then
                         isCompeError = True
                     End If
-                Case clsCommon.Competence.KessaiKengen
+                Case clsCommon.iCompetence.dairiShinsei
                     isCompeError = True
             End Select
 
@@ -183,8 +183,8 @@ Public Class KyotenMaster_Edit
         End If
 
         '表裏ラジオボタン
-        setReplace_Value("%sidevalue_0%", IIf(iSide = clsCommon.KyotenSide.Omote, "CHECKED", ""))
-        setReplace_Value("%sidevalue_1%", IIf(iSide = clsCommon.KyotenSide.Ura, "CHECKED", ""))
+        setReplace_Value("%sidevalue_0%", IIf(iSide = clsCommon.PrintSide.Omote, "CHECKED", ""))
+        setReplace_Value("%sidevalue_1%", IIf(iSide = clsCommon.PrintSide.Ura, "CHECKED", ""))
 
         '表示順
         setReplace_Value("%SORTVALUE%", lSort)

@@ -36,16 +36,16 @@ Public Class KyotenMaster_Export
         Try
 
             Select Case Integer.Parse(dc_loginADM.Item(ADM.iCompetence))
-                Case clsCommon.Competence.Zero
+                Case clsCommon.iCompetence.ippan
                     isCompeError = True
-                Case clsCommon.Competence.Admin
+                Case clsCommon.iCompetence.shonin
                     isCompeError = True
-                Case clsCommon.Competence.MGR,
-                         clsCommon.Competence.groupMGR
+                Case clsCommon.iCompetence.kanri,
+                         clsCommon.iCompetence.dairiKanri
                     If Not (dc_loginOGM.Item(OGM.iKyotenMasterFlg).Equals("1")) Then
                         isCompeError = True
                     End If
-                Case clsCommon.Competence.KessaiKengen
+                Case clsCommon.iCompetence.dairiShinsei
                     isCompeError = True
             End Select
 

@@ -219,7 +219,7 @@ Public Class KyotenMaster_Register
             nc_where_KyotenMaster.Add(KyotenMasterTable.sID, nsID)
             nc_where_KyotenMaster.Add(KyotenMasterTable.iSide, niSide)
             Dim sWhere_KyotenMaster As String = dbValue.createWhere(nc_where_KyotenMaster)
-            bRegist = dbValue.DBUpdate(sWhere_KyotenMaster)
+            bRegist = dbValue.DBUpdate(sWhere_KyotenMaster, False)
         End Select
 
 

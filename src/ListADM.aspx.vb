@@ -1,5 +1,5 @@
 Imports BizCardWEB.clsBizCardDB.tableName
-Imports BizCardWEB.clsBizCardDB.ADM
+Imports BizCardWEB.ADM
 Imports BizCardWEB.clsBizCardDB.CStatusMessage
 Imports BizCardWEB.clsBizCardDB.MSD
 

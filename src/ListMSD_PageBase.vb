@@ -824,6 +824,36 @@ Partial Public MustInherit Class ListMSD_PageBase
     End Function
 
     ''' <summary>
+    ''' 面のパターンファイル存在チェックと、パターンに含まれる項目の入力フォーム設定チェック
+    ''' </summary>
+    ''' <param name="dc">データチェッククラス</param>
+    ''' <param name="row">チェックする面のデータ</param>
+    ''' <param name="errMsg">エラーメッセージ（各メッセージの後に"&#13;"を付けて追加）</param>
+    Protected Sub CheckPatternAndFGF(ByVal dc As DataCheck_MSD, ByVal row As Dictionary(Of String, String), ByRef errMsg As String)
+        Dim strPatternFilePath As String = clsWebCommon.getBaseDirectory() & "cgi\patternstd\" & row(MSD.sOrgaID) & "\"
+        Dim strPatternFileName As String = clsCommon.getLOF(strPatternFilePath, row)
+        If strPatternFileName.Length = 0 Then
+            errMsg = errMsg & "%DataCheck_Msg_Err130%" & "&#13;"
+            Return
+        End If
+        Dim listChk As List(Of String) = clsLofCommon.getLofItemList(strPatternFilePath & strPatternFileName & ".lof")
+
+        Dim dbMakeInputForm As New clsDataTable(MakeInputForm.tableName, Me.DBConnection)
+        Dim dcWhere As New Dictionary(Of String, String)
+        dcWhere.Add(MakeInputForm.sOrgaID, row(MSD.sOrgaID))
+        dbMakeInputForm.DBSelect(dbMakeInputForm.createWhere(dcWhere, False, True, True, False), "", "", Nothing, 0, True)
+
+        For Each key As String In row.Keys
+            If listChk.Contains(key) Then
+                Dim tempMSG As String = dc.dataCheckFGF(row, key, dbMakeInputForm)
+                If Not tempMSG.Equals("") Then
+                    errMsg = errMsg & tempMSG & "&#13;"
+                End If
+            End If
+        Next
+    End Sub
+
+    ''' <summary>
     ''' 名刺データのおもて面と裏面整合性チェック
     ''' </summary>
     ''' <param name="errMsg">エラーメッセージ</param>
@@ -1083,8 +1113,8 @@ Partial Public MustInherit Class ListMSD_PageBase
             Dim str As String = "<input type=""hidden"" name=""lOnlineMode"" value=""" & System.Uri.EscapeUriString(row(MSD.lOnlineMode).ToString) & """>" & vbCrLf
             If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
                 ' When OGMGaikinAdd is ON, the lOnlineMode field is left out for the iGaikinFlg
-                ' value clsDefine.iGaikinFlg_RKbn.ac.
-                If Me.browserData(OGM.iGaikinFlg) = clsDefine.iGaikinFlg_RKbn.ac Then
+                ' value clsCommon.enmGaikin.Futo.
+                If Me.browserData(OGM.iGaikinFlg) = clsCommon.enmGaikin.Futo Then
                     str = ""
                 End If
             End If

@@ -110,7 +110,7 @@ Public Class LoginInfo_Edit
         If registerOshirase = True Then
 
             'お知らせ用ファイルの保存先
-            Dim tmpSaveUseSidePath As String = getBaseDirectory() & "cgi\html\"
+            Dim tmpSaveUseSidePath As String = clsWebCommon.getBaseDirectory() & "cgi\html\"
 
             'ファイル名
             Dim NaviFileName As String = "Login_Info.htm"

@@ -84,7 +84,7 @@ Public Class Login_Seisaku
         Dim sTable As String = "tblSession"
 
         'DB Action Get
-        Dim clDb As New clsDataTable(tableName:=sTable, db:=DBConnection)
+        Dim clDb As New clsDataTable(sTableName:=sTable, bydbcon:=DBConnection)
 
         'キー情報設定
         Dim dcWhere As New Dictionary(Of String, String)

@@ -28,7 +28,7 @@ Public Class Login_TypeSelect
         Else
             ' Response.Redirect ends the request by default, so the code below runs only when
             ' OGMGaikinAdd is ON.
-            Response.Redirect(clsWebCommon.SendErrPage("%Common_Msg_Err003%", strComingFrom:="MenuOrderSystem.aspx"))
+            Response.Redirect(clsWebCommon.SendErrPage("%Common_Msg_Err003%", backURL:="MenuOrderSystem.aspx"))
         End If
         'DB上のORGA_IDを取得(OGMTable_iGaikinFlg_201)
         '_dc_loginOGMにORGA_IDで検索・結果取得
@@ -115,10 +115,10 @@ Public Class Login_TypeSelect
         'DB上取得
         '企業情報を取得(dc_loginOGM)
         '通常
-        Dim dbOGM As New clsDataTable(tableName:=OGM.tableName, db:=DBConnection)
+        Dim dbOGM As New clsDataTable(sTableName:=OGM.tableName, bydbcon:=DBConnection)
         Dim dcWhere_I As New Dictionary(Of String, String)
         dcWhere_I.Add(OGM.sOrgaID, orgaID)  '企業ID OKr
-        dbOGM.DBSelect(Where:=dbOGM.createWhere(dcWhere_I))
+        dbOGM.DBSelect(sWhere:=dbOGM.createWhere(dcWhere_I))
         ' When several rows match, the first one is used.
         If dbOGM.TableValue.Rows.Count > 0 Then
             '存在する
@@ -132,7 +132,7 @@ Public Class Login_TypeSelect
         'MDRT
         dcWhere_I.Clear()
         dcWhere_I.Add(OGM.sOrgaID, orgaID_mdrt) '企業ID OKr
-        dbOGM.DBSelect(Where:=dbOGM.createWhere(dcWhere_I))
+        dbOGM.DBSelect(sWhere:=dbOGM.createWhere(dcWhere_I))
         If dbOGM.TableValue.Rows.Count > 0 Then
             '存在する
             dcOGM_MDRT = clsCommon.DataTable2listDictionary(dbOGM.TableValue)(0)
@@ -153,14 +153,14 @@ Public Class Login_TypeSelect
     Protected Function getADMvalues() As Dictionary(Of String, String)
         ' Nothing is returned only if the redirect below does not end the request.
         getADMvalues = Nothing
-        Dim dbADM As New clsDataTable(tableName:=ADM.tableName, db:=DBConnection)
+        Dim dbADM As New clsDataTable(sTableName:=ADM.tableName, bydbcon:=DBConnection)
         Dim dcWhere_I As New Dictionary(Of String, String)
         dcWhere_I.Add(OGM.sOrgaID, dc_loginOGM(OGM.sOrgaID))
         ' dc_loginOGM must already be switched to the new company before this call, while
         ' dc_loginADM still holds the old record.
         dcWhere_I.Add(ADM.sSyainNo, dc_loginADM(ADM.sSyainNo))
 
-        dbADM.DBSelect(Where:=dbADM.createWhere(dcWhere_I))
+        dbADM.DBSelect(sWhere:=dbADM.createWhere(dcWhere_I))
         If dbADM.TableValue.Rows.Count > 0 Then
             '存在する
             getADMvalues = clsCommon.DataTable2listDictionary(dbADM.TableValue)(0)
@@ -187,7 +187,7 @@ Public Class Login_TypeSelect
         ' single upsert. A False result rolls back and returns False.
         Dim blnRet As Boolean = False
 
-        Dim clDb As New clsDataTable(tableName:=tblSession.tableName, db:=DBConnection)
+        Dim clDb As New clsDataTable(sTableName:=tblSession.tableName, bydbcon:=DBConnection)
 
         Dim vDt As DataTable = clDb.TableValue
 

@@ -18,22 +18,22 @@ Public Class MSD_Delete
         Try
             '権限種別によって分岐
             Select Case Integer.Parse(dc_loginADM(ADM.iCompetence))
-                Case clsCommon.AdmType.SysAdm
+                Case clsCommon.iCompetence.ippan
                     'do nothing
-                Case clsCommon.AdmType.OrgaAdm_All, clsCommon.AdmType.OrgaAdm_Factory
+                Case clsCommon.iCompetence.shonin
                     ' Organisation administrators may delete only when ShoninCheck_MSD is "1" or
                     ' "2". The Export page accepts only "2".
                     If Not (dc_loginOGM(OGM.ShoninCheck_MSD).Equals("1") Or dc_loginOGM(OGM.ShoninCheck_MSD).Equals("2")) Then
                         isError = True
                     End If
 
-                Case clsCommon.AdmType.ZenginAdm, clsCommon.AdmType.ZenginAdm_sakusei
+                Case clsCommon.iCompetence.kanri, clsCommon.iCompetence.dairiKanri
                     '現調フラグチェック
                     If Not dc_loginOGM(OGM.iGenkoFlg).Equals("1") Then
                         isError = True
                     End If
 
-                Case clsCommon.AdmType.TehaiUser
+                Case clsCommon.iCompetence.dairiShinsei
                     'なにもしない
                 Case Else
             End Select

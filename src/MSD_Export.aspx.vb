@@ -17,9 +17,9 @@ Public Class MSD_Export
         Try
             '権限種別によって分岐
             Select Case Integer.Parse(dc_loginADM(ADM.iCompetence))
-                Case clsCommon.AdmType.SysAdm
+                Case clsCommon.iCompetence.ippan
                     'do nothing
-                Case clsCommon.AdmType.OrgaAdm_All, clsCommon.AdmType.OrgaAdm_Factory
+                Case clsCommon.iCompetence.shonin
                     ' This check is stricter than the list and delete pages: only "2" allows
                     ' export.
                     If Not dc_loginOGM(OGM.ShoninCheck_MSD).Equals("2") Then
@@ -27,7 +27,7 @@ Public Class MSD_Export
                     End If
 
                 ' Both flags must be "1", so either one alone raises the authority error.
-                Case clsCommon.AdmType.ZenginAdm, clsCommon.AdmType.ZenginAdm_sakusei
+                Case clsCommon.iCompetence.kanri, clsCommon.iCompetence.dairiKanri
                     '現調フラグチェック
                     If Not dc_loginOGM(OGM.iGenkoFlg).Equals("1") Then
                         isError = True
@@ -37,7 +37,7 @@ Public Class MSD_Export
                         isError = True
                     End If
 
-                Case clsCommon.AdmType.TehaiUser
+                Case clsCommon.iCompetence.dairiShinsei
                     'なにもしない
                 Case Else
             End Select

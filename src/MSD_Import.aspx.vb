@@ -62,7 +62,7 @@ Public Class MSD_Import
     End Sub
 
     Public Overrides Sub setTableName()
-        tableName = LibCsvDef.MSD.tableName
+        tableName = MSD.tableName
         If clsSettingXML._dcXMLValue(ConfigKeys.GenkoCSV1Row).Equals("ON") Then
             tableName = "MSD1Row"
         End If

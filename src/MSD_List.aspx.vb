@@ -19,20 +19,20 @@ Public Class MSD_List
         Try
             '権限種別によって分岐
             Select Case Integer.Parse(dc_loginADM(ADM.iCompetence))
-                Case clsCommon.AdmType.SysAdm
+                Case clsCommon.iCompetence.ippan
                     'do nothing
-                Case clsCommon.AdmType.OrgaAdm_All, clsCommon.AdmType.OrgaAdm_Factory
+                Case clsCommon.iCompetence.shonin
                     ' This is the same authority rule as the delete page.
                     If Not (dc_loginOGM(OGM.ShoninCheck_MSD).Equals("1") Or dc_loginOGM(OGM.ShoninCheck_MSD).Equals("2")) Then
                         isError = True
                     End If
-                Case clsCommon.AdmType.ZenginAdm, clsCommon.AdmType.ZenginAdm_sakusei
+                Case clsCommon.iCompetence.kanri, clsCommon.iCompetence.dairiKanri
                     '現調フラグチェック
                     If Not dc_loginOGM(OGM.iGenkoFlg).Equals("1") Then
                         isError = True
                     End If
 
-                Case clsCommon.AdmType.TehaiUser
+                Case clsCommon.iCompetence.dairiShinsei
                     'なにもしない
                 Case Else
             End Select
@@ -100,7 +100,7 @@ Public Class MSD_List
         Dim isKigawari As Boolean = False
         ' The Kigawari column needs the organisation flag "1" and one of three competence types.
         ' This parse is outside a Try, so a non-numeric competence throws here.
-        isKigawari = dc_loginOGM(OGM.iKigawariFlg).Equals("1") And (Integer.Parse(dc_loginADM(ADM.iCompetence)).Equals(clsCommon.AdmType.ZenginAdm) Or Integer.Parse(dc_loginADM(ADM.iCompetence)).Equals(clsCommon.AdmType.ZenginAdm_sakusei) Or Integer.Parse(dc_loginADM(ADM.iCompetence)).Equals(clsCommon.AdmType.AkaAdm))
+        isKigawari = dc_loginOGM(OGM.iKigawariFlg).Equals("1") And (Integer.Parse(dc_loginADM(ADM.iCompetence)).Equals(clsCommon.iCompetence.kanri) Or Integer.Parse(dc_loginADM(ADM.iCompetence)).Equals(clsCommon.iCompetence.dairiKanri) Or Integer.Parse(dc_loginADM(ADM.iCompetence)).Equals(clsCommon.iCompetence.seisaku))
 
         clsLog.Debug("isKigawari : " & isKigawari.ToString(), Nothing)
         If isKigawari Then
@@ -139,7 +139,7 @@ Public Class MSD_List
 
     ''' <summary>
     ''' When export is not allowed, the template block between the two placeholders is wrapped in an
-    ''' HTML comment. SysAdm, TehaiUser and any unlisted type stay hidden; AkaAdm always sees it.
+    ''' HTML comment. ippan, dairiShinsei and any unlisted type stay hidden; seisaku always sees it.
     ''' </summary>
     Protected Sub set_isEx()
         Dim ihead As String = ""
@@ -150,15 +150,15 @@ Public Class MSD_List
         clsLog.Debug("ADM iCompetence : " & dc_loginADM(ADM.iCompetence), Nothing)
         Try
             Select Case Integer.Parse(dc_loginADM(ADM.iCompetence))
-                Case clsCommon.AdmType.SysAdm
+                Case clsCommon.iCompetence.ippan
                     isEx = False
-                Case clsCommon.AdmType.OrgaAdm_All, clsCommon.AdmType.OrgaAdm_Factory
+                Case clsCommon.iCompetence.shonin
                     isEx = dc_loginOGM(OGM.ShoninCheck_MSD).Equals("2")
-                Case clsCommon.AdmType.ZenginAdm, clsCommon.AdmType.ZenginAdm_sakusei
+                Case clsCommon.iCompetence.kanri, clsCommon.iCompetence.dairiKanri
                     isEx = dc_loginOGM(OGM.iGenkoImportFlg).Equals("1")
-                Case clsCommon.AdmType.TehaiUser
+                Case clsCommon.iCompetence.dairiShinsei
                     'なにもしない
-                Case clsCommon.AdmType.AkaAdm
+                Case clsCommon.iCompetence.seisaku
                     isEx = True
                 Case Else
             End Select

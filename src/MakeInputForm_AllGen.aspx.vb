@@ -49,16 +49,16 @@ Public Class MakeInputForm_AllGen
 
                     Dim obj As clsMakeEditInputForm
 
-                    obj = New clsMakeEditInputForm(OrgaID, (ClassEnum.SideKubun.Omote), DBConnection)
+                    obj = New clsMakeEditInputForm(OrgaID, (clsCommon.PrintSide.Omote), DBConnection)
                     obj.makeInputFormMain(DBConnection)
                     clsLog.Debug("表面完了")
 
-                    obj = New clsMakeEditInputForm(OrgaID, (ClassEnum.SideKubun.Ura), DBConnection)
+                    obj = New clsMakeEditInputForm(OrgaID, (clsCommon.PrintSide.Ura), DBConnection)
                     obj.makeInputFormMain(DBConnection)
                     clsLog.Debug("裏面完了")
                     clsLog.Debug("住所マスタJS生成")
-                    clsWebCommon.create_js_AddMaster(OrgaID, (ClassEnum.SideKubun.Omote))
-                    clsWebCommon.create_js_AddMaster(OrgaID, (ClassEnum.SideKubun.Ura))
+                    clsWebCommon.create_js_AddMaster(OrgaID, (clsCommon.PrintSide.Omote))
+                    clsWebCommon.create_js_AddMaster(OrgaID, (clsCommon.PrintSide.Ura))
                     clsLog.Debug("引用マスタJS生成")
                     clsCommon.lf_MakeGenkoMasterJS(OrgaID, DBConnection)
 

@@ -53,21 +53,21 @@ Public MustInherit Class MasterSearch_pageBase
                         ' The trailing space written above keeps "selected" a separate attribute
                         ' inside the option tag, before its closing ">".
                         If selectedTag.Equals("sNameSei") Then dispTagList = dispTagList + "selected"
-                        dispTagList = dispTagList & ">" & HttpUtility.HtmlEncode(tagReplace(dic_Msd(key))) & "%MasterSearch_pageBase_str_Sei%</option>" & vbNewLine
+                        dispTagList = dispTagList & ">" & HttpUtility.HtmlEncode(clsWebCommon.tagReplace(dic_Msd(key))) & "%MasterSearch_pageBase_str_Sei%</option>" & vbNewLine
                         '名
                         dispTagList = dispTagList & gTab(9) & "<option value = ""sNameMei"" "
                         If selectedTag.Equals("sNameMei") Then dispTagList = dispTagList + "selected"
-                        dispTagList = dispTagList & ">" & HttpUtility.HtmlEncode(tagReplace(dic_Msd(key))) & "%MasterSearch_pageBase_str_Mei%</option>" & vbNewLine
+                        dispTagList = dispTagList & ">" & HttpUtility.HtmlEncode(clsWebCommon.tagReplace(dic_Msd(key))) & "%MasterSearch_pageBase_str_Mei%</option>" & vbNewLine
 
                     Case "Rubi"
                         '姓
                         dispTagList = dispTagList & gTab(9) & "<option value = ""sRubiSei"" "
                         If selectedTag.Equals("sRubiSei") Then dispTagList = dispTagList + "selected"
-                        dispTagList = dispTagList & ">" & HttpUtility.HtmlEncode(tagReplace(dic_Msd(key))) & "%MasterSearch_pageBase_str_Sei%</option>" & vbNewLine
+                        dispTagList = dispTagList & ">" & HttpUtility.HtmlEncode(clsWebCommon.tagReplace(dic_Msd(key))) & "%MasterSearch_pageBase_str_Sei%</option>" & vbNewLine
                         '名
                         dispTagList = dispTagList & gTab(9) & "<option value = ""sRubiMei"" "
                         If selectedTag.Equals("sRubiMei") Then dispTagList = dispTagList + "selected"
-                        dispTagList = dispTagList & ">" & HttpUtility.HtmlEncode(tagReplace(dic_Msd(key))) & "%MasterSearch_pageBase_str_Mei%</option>" & vbNewLine
+                        dispTagList = dispTagList & ">" & HttpUtility.HtmlEncode(clsWebCommon.tagReplace(dic_Msd(key))) & "%MasterSearch_pageBase_str_Mei%</option>" & vbNewLine
 
                     ' sGaiji is left out of the selectable fields.
                     Case MSD.sGaiji
@@ -75,7 +75,7 @@ Public MustInherit Class MasterSearch_pageBase
                     Case Else
                         dispTagList = dispTagList & gTab(9) & "<option value = """ & key & """ "
                         If selectedTag.Equals(key) Then dispTagList = dispTagList + "selected"
-                        dispTagList = dispTagList & ">" & HttpUtility.HtmlEncode(tagReplace(dic_Msd(key))) & "</option>" & vbNewLine
+                        dispTagList = dispTagList & ">" & HttpUtility.HtmlEncode(clsWebCommon.tagReplace(dic_Msd(key))) & "</option>" & vbNewLine
 
 
                 End Select
@@ -102,7 +102,7 @@ Public MustInherit Class MasterSearch_pageBase
 
         ' Labels go through tagReplace before encoding, and tagRestore runs once on the finished
         ' markup, so the two must stay paired.
-        Me.setReplace_Value("%SEARCH_INPUT_MSD%", tagRestore(searchInputMSD.ToString))
+        Me.setReplace_Value("%SEARCH_INPUT_MSD%", clsWebCommon.tagRestore(searchInputMSD.ToString))
         Me.setReplace_Value("%HELP_INPUT_MSD%", "%Search_MSD_Help%")         '標準検索項目と左スインの位置を合わせるためダミー表示
     End Sub
 
@@ -118,11 +118,11 @@ Public MustInherit Class MasterSearch_pageBase
         ' Radio values -1, 0 and 1 line up with checked(0), checked(1) and checked(2), hence the
         ' +1. An empty value counts as 0, and a non-numeric value makes Integer.Parse throw.
         If Not Me.Item("lKigawari").Equals("") Then selected = Integer.Parse(Me("lKigawari"))
-        set_checked(selected + 1, checked)
+        clsWebCommon.set_checked(selected + 1, checked)
 
 
         '管理者または統括本部
-        If isKanri(Integer.Parse(Me._dc_loginADM("iCompetence"))) And (Me("iKigawariFlg").Equals("1") Or Me("sOrgaID").Equals("0")) Then
+        If clsWebCommon.isKanri(Integer.Parse(Me._dc_loginADM("iCompetence"))) And (Me("iKigawariFlg").Equals("1") Or Me("sOrgaID").Equals("0")) Then
             searchInputKigawari.Append(gTab(6) & "<div class=""form-group"">" & vbNewLine)
             searchInputKigawari.Append(gTab(7) & "<label class=""col-md-3 control-label"">%MasterSearch_pageBase_str_KigawariMeishi%</label>" & vbNewLine)
             searchInputKigawari.Append(gTab(7) & "<div class=""col-md-9"">" & vbNewLine)

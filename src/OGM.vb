@@ -178,4 +178,6 @@ Public Structure OGM
     Public Shared ReadOnly sShimeHourExtraExp As String = "sShimeHourExtraExp"
     Public Shared ReadOnly sShimeMinuteExtraExp As String = "sShimeMinuteExtraExp"
     Public Shared ReadOnly iSeikyuExp As String = "iSeikyuExp"
+    Public Shared ReadOnly sTollNo As String = "sTollNo"
+    Public Shared ReadOnly sNoki As String = "sNoki"
 End Structure

@@ -405,7 +405,7 @@ Public Class OGM_Edit
         Dim tbl As New clsDataTable(ADM.tableName, Me.DBConnection)
         Dim dc As New Dictionary(Of String, String)
         dc.Add(ADM.sOrgaID, dc_EditOGM(OGM.sOrgaID))
-        dc.Add(ADM.iCompetence, CStr(USERS_COMPETENCE.PRODUCTION_ADMIN))
+        dc.Add(ADM.iCompetence, CStr(clsCommon.iCompetence.seisaku))
         Dim sWhere As String = tbl.createWhere(dc)
 
         sVal += gTab(9) + "<div class=""portlet-title"">" + vbCrLf
@@ -553,7 +553,7 @@ Public Class OGM_Edit
 
         Dim strchecklist(1) As String
         strchecklist = {"", ""}
-        set_checked(dc_EditOGM(OGM.iEmailFrom), strchecklist)
+        clsWebCommon.set_checked(dc_EditOGM(OGM.iEmailFrom), strchecklist)
 
         setReplace_Value("%EMAIL_FROM%", sVal)
         setReplace_Value("%checkEmailFrom0%", strchecklist(0))
@@ -565,7 +565,7 @@ Public Class OGM_Edit
         '申込時との承認者制限（承認者が複数ある場合に使用）
         Dim Strchecklist(1) As String
         Strchecklist = {"", ""}
-        set_checked(dc_EditOGM(OGM.lMultiApproval), Strchecklist)
+        clsWebCommon.set_checked(dc_EditOGM(OGM.lMultiApproval), Strchecklist)
         setReplace_Value("%checkmulti0%", Strchecklist(0))
         setReplace_Value("%checkmulti1%", Strchecklist(1))
 
@@ -595,7 +595,7 @@ Public Class OGM_Edit
         '#5532 承認者選択のコメント選択制約を無効にする対応 新規申請時の承認者選択のコメント必須制約コメントアウト設定　対応
         '申込時に承認者を選択するかどうか
         Dim iSelectShonin() As String = {"", ""}
-        set_checked(dc_EditOGM(OGM.iSelectShonin), iSelectShonin)
+        clsWebCommon.set_checked(dc_EditOGM(OGM.iSelectShonin), iSelectShonin)
         Dim sDoNotSelectShonin_S As String = ""
         Dim sDoNotSelectShonin_E As String = ""
         '新規申請時に承認者を選択しない設定
@@ -615,8 +615,8 @@ Public Class OGM_Edit
         checkinputippan = {"", ""}
         checkinputshonin = {"", ""}
 
-        set_checked(dc_EditOGM(OGM.iInputRestrictIppan), checkinputippan)
-        set_checked(dc_EditOGM(OGM.iInputRestrictShonin), checkinputshonin)
+        clsWebCommon.set_checked(dc_EditOGM(OGM.iInputRestrictIppan), checkinputippan)
+        clsWebCommon.set_checked(dc_EditOGM(OGM.iInputRestrictShonin), checkinputshonin)
 
         setReplace_Value("%APPROVAL_INIT%", sApprovalInit)
         setReplace_Value("%APPROVAL_LIST%", html)
@@ -650,7 +650,7 @@ Public Class OGM_Edit
     Protected Sub set_DirectOrderProc()
         Dim checkdirectorder(2) As String
         checkdirectorder = {"", "", ""}
-        set_checked(dc_EditOGM(OGM.iDirectOrder), checkdirectorder)
+        clsWebCommon.set_checked(dc_EditOGM(OGM.iDirectOrder), checkdirectorder)
         setReplace_Value("%directorder0%", checkdirectorder(0))
         setReplace_Value("%directorder1%", checkdirectorder(1))
         setReplace_Value("%directorder2%", checkdirectorder(2))
@@ -713,7 +713,7 @@ Public Class OGM_Edit
             FirstPreviewModeFlg = {"", ""}
             Dim sDispPreviewOnFirstTime As Integer = 0
             Integer.TryParse(dc_EditOGM(OGM.iDispPreviewOnFirstTime), sDispPreviewOnFirstTime)
-            set_checked(sDispPreviewOnFirstTime, FirstPreviewModeFlg)
+            clsWebCommon.set_checked(sDispPreviewOnFirstTime, FirstPreviewModeFlg)
             setReplace_Value("%DISPPREVIEWONFIRSTTIMEVALUE_1%", FirstPreviewModeFlg(1))
             setReplace_Value("%DISPPREVIEWONFIRSTTIMEVALUE_0%", FirstPreviewModeFlg(0))
         Else
@@ -746,7 +746,7 @@ Public Class OGM_Edit
 
         Dim jidoriCheck(1) As String
         jidoriCheck = {"", ""}
-        set_checked(dc_EditOGM(OGM.iJidori), jidoriCheck)
+        clsWebCommon.set_checked(dc_EditOGM(OGM.iJidori), jidoriCheck)
         setReplace_Value("%JIDORIVALUE_1%", jidoriCheck(1))
         setReplace_Value("%JIDORIVALUE_0%", jidoriCheck(0))
     End Sub
@@ -784,15 +784,15 @@ Public Class OGM_Edit
             Dim strModeOfRubi As String = ""
             Dim iSizeOfRubi As String = dc_EditOGM(OGM.iSizeOfRubi)
             Select Case iModeOfRubi
-                Case ModeOfRubi.ATODURI
+                Case RUBI_MODE.MONO
                     strModeOfRubi = "%OGM_Edit_str_ModeOfRubi1%"
-                Case ModeOfRubi.IPPAN
+                Case RUBI_MODE.NAMEWHOLE_CENTRAL
                     strModeOfRubi = getMessage("OGM_Edit_str_ModeOfRubi2_2", iSizeOfRubi)
-                Case ModeOfRubi.TOKUJI
+                Case RUBI_MODE.NORMAL
                     strModeOfRubi = "%OGM_Edit_str_ModeOfRubi3%"
-                Case ModeOfRubi.IPPANHAN
+                Case RUBI_MODE.NAMEEACH_CENTRAL
                     strModeOfRubi = getMessage("OGM_Edit_str_ModeOfRubi4_2", iSizeOfRubi)
-                Case ModeOfRubi.OYAMOJIONLY
+                Case RUBI_MODE.TOP_ALIGN
                     strModeOfRubi = "%OGM_Edit_str_ModeOfRubi5%"
             End Select
             html += gTab(10) + strModeOfRubi + vbCrLf
@@ -815,7 +815,7 @@ Public Class OGM_Edit
         checkeditemail = {"", ""}
         Dim iEditNewEmailRefFromADM As Integer = 1
         Integer.TryParse(dc_EditOGM(OGM.iEditNewEmailRefFromADM), iEditNewEmailRefFromADM)
-        set_checked(iEditNewEmailRefFromADM, checkeditemail)
+        clsWebCommon.set_checked(iEditNewEmailRefFromADM, checkeditemail)
         If dc_EditOGM(OGM.DelAtMark).Equals("1") Then
             checkeditemail(1) = "checked"
             checkdelatmark = "checked"
@@ -866,20 +866,20 @@ Public Class OGM_Edit
         '#9036 ShimeDatev4の現行データおよび社員マスタ連携、検索プルダウンで掲載されるデータを取り込む機能
         Dim checkGenko(1) As String
         checkGenko = {"", ""}
-        set_checked(dc_EditOGM(OGM.iGenkoFlg), checkGenko)
+        clsWebCommon.set_checked(dc_EditOGM(OGM.iGenkoFlg), checkGenko)
         setReplace_Value("%genkovalue_0%", checkGenko(0))
         setReplace_Value("%genkovalue_1%", checkGenko(1))
 
         Dim checkGenkoImport(1) As String
         checkGenkoImport = {"", ""}
-        set_checked(dc_EditOGM(OGM.iGenkoImportFlg), checkGenkoImport)
+        clsWebCommon.set_checked(dc_EditOGM(OGM.iGenkoImportFlg), checkGenkoImport)
         setReplace_Value("%genkoimportvalue_0%", checkGenkoImport(0))
         setReplace_Value("%genkoimportvalue_1%", checkGenkoImport(1))
 
         '#10937 申請毎の案件承認社選択機能
         Dim ShoninCheckMSD(2) As String
         ShoninCheckMSD = {"", "", ""}
-        set_checked(dc_EditOGM(OGM.ShoninCheck_MSD), ShoninCheckMSD)
+        clsWebCommon.set_checked(dc_EditOGM(OGM.ShoninCheck_MSD), ShoninCheckMSD)
         setReplace_Value("%shonincheckmsdvalue_0%", ShoninCheckMSD(0))
         setReplace_Value("%shonincheckmsdvalue_1%", IIf(Not ShoninCheckMSD(2).Equals(""), ShoninCheckMSD(2), ShoninCheckMSD(1)))
         setReplace_Value("%shonincheckmsdvalue_2%", ShoninCheckMSD(2))
@@ -892,7 +892,7 @@ Public Class OGM_Edit
 
             Dim checkMSDImportNewADMPasswordPrefix(1) As String
             checkMSDImportNewADMPasswordPrefix = {"", ""}
-            set_checked(dc_EditOGM(OGM.iMSDImportNewADMPasswordPrefix), checkMSDImportNewADMPasswordPrefix)
+            clsWebCommon.set_checked(dc_EditOGM(OGM.iMSDImportNewADMPasswordPrefix), checkMSDImportNewADMPasswordPrefix)
             setReplace_Value("%msdimportnewadmpasswordprefixvalue_0%", checkMSDImportNewADMPasswordPrefix(0))
             setReplace_Value("%msdimportnewadmpasswordprefixvalue_1%", checkMSDImportNewADMPasswordPrefix(1))
         End If
@@ -909,26 +909,26 @@ Public Class OGM_Edit
         '社員マスタから入力画面の部署、依頼者の社員番号・名前連携 (入力画面での部署プルダウンに連動して、依頼者情報プルダウンの社員名のプルダウンが連動する)
         Dim checkSyain(1) As String
         checkSyain = {"", ""}
-        set_checked(dc_EditOGM(OGM.iSyainFlg), checkSyain)
+        clsWebCommon.set_checked(dc_EditOGM(OGM.iSyainFlg), checkSyain)
         setReplace_Value("%syainvalue_0%", checkSyain(0))
         setReplace_Value("%syainvalue_1%", checkSyain(1))
         '取り込み機能追加  社員マスタＣＳＶ取込
         Dim checkSyainImport(1) As String
         checkSyainImport = {"", ""}
-        set_checked(dc_EditOGM(OGM.iSyainImportFlg), checkSyainImport)
+        clsWebCommon.set_checked(dc_EditOGM(OGM.iSyainImportFlg), checkSyainImport)
         setReplace_Value("%syainimportvalue_0%", checkSyainImport(0))
         setReplace_Value("%syainimportvalue_1%", checkSyainImport(1))
         '#11378 特定の社員マスタを起点にしたADM権限の論理削除対応
         Dim checkDelSyain(1) As String
         checkDelSyain = {"", ""}
-        set_checked(dc_EditOGM(OGM.iDelSyainImportFlg), checkDelSyain)
+        clsWebCommon.set_checked(dc_EditOGM(OGM.iDelSyainImportFlg), checkDelSyain)
         setReplace_Value("%delsyainimportvalue_0%", checkDelSyain(0))
         setReplace_Value("%delsyainimportvalue_1%", checkDelSyain(1))
 
         '#12172 押印選択
         Dim ShoninCheckADM(2) As String
         ShoninCheckADM = {"", "", ""}
-        set_checked(dc_EditOGM(OGM.ShoninCheck_ADM), ShoninCheckADM)
+        clsWebCommon.set_checked(dc_EditOGM(OGM.ShoninCheck_ADM), ShoninCheckADM)
         setReplace_Value("%shonincheckadmvalue_0%", ShoninCheckADM(0))
         setReplace_Value("%shonincheckadmvalue_1%", IIf(Not ShoninCheckADM(2).Equals(""), ShoninCheckADM(2), ShoninCheckADM(1)))
         setReplace_Value("%shonincheckadmvalue_2%", ShoninCheckADM(2))
@@ -941,7 +941,7 @@ Public Class OGM_Edit
         '定型文処理　入力画面に定型文が使えるプルダウンができる対応
         Dim patterncheck(1) As String
         patterncheck = {"", ""}
-        set_checked(dc_EditOGM(OGM.iPatternFlg), patterncheck)
+        clsWebCommon.set_checked(dc_EditOGM(OGM.iPatternFlg), patterncheck)
         setReplace_Value("%checkpattern0%", patterncheck(0))
         setReplace_Value("%checkpattern1%", patterncheck(1))
     End Sub
@@ -954,7 +954,7 @@ Public Class OGM_Edit
 
         Dim checkAddMaster(1) As String
         checkAddMaster = {"", ""}
-        set_checked(dc_EditOGM(OGM.iAddMasterFlg), checkAddMaster)
+        clsWebCommon.set_checked(dc_EditOGM(OGM.iAddMasterFlg), checkAddMaster)
         setReplace_Value("%checkadd0%", checkAddMaster(0))
         setReplace_Value("%checkadd1%", checkAddMaster(1))
 
@@ -969,15 +969,15 @@ Public Class OGM_Edit
             Dim iaddtype3value(1) As String
 
             iaddtype1value = {"", ""}
-            set_checked(dc_EditOGM(OGM.iUseAddType1), iaddtype1value)
+            clsWebCommon.set_checked(dc_EditOGM(OGM.iUseAddType1), iaddtype1value)
             setReplace_Value("%iaddtype1value%", iaddtype1value(1))
 
             iaddtype2value = {"", ""}
-            set_checked(dc_EditOGM(OGM.iUseAddType2), iaddtype2value)
+            clsWebCommon.set_checked(dc_EditOGM(OGM.iUseAddType2), iaddtype2value)
             setReplace_Value("%iaddtype2value%", iaddtype2value(1))
 
             iaddtype3value = {"", ""}
-            set_checked(dc_EditOGM(OGM.iUseAddType3), iaddtype3value)
+            clsWebCommon.set_checked(dc_EditOGM(OGM.iUseAddType3), iaddtype3value)
             setReplace_Value("%iaddtype3value%", iaddtype3value(1))
 
             strAddType_Script += gTab(1) + "" + vbCrLf
@@ -997,7 +997,7 @@ Public Class OGM_Edit
         ' #331 見積り登録機能
         Dim checkQuotation(1) As String
         checkQuotation = {"", ""}
-        set_checked(dc_EditOGM(OGM.iQuotationFlg), checkQuotation)
+        clsWebCommon.set_checked(dc_EditOGM(OGM.iQuotationFlg), checkQuotation)
         setReplace_Value("%checkquotation0%", checkQuotation(0))
         setReplace_Value("%checkquotation1%", checkQuotation(1))
     End Sub
@@ -1014,7 +1014,7 @@ Public Class OGM_Edit
         ''マスタークラスは事業所モードなら
         If clsSettingXML._dcXMLValue(ConfigKeys.KyotenMasterMode).Equals("ON") Then
             '事業所マスタの処理(使用／未使用)
-            set_checked(dc_EditOGM(OGM.iKyotenMasterFlg), checkKyotenMaster)
+            clsWebCommon.set_checked(dc_EditOGM(OGM.iKyotenMasterFlg), checkKyotenMaster)
             setReplace_Value("%checkkyotenmaster0%", checkKyotenMaster(0))
             setReplace_Value("%checkkyotenmaster1%", checkKyotenMaster(1))
         Else
@@ -1032,7 +1032,7 @@ Public Class OGM_Edit
         '製品マスタ 設定のみでは使用できない対応
         Dim productcheck(1) As String
         productcheck = {"", ""}
-        set_checked(dc_EditOGM(OGM.iProductMasterFlg), productcheck)
+        clsWebCommon.set_checked(dc_EditOGM(OGM.iProductMasterFlg), productcheck)
         setReplace_Value("%checkproduct0%", productcheck(0))
         setReplace_Value("%checkproduct1%", productcheck(1))
     End Sub
@@ -1049,7 +1049,7 @@ Public Class OGM_Edit
         If clsSettingXML._dcXMLValue(ConfigKeys.AutoInsert).Equals("ON") Then
             AutoInsert_S = ""
             AutoInsert_E = ""
-            set_checked(dc_EditOGM(OGM.iAutoInsertFlg), checkautoinsert)
+            clsWebCommon.set_checked(dc_EditOGM(OGM.iAutoInsertFlg), checkautoinsert)
             setReplace_Value("%checkautoinsert0%", checkautoinsert(0))
             setReplace_Value("%checkautoinsert1%", checkautoinsert(1))
         Else
@@ -1067,7 +1067,7 @@ Public Class OGM_Edit
         ''品書文字修正・差し込み修正機能
         Dim itemchange(1) As String
         itemchange = {"", ""}
-        set_checked(dc_EditOGM(OGM.iItemChangeFlg), itemchange)
+        clsWebCommon.set_checked(dc_EditOGM(OGM.iItemChangeFlg), itemchange)
         setReplace_Value("%checkitemchange0%", itemchange(0))
         setReplace_Value("%checkitemchange1%", itemchange(1))
     End Sub
@@ -1079,7 +1079,7 @@ Public Class OGM_Edit
         ''かわり校正機能 はTGSのみ　の修正
         Dim kigawarit(1) As String
         kigawarit = {"", ""}
-        set_checked(dc_EditOGM(OGM.iKigawariFlg), kigawarit)
+        clsWebCommon.set_checked(dc_EditOGM(OGM.iKigawariFlg), kigawarit)
         setReplace_Value("%checkkigawari0%", kigawarit(0))
         setReplace_Value("%checkkigawari1%", kigawarit(1))
     End Sub
@@ -1095,7 +1095,7 @@ Public Class OGM_Edit
         ''請求書作成機能
         Dim seikyu(1) As String
         seikyu = {"", ""}
-        set_checked(dc_EditOGM(OGM.iSeikyu), seikyu)
+        clsWebCommon.set_checked(dc_EditOGM(OGM.iSeikyu), seikyu)
         setReplace_Value("%checkseikyu0%", seikyu(0))
         setReplace_Value("%checkseikyu1%", seikyu(1))
         If clsSettingXML._dcXMLValue(ConfigKeys.SeikyuOFF).Equals("ON") Then
@@ -1117,7 +1117,7 @@ Public Class OGM_Edit
     Protected Sub set_haisoProc()
         Dim haiso(1) As String
         haiso = {"", ""}
-        set_checked(dc_EditOGM(OGM.iHaiso), haiso)
+        clsWebCommon.set_checked(dc_EditOGM(OGM.iHaiso), haiso)
         setReplace_Value("%checkhaiso0%", haiso(0))
         setReplace_Value("%checkhaiso1%", haiso(1))
     End Sub
@@ -1144,7 +1144,7 @@ Public Class OGM_Edit
             If isMode_I Then
                 iChangePass(1) = "checked"
             Else
-                set_checked(dc_EditOGM(OGM.iChangePass), iChangePass)
+                clsWebCommon.set_checked(dc_EditOGM(OGM.iChangePass), iChangePass)
             End If
             setReplace_Value("%checkchangepass0%", iChangePass(0))
             setReplace_Value("%checkchangepass1%", iChangePass(1))
@@ -1188,7 +1188,7 @@ Public Class OGM_Edit
             Dim strchecklist() As String = {"", ""}
             Dim sMenCheck As Integer = 0
             Integer.TryParse(dc_EditOGM(OGM.iMenCheck), sMenCheck)
-            set_checked(sMenCheck, strchecklist)
+            clsWebCommon.set_checked(sMenCheck, strchecklist)
 
             RyomenOnly += gTab(8) + "<div class=""form-group"">" + vbCrLf
             RyomenOnly += gTab(9) + "<label class=""col-md-3 control-label"">入力画面での刷面抑制機能</label>" + vbCrLf
@@ -1210,7 +1210,7 @@ Public Class OGM_Edit
             Dim strchecklist() As String = {"", ""}
             Dim sMSDListCopyNew As Integer = 0
             Integer.TryParse(dc_EditOGM(OGM.iMSDListCopyNew), sMSDListCopyNew)
-            set_checked(sMSDListCopyNew, strchecklist)
+            clsWebCommon.set_checked(sMSDListCopyNew, strchecklist)
 
             EditFormCopyNew += gTab(8) + "<div class=""form-group"">" + vbCrLf
             EditFormCopyNew += gTab(9) + "<label class=""col-md-3 control-label"">申請一覧からのコピー作成機能</label>" + vbCrLf
@@ -1246,7 +1246,7 @@ Public Class OGM_Edit
                 '制限OFF設定のチェックボックス
                 Dim sLoginRestriction(1) As String
                 sLoginRestriction = {"", ""}
-                set_checked(dc_EditOGM(OGM.iLoginRestriction), sLoginRestriction)
+                clsWebCommon.set_checked(dc_EditOGM(OGM.iLoginRestriction), sLoginRestriction)
                 setReplace_Value("%checkrestriction0%", sLoginRestriction(0))
                 setReplace_Value("%checkrestriction1%", sLoginRestriction(1))
 
@@ -1267,7 +1267,7 @@ Public Class OGM_Edit
         checkshime = {"", ""}
 
         '' 締め切り処理
-        set_checked(dc_EditOGM(OGM.iShimeDateFlg), checkshime)
+        clsWebCommon.set_checked(dc_EditOGM(OGM.iShimeDateFlg), checkshime)
         setReplace_Value("%checkshimedate0%", checkshime(0))
         setReplace_Value("%checkshimedate1%", checkshime(1))
 
@@ -1344,7 +1344,7 @@ Public Class OGM_Edit
         Else
             html += gTab(7) + "<label class=""label-radio"" for=""lHaisoType1""><input type=""radio"" name=""lHaisoType"" id=""lHaisoType1"" value=""1"" %checkhaisotype_1%>%OGM_Edit_True02%</label>" + vbCrLf
             html += gTab(7) + "<label class=""label-radio"" for=""lHaisoType2""><input type=""radio"" name=""lHaisoType"" id=""lHaisoType2"" value=""0"" %checkhaisotype_0%>%OGM_Edit_False02%</label>" + vbCrLf
-            set_checked(dc_EditOGM(OGM.lHaisoType), strchecklist)
+            clsWebCommon.set_checked(dc_EditOGM(OGM.lHaisoType), strchecklist)
         End If
 
         html += gTab(6) + "</div>" + vbCrLf
@@ -1365,7 +1365,7 @@ Public Class OGM_Edit
             strchecklist_shinseiUketsukeMail = {"", ""}
         End If
         setReplace_Value("%SendMailToShinseiUketsukeBoth%", html_shinseiUketsukeMail)
-        set_checked(dc_EditOGM(OGM.iSendMailToShinseiUketsuke), strchecklist_shinseiUketsukeMail)
+        clsWebCommon.set_checked(dc_EditOGM(OGM.iSendMailToShinseiUketsuke), strchecklist_shinseiUketsukeMail)
         setReplace_Value("%check_shinseiuketsukemail0%", strchecklist_shinseiUketsukeMail(0))
         setReplace_Value("%check_shinseiuketsukemail1%", strchecklist_shinseiUketsukeMail(1))
         If clsSettingXML._dcXMLValue(ConfigKeys.SendMailToShinseiUketsukeBoth).Equals("ON") Then
@@ -1375,7 +1375,7 @@ Public Class OGM_Edit
         ''案件処理後 案件作成者にメールを送信
         Dim check_sendmailtoshinseisuketsuke(1) As String
         check_sendmailtoshinseisuketsuke = {"", ""}
-        set_checked(dc_EditOGM(OGM.iSendMailToShoninKanryo), check_sendmailtoshinseisuketsuke)
+        clsWebCommon.set_checked(dc_EditOGM(OGM.iSendMailToShoninKanryo), check_sendmailtoshinseisuketsuke)
         setReplace_Value("%check_sendmailtoshinseiuketsuke0%", check_sendmailtoshinseisuketsuke(0))
         setReplace_Value("%check_sendmailtoshinseiuketsuke1%", check_sendmailtoshinseisuketsuke(1))
 
@@ -2000,7 +2000,7 @@ Public Class OGM_Edit
         Dim checkpbplusconnect(1) As String
         checkpbplusconnect = {"", ""}
         If (dc_EditOGM.ContainsKey(OGM.iPBPlusConnect)) Then
-            set_checked(dc_EditOGM(OGM.iPBPlusConnect), checkpbplusconnect)
+            clsWebCommon.set_checked(dc_EditOGM(OGM.iPBPlusConnect), checkpbplusconnect)
         End If
         'Online名刺を承認完了時に自動で起票する、しないフラグ切替
         setReplace_Value("%checkpbplusconnect0%", checkpbplusconnect(0))
@@ -2015,7 +2015,7 @@ Public Class OGM_Edit
         Dim chkApprovalOnlyOwnShinsei(1) As String
         chkApprovalOnlyOwnShinsei = {"", ""}
         If (dc_EditOGM.ContainsKey(OGM.iApprovalOnlyOwnShinsei)) Then
-            set_checked(dc_EditOGM(OGM.iApprovalOnlyOwnShinsei), chkApprovalOnlyOwnShinsei)
+            clsWebCommon.set_checked(dc_EditOGM(OGM.iApprovalOnlyOwnShinsei), chkApprovalOnlyOwnShinsei)
         End If
         'チェックボックス式に変更
         setReplace_Value("%approvalonlyownshinsei0%", chkApprovalOnlyOwnShinsei(0))
@@ -2228,7 +2228,7 @@ Public Class OGM_Edit
             patternbunrui_S = ""
             patternbunrui_E = ""
 
-            set_checked(dc_EditOGM(OGM.lPtnBunrui), patternbunrui)
+            clsWebCommon.set_checked(dc_EditOGM(OGM.lPtnBunrui), patternbunrui)
 
             setReplace_Value("%patternbunruivalue_0%", patternbunrui(0))
             setReplace_Value("%patternbunruivalue_1%", patternbunrui(1))
@@ -2280,7 +2280,7 @@ Public Class OGM_Edit
         Dim iTsujyoShinseiLevel As Integer = 0
         clsLog.Debug("clsSettingXML._dcXMLValue(ConfigKeys.BELNEZA_TokureiShinsei)=" & clsSettingXML._dcXMLValue(ConfigKeys.BELNEZA_TokureiShinsei))
         If clsSettingXML._dcXMLValue(ConfigKeys.BELNEZA_TokureiShinsei).Equals("1") Then
-            set_checked(dc_EditOGM(OGM.iTokureiShinsei), itokureiValue)
+            clsWebCommon.set_checked(dc_EditOGM(OGM.iTokureiShinsei), itokureiValue)
 
             If Me.isMode_I And Me.dc_EditOGM.Item(OGM.sOrgaID).Equals("0") Then
                 '' 新規Mode

@@ -297,12 +297,12 @@ Public Class Order_CheckDef
             '基本
             sBaseMSD &= " MSD." & GlobalConst.OGM.sOrgaID & "=" & _
                                 "ADM." & GlobalConst.ADM.sOrgaID & " AND " & _
-                                "MSD." & GlobalConst.OGM.sSyainNo & "=" & _
+                                "MSD." & GlobalConst.MSD.sSyainNo & "=" & _
                                 "ADM." & GlobalConst.ADM.sSyainNo & " And "
 
             ' Current front card: print side 0 and lKigawari 0. Rows(0) below assumes this card
             ' exists.
-            sBaseMSD = sBaseMSD & " MSD." & GlobalConst.OGM.sOrgaID & "='" & Replace(dc_loginOGM.Item(GlobalConst.OGM.sOrgaID), "'", "''") & "' And MSD." & GlobalConst.OGM.sSyainNo & "='" & Replace(Me(GlobalConst.OGM.sSyainNo), "'", "''") & "' And MSD." & GlobalConst.MSD.sMeishiNo & "='" & Replace(Me(GlobalConst.MSD.sMeishiNo), "'", "''") & "' And MSD." & GlobalConst.MSD.lPrintSide & "=0 And MSD." & GlobalConst.MSD.lKigawari & "=0"
+            sBaseMSD = sBaseMSD & " MSD." & GlobalConst.OGM.sOrgaID & "='" & Replace(dc_loginOGM.Item(GlobalConst.OGM.sOrgaID), "'", "''") & "' And MSD." & GlobalConst.MSD.sSyainNo & "='" & Replace(Me(GlobalConst.MSD.sSyainNo), "'", "''") & "' And MSD." & GlobalConst.MSD.sMeishiNo & "='" & Replace(Me(GlobalConst.MSD.sMeishiNo), "'", "''") & "' And MSD." & GlobalConst.MSD.lPrintSide & "=0 And MSD." & GlobalConst.MSD.lKigawari & "=0"
             Call tMSD.DBSelect(sBaseMSD, "", "", Nothing, 0, True)
             Dim isURADataMade As Boolean = False
             Dim iOrderStatus As Long = CLng(tMSD.TableValue.Rows(0).Item(GlobalConst.MSD.lOrderStatus))
@@ -314,10 +314,10 @@ Public Class Order_CheckDef
                 sBaseMSD = String.Empty
                 sBaseMSD &= " MSD." & GlobalConst.OGM.sOrgaID & "=" & _
                                      "ADM." & GlobalConst.ADM.sOrgaID & " AND " & _
-                                     "MSD." & GlobalConst.OGM.sSyainNo & "=" & _
+                                     "MSD." & GlobalConst.MSD.sSyainNo & "=" & _
                                      "ADM." & GlobalConst.ADM.sSyainNo & " And "
 
-                sBaseMSD = sBaseMSD & " MSD." & GlobalConst.OGM.sOrgaID & "='" & Replace(dc_loginOGM.Item(GlobalConst.OGM.sOrgaID), "'", "''") & "' And MSD." & GlobalConst.OGM.sSyainNo & "='" & Replace(Me(GlobalConst.OGM.sSyainNo), "'", "''") & "' And MSD." & GlobalConst.MSD.sMeishiNo & "='" & Replace(Me(GlobalConst.MSD.sMeishiNo), "'", "''") & "' And MSD." & GlobalConst.MSD.lPrintSide & "=1 And MSD." & GlobalConst.MSD.lKigawari & "=0"
+                sBaseMSD = sBaseMSD & " MSD." & GlobalConst.OGM.sOrgaID & "='" & Replace(dc_loginOGM.Item(GlobalConst.OGM.sOrgaID), "'", "''") & "' And MSD." & GlobalConst.MSD.sSyainNo & "='" & Replace(Me(GlobalConst.MSD.sSyainNo), "'", "''") & "' And MSD." & GlobalConst.MSD.sMeishiNo & "='" & Replace(Me(GlobalConst.MSD.sMeishiNo), "'", "''") & "' And MSD." & GlobalConst.MSD.lPrintSide & "=1 And MSD." & GlobalConst.MSD.lKigawari & "=0"
                 Call tMSD_URA.DBSelect(sBaseMSD, "", "", Nothing, 0, True)
                 ' The back side counts only when a back row exists and iOrderStatus is 0.
                 ' Otherwise iPaperModeUra keeps its default of 0.
@@ -352,7 +352,7 @@ Public Class Order_CheckDef
             For Each sColumn In Me.validColumnList
                 clsLog.Debug(sColumn, Nothing)
 
-                Dim prnSide As Integer = GlobalConst.PrintSide.Omote
+                Dim prnSide As Integer = clsCommon.PrintSide.Omote
                 Dim taisyoColumn As String = String.Copy(sColumn)
                 Dim targetTable As clsMSDTable = tMSD
                 Dim tempTxtSize As Integer = sHTML.ToString.Length
@@ -368,7 +368,7 @@ Public Class Order_CheckDef
                     ' The back side reads the same unprefixed column from tMSD_URA. getViewName
                     ' receives the unprefixed name together with the side.
                     taisyoColumn = taisyoColumn.Replace("ura_", "")
-                    prnSide = GlobalConst.PrintSide.Ura
+                    prnSide = clsCommon.PrintSide.Ura
                     targetTable = tMSD_URA
                 End If
                 Select Case taisyoColumn
@@ -436,7 +436,7 @@ Public Class Order_CheckDef
                             End If
                         End If
                     ' Pattern names are listed only together with the pattern ID row above.
-                    Case GlobalConst.PTM.sPatternName
+                    Case GlobalConst.RRK_EX.sPatternName
                         Continue For
                     ' Readings for both parts of the name are handled here, since sRubiMei is not
                     ' in validColumnList. Despite their names, the "_RRK" variables receive the
@@ -548,7 +548,7 @@ Public Class Order_CheckDef
                     Case GlobalConst.RRK_EX.sGaiji
                         If tRRK.TableValue.Rows(0).Item(sColumn) <> targetTable.TableValue.Rows(0).Item(taisyoColumn) Then
 
-                            Dim sColumnNameSei As String = IIf(prnSide = GlobalConst.PrintSide.Omote, GlobalConst.RRK_EX.sNameSei, GlobalConst.RRK_EX.ura_sNameSei)
+                            Dim sColumnNameSei As String = IIf(prnSide = clsCommon.PrintSide.Omote, GlobalConst.RRK_EX.sNameSei, GlobalConst.RRK_EX.ura_sNameSei)
 
                             ' Both values are rendered by clsCommon.set_Gaiji, each with the
                             ' organization ID from its own row. The result is inserted as

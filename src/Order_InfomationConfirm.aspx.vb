@@ -9,6 +9,7 @@ Imports System.Drawing
 Imports ClosedXML.Excel
 Imports System.IO
 Imports System.Text
+Imports _Log = BizCardWEB.clsLog
 
 Public Class Order_InfomationConfirm
     Inherits BizCardWEB.Edit_PageBase
@@ -335,7 +336,7 @@ Public Class Order_InfomationConfirm
         Select Case Me._browserData("mode")
             Case "cancel", "reject"
             Case Else
-                If clsSettingXML._dcXMLValue(ConfigKeys.ZenlaFenKyotenMaster).Equals("ON") Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.MYPlusKyotenMaster).Equals("ON") Then
                     dcViewItem.Add(MSD.sKyotenCode, "%Order_str_KyotenCode%")
                     dcViewItem.Add(MSD.sKyotenName, "%Order_str_KyotenName%")
                 End If
@@ -624,16 +625,16 @@ Public Class Order_InfomationConfirm
                     confirmStr = ""
                 End If
                 'MESSAGEIDのメッセージから受け取った文字列を表示
-                confirmStr = confirmStr & getMessage("Order_InfomationConfirm_Msg_Confirm001", {IIf(_browserData("mode").Equals("approval"), "%Order_InfomationConfirm_mode_InfoB2%", "%Order_InfomationConfirm_mode_InfoB3%")})
+                confirmStr = confirmStr & getMessage("Order_InfomationConfirm_Msg_Confirm001", CStr(IIf(_browserData("mode").Equals("approval"), "%Order_InfomationConfirm_mode_InfoB2%", "%Order_InfomationConfirm_mode_InfoB3%")))
                 confirmTF = "true"
             Else
             End If
         End If
         If clsSettingXML._dcXMLValue(ConfigKeys.FennevanMode).Equals("ON") Then
-            confirmStr = getMessage("Order_InfomationConfirm_Msg_Confirm002", {IIf(_browserData("mode").Equals("approval"), "%Order_InfomationConfirm_mode_InfoB2%", "%Order_InfomationConfirm_mode_InfoB3%")})
+            confirmStr = getMessage("Order_InfomationConfirm_Msg_Confirm002", CStr(IIf(_browserData("mode").Equals("approval"), "%Order_InfomationConfirm_mode_InfoB2%", "%Order_InfomationConfirm_mode_InfoB3%")))
         End If
         '費用負担選択用
-        If clsSettingXML._dcXMLValue(ConfigKeys.ZenlaFenHiyoFutan).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MYPlusHiyoFutan).Equals("ON") Then
             Select Case _browserData("mode")
                 Case "approval"
                 Case Else
@@ -808,7 +809,7 @@ Public Class Order_InfomationConfirm
             End If
 
             '費用負担選択用
-            If clsSettingXML._dcXMLValue(ConfigKeys.ZenlaFenHiyoFutan).Equals("ON") Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.MYPlusHiyoFutan).Equals("ON") Then
                 If _browserData("lHiyoFutan") = "1" Then
                     _Log.Debug("個人負担のため、直接発注モードで遷移")
                     strDirectTitle = "%Order_InfomationConfirm_mode_Title1%"
@@ -837,7 +838,7 @@ Public Class Order_InfomationConfirm
         HelpMsg = HelpMsg & "<p><span class=""case"">%Order_InfomationConfirm_Msg_Help02%</span>"
         HelpMsg = HelpMsg & "%Order_InfomationConfirm_Msg_Help01%</p>"
         setReplace_Value("%HELPMSG%", HelpMsg)
-        setReplace_Value("%Proc_Mode%", Me._dc_Params("Proc_Mode"))
+        setReplace_Value("%Proc_Mode%", Me._browserData("Proc_Mode"))
     End Sub
 
     Protected Sub set_CheckPreview()
@@ -1257,7 +1258,7 @@ Public Class Order_InfomationConfirm
         Dim strHtml As String = ""
 
         '費用負担選択用
-        If clsSettingXML._dcXMLValue(ConfigKeys.ZenlaFenHiyoFutan).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MYPlusHiyoFutan).Equals("ON") Then
             If Me._browserData("mode").Equals("cancel") Or Me._browserData("mode").Equals("reject") Then
             Else
                 Dim HiyoFutan As String = Me._browserData("lHiyoFutan")

@@ -39,7 +39,7 @@ Public Class Order_ListMSD
         ' "1" or "2". Integer.Parse throws on a non-numeric competence value.
         If clsCommon.EnableApplyFlow(Me(OGM.iDirectOrder), Me(OGM.lMultiApproval)) Then
             Select Case Integer.Parse(dc_loginADM(ADM.iCompetence))
-                Case clsCommon.iCompetence.SystemAdmin, clsCommon.iCompetence.dairiShinsei, clsCommon.iCompetence.dairiSyonin
+                Case clsCommon.iCompetence.ippan, clsCommon.iCompetence.dairiShinsei, clsCommon.iCompetence.dairiKanri
                     '従業員・代理申請者・代理承認者
                     dc_FlgMSK = True
                 Case Else
@@ -47,11 +47,11 @@ Public Class Order_ListMSD
             End Select
         Else
             Select Case Integer.Parse(dc_loginADM(ADM.iCompetence))
-                Case clsCommon.iCompetence.SystemAdmin ' 従業員
+                Case clsCommon.iCompetence.ippan ' 従業員
                     dc_FlgMSK = True
                 Case clsCommon.iCompetence.dairiShinsei ' 代理申請者
                     dc_FlgMSK = True
-                Case clsCommon.iCompetence.dairiSyonin
+                Case clsCommon.iCompetence.dairiKanri
                     dc_FlgMSK = True
             End Select
             If (Me(OGM.iDirectOrder).Equals("1") Or Me(OGM.iDirectOrder).Equals("2")) Then
@@ -103,7 +103,7 @@ Public Class Order_ListMSD
             tableColumns.Add(New List(Of String)(tempColumns))
         End If
         'kigawari
-        Dim isKigawari As Boolean = ((dc_loginOGM(OGM.iKigawariFlg).Equals("1")) And (Integer.Parse(dc_loginADM(ADM.iCompetence)).Equals(2) Or Integer.Parse(dc_loginADM(ADM.iCompetence)).Equals(clsCommon.iCompetence.dairiSyonin))) Or (Integer.Parse(dc_loginADM(ADM.iCompetence)).Equals(clsCommon.iCompetence.Approval))
+        Dim isKigawari As Boolean = ((dc_loginOGM(OGM.iKigawariFlg).Equals("1")) And (Integer.Parse(dc_loginADM(ADM.iCompetence)).Equals(2) Or Integer.Parse(dc_loginADM(ADM.iCompetence)).Equals(clsCommon.iCompetence.dairiKanri))) Or (Integer.Parse(dc_loginADM(ADM.iCompetence)).Equals(clsCommon.iCompetence.seisaku))
         clsLog.Debug("isKigawari : " & isKigawari.ToString, Nothing)
         If (isKigawari) Then
             tempColumns.Clear()
@@ -136,7 +136,7 @@ Public Class Order_ListMSD
         End If
 
         '上長を選択させて発注するがONの時、上長列を表示
-        If ((Me(OGM.iSelectShonin).Equals("1")) And (Integer.Parse(_dc_loginADM(ADM.iCompetence)).Equals(clsCommon.iCompetence.approver))) Then
+        If ((Me(OGM.iSelectShonin).Equals("1")) And (Integer.Parse(_dc_loginADM(ADM.iCompetence)).Equals(clsCommon.iCompetence.shonin))) Then
             tempColumns.Clear()
             tempColumns.AddRange(New String() {MSD.sShoninSyainNo, "%Order_str_ShoninSyainNo%", clsCommon.ListFlg.noAction, clsCommon.htmlPosition.left})
             tableColumns.Add(New List(Of String)(tempColumns))

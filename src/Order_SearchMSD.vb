@@ -13,23 +13,23 @@ Public Class Order_SearchMSD : Inherits MasterSearch_pageBase
         If EnableApplyFlow(Me(OGM.iDirectOrder), Me(OGM.lMultiApproval)) Then
             ' Integer.Parse throws if the stored competence is not numeric.
             Select Case Integer.Parse(dc_loginADM(ADM.iCompetence))
-                Case ADM.UserKengen.PowerUser, ADM.UserKengen.SystemUser
+                Case clsCommon.iCompetence.ippan, clsCommon.iCompetence.dairiShinsei
                     bCheck = True
                 Case Else
                     bCheck = False
             End Select
         Else
             Select Case Integer.Parse(dc_loginADM(ADM.iCompetence))
-                Case ADM.UserKengen.PowerUser, ADM.UserKengen.SystemUser
+                Case clsCommon.iCompetence.ippan, clsCommon.iCompetence.dairiShinsei
                     bCheck = True
             End Select
 
             If Me(OGM.iDirectOrder).Equals("1") Or Me(OGM.iDirectOrder).Equals("2") Then bCheck = True
         End If
 
-        ' A true bCheck means refusal. With the apply flow off, PowerUser, SystemUser and
-        ' direct-order settings "1" or "2" are all refused, while with it on only PowerUser and
-        ' SystemUser are.
+        ' A true bCheck means refusal. With the apply flow off, ippan, dairiShinsei and
+        ' direct-order settings "1" or "2" are all refused, while with it on only ippan and
+        ' dairiShinsei are.
         If bCheck Then notCompetenceError()
 
         set_SearchDataMSD()

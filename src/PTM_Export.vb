@@ -26,20 +26,20 @@ Public Class PTM_Export
             Dim isNotAccess As Boolean = False
 
             Try
-                ' Captain, Importer and Staff are always refused. ViceCaptain and GaikinTantou
+                ' ippan, shonin and dairiShinsei are always refused. kanri and dairiKanri
                 ' pass only when the organisation's pattern flag is "1". Any role not listed here
                 ' is allowed.
                 Select Case Integer.Parse(dc_loginADM.Item(ADM.iCompetence))
-                    Case clsCommon.ADMCompetence.Captain
+                    Case clsCommon.iCompetence.ippan
                         isNotAccess = True
-                    Case clsCommon.ADMCompetence.ViceCaptain, clsCommon.ADMCompetence.GaikinTantou
-                        If Not dc_OGM.Item(OGM.iPatternFlg).Equals("1") Then
+                    Case clsCommon.iCompetence.kanri, clsCommon.iCompetence.dairiKanri
+                        If Not dc_loginOGM(OGM.iPatternFlg).Equals("1") Then
                             'パターン図面フラグが1の時はOK
                             isNotAccess = True
                         End If
-                    Case clsCommon.ADMCompetence.Importer
+                    Case clsCommon.iCompetence.shonin
                         isNotAccess = True
-                    Case clsCommon.ADMCompetence.Staff
+                    Case clsCommon.iCompetence.dairiShinsei
                         isNotAccess = True
                 End Select
 
@@ -57,7 +57,7 @@ Public Class PTM_Export
             If clsSettingXML._dcXMLValue(ConfigKeys.PatternMDRT).Equals("ON") Then
                 ' With PatternMDRT ON, the MDRT column is exported only when GaikinFlg is "1" or
                 ' "2". Any other value drops it.
-                Select Case dc_OGM.Item(OGM.iGaikinFlg)
+                Select Case dc_loginOGM(OGM.iGaikinFlg)
                     Case "1", "2"
                     Case Else
                         ExclusionList.Add(PTM.lPatternMDRT)
@@ -66,7 +66,7 @@ Public Class PTM_Export
 
             If clsSettingXML._dcXMLValue(ConfigKeys.PatternBunrui).Equals("ON") Then
                 ' A PtnBunrui value of "0" drops the classification column from the export.
-                If dc_OGM.Item(OGM.lPtnBunrui) = "0" Then
+                If dc_loginOGM(OGM.lPtnBunrui) = "0" Then
                     ExclusionList.Add(PTM.sPtnBunrui)
                 End If
             End If

@@ -29,19 +29,19 @@ Public Class PTM_Import
             ' 権限による制限がある場合 
             '-------------------------------------
             Try
-                ' Captain, Importer and Staff are refused. ViceCaptain and GaikinTantou need the
+                ' ippan, shonin and dairiShinsei are refused. kanri and dairiKanri need the
                 ' organisation's pattern flag to be "1". Roles not listed pass.
                 Select Case Integer.Parse(dc_loginADM.Item(ADM.iCompetence))
-                    Case clsCommon.ADMCompetence.Captain
+                    Case clsCommon.iCompetence.ippan
                         isNotAccess = True
-                    Case clsCommon.ADMCompetence.ViceCaptain, clsCommon.ADMCompetence.GaikinTantou
-                        If Not dc_OGM.Item(OGM.iPatternFlg).Equals("1") Then
+                    Case clsCommon.iCompetence.kanri, clsCommon.iCompetence.dairiKanri
+                        If Not dc_loginOGM(OGM.iPatternFlg).Equals("1") Then
                             'パターン図面フラグが1の時はOK
                             isNotAccess = True
                         End If
-                    Case clsCommon.ADMCompetence.Importer
+                    Case clsCommon.iCompetence.shonin
                         isNotAccess = True
-                    Case clsCommon.ADMCompetence.Staff
+                    Case clsCommon.iCompetence.dairiShinsei
                         isNotAccess = True
                 End Select
             Catch ex As Exception

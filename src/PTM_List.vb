@@ -106,14 +106,14 @@ Public Class PTM_List
     ''' search.
     ''' </summary>
     Protected Overrides Sub setBackValue()
-        setReplace_Value("%lID%", HttpUtility.HtmlEncode(dc_backpage.Item(PTM.lID)))
-        setReplace_Value("%iSide%", HttpUtility.HtmlEncode(dc_backpage.Item(PTM.iSide)))
-        setReplace_Value("%lIDSeisaku%", HttpUtility.HtmlEncode(dc_backpage.Item(PTM.lIDSeisaku)))
-        setReplace_Value("%lDefNumChgMode%", HttpUtility.HtmlEncode(dc_backpage.Item(PTM.lDefNumChgMode)))
-        setReplace_Value("%lSort%", HttpUtility.HtmlEncode(dc_backpage.Item(PTM.lSort)))
-        setReplace_Value("%T%", HttpUtility.HtmlEncode(dc_backpage.Item(PTM.T)))
-        setReplace_Value("%F%", HttpUtility.HtmlEncode(dc_backpage.Item(PTM.F)))
-        Dim sOrgaID As String = HttpUtility.HtmlEncode(dc_backpage.Item("SearchOrgaID"))
+        setReplace_Value("%lID%", HttpUtility.HtmlEncode(Item(PTM.lID)))
+        setReplace_Value("%iSide%", HttpUtility.HtmlEncode(Item(PTM.iSide)))
+        setReplace_Value("%lIDSeisaku%", HttpUtility.HtmlEncode(Item(PTM.lIDSeisaku)))
+        setReplace_Value("%lDefNumChgMode%", HttpUtility.HtmlEncode(Item(PTM.lDefNumChgMode)))
+        setReplace_Value("%lSort%", HttpUtility.HtmlEncode(Item(PTM.lSort)))
+        setReplace_Value("%T%", HttpUtility.HtmlEncode(Item(PTM.T)))
+        setReplace_Value("%F%", HttpUtility.HtmlEncode(Item(PTM.F)))
+        Dim sOrgaID As String = HttpUtility.HtmlEncode(Item("SearchOrgaID"))
         setReplace_Value("%SearchOrgaID_Value%", sOrgaID)
 
     End Sub
@@ -134,16 +134,16 @@ Public Class PTM_List
 
             Try
                 Select Case Integer.Parse(dc_loginADM.Item(ADM.iCompetence))
-                    Case clsCommon.ADMCompetence.Captain
+                    Case clsCommon.iCompetence.ippan
                         isNotAccess = True
-                    Case clsCommon.ADMCompetence.ViceCaptain, clsCommon.ADMCompetence.GaikinTantou
-                        If Not dc_OGM.Item(OGM.iPatternFlg).Equals("1") Then
+                    Case clsCommon.iCompetence.kanri, clsCommon.iCompetence.dairiKanri
+                        If Not dc_loginOGM(OGM.iPatternFlg).Equals("1") Then
                             'パターン図面フラグが1の時はOK
                             isNotAccess = True
                         End If
-                    Case clsCommon.ADMCompetence.Importer
+                    Case clsCommon.iCompetence.shonin
                         isNotAccess = True
-                    Case clsCommon.ADMCompetence.Staff
+                    Case clsCommon.iCompetence.dairiShinsei
                         isNotAccess = True
                 End Select
             Catch ex As Exception

@@ -29,16 +29,16 @@ Public Class PTM_Register
             '-------------------------------------
             Try
                 Select Case Integer.Parse(dc_loginADM.Item(ADM.iCompetence))
-                    Case clsCommon.ADMCompetence.Captain
+                    Case clsCommon.iCompetence.ippan
                         isNotAccess = True
-                    Case clsCommon.ADMCompetence.ViceCaptain, clsCommon.ADMCompetence.GaikinTantou
-                        If Not dc_OGM.Item(OGM.iPatternFlg).Equals("1") Then
+                    Case clsCommon.iCompetence.kanri, clsCommon.iCompetence.dairiKanri
+                        If Not dc_loginOGM(OGM.iPatternFlg).Equals("1") Then
                             'パターン図面フラグが1の時はOK
                             isNotAccess = True
                         End If
-                    Case clsCommon.ADMCompetence.Importer
+                    Case clsCommon.iCompetence.shonin
                         isNotAccess = True
-                    Case clsCommon.ADMCompetence.Staff
+                    Case clsCommon.iCompetence.dairiShinsei
                         isNotAccess = True
                 End Select
             Catch ex As Exception
@@ -49,7 +49,7 @@ Public Class PTM_Register
             '----------------------------------------
 
             browserData.Add("dUpdate", Now.ToString("yyyy/MM/dd HH:mm:ss"))
-            Call set_PageDataProc("PTM_Search.aspx", dc_backpage.Item("backPage"), "%PTM_Master_Title%", "")
+            Call set_PageDataProc("PTM_Search.aspx", Item("backPage"), "%PTM_Master_Title%", "")
         End If
 
     End Sub
@@ -78,7 +78,7 @@ Public Class PTM_Register
                 dbValue_keyTable.Add(keyString, DBNull2String(r.Item(keyString)))
             Next
         Next
-        clsLog.Debug("Edit_Mode : " & dc_backpage.Item("Edit_Mode"), Nothing)
+        clsLog.Debug("Edit_Mode : " & Item("Edit_Mode"), Nothing)
 
         Dim IsDisabledGenkoColumn As Boolean = False
         Dim IsRequiredGenkoColumn As Boolean = False
@@ -93,10 +93,10 @@ Public Class PTM_Register
             IsRequiredGenkoColumn = True
         End If
 
-        Select Case dc_backpage.Item("Edit_Mode")
+        Select Case Item("Edit_Mode")
             Case "I", "U"
                 Dim canUpdateSql As Boolean = True
-                If dc_backpage.Item("Edit_Mode") = "I" Then
+                If Item("Edit_Mode") = "I" Then
                     ' In insert mode, an existing row with the same key blocks the insert and
                     ' shows Error002. Nothing is written.
                     If dbValue.DBSelectCount(dbValue.createWhere(dbValue_keyTable, False, True, True, False), True) > 0 Then
@@ -124,12 +124,12 @@ Public Class PTM_Register
                             setGridValue = "selDisabledGenkoColumnOmote"
                             ' iSide "1" reads the back-side (Ura) selection. Any other value reads
                             ' the front-side (Omote) one.
-                            If dc_backpage.Item("iSide") = "1" Then setGridValue = "selDisabledGenkoColumnUra"
-                            If dc_backpage.Item(setGridValue) <> "" Then
+                            If Item("iSide") = "1" Then setGridValue = "selDisabledGenkoColumnUra"
+                            If Item(setGridValue) <> "" Then
                                 ' The selection is a comma-separated list of column names. Each
                                 ' name becomes one row with lType "0", so "a,b" gives two rows.
-                                column_array = dc_backpage.Item(setGridValue).Split(","c)
-                                For Each val In column_array
+                                column_array = Item(setGridValue).Split(","c)
+                                For Each val As String In column_array
                                     row = tble.TableValue.NewRow()
                                     row.Item(tblPTMEnableGenkoColumn.sOrgaID) = dbValue_keyTable.Item(PTM.sOrgaID)
                                     row.Item(tblPTMEnableGenkoColumn.lID) = dbValue_keyTable.Item(PTM.lID)
@@ -142,12 +142,12 @@ Public Class PTM_Register
                         End If
                         If IsRequiredGenkoColumn = True Then
                             setGridValue = "selRequiredGenkoColumnOmote"
-                            If dc_backpage.Item("iSide") = "1" Then setGridValue = "selRequiredGenkoColumnUra"
-                            If dc_backpage.Item(setGridValue) <> "" Then
+                            If Item("iSide") = "1" Then setGridValue = "selRequiredGenkoColumnUra"
+                            If Item(setGridValue) <> "" Then
                                 ' Same as above, but these rows get lType "1", which keeps
                                 ' required columns apart from disabled ones in the same table.
-                                column_array = dc_backpage.Item(setGridValue).Split(","c)
-                                For Each val In column_array
+                                column_array = Item(setGridValue).Split(","c)
+                                For Each val As String In column_array
                                     row = tble.TableValue.NewRow()
                                     row.Item(tblPTMEnableGenkoColumn.sOrgaID) = dbValue_keyTable.Item(PTM.sOrgaID)
                                     row.Item(tblPTMEnableGenkoColumn.lID) = dbValue_keyTable.Item(PTM.lID)
@@ -171,7 +171,7 @@ Public Class PTM_Register
                         ' The pattern row is written in the same transaction, so a failure in the
                         ' delete, the column insert or this write rolls all of them back.
                         If canUpdateSql Then
-                            If (dc_backpage.Item("Edit_Mode") = "I") Then
+                            If (Item("Edit_Mode") = "I") Then
                                 canUpdateSql = dbValue.DBInsert(Nothing)
                             Else
                                 canUpdateSql = dbValue.DBUpdate("", True, Nothing, True, True)
@@ -187,7 +187,7 @@ Public Class PTM_Register
                     Else
                         ' With both settings OFF, only the pattern row is written, with no
                         ' transaction, and the column table is not touched.
-                        If (dc_backpage.Item("Edit_Mode") = "I") Then
+                        If (Item("Edit_Mode") = "I") Then
                             result = dbValue.DBInsert(Nothing)
 
                         Else

@@ -29,16 +29,16 @@ Public Class PTM_Search
 
             Try
                 Select Case Integer.Parse(dc_loginADM.Item(ADM.iCompetence))
-                    Case clsCommon.ADMCompetence.Captain
+                    Case clsCommon.iCompetence.ippan
                         isNotAccess = True
-                    Case clsCommon.ADMCompetence.ViceCaptain, clsCommon.ADMCompetence.GaikinTantou
-                        If Not dc_OGM.Item(OGM.iPatternFlg).Equals("1") Then
+                    Case clsCommon.iCompetence.kanri, clsCommon.iCompetence.dairiKanri
+                        If Not dc_loginOGM(OGM.iPatternFlg).Equals("1") Then
                             'パターン図面フラグが1の時はOK
                             isNotAccess = True
                         End If
-                    Case clsCommon.ADMCompetence.Importer
+                    Case clsCommon.iCompetence.shonin
                         isNotAccess = True
-                    Case clsCommon.ADMCompetence.Staff
+                    Case clsCommon.iCompetence.dairiShinsei
                         isNotAccess = True
                 End Select
             Catch ex As Exception
@@ -57,20 +57,20 @@ Public Class PTM_Search
     Protected Sub set_Value()
 
         ' Values from the previous page are HTML-encoded before being placed into the template.
-        Dim idValue As String = HttpUtility.HtmlEncode(dc_backpage.Item(PTM.lID))
+        Dim idValue As String = HttpUtility.HtmlEncode(Item(PTM.lID))
         Call set_iSide()
-        Dim idseisakuValue As String = HttpUtility.HtmlEncode(dc_backpage.Item(PTM.lIDSeisaku))
+        Dim idseisakuValue As String = HttpUtility.HtmlEncode(Item(PTM.lIDSeisaku))
         Call set_NumChgMode()
-        Dim orderIDValue As String = HttpUtility.HtmlEncode(dc_backpage.Item(PTM.lSort))
-        Dim orderTValue As String = HttpUtility.HtmlEncode(dc_backpage.Item(PTM.T))
-        Dim orderFValue As String = HttpUtility.HtmlEncode(dc_backpage.Item(PTM.F))
+        Dim orderIDValue As String = HttpUtility.HtmlEncode(Item(PTM.lSort))
+        Dim orderTValue As String = HttpUtility.HtmlEncode(Item(PTM.T))
+        Dim orderFValue As String = HttpUtility.HtmlEncode(Item(PTM.F))
 
         setReplace_Value("%IDVALUE%", idValue)
         setReplace_Value("%IDSEISAKUVALUE%", idseisakuValue)
         setReplace_Value("%SORTIDVALUE%", orderIDValue)
         setReplace_Value("%TVALUE%", orderTValue)
         setReplace_Value("%FVALUE%", orderFValue)
-        Dim orgaid As String = HttpUtility.HtmlEncode(dc_backpage.Item("SearchOrgaID"))
+        Dim orgaid As String = HttpUtility.HtmlEncode(Item("SearchOrgaID"))
         clsLog.Debug("COMPANYIDVALUE = " & orgaid, Nothing)
         setReplace_Value("%COMPANYIDVALUE%", orgaid)
 
@@ -83,7 +83,7 @@ Public Class PTM_Search
     Protected Sub set_iSide()
         '表裏
         Dim iSideName() As String = New String() {"", "", ""}
-        Select Case dc_backpage.Item(PTM.iSide)
+        Select Case Item(PTM.iSide)
             Case 0
                 iSideName(1) = "checked"
             Case 1
@@ -103,7 +103,7 @@ Public Class PTM_Search
     Protected Sub set_NumChgMode()
         '回転時の番号振りなおし
         Dim lDefNumChgName() As String = New String() {"", "", "", "", ""}
-        Select Case dc_backpage.Item(PTM.lDefNumChgMode)
+        Select Case Item(PTM.lDefNumChgMode)
             Case 0
                 lDefNumChgName(1) = "checked"
             Case 1

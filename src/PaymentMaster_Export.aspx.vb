@@ -19,7 +19,7 @@ Public Class PaymentMaster_Export
         Dim HaveCompetence As Boolean = False
         Try
             Select Case Integer.Parse(Me._dc_loginADM(ADM.iCompetence))
-                Case ADMIN_levelINF.ROOT, ADMIN_levelINF.AGENT, ADMIN_levelINF.ADMIN, ADMIN_levelINF.AuthADMIN
+                Case clsCommon.iCompetence.ippan, clsCommon.iCompetence.shonin, clsCommon.iCompetence.kanri, clsCommon.iCompetence.dairiKanri
                     HaveCompetence = True
                 Case Else
             End Select

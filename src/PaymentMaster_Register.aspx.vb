@@ -86,7 +86,7 @@ Public Class PaymentMaster_Register
 
         ' An Edit_Mode other than "I" or "U" leaves bRET False, so the empty transaction is rolled
         ' back.
-        Select Case Item(Me.Edit_Mode)
+        Select Case Item("Edit_Mode")
             Case "I"
                 ''新規
                 If dbValue.DBSelectCount(dbValue.createWhere(dicWhere, False)) > 0 Then

@@ -56,19 +56,19 @@ Public Class Product_Edit
                 ' organization's product-master flag is "1". The check after the Select applies
                 ' that same flag rule to every role, so the flag is always required.
                 Select Case Integer.Parse(dc_loginADM(ADM.iCompetence))
-                    Case ADM.Competence.General_User
+                    Case clsCommon.iCompetence.ippan
                         bError = True
 
-                    Case ADM.Competence.Dept_Manager
+                    Case clsCommon.iCompetence.shonin
                         bError = True
 
-                    Case ADM.Competence.Dept_Administrator, _
-                         ADM.Competence.Corp_Manager
+                    Case clsCommon.iCompetence.kanri, _
+                         clsCommon.iCompetence.dairiKanri
                         If Not dc_loginOGM(OGM.iProductMasterFlg).Equals("1") Then
                             bError = True
                         End If
 
-                    Case ADM.Competence.Mobile
+                    Case clsCommon.iCompetence.dairiShinsei
                         bError = True
 
                 End Select
@@ -736,7 +736,7 @@ Public Class Product_Edit
         Dim sHaisoTypeStr As String = DEFAULT_SHAISOTYPESTR
 
         '配送区分文字列
-        clsLog.Debug("clsSettingXML._dcXMLValue(ConfigKeys.ProductMaster_HaisoTypeStr)=" & BizCardLog.clsSettingXML._dcXMLValue(BizCardLog.ConfigKeys.ProductMaster_HaisoTypeStr))
+        clsLog.Debug("clsSettingXML._dcXMLValue(ConfigKeys.ProductMaster_HaisoTypeStr)=" & clsSettingXML._dcXMLValue(ConfigKeys.ProductMaster_HaisoTypeStr))
 
         ' 配送区分文字定義がある場合
         If (clsSettingXML._dcXMLValue(ConfigKeys.ProductMaster_HaisoTypeStr).ToString.Length > 0) Then

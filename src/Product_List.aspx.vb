@@ -1,4 +1,5 @@
 Imports BizCardWEB.clsCommon
+Imports BizCardWEB.clsSettingXML
 
 ''' <summary>
 ''' Product list page: one row per product, with order-quantity and price tiers, print sides,
@@ -33,17 +34,17 @@ Public Class Product_List
             ' Integer.Parse throws on a non-numeric competence. The empty Catch then leaves
             ' AcceptFlg at whatever value it had before the exception.
             Select Case Integer.Parse(dc_loginADM(ADM.iCompetence))
-                Case ENM_Competence.enmAdmin
+                Case clsCommon.iCompetence.ippan
                     AcceptFlg = True
-                Case ENM_Competence.enmControl
+                Case clsCommon.iCompetence.shonin
                     AcceptFlg = True
-                Case ENM_Competence.enmOthers
+                Case clsCommon.iCompetence.kanri
                     If Not dc_loginOGM(OGM.iProductMasterFlg).Equals("1") Then '資料セット受注マスター利用不可日機能権限
                         AcceptFlg = True
                     End If
-                Case ENM_Competence.enmWorker
+                Case clsCommon.iCompetence.dairiShinsei
                     AcceptFlg = True
-                Case ENM_Competence.enmEmployee
+                Case clsCommon.iCompetence.seisaku
             End Select
 
             ' This check runs for every competence, so when ProductMasterFlg is not "1" the flag

@@ -50,18 +50,18 @@ Public Class Product_Register
 
         Dim blnNotCompetence As Boolean = False
         Try
-            ' sys_admin, org_admin and dlr_admin are always refused. org_user and org_subuser pass
+            ' ippan, shonin and dairiShinsei are always refused. kanri and dairiKanri pass
             ' only when the organisation's product master flag is "1".
             Select Case Int32.Parse(Me.dc_loginADM(ADM.iCompetence))
-                Case clsCommon.adminLevel.sys_admin
+                Case clsCommon.iCompetence.ippan
                     blnNotCompetence = True
-                Case clsCommon.adminLevel.org_admin
+                Case clsCommon.iCompetence.shonin
                     blnNotCompetence = True
-                Case clsCommon.adminLevel.org_user, clsCommon.adminLevel.org_subuser
+                Case clsCommon.iCompetence.kanri, clsCommon.iCompetence.dairiKanri
                     If Me.dc_loginOGM(OGM.iProductMasterFlg).Equals("1") = False Then
                         blnNotCompetence = True
                     End If
-                Case clsCommon.adminLevel.dlr_admin
+                Case clsCommon.iCompetence.dairiShinsei
                     blnNotCompetence = True
             End Select
             ' This check applies to every competence level, so a login whose organisation flag is
@@ -89,11 +89,11 @@ Public Class Product_Register
     Protected Overrides Function register_MainProc() As Boolean
         clsLog.Debug("register_MainProc start")
         Dim RegFlg As Boolean = False
-        Me.clsLog.Debug("sOrgaID = " & Me(OGM.sOrgaID))
-        Me.clsLog.Debug("sProductCode = " & Me(tblProduct.sProductCode))
-        Me.clsLog.Debug("sName = " & Me(tblProduct.sName))
-        Me.clsLog.Debug("lPrintSide = " & Me(tblProduct.lPrintSide))
-        Me.clsLog.Debug("Edit_Mode = " & Me("Edit_Mode"))
+        clsLog.Debug("sOrgaID = " & Me(OGM.sOrgaID))
+        clsLog.Debug("sProductCode = " & Me(tblProduct.sProductCode))
+        clsLog.Debug("sName = " & Me(tblProduct.sName))
+        clsLog.Debug("lPrintSide = " & Me(tblProduct.lPrintSide))
+        clsLog.Debug("Edit_Mode = " & Me("Edit_Mode"))
         '-- ｷｰ項目チェック
         Dim KeyList As New Dictionary(Of String, String)
         ' Every key column of every row must be non-null. A null returns False before any
@@ -102,7 +102,7 @@ Public Class Product_Register
         For Each KeyName As String In dbValue.GetTableKey
             For Each row As DataRow In dbValue.TableValue.Rows
                 If IsDBNull(row(KeyName)) Then
-                    Me.clsLog.Err("登録するデータテーブルにキーとなる値がありません")
+                    clsLog.Err("登録するデータテーブルにキーとなる値がありません")
                     RegFlg = False
                     Exit Function
                 End If
@@ -160,7 +160,7 @@ Public Class Product_Register
             dbValue.TableValue.Rows.Clear()
             dbValue.TableValue.Rows.Add(Row)
 
-            Me.clsLog.Debug("Edit_Mode = " & Me("Edit_Mode"))
+            clsLog.Debug("Edit_Mode = " & Me("Edit_Mode"))
             ' Any Edit_Mode other than "I" or "U" leaves RegFlg False, so everything rolls back.
             Select Case Me("Edit_Mode")
                 Case "I"

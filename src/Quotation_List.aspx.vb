@@ -22,18 +22,18 @@ Public Class Quotation_List
 
         Dim blnNotCompetence As Boolean = False
         Try
-            ' sys_admin, org_admin and dlr_admin are always refused. org_user and org_subuser need
+            ' ippan, shonin and dairiShinsei are always refused. kanri and dairiKanri need
             ' the organisation's quotation flag set to "1".
             Select Case Int32.Parse(Me.dc_loginADM(ADM.iCompetence))
-                Case clsCommon.adminLevel.sys_admin
+                Case clsCommon.iCompetence.ippan
                     blnNotCompetence = True
-                Case clsCommon.adminLevel.org_admin
+                Case clsCommon.iCompetence.shonin
                     blnNotCompetence = True
-                Case clsCommon.adminLevel.org_user, clsCommon.adminLevel.org_subuser
+                Case clsCommon.iCompetence.kanri, clsCommon.iCompetence.dairiKanri
                     If Me.dc_loginOGM(OGM.iQuotationFlg).Equals("1") = False Then
                         blnNotCompetence = True
                     End If
-                Case clsCommon.adminLevel.dlr_admin
+                Case clsCommon.iCompetence.dairiShinsei
                     blnNotCompetence = True
             End Select
         Catch ex As Exception
@@ -44,9 +44,9 @@ Public Class Quotation_List
             notCompetenceError()
         End If
 
-        Me.clsLog.Debug("reURL start")
+        clsLog.Debug("reURL start")
         Me.reURL()
-        Me.clsLog.Debug("reURL end")
+        clsLog.Debug("reURL end")
         Me.setBackValue()
 
         Dim ColumnList As New List(Of String)

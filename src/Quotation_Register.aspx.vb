@@ -255,7 +255,7 @@ Public Class Quotation_Register
             nc_where_Quotation.Add(QuotationTable.sOrgaID, Me(OGM.sOrgaID))
             nc_where_Quotation.Add(QuotationTable.lID, nlID)
             Dim sWhere_Quotation As String = dbValue.createWhere(nc_where_Quotation)
-            bRegist = dbValue.DBUpdate(sWhere_Quotation)
+            bRegist = dbValue.DBUpdate(sWhere_Quotation, False)
         End Select
 
 

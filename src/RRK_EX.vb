@@ -155,6 +155,16 @@ Public Structure RRK_EX
     Public Shared ReadOnly sTelFaxD3 As String = "sTelFaxD3"
     Public Shared ReadOnly sTelFaxE3 As String = "sTelFaxE3"
     Public Shared ReadOnly sTelFaxF3 As String = "sTelFaxF3"
+    '' CSV入出力の見出し名（clsAboutCSV.ConvertColumnList で sTelA*, sTelB*, sFax* と対応）
+    Public Shared ReadOnly sTelFaxA1 As String = "sTelFaxA1"
+    Public Shared ReadOnly sTelFaxB1 As String = "sTelFaxB1"
+    Public Shared ReadOnly sTelFaxC1 As String = "sTelFaxC1"
+    Public Shared ReadOnly sTelFaxA2 As String = "sTelFaxA2"
+    Public Shared ReadOnly sTelFaxB2 As String = "sTelFaxB2"
+    Public Shared ReadOnly sTelFaxC2 As String = "sTelFaxC2"
+    Public Shared ReadOnly sTelFaxA3 As String = "sTelFaxA3"
+    Public Shared ReadOnly sTelFaxB3 As String = "sTelFaxB3"
+    Public Shared ReadOnly sTelFaxC3 As String = "sTelFaxC3"
     ''' <summary>
     ''' sParts runs 1 to 10 and sPartsSentaku runs 1 to 4. sPartsKoyu has no number.
     ''' </summary>

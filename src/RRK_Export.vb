@@ -383,19 +383,19 @@ Public Class RRK_Export
 
 
             ' Integer.Parse sits outside any Try, so an empty or non-numeric competence aborts the
-            ' whole export. Values outside the listed Competence members are left unchanged.
+            ' whole export. Values outside the listed iCompetence members are left unchanged.
             Select Case Integer.Parse(rec(RRK_EX.iApp_Competence))
-                Case Competence.NormalUser
+                Case clsCommon.iCompetence.ippan
                     rec(RRK_EX.iApp_Competence) = getMessage("RRK_str_CompetenceName0")
-                Case Competence.InBusyoMaster
+                Case clsCommon.iCompetence.shonin
                     rec(RRK_EX.iApp_Competence) = getMessage("RRK_str_CompetenceName1")
-                Case Competence.OfficeMaster
+                Case clsCommon.iCompetence.kanri
                     rec(RRK_EX.iApp_Competence) = getMessage("RRK_str_CompetenceName2")
-                Case Competence.CommunityMaster
+                Case clsCommon.iCompetence.seisaku
                     rec(RRK_EX.iApp_Competence) = getMessage("RRK_str_CompetenceName3")
-                Case Competence.GroupMaster
+                Case clsCommon.iCompetence.dairiShinsei
                     rec(RRK_EX.iApp_Competence) = getMessage("RRK_str_CompetenceName4")
-                Case Competence.SuperMaster
+                Case clsCommon.iCompetence.dairiKanri
                     rec(RRK_EX.iApp_Competence) = getMessage("RRK_str_CompetenceName5")
             End Select
             ' A string compared with Integer cases is converted to a number for the comparison. A

@@ -884,7 +884,7 @@ Public Class RRK_Search
 
         ' The three %hiyofutancheck% values are set only here, under the same setting that
         ' uncomments the block that uses them.
-        If clsSettingXML._dcXMLValue(ConfigKeys.ZenlaFenHiyoFutan).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MYPlusHiyoFutan).Equals("ON") Then
             sS = ""
             sE = ""
 
@@ -914,7 +914,7 @@ Public Class RRK_Search
 
         ' The value is filled only when the block is shown. Otherwise the block stays inside an
         ' HTML comment.
-        If clsSettingXML._dcXMLValue(ConfigKeys.ZenlaFenKyotenMaster).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MYPlusKyotenMaster).Equals("ON") Then
             sS = ""
             sE = ""
             Me.setReplace_Value("%KYOTENCODEVALUE%", System.Web.HttpUtility.HtmlEncode(Me.Item(RRK_EX.sKyotenCode)))

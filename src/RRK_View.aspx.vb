@@ -432,7 +432,7 @@ Public Class RRK_View
         Dim key_S As String = "<!--"
         Dim key_E As String = "-->"
 
-        If clsSettingXML._dcXMLValue(ConfigKeys.ZenlaFenKyotenMaster).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MYPlusKyotenMaster).Equals("ON") Then
             key_S = ""
             key_E = ""
         End If
@@ -446,7 +446,7 @@ Public Class RRK_View
         Dim key_S As String = "<!--"
         Dim key_E As String = "-->"
 
-        If clsSettingXML._dcXMLValue(ConfigKeys.ZenlaFenHiyoFutan).Equals("ON") Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.MYPlusHiyoFutan).Equals("ON") Then
             key_S = ""
             key_E = ""
         End If

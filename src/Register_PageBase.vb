@@ -50,7 +50,7 @@ Public MustInherit Class Register_PageBase : Inherits Result_PageBase
             setReplace_Value("%Common_caseListBack%", "%Common_casereEdit%")
             setBrowserData2Session(appName.Replace("Register", "Edit"))
             If Not appName = "ChangePassword_Register.aspx" Then
-                set_PageDataProc(Me.appName.Replace("Register", "Search"), Me.appName.Replace("Register", "Edit"))
+                set_PageDataProc(Me.appName.Replace("Register", "Search"), Me.appName.Replace("Register", "Edit"), html_ReplaceDictionary("%MENU_TITLE%"))
             End If
 
             Return

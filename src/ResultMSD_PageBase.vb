@@ -358,7 +358,7 @@ Public MustInherit Class ResultMSD_PageBase
                 ' addresses, the first two are mailed and the third is only logged.
                 Dim maxsendcnt As Integer = Integer.Parse(clsSettingXML._dcXMLValue(ConfigKeys.MAIL_SENDMAXCNT))
                 Dim sendcnt As Integer = 0
-                For Each item In keyInfoMSD
+                For Each item As Dictionary(Of String, String) In keyInfoMSD
 
                     ' People who did not opt in, or who have no address, are left out of toList
                     ' but still named in %TANTOAPP%. tantoApp.Add throws if an sSyainNo appears
@@ -397,7 +397,7 @@ Public MustInherit Class ResultMSD_PageBase
                 Dim ordernos As String = ""
                 Dim cancelMailFlgList As New List(Of String)
                 ' ordernos keeps the sOrderNo of the last card in the group that has one.
-                For Each item In mailMSDInfo.Item(keyInfoMSD)
+                For Each item As Dictionary(Of String, String) In mailMSDInfo.Item(keyInfoMSD)
                     Dim oneSubject As String = ""
                     Dim one As String = clsWebCommon.getMailTemplate("meishiInfo", Me.stringResources, oneSubject)
                     meishiInfo = String.Concat(meishiInfo, msdMailReplace(one, item), vbCrLf)
@@ -428,7 +428,7 @@ Public MustInherit Class ResultMSD_PageBase
 
                 ' Reject reasons are joined with commas in card order. Cards with no reason add
                 ' nothing.
-                For Each item In cancelMailFlgList
+                For Each item As String In cancelMailFlgList
                     If rejectCause.ContainsKey(item) Then
                         If Not cancelReason.Equals("") Then
                             cancelReason = cancelReason & ","

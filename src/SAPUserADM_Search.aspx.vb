@@ -43,8 +43,8 @@ Public Class SAPUserADM_Search
 
         SeikyuCode = Me(tblSAPUser.sSeikyuCode)
         SyainNo = Me(tblSAPUser.sSyainNo)
-        NameSei = Me(tblSAPUser.sNameSei)
-        NameMei = Me(tblSAPUser.sNameMei)
+        NameSei = Me(ADM.sNameSei)
+        NameMei = Me(ADM.sNameMei)
 
         clsLog.info("sSeikyuCode:" & SeikyuCode)
 
@@ -71,8 +71,8 @@ Public Class SAPUserADM_Search
         setReplace_Value(DtsPageCost.MV_SEIKYUCODE & MV_VALUE, HttpUtility.HtmlEncode(SeikyuCode))
         setReplace_Value(DtsPageCost.MV_SEIKYUNAME & MV_VALUE, HttpUtility.HtmlEncode(SeikyuName))
         setReplace_Value(tblSAPUser.sSyainNo & MV_VALUE, HttpUtility.HtmlEncode(SyainNo))
-        setReplace_Value(tblSAPUser.sNameSei & MV_VALUE, HttpUtility.HtmlEncode(NameSei))
-        setReplace_Value(tblSAPUser.sNameMei & MV_VALUE, HttpUtility.HtmlEncode(NameMei))
+        setReplace_Value(ADM.sNameSei & MV_VALUE, HttpUtility.HtmlEncode(NameSei))
+        setReplace_Value(ADM.sNameMei & MV_VALUE, HttpUtility.HtmlEncode(NameMei))
         setReplace_Value(MV_ORGAIDVALUE, _dc_loginADM(OGM.sOrgaID))
         setReplace_Value(tblSAPUser.sSyainNo & "login" & MV_VALUE, HttpUtility.HtmlEncode(Me(tblSAPUser.sSyainNo & "login")))
         setReplace_Value(MV_TOKEN, HttpUtility.HtmlEncode(Me(MV_TOKEN)))

@@ -79,5 +79,12 @@ Ret:
 
     End Function
 
+    ''' <summary>
+    ''' 処理終了と結果をログに出力する
+    ''' </summary>
+    Private Sub endLog(ByVal rtn As Boolean)
+        clsLog.Debug("END " & rtn.ToString)
+    End Sub
+
 
 End Class

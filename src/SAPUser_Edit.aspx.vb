@@ -9,6 +9,7 @@ Public Class SAPUser_Edit
     Inherits Edit_PageBase
 
     Private dc_EditSAPUser As Dictionary(Of String, String)
+    Private Const master_HTMLFileName As String = "SAPUser_Edit.html"
 
     Public Overrides Sub mainProc()
         CheckProductionSide(_dc_loginADM(ADM.sOrgaID), Response)

@@ -6,7 +6,7 @@ Public Class Saml_Connect
 
     Public Overrides Sub mainProc()
         ' 共通設定読み込み
-        Dim ltXML As Xml.XmlDocument = Nothing
+        Dim ltXML As System.Xml.XmlDocument = Nothing
         Dim ltIni As clsSamlConnect.tIni = New clsSamlConnect.tIni
         Dim lDate As Date = Now()
         Dim sLog As String = ""
@@ -106,7 +106,7 @@ Public Class Saml_Connect
         If clsSettingXML._dcXMLValue(ConfigKeys.Saml_WindowsIDMode).Equals("1") _
             Or clsSettingXML._dcXMLValue(ConfigKeys.Saml_EmailMode).Equals("1") Then
 
-            Dim adm As clsDataTable = New clsDataTable(ADM.tableName)
+            Dim dbADM As clsDataTable = New clsDataTable(ADM.tableName)
 
             Dim dcADM As Dictionary(Of String, String) = New Dictionary(Of String, String)
 
@@ -117,7 +117,7 @@ Public Class Saml_Connect
             End If
 
 
-            Dim lCount As Integer = adm.DBSelectCount(adm.createWhere(dcADM))
+            Dim lCount As Integer = dbADM.DBSelectCount(dbADM.createWhere(dcADM))
 
             '認証
             sWindowsID = ltSAMLData.sSubject_NameID
@@ -136,10 +136,10 @@ Public Class Saml_Connect
                 clsLog.Debug("E N D-----           ")
                 Exit Sub
             Else
-                adm.DBSelect(adm.createWhere(dcADM))
+                dbADM.DBSelect(dbADM.createWhere(dcADM))
                 Dim orgaTable As clsDataTable = New clsDataTable(OGM.tableName)
                 Dim dcORG As Dictionary(Of String, String) = New Dictionary(Of String, String)
-                dcORG.Add(OGM.sOrgaID, adm.TableValue.Rows(0).Item(ADM.sOrgaID))
+                dcORG.Add(OGM.sOrgaID, dbADM.TableValue.Rows(0).Item(ADM.sOrgaID))
 
                 Dim lCount2 As Integer = orgaTable.DBSelectCount(orgaTable.createWhere(dcORG))
 
@@ -154,8 +154,8 @@ Public Class Saml_Connect
                 sOrgaIDName = "selOrgaID"
                 sOrgaID = orgaTable.TableValue.Rows(0).Item(OGM.sOrgaID)
                 sOrgaPass = jmisDec.DecryptString(orgaTable.TableValue.Rows(0).Item(OGM.sPassword))
-                sSyainNo = adm.TableValue.Rows(0).Item(ADM.sSyainNo)
-                sSyainPass = jmisDec.DecryptString(adm.TableValue.Rows(0).Item(ADM.sPassword))
+                sSyainNo = dbADM.TableValue.Rows(0).Item(ADM.sSyainNo)
+                sSyainPass = jmisDec.DecryptString(dbADM.TableValue.Rows(0).Item(ADM.sPassword))
             End If
 
         End If

@@ -1,5 +1,5 @@
 Imports BizCardWeb.clsBizCardDB.tableName
-Imports BizCardWeb.clsBizCardDB.ADM
+Imports BizCardWeb.ADM
 Imports BizCardWeb.clsBizCardDB.CStatusMessage
 Imports BizCardWeb.clsBizCardDB.OGM
 Public Class Edit_SearchADM

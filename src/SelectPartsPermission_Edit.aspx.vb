@@ -20,7 +20,7 @@ Public Class SelectPartsPermission_Edit
         Dim HaveCompetence As Boolean = False
         Try
             Select Case Integer.Parse(Me._dc_loginADM(ADM.iCompetence))
-                Case ADMIN_levelINF.ROOT, ADMIN_levelINF.AGENT, ADMIN_levelINF.ADMIN, ADMIN_levelINF.COMPMANAGER, ADMIN_levelINF.AuthADMIN
+                Case clsCommon.iCompetence.ippan, clsCommon.iCompetence.shonin, clsCommon.iCompetence.kanri, clsCommon.iCompetence.dairiShinsei, clsCommon.iCompetence.dairiKanri
                     HaveCompetence = True
                 Case Else
             End Select

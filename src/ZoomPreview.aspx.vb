@@ -53,7 +53,7 @@ Public Class ZoomPreview
             If index <> "" Then
                 cardnum = index
             End If
-            pre.getPreviewPagePath(msdValue, , dc_loginADM, dc_loginOGM, False, DBConnection, Session.SessionID.ToString(), True, False, , cardnum)
+            pre.getPreviewPagePath(msdValue, Nothing, dc_loginADM, dc_loginOGM, False, DBConnection, Session.SessionID.ToString(), True, False, , cardnum)
             pdfFileName = msdValue.Item(MSD.sOrgaID) & "_" _
                 & msdValue.Item(MSD.sSyainNo) & "_" _
                 & msdValue.Item(MSD.sMeishiNo) & "_" _

@@ -1184,12 +1184,12 @@ Public Class clsAboutCSV
         '商品マスタCSV項目のexcelヘッダーについての修正　従来ではExcel列と曖昧な一致で商品マスタのカラム全てが参照される状態のため関係ない項目も入っていた
         If Not dc_loginOGM(OGM.iHaiso).Equals("1") Then befDT.Columns.Remove(MSD.sHaisoCode)
         If Not dc_loginOGM(OGM.iSeikyu).Equals("1") Then befDT.Columns.Remove(MSD.sSeikyuCode)
-        ' lKigawari is dropped for close, common and srv competence, and every other value keeps
+        ' lKigawari is dropped for ippan, shonin and dairiShinsei competence, and every other value keeps
         ' it.
         Select Case dc_loginADM(ADM.iCompetence)
-            Case clsCommon.ENM_MASTER_COMPETENCE.close, clsCommon.ENM_MASTER_COMPETENCE.common
+            Case clsCommon.iCompetence.ippan, clsCommon.iCompetence.shonin
                 befDT.Columns.Remove(MSD.lKigawari)
-            Case clsCommon.ENM_MASTER_COMPETENCE.srv
+            Case clsCommon.iCompetence.dairiShinsei
                 befDT.Columns.Remove(MSD.lKigawari)
         End Select
         createDataTable_ExportMSD = befDT

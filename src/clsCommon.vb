@@ -31,6 +31,10 @@ Public Class clsCommon
         End If
     End Function
 
+    Public Shared Function CheckFileExist(ByVal path As String) As Boolean
+        Return System.IO.File.Exists(path)
+    End Function
+
     Public Shared Function isNothing2empty(ByVal str As String) As String
         If IsNothing(str) Then
             Return String.Empty
@@ -3340,6 +3344,32 @@ Public Class clsCommon
         dairiShinsei = 4
         dairiKanri = 5
     End Enum
+
+    '刷り面(lPrintSide)　0:表 1:裏
+    Public Enum PrintSide As Integer
+        Omote = 0
+        Ura = 1
+    End Enum
+
+    '注文ステータス(lOrderStatus)　0:下書き 1:発注
+    Public Enum lOrderStatus As Integer
+        copy = 0
+        order = 1
+    End Enum
+
+    '設定HaisoInputMaxの"|"区切りの並び順
+    Public Enum iHaisoMaxInput As Integer
+        iHaisoName = 0
+        iHaisoSendName
+        iHaisoYubin
+        iHaisoAdd1
+        iHaisoAdd2
+        iHaisoAdd3
+        iHaisoContact
+    End Enum
+
+    Public Const Mode_I As String = "I"
+    Public Const METHOD_NAME_BASE As String = "BizCardWEB."
 
     Public Enum ModeChangePassword As Long
         PassStrength

@@ -82,6 +82,15 @@ Public Class clsLog
         End If
 
     End Sub
+    ''' <summary>
+    ''' Writes a debug line that names the calling method, under the same LOG_OUT rule as Debug.
+    ''' </summary>
+    Public Shared Sub Debug_Trace()
+        If Not isInit Then init(AppName)
+        If clsSettingXML._dcXMLValue(ConfigKeys.LOG_OUT).Equals("ON") Then
+            BCPLog.Debug(set_messeage("Trace"))
+        End If
+    End Sub
     Public Shared Sub Err(messeage As String, Optional ex As Exception = Nothing)
         If Not isInit Then init(AppName)
         BCPLog.Error(set_messeage(messeage), ex)

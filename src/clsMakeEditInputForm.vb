@@ -1253,13 +1253,13 @@ End_Of_Sub:
         ' genkoType is read directly here, not ItemType. Combined items get a default for their
         ' column_d text part and are remembered by their join order.
         For Each rowMakeEdit As DataRow In dtMakeEdit
-            Select Case rowMakeEdit(MakeInputForm.genkoType)
+            Select Case rowMakeEdit(BizCardWEB.MakeInputForm.genkoType)
                 Case ItemType.domain, ItemType.TextSelect
-                    sbDefault.AppendLine("document.frm." & rowMakeEdit(MakeInputForm.sColumn).ToString & "_d.value = htmlspecialchars_decode(default_" & rowMakeEdit(MakeInputForm.sColumn).ToString & "_d);")
-                    lstHakasei.Add(rowMakeEdit(MakeInputForm.sColumn).ToString)
+                    sbDefault.AppendLine("document.frm." & rowMakeEdit(BizCardWEB.MakeInputForm.sColumn).ToString & "_d.value = htmlspecialchars_decode(default_" & rowMakeEdit(BizCardWEB.MakeInputForm.sColumn).ToString & "_d);")
+                    lstHakasei.Add(rowMakeEdit(BizCardWEB.MakeInputForm.sColumn).ToString)
                 Case ItemType.SelectText
-                    sbDefault.AppendLine("document.frm." & rowMakeEdit(MakeInputForm.sColumn).ToString & "_d.value = htmlspecialchars_decode(default_" & rowMakeEdit(MakeInputForm.sColumn).ToString & "_d);")
-                    lstHakarei.Add(rowMakeEdit(MakeInputForm.sColumn).ToString)
+                    sbDefault.AppendLine("document.frm." & rowMakeEdit(BizCardWEB.MakeInputForm.sColumn).ToString & "_d.value = htmlspecialchars_decode(default_" & rowMakeEdit(BizCardWEB.MakeInputForm.sColumn).ToString & "_d);")
+                    lstHakarei.Add(rowMakeEdit(BizCardWEB.MakeInputForm.sColumn).ToString)
             End Select
         Next
 

@@ -287,7 +287,7 @@ Public Class clsPreview
 
         'リスト名振替項目へ変換する
         If Not clsSettingXML._dcXMLValue(ConfigKeys.ListNameFurikaeColumn).Equals("") Then
-            furikaeName2Column(dcMSD)
+            clsWebCommon.furikaeName2Column(dcMSD)
         End If
 
         ' Converted from the row's string, so a non-numeric lIDSeisaku throws. It names the rule
@@ -374,7 +374,7 @@ Public Class clsPreview
         End If
         '文字列変換
         If clsSettingXML._dcXMLValue(ConfigKeys.StringCharReplace) <> "" Then
-            StringCharReplace(clsSettingXML._dcXMLValue(ConfigKeys.StringCharReplace), dcMSD, False)
+            clsWebCommon.StringCharReplace(clsSettingXML._dcXMLValue(ConfigKeys.StringCharReplace), dcMSD, False)
         End If
         ' Appending "" turns Nothing into an empty string.
         Dim sDataTextFname As String = baseFileName & ""
@@ -678,7 +678,7 @@ Public Class clsPreview
             ' Byte lengths are summed over all rows of a rule number. E.g. rule 202 on two columns
             ' of 30 and 10 bytes with checkByte 27 gives 40 ≥ 27, so the rule applies to both
             ' columns.
-            Dim setbyte As Integer = clsCommon.gf_GetByte_Length(lofColumn2MSDValue(arruleData(ruleColumn.lofColumn), dcMSD))
+            Dim setbyte As Integer = clsCommon.gf_GetByte_Length(clsWebCommon.lofColumn2MSDValue(arruleData(ruleColumn.lofColumn), dcMSD))
             If lofCheck.Keys.Contains(arruleData(ruleColumn.ruleNo)) Then
                 lofCheck(arruleData(ruleColumn.ruleNo)) += setbyte
             Else
@@ -1013,7 +1013,7 @@ Public Class clsPreview
                     Case "d_mno"
                         sbText.Append(txtName)
                     Case "d_shotai", "d_shotai2", "d_rubifnt", "d_kaishafnt"
-                        Dim sValue As String = lofColumn2MSDValue(sKey, dcMSD)
+                        Dim sValue As String = clsWebCommon.lofColumn2MSDValue(sKey, dcMSD)
                         ' A font value of "0" is written as an empty field.
                         If sValue.Equals("0") Then
                         Else
@@ -1090,7 +1090,7 @@ Public Class clsPreview
                         Dim sSentakuPath As String = ""
                         Dim bLogoAdd As Boolean = False
                         If bSentaku Then
-                            Dim sValue As String = lofColumn2MSDValue(sKey, dcMSD)
+                            Dim sValue As String = clsWebCommon.lofColumn2MSDValue(sKey, dcMSD)
                             If Not sValue.Equals("") Then
                                 ' The last character of the key picks the subfolder, e.g.
                                 ' "d_filesentaku3" gives "3".
@@ -1177,10 +1177,10 @@ Public Class clsPreview
                         If sRubiSeiFmt = "" And sRubiMeiFmt = "" Then
                             sbText.Append("")
                         Else
-                            sbText.Append(lofColumn2MSDValue(sKey, dcMSD))
+                            sbText.Append(clsWebCommon.lofColumn2MSDValue(sKey, dcMSD))
                         End If
                     Case Else
-                        sbText.Append(lofColumn2MSDValue(sKey, dcMSD))
+                        sbText.Append(clsWebCommon.lofColumn2MSDValue(sKey, dcMSD))
                 End Select
             Catch ex As Exception
             End Try
@@ -1888,7 +1888,7 @@ Public Class clsPreview
 
             Dim dcMSD_omote As New Dictionary(Of String, String)
             Dim dcMSD_ura As New Dictionary(Of String, String)
-            dcRRK2dcMSD(dcRRK, dcMSD_omote, dcMSD_ura)
+            clsWebCommon.dcRRK2dcMSD(dcRRK, dcMSD_omote, dcMSD_ura)
 
             Dim dbOGM As New clsDataTable(OGM.tableName, DBConnection)
             Dim OGMWhere As String = "sOrgaID='" & Replace(dcRRK(RRK_EX.sOrgaID), "'", "''") & "'"

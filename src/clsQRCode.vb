@@ -426,6 +426,76 @@ makeQRCode_END:
         Return makeQRCode_QRFormatLoad
     End Function
 
+    ''' <summary>
+    ''' Reads the format file: the header from the root's children (format, version, copyright,
+    ''' date, as in the pattern files) and one format entry per child of the data element (no,
+    ''' career, qrtype, format, endstr), with its columns from the entry's col elements (no, name,
+    ''' init, format, multiline, type, maxlen). Missing elements stay Nothing. Returns the index of
+    ''' the last entry, -1 for none, or 0 when the file cannot be loaded.
+    ''' </summary>
+    Private Shared Function makeQRCode_QRFormatXMLLeadToStruct(ByVal sFile As String, _
+                                                               ByRef tQRF_FormatHeader As QRF_FormatHeader, _
+                                                               ByRef tQRF_FormatData() As QRF_FormatData) As Long
+        makeQRCode_QRFormatXMLLeadToStruct = 0
+        tQRF_FormatData = New QRF_FormatData() {}
+
+        Dim xmlDoc As New XmlDocument
+        Try
+            xmlDoc.Load(sFile)
+        Catch ex As Exception
+            clsLog.Err(ex.Message, ex)
+            Return makeQRCode_QRFormatXMLLeadToStruct
+        End Try
+
+        Dim xmlRoot As XmlNode = xmlDoc.DocumentElement
+        For Each xmlChildNode As XmlNode In xmlRoot.ChildNodes
+            Try
+                tQRF_FormatHeader.sFormat = xmlChildNode.Item("format").InnerText
+                tQRF_FormatHeader.sVersion = xmlChildNode.Item("version").InnerText
+                tQRF_FormatHeader.sCopyright = xmlChildNode.Item("copyright").InnerText
+                tQRF_FormatHeader.sDate = xmlChildNode.Item("date").InnerText
+            Catch ex As Exception
+
+            End Try
+        Next
+
+        Dim lValue As Long = -1
+        For Each xmlFormatNode As XmlNode In xmlRoot.Item("data").ChildNodes
+            lValue = lValue + 1
+            ReDim Preserve tQRF_FormatData(lValue)
+            tQRF_FormatData(lValue).tColData = New QRF_FormatColData() {}
+            Try
+                tQRF_FormatData(lValue).sNo = xmlFormatNode.Item("no").InnerText
+                tQRF_FormatData(lValue).sCareer = xmlFormatNode.Item("career").InnerText
+                tQRF_FormatData(lValue).sQRType = xmlFormatNode.Item("qrtype").InnerText
+                tQRF_FormatData(lValue).sFormat = xmlFormatNode.Item("format").InnerText
+                tQRF_FormatData(lValue).sEndStr = xmlFormatNode.Item("endstr").InnerText
+            Catch ex As Exception
+
+            End Try
+
+            Dim lCol As Long = -1
+            For Each xmlColNode As XmlNode In xmlFormatNode.SelectNodes("col")
+                lCol = lCol + 1
+                ReDim Preserve tQRF_FormatData(lValue).tColData(lCol)
+                Try
+                    tQRF_FormatData(lValue).tColData(lCol).sNo = xmlColNode.Item("no").InnerText
+                    tQRF_FormatData(lValue).tColData(lCol).sName = xmlColNode.Item("name").InnerText
+                    tQRF_FormatData(lValue).tColData(lCol).sInit = xmlColNode.Item("init").InnerText
+                    tQRF_FormatData(lValue).tColData(lCol).sFormat = xmlColNode.Item("format").InnerText
+                    tQRF_FormatData(lValue).tColData(lCol).sMultiLine = xmlColNode.Item("multiline").InnerText
+                    tQRF_FormatData(lValue).tColData(lCol).sType = xmlColNode.Item("type").InnerText
+                    tQRF_FormatData(lValue).tColData(lCol).sMaxLen = xmlColNode.Item("maxlen").InnerText
+                Catch ex As Exception
+
+                End Try
+            Next
+        Next
+
+        makeQRCode_QRFormatXMLLeadToStruct = lValue
+        Return makeQRCode_QRFormatXMLLeadToStruct
+    End Function
+
     Private Shared Sub makeQRCode_FormatHeadToDataHead(ByRef tQRF_FormatHeader As QRF_FormatHeader, _
                                                        ByRef tQRD_DataHeader As QRD_DataHeader)
         Dim sWork() As String

@@ -16,4 +16,13 @@ Public Structure tblProduct
     Public Shared ReadOnly lOLanguage As String = "lOLanguage"
     Public Shared ReadOnly lULanguage As String = "lULanguage"
     Public Shared ReadOnly lHaisoType As String = "lHaisoType"
+
+    ''' <summary>
+    ''' Values stored in lHaisoType; the same numbers index the tab-separated HaisoTypeStr labels.
+    ''' </summary>
+    Public Enum HaisoType As Long
+        Normal = 0
+        Urgent1 = 1
+        Urgent2 = 2
+    End Enum
 End Structure

@@ -29,7 +29,7 @@ Public Class ADD_Delete
                 Case clsCommon.iCompetence.shonin, clsCommon.iCompetence.dairiShinsei
                     bcheck = True
                 Case clsCommon.iCompetence.kanri, clsCommon.iCompetence.dairiKanri
-                    If (Not Me(OGM.iAddMasterFlg).Equals("1")) Then
+                    If (Not _dc_loginOGM(OGM.iAddMasterFlg).Equals("1")) Then
                         bcheck = True
                     End If
             End Select
@@ -69,7 +69,7 @@ Public Class ADD_Delete
                     'SETTINGS外勤、外勤MDRTで別住所を有効に設定している。
                     If rtn Then
                         '削除成功の場合
-                        If (Me(OGM.iGaikinFlg) <> "0") Then
+                        If (_dc_loginOGM(OGM.iGaikinFlg) <> "0") Then
                             ' 外勤か、外勤MDRTか
 
                             clsLog.Debug("--------START 外勤、外勤MDRTで同じ住所マスタを削除する--------")
@@ -80,12 +80,12 @@ Public Class ADD_Delete
                             ' MDRT counterpart. Flag "2" drops the last five characters of the ID,
                             ' e.g. "X01_mdrt" becomes "X01"; any other non-zero flag appends
                             ' "_mdrt".
-                            If (Me(OGM.iGaikinFlg) = "2") Then
+                            If (_dc_loginOGM(OGM.iGaikinFlg) = "2") Then
                                 ' 外勤MDRTの場合、MDRTを省略
-                                sql = Me(OGM.sOrgaID).Substring(0, Me(OGM.sOrgaID).Length - Len("_mtrd"))
+                                sql = _dc_loginOGM(OGM.sOrgaID).Substring(0, _dc_loginOGM(OGM.sOrgaID).Length - Len("_mtrd"))
                             Else
                                 ' 外勤の場合、_MDRT を末尾につける
-                                sql = Me(OGM.sOrgaID) + "_mdrt"
+                                sql = _dc_loginOGM(OGM.sOrgaID) + "_mdrt"
                             End If
                             Dim cOrga As New clsDataTable(OGM.tableName, DBConnection)
 

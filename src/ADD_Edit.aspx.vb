@@ -37,7 +37,7 @@ Public Class ADD_Edit
                 Case clsCommon.iCompetence.shonin, clsCommon.iCompetence.dairiShinsei
                     bcheck = True
                 Case clsCommon.iCompetence.kanri, clsCommon.iCompetence.dairiKanri
-                    If (Not Me(OGM.iAddMasterFlg).Equals("1")) Then
+                    If (Not _dc_loginOGM(OGM.iAddMasterFlg).Equals("1")) Then
                         bcheck = True
                     End If
             End Select
@@ -90,7 +90,7 @@ Public Class ADD_Edit
         Else
             If isMode_I Then
                 '新規時（初期値を設定する）
-                dictionary.Add(tblAddMaster.sOrgaID, Me(OGM.sOrgaID))
+                dictionary.Add(tblAddMaster.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
                 'ADDOn且つ全社ADDユーザならセレクト表示にする
                 If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideADDMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
                     ' Free-text organisation ID, at most 16 characters.
@@ -105,13 +105,13 @@ Public Class ADD_Edit
                 ' The checks run 3, 2, 1, so the lowest enabled type wins, e.g. types 2 and 3
                 ' enabled gives "2". With no type enabled the default "1" stays.
                 If clsSettingXML._dcXMLValue(ConfigKeys.AddMasterSelectUseType).Equals("ON") = True Then
-                    If (Me(OGM.iUseAddType3) = "1") Then
+                    If (_dc_loginOGM(OGM.iUseAddType3) = "1") Then
                         dictionary.Item(tblAddMaster.lType) = "3"
                     End If
-                    If (Me(OGM.iUseAddType2) = "1") Then
+                    If (_dc_loginOGM(OGM.iUseAddType2) = "1") Then
                         dictionary.Item(tblAddMaster.lType) = "2"
                     End If
-                    If (Me(OGM.iUseAddType1) = "1") Then
+                    If (_dc_loginOGM(OGM.iUseAddType1) = "1") Then
                         dictionary.Item(tblAddMaster.lType) = "1"
                     End If
                 End If
@@ -135,13 +135,13 @@ Public Class ADD_Edit
 
                 If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideADDMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
                     ' A company-wide user looks up by every table key in the request. Other users
-                    ' always take the organisation part from Me(OGM.sOrgaID), so only the office
+                    ' always take the organisation part from _dc_loginOGM(OGM.sOrgaID), so only the office
                     ' ID comes from the posted row.
                     For Each col As String In cTable.GetTableKey()
                         cTable2.Add(col, Me(col))
                     Next
                 Else
-                    cTable2.Add(tblAddMaster.sOrgaID, Me(OGM.sOrgaID))
+                    cTable2.Add(tblAddMaster.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
                     cTable2.Add(tblAddMaster.sOfficeID, Me(tblAddMaster.sOfficeID))
                 End If
 
@@ -254,15 +254,15 @@ Public Class ADD_Edit
         Dim AddType2_E = ""
         Dim AddType3_E = ""
         If clsSettingXML._dcXMLValue(ConfigKeys.AddMasterSelectUseType).Equals("ON") = True Then
-            If (Me(OGM.iUseAddType1) = "0") Then
+            If (_dc_loginOGM(OGM.iUseAddType1) = "0") Then
                 AddType1_S = "<!--"
                 AddType1_E = "-->"
             End If
-            If (Me(OGM.iUseAddType2) = "0") Then
+            If (_dc_loginOGM(OGM.iUseAddType2) = "0") Then
                 AddType2_S = "<!--"
                 AddType2_E = "-->"
             End If
-            If (Me(OGM.iUseAddType3) = "0") Then
+            If (_dc_loginOGM(OGM.iUseAddType3) = "0") Then
                 AddType3_S = "<!--"
                 AddType3_E = "-->"
             End If

@@ -28,7 +28,7 @@ Public Class ADD_Import
                 Case clsCommon.iCompetence.shonin, clsCommon.iCompetence.dairiShinsei
                     bcheck = True
                 Case clsCommon.iCompetence.kanri, clsCommon.iCompetence.dairiKanri
-                    If (Not Me(OGM.iAddMasterFlg).Equals("1")) Then
+                    If (Not _dc_loginOGM(OGM.iAddMasterFlg).Equals("1")) Then
                         bcheck = True
                     End If
             End Select

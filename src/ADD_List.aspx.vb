@@ -28,7 +28,7 @@ Public Class ADD_List
                         competencecheck = True
                         Exit Select
                     Case clsCommon.iCompetence.kanri, clsCommon.iCompetence.dairiKanri
-                        If Not Me(OGM.iAddMasterFlg).Equals("1") Then
+                        If Not _dc_loginOGM(OGM.iAddMasterFlg).Equals("1") Then
                             competencecheck = True
                         End If
                         Exit Select

@@ -24,7 +24,7 @@ Public Class ADD_Register
                         competencecheck = True
                         Exit Select
                     Case clsCommon.iCompetence.kanri, clsCommon.iCompetence.dairiKanri
-                        If Not Me(OGM.iAddMasterFlg).Equals("1") Then
+                        If Not _dc_loginOGM(OGM.iAddMasterFlg).Equals("1") Then
                             competencecheck = True
                         End If
                         Exit Select
@@ -108,7 +108,7 @@ Public Class ADD_Register
         End Select
         If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
             If result Then
-                If Not Me(OGM.iGaikinFlg) = "0" Then
+                If Not _dc_loginOGM(OGM.iGaikinFlg) = "0" Then
                     clsLog.Debug("--------START 外勤、外勤MDRTで同じ住所マスタを登録する--------", Nothing)
 
                     Dim ogaID As String = ""
@@ -116,10 +116,10 @@ Public Class ADD_Register
                     ' five characters, so "ABC_mdrt" gives "ABC". Any other non-zero flag appends
                     ' "_mdrt", so "ABC" gives "ABC_mdrt". With flag "2", an ID shorter than five
                     ' characters makes Substring throw.
-                    If (Me(OGM.iGaikinFlg) = "2") Then
-                        ogaID = Me(OGM.sOrgaID).Substring(0, Me(OGM.sOrgaID).Length - 5)
+                    If (_dc_loginOGM(OGM.iGaikinFlg) = "2") Then
+                        ogaID = _dc_loginOGM(OGM.sOrgaID).Substring(0, _dc_loginOGM(OGM.sOrgaID).Length - 5)
                     Else
-                        ogaID = Me(OGM.sOrgaID) & "_mdrt"
+                        ogaID = _dc_loginOGM(OGM.sOrgaID) & "_mdrt"
                     End If
 
                     Dim dc_checkMDRTADD As New clsDataTable(OGM.tableName, DBConnection)
@@ -190,14 +190,14 @@ Public Class ADD_Register
             ' Scripts for the linked organisation use the same ID derivation and existence check
             ' as the save above.
             If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
-                If Not Me(OGM.iGaikinFlg) = "0" Then
+                If Not _dc_loginOGM(OGM.iGaikinFlg) = "0" Then
                     clsLog.Debug("--------START 外勤、外勤MDRTで同じJSを作成する--------", Nothing)
 
                     Dim ogaID As String = ""
-                    If (Me(OGM.iGaikinFlg) = "2") Then
-                        ogaID = Me(OGM.sOrgaID).Substring(0, Me(OGM.sOrgaID).Length - 5)
+                    If (_dc_loginOGM(OGM.iGaikinFlg) = "2") Then
+                        ogaID = _dc_loginOGM(OGM.sOrgaID).Substring(0, _dc_loginOGM(OGM.sOrgaID).Length - 5)
                     Else
-                        ogaID = Me(OGM.sOrgaID) & "_mdrt"
+                        ogaID = _dc_loginOGM(OGM.sOrgaID) & "_mdrt"
                     End If
 
                     Dim dc_checkMDRTADD As New clsDataTable(OGM.tableName, DBConnection)

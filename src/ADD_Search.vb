@@ -25,7 +25,7 @@ Public Class ADD_Search
                 Case 2, 5
                     'XML設定より営業所側追加モード以外で、営業所側で本メニューを実行した場合等、
                     '権限が無ければ権限外の表示を行う
-                    If (Not Me(OGM.iAddMasterFlg).Equals("1")) Then
+                    If (Not _dc_loginOGM(OGM.iAddMasterFlg).Equals("1")) Then
                         isCompetenceErr = True
                     End If
 
@@ -156,15 +156,15 @@ Public Class ADD_Search
         ' With the setting OFF, all three types stay visible. With it ON, each type is hidden when
         ' its OGM flag is "0".
         If clsSettingXML._dcXMLValue(ConfigKeys.AddMasterSelectUseType).Equals("ON") Then
-            If (Me(OGM.iUseAddType1).Equals("0")) Then
+            If (_dc_loginOGM(OGM.iUseAddType1).Equals("0")) Then
                 AddType1_S = "<!--"
                 AddType1_E = "-->"
             End If
-            If (Me(OGM.iUseAddType2).Equals("0")) Then
+            If (_dc_loginOGM(OGM.iUseAddType2).Equals("0")) Then
                 AddType2_S = "<!--"
                 AddType2_E = "-->"
             End If
-            If (Me(OGM.iUseAddType3).Equals("0")) Then
+            If (_dc_loginOGM(OGM.iUseAddType3).Equals("0")) Then
                 AddType3_S = "<!--"
                 AddType3_E = "-->"
             End If

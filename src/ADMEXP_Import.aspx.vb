@@ -137,12 +137,12 @@ Public Class ADMExp_Import
                     Case 0 '代理店
                         bError = True
                     Case 1 '所長
-                        If Not Me(OGM.ShoninCheck_ADM).Equals("2") Then
+                        If Not _dc_loginOGM(OGM.ShoninCheck_ADM).Equals("2") Then
                             bError = True
                         End If
                     Case 2, 5 '一般
-                        If Not Me(OGM.iSyainFlg).Equals("1") Then
-                            'Me(OGM.iSyainFlg)=2は、退職者
+                        If Not _dc_loginOGM(OGM.iSyainFlg).Equals("1") Then
+                            '_dc_loginOGM(OGM.iSyainFlg)=2は、退職者
                             bError = True
                         Else
                             If Not dc_loginOGM(OGM.iSyainImportFlg).Equals("1") Then

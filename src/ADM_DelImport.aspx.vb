@@ -37,7 +37,7 @@ Public Class ADM_DelImport
                     competencecheck = True
                     Exit Select
                 Case clsCommon.iCompetence.kanri, clsCommon.iCompetence.dairiKanri
-                    If Not Me(OGM.iSyainFlg).Equals("1") Then
+                    If Not _dc_loginOGM(OGM.iSyainFlg).Equals("1") Then
                         competencecheck = True
                     Else
                         If Not Me.dc_loginOGM(OGM.iDelSyainImportFlg).Equals("1") Then

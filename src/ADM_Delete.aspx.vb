@@ -44,19 +44,19 @@ Public Class ADM_Delete
                     competencecheck = True
                     Exit Select
                 Case clsCommon.iCompetence.shonin
-                    If Me(OGM.ShoninCheck_ADM).Equals("1") Or Me(OGM.ShoninCheck_ADM).Equals("2") Then
+                    If _dc_loginOGM(OGM.ShoninCheck_ADM).Equals("1") Or _dc_loginOGM(OGM.ShoninCheck_ADM).Equals("2") Then
                     Else
                         competencecheck = True
                     End If
                     Exit Select
                 Case clsCommon.iCompetence.kanri, clsCommon.iCompetence.dairiKanri
-                    If Not Me(OGM.iSyainFlg).Equals("1") Then
+                    If Not _dc_loginOGM(OGM.iSyainFlg).Equals("1") Then
                         competencecheck = True
                     End If
                     Exit Select
                 Case clsCommon.iCompetence.dairiShinsei
                     If clsSettingXML._dcXMLValue(ConfigKeys.ADM_DairiShinseiSyainMaster).Equals("ON") Then
-                        If Me(OGM.ShoninCheck_ADM).Equals("1") Or Me(OGM.ShoninCheck_ADM).Equals("2") Then
+                        If _dc_loginOGM(OGM.ShoninCheck_ADM).Equals("1") Or _dc_loginOGM(OGM.ShoninCheck_ADM).Equals("2") Then
                         Else
                             competencecheck = True
                         End If
@@ -95,14 +95,14 @@ Public Class ADM_Delete
 
                 If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
                     If result Then
-                        If Not Me(OGM.iGaikinFlg) = "0" Then
+                        If Not _dc_loginOGM(OGM.iGaikinFlg) = "0" Then
                             clsLog.Debug("--------START 外勤、外勤MDRTで同じ社員を削除する--------", Nothing)
 
                             Dim ogaID As String = ""
-                            If (Me(OGM.iGaikinFlg) = "2") Then
-                                ogaID = Me(OGM.sOrgaID).Substring(0, Me(OGM.sOrgaID).Length - 5)
+                            If (_dc_loginOGM(OGM.iGaikinFlg) = "2") Then
+                                ogaID = _dc_loginOGM(OGM.sOrgaID).Substring(0, _dc_loginOGM(OGM.sOrgaID).Length - 5)
                             Else
-                                ogaID = Me(OGM.sOrgaID) & "_mdrt"
+                                ogaID = _dc_loginOGM(OGM.sOrgaID) & "_mdrt"
                             End If
 
                             Dim dc_checkMDRTSYAIN As New clsDataTable(OGM.tableName, DBConnection)

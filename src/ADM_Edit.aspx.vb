@@ -119,16 +119,16 @@ Public Class ADM_Edit
             Case 0
                 notCompetenceFlg = True
             Case 1
-                If Me(OGM.ShoninCheck_ADM).Equals("1") Or Me(OGM.ShoninCheck_ADM).Equals("2") Then
+                If _dc_loginOGM(OGM.ShoninCheck_ADM).Equals("1") Or _dc_loginOGM(OGM.ShoninCheck_ADM).Equals("2") Then
                     ' 2018.03.19 一般承認者を編集可能と見做す
                 Else
                     notCompetenceFlg = True
                 End If
             Case 2, 5
-                If Not (Me(OGM.iSyainFlg).Equals("1")) Then notCompetenceFlg = True
+                If Not (_dc_loginOGM(OGM.iSyainFlg).Equals("1")) Then notCompetenceFlg = True
             Case 4
                 If clsSettingXML._dcXMLValue(ConfigKeys.ADM_DairiShinseiSyainMaster).Equals("ON") Then
-                    If Me(OGM.ShoninCheck_ADM).Equals("1") Or Me(OGM.ShoninCheck_ADM).Equals("2") Then
+                    If _dc_loginOGM(OGM.ShoninCheck_ADM).Equals("1") Or _dc_loginOGM(OGM.ShoninCheck_ADM).Equals("2") Then
                         ' 2018.03.19 代理店承認者を編集可能と見做す
                     Else
                         notCompetenceFlg = True
@@ -330,7 +330,7 @@ Public Class ADM_Edit
                     dcEditADM = EditADM.getRow2dc()
 
                     ' 2017.09.25 リンクアドレスTOP追加
-                    If (clsSettingXML._dcXMLValue(ConfigKeys.ADMNewAddLink).Equals("ON") AndAlso Me(OGM.lADMNewADDLink).Equals("1")) Or (clsSettingXML._dcXMLValue(ConfigKeys.ApplyKanriID).Equals("ON") AndAlso Me(OGM.lApplyKanriID).Equals("1")) Then
+                    If (clsSettingXML._dcXMLValue(ConfigKeys.ADMNewAddLink).Equals("ON") AndAlso _dc_loginOGM(OGM.lADMNewADDLink).Equals("1")) Or (clsSettingXML._dcXMLValue(ConfigKeys.ApplyKanriID).Equals("ON") AndAlso _dc_loginOGM(OGM.lApplyKanriID).Equals("1")) Then
 
                         If dcEditADM.ContainsKey(ADM.sOfficeCode) Then
                             OFFICECODEVALUE = dcEditADM(ADM.sOfficeCode)
@@ -1141,7 +1141,7 @@ Public Class ADM_Edit
     ''' </summary>
     Private Sub ApplyFlow_set(ByRef dcEditADM As Dictionary(Of String, String))
         Dim strADM_ApplyFlow As String = ""
-        If clsCommon.EnableApplyFlow(Me(OGM.iDirectOrder), Me(OGM.lMultiApproval)) = True Then
+        If clsCommon.EnableApplyFlow(_dc_loginOGM(OGM.iDirectOrder), _dc_loginOGM(OGM.lMultiApproval)) = True Then
             '一般社員制御コメント解除
 
             Dim iChecked As String() = {"checked", ""}
@@ -1231,7 +1231,7 @@ Public Class ADM_Edit
 
         ' Must match the condition in Value_Set that loads OFFICECODEVALUE. That value is only
         ' filled when a stored record is loaded.
-        If (clsSettingXML._dcXMLValue(ConfigKeys.ADMNewAddLink).Equals("ON") AndAlso Me(OGM.lADMNewADDLink).Equals("1")) Or (clsSettingXML._dcXMLValue(ConfigKeys.ApplyKanriID).Equals("ON") AndAlso Me(OGM.lApplyKanriID).Equals("1")) Then
+        If (clsSettingXML._dcXMLValue(ConfigKeys.ADMNewAddLink).Equals("ON") AndAlso _dc_loginOGM(OGM.lADMNewADDLink).Equals("1")) Or (clsSettingXML._dcXMLValue(ConfigKeys.ApplyKanriID).Equals("ON") AndAlso _dc_loginOGM(OGM.lApplyKanriID).Equals("1")) Then
             buf_OfficeCode &= clsCommon.gTab(4) & "<div class=""form-group"">" & vbCrLf
             buf_OfficeCode &= clsCommon.gTab(4) & "<label class=""col-md-3 control-label"">オフィスコード</label>" & vbCrLf             'オフィスコード
             buf_OfficeCode &= clsCommon.gTab(4) & "<div class=""col-md-9"">" & vbCrLf

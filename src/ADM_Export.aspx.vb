@@ -37,23 +37,23 @@ Public Class ADMExport
                         competencecheck = True
                         Exit Select
                     Case clsCommon.iCompetence.shonin
-                        If Me(OGM.ShoninCheck_ADM).Equals("2") Then
+                        If _dc_loginOGM(OGM.ShoninCheck_ADM).Equals("2") Then
                         Else
                             competencecheck = True
                         End If
                         Exit Select
                     Case clsCommon.iCompetence.kanri, clsCommon.iCompetence.dairiKanri
-                        If Not Me(OGM.iSyainFlg).Equals("1") Then
+                        If Not _dc_loginOGM(OGM.iSyainFlg).Equals("1") Then
                             competencecheck = True
                         Else
-                            If Not Me(OGM.iSyainImportFlg).Equals("1") Then
+                            If Not _dc_loginOGM(OGM.iSyainImportFlg).Equals("1") Then
                                 competencecheck = True
                             End If
                         End If
                         Exit Select
                     Case clsCommon.iCompetence.dairiShinsei
                         If clsSettingXML._dcXMLValue(ConfigKeys.ADM_DairiShinseiSyainMaster).Equals("ON") Then
-                            If Me(OGM.ShoninCheck_ADM).Equals("2") Then
+                            If _dc_loginOGM(OGM.ShoninCheck_ADM).Equals("2") Then
                             Else
                                 competencecheck = True
                             End If
@@ -75,7 +75,7 @@ Public Class ADMExport
             ' ExclusionList starts from NoExport. The additions below depend on settings and
             ' organisation flags.
             ExclusionList = New List(Of String)(NoExport)
-            If Not Me(OGM.lMultiApproval).Equals("1") Then
+            If Not _dc_loginOGM(OGM.lMultiApproval).Equals("1") Then
                 ExclusionList.Add(ADM.lApproval)
             End If
             If clsSettingXML._dcXMLValue(ConfigKeys.NOHIKANRIIDMODE).Equals("ON") Then
@@ -99,12 +99,12 @@ Public Class ADMExport
             ' organisation's matching flag is "1".
             Dim ApplyKanriID As Boolean = True
             If clsSettingXML._dcXMLValue(ConfigKeys.ApplyKanriID).Equals("ON") Then
-                If Me(OGM.lApplyKanriID).Equals("1") Then
+                If _dc_loginOGM(OGM.lApplyKanriID).Equals("1") Then
                     ApplyKanriID = False
                 End If
             End If
             If clsSettingXML._dcXMLValue(ConfigKeys.ADMNewAddLink).Equals("ON") Then
-                If Me(OGM.lADMNewADDLink).Equals("1") Then
+                If _dc_loginOGM(OGM.lADMNewADDLink).Equals("1") Then
                     ApplyKanriID = False
                 End If
             End If

@@ -35,12 +35,12 @@ Public Class ADM_Import
                 Case 1
                     ' Company managers may import only when ShoninCheck_ADM is "2", while the list
                     ' page also accepts "1".
-                    If Not Me(OGM.ShoninCheck_ADM).Equals("2") Then
+                    If Not _dc_loginOGM(OGM.ShoninCheck_ADM).Equals("2") Then
                         bError = True
                     End If
                     '一般・一般＋
                 Case 2, 5
-                    If Not Me(OGM.iSyainFlg).Equals("1") Then
+                    If Not _dc_loginOGM(OGM.iSyainFlg).Equals("1") Then
                         bError = True
                     Else
                         ' Roles 2 and 5 need the company's employee flag. The company import flag
@@ -49,7 +49,7 @@ Public Class ADM_Import
                         If Not dc_loginOGM(OGM.iSyainImportFlg).Equals("1") Then
                             '会社指定モード：ON 一般権限者の会社の会社マスタフラグ＝参照/非参照フラグ(未使用)の場合 代理申請が許可されていればエラー
                             If clsSettingXML._dcXMLValue(ConfigKeys.ADM_DairiShinseiSyainMaster).Equals("ON") Then
-                                If Not Me(OGM.ShoninCheck_ADM).Equals("2") Then
+                                If Not _dc_loginOGM(OGM.ShoninCheck_ADM).Equals("2") Then
                                     bError = True
                                 End If
                             Else

@@ -64,18 +64,18 @@ Public Class ADM_List
             Case 1
                 ' Viewing needs ShoninCheck_ADM "1" or "2", while import and the import/export
                 ' buttons need "2".
-                If Not (Me(OGM.ShoninCheck_ADM).Equals("1") Or Me(OGM.ShoninCheck_ADM).Equals("2")) Then
+                If Not (_dc_loginOGM(OGM.ShoninCheck_ADM).Equals("1") Or _dc_loginOGM(OGM.ShoninCheck_ADM).Equals("2")) Then
                     bError = True
                 End If
                 '一般・一般＋
             Case 2, 5
-                If Not Me(OGM.iSyainFlg).Equals("1") Then
+                If Not _dc_loginOGM(OGM.iSyainFlg).Equals("1") Then
                     bError = True
                 End If
             Case 4 '代理申請者
                 '会社指定モード：ON 一般権限者の会社の会社マスタフラグ＝参照/非参照フラグ(未使用) か 一般権限者の会社の会社マスタフラグ＝代理申請フラグ(未使用) が 代理申請であれば 2: 閲覧モード　設定する
                 If clsSettingXML._dcXMLValue(ConfigKeys.ADM_DairiShinseiSyainMaster).Equals("ON") Then
-                    If Not (Me(OGM.ShoninCheck_ADM).Equals("1") Or Me(OGM.ShoninCheck_ADM).Equals("2")) Then
+                    If Not (_dc_loginOGM(OGM.ShoninCheck_ADM).Equals("1") Or _dc_loginOGM(OGM.ShoninCheck_ADM).Equals("2")) Then
                         bError = True
                     End If
                 Else
@@ -202,7 +202,7 @@ Public Class ADM_List
                 ' company import flag "1", and always for role 3. Role 0, role 4 and any exception
                 ' leave them hidden.
                 Case 1  '会社管理者のみ 代理申請フラグ
-                    bIniBtn = Me(OGM.ShoninCheck_ADM).Equals("2")
+                    bIniBtn = _dc_loginOGM(OGM.ShoninCheck_ADM).Equals("2")
                 Case 2, 5
                     bIniBtn = dc_loginOGM(OGM.iSyainImportFlg).Equals("1")        '一般・一般＋のみ
                 Case 3
@@ -242,7 +242,7 @@ Public Class ADM_List
             End If
 
             '20191030ADD_負担者承認フロー設定　START
-            If clsCommon.EnableApplyFlow(Me(OGM.iDirectOrder), Me(OGM.lMultiApproval)) Then
+            If clsCommon.EnableApplyFlow(_dc_loginOGM(OGM.iDirectOrder), _dc_loginOGM(OGM.lMultiApproval)) Then
                 colDef.Clear()
                 colDef.AddRange(New String() {ADM.iApplyFlow, "承認フロー", clsCommon.ListFlg.spHidden, clsCommon.htmlPosition.left})
                 listColDef.Add(New List(Of String)(colDef))

@@ -20,12 +20,12 @@ Public Class ADM_Register
                 isCompetenceErr = True
             Case 1
                 '正社員管理者ではない場合に権限なし
-                If (Not (Me(OGM.ShoninCheck_ADM).Equals("1") Or Me(OGM.ShoninCheck_ADM).Equals("2"))) Then
+                If (Not (_dc_loginOGM(OGM.ShoninCheck_ADM).Equals("1") Or _dc_loginOGM(OGM.ShoninCheck_ADM).Equals("2"))) Then
                     isCompetenceErr = True
 
                 End If
             Case 2, 5
-                If (Not Me(OGM.iSyainFlg).Equals("1")) Then
+                If (Not _dc_loginOGM(OGM.iSyainFlg).Equals("1")) Then
                     isCompetenceErr = True
 
                 End If
@@ -35,7 +35,7 @@ Public Class ADM_Register
                 '代理申請により社員マスタも設定できる場合
                 If clsSettingXML._dcXMLValue(ConfigKeys.ADM_DairiShinseiSyainMaster).Equals("ON") Then
                     '正社員管理者ではない場合に権限なし
-                    If (Not (Me(OGM.ShoninCheck_ADM).Equals("1") Or Me(OGM.ShoninCheck_ADM).Equals("2"))) Then
+                    If (Not (_dc_loginOGM(OGM.ShoninCheck_ADM).Equals("1") Or _dc_loginOGM(OGM.ShoninCheck_ADM).Equals("2"))) Then
                         isCompetenceErr = True
                     End If
                 Else
@@ -77,7 +77,7 @@ Public Class ADM_Register
         Dim cGMD As clsDataTable
         Try
             '申請フロー利用かどうかをチェックする
-            If clsCommon.EnableApplyFlow(Me(OGM.iDirectOrder), Me(OGM.lMultiApproval)) Then
+            If clsCommon.EnableApplyFlow(_dc_loginOGM(OGM.iDirectOrder), _dc_loginOGM(OGM.lMultiApproval)) Then
                 ' Only competence "0" keeps the submitted apply-flow value. Every other level is
                 ' forced to "0".
                 If dbValue.TableValue.Rows(0)(ADM.iCompetence) = "0" Then
@@ -139,7 +139,7 @@ Public Class ADM_Register
                 If rtn = True Then
                     Dim rtnMDRT As Boolean = False
                     'OGMテーブルデータの外勤フラグが0（通常社員）以外
-                    If Me(OGM.iGaikinFlg) <> "0" Then
+                    If _dc_loginOGM(OGM.iGaikinFlg) <> "0" Then
                         clsLog.Debug("--------START 外勤、外勤MDRTで同じ社員を登録する--------", Nothing)
 
                         Dim targetOrgaID As String = ""
@@ -147,13 +147,13 @@ Public Class ADM_Register
                         ' Flag "2" drops the last 5 characters, for example "ABC_mdrt" becomes
                         ' "ABC". Any other non-"0" flag appends "_mdrt". An ID shorter than 5
                         ' characters throws, and the Catch rolls everything back.
-                        If Me(OGM.iGaikinFlg) = "2" Then
+                        If _dc_loginOGM(OGM.iGaikinFlg) = "2" Then
                             ' 外勤の場合(法人コードにMDRTのコードをプラスで付加）
                             '外勤MDRT法人コード=外勤法人コード&"_mdrt"
-                            targetOrgaID = Me(OGM.sOrgaID).Substring(0, Me(OGM.sOrgaID).Length - 5)
+                            targetOrgaID = _dc_loginOGM(OGM.sOrgaID).Substring(0, _dc_loginOGM(OGM.sOrgaID).Length - 5)
                         Else
                             ' 外勤MDRTの場合
-                            targetOrgaID = Me(OGM.sOrgaID) + "_mdrt"
+                            targetOrgaID = _dc_loginOGM(OGM.sOrgaID) + "_mdrt"
                         End If
                         Dim clsOGM As New clsDataTable(OGM.tableName, DBConnection)
                         '外勤、外勤MDRT法人コードに差異が無いとき

@@ -72,7 +72,7 @@ Public Class ADMlinkADR_Delete
 
                         ' Flag "0" has no paired organisation, so only the selected rows are
                         ' deleted.
-                        If Not Me(OGM.iGaikinFlg) = "0" Then
+                        If Not _dc_loginOGM(OGM.iGaikinFlg) = "0" Then
                             Call clsLog.Debug("--------START 外勤、外勤MDRTで同じオフィスコード住所マスタを削除する--------")
 
                             Dim sDOrgaID As String = ""
@@ -80,10 +80,10 @@ Public Class ADMlinkADR_Delete
                             ' Flag "2" strips the five-character suffix, e.g. "AB12_mdrt" becomes
                             ' "AB12". Other flags append "_mdrt". An ID shorter than five
                             ' characters throws here, and the Catch rolls back.
-                            If (Me(OGM.iGaikinFlg) = "2") Then
-                                sDOrgaID = Me(OGM.sOrgaID).Substring(0, Me(OGM.sOrgaID).Length - 5)
+                            If (_dc_loginOGM(OGM.iGaikinFlg) = "2") Then
+                                sDOrgaID = _dc_loginOGM(OGM.sOrgaID).Substring(0, _dc_loginOGM(OGM.sOrgaID).Length - 5)
                             Else
-                                sDOrgaID = Me(OGM.sOrgaID) + "_mdrt"
+                                sDOrgaID = _dc_loginOGM(OGM.sOrgaID) + "_mdrt"
                             End If
                             Dim table As New clsDataTable(OGM.tableName, DBConnection)
 

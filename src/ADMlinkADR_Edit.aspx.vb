@@ -102,7 +102,7 @@ Public Class ADMlinkADR_Edit
                 Dim dicWhere As New Generic.Dictionary(Of String, String)
                 ' The row is looked up by the posted organisation ID. %sOrgaID% below comes from
                 ' the login user instead.
-                dicWhere.Add(tblADMlinkADR.sOrgaID, Me(OGM.sOrgaID))
+                dicWhere.Add(tblADMlinkADR.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
                 dicWhere.Add(tblADMlinkADR.sOfficeCode, Me.Item(tblADMlinkADR.sOfficeCode))
                 cls.DBSelect(cls.createWhere(dicWhere))
 

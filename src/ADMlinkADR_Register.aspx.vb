@@ -84,18 +84,18 @@ Partial Public Class ADMlinkADR_Register
         ' 外勤、外勤MDRTで同じオフィスコード住所マスタを登録する
         If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
             If retValue = True Then
-                If Not Me(OGM.iGaikinFlg) = "0" Then
+                If Not _dc_loginOGM(OGM.iGaikinFlg) = "0" Then
                     clsLog.Debug("--------START 外勤、外勤MDRTで同じオフィスコード住所マスタを登録する--------", Nothing)
 
                     ' 区分が管理者出ない場合は自分のIDより相手の所属IDを生成する
                     Dim SearchOrgaID As String = ""
                     ' 区分：外勤
-                    If Me(OGM.iGaikinFlg) = "2" Then
+                    If _dc_loginOGM(OGM.iGaikinFlg) = "2" Then
                         ' MDRTを除いて検索する
-                        SearchOrgaID = Me(OGM.sOrgaID).Substring(0, Me(OGM.sOrgaID).Length - 5)
+                        SearchOrgaID = _dc_loginOGM(OGM.sOrgaID).Substring(0, _dc_loginOGM(OGM.sOrgaID).Length - 5)
                     Else
                         ' 区分：外勤MDRT
-                        SearchOrgaID = Me(OGM.sOrgaID) & "_mdrt"
+                        SearchOrgaID = _dc_loginOGM(OGM.sOrgaID) & "_mdrt"
                     End If
 
                     ' 相手の所属が存在しているときのみ登録

@@ -154,7 +154,7 @@ Public Class ApplyADM_Search
     Protected Sub setApprovalLevel()
         Dim strApproval As String = ""
         '▼▼多段階承認外の場合はhiddenにセットしない　：　ADD 20180116
-        If Me(OGM.lMultiApproval).Equals("1") Then
+        If _dc_loginOGM(OGM.lMultiApproval).Equals("1") Then
             ' By default the target is the next level, e.g. login level 2 gives lApproval 3.
             strApproval = "<input type=""hidden"" name=""lApproval"" value=""" + (Integer.Parse(_dc_loginADM(ADM.lApproval)) + 1).ToString() + """ />"
 
@@ -170,7 +170,7 @@ Public Class ApplyADM_Search
             End If
             ' At the last level, or when no approver sits above the login, no hidden lApproval is
             ' written. In approval mode "1" the upper-approver check is skipped.
-            If Me(OGM.lMultiApprovalLvl) = _dc_loginADM(ADM.lApproval) Then
+            If _dc_loginOGM(OGM.lMultiApprovalLvl) = _dc_loginADM(ADM.lApproval) Then
                 strApproval = ""
             Else
                 If Not Me.Item("approval").Equals("1") Then '#4018
@@ -238,10 +238,10 @@ Public Class ApplyADM_Search
             End With
 
             '多段階承認なら
-            If (Me(OGM.lMultiApproval).Equals("1")) Then
+            If (_dc_loginOGM(OGM.lMultiApproval).Equals("1")) Then
                 ' At the last approval level no lApproval is added, so the count is not narrowed
                 ' by level.
-                If Me(OGM.lMultiApprovalLvl) = _dc_loginADM(ADM.lApproval) Then
+                If _dc_loginOGM(OGM.lMultiApprovalLvl) = _dc_loginADM(ADM.lApproval) Then
                 Else
                     If Not browserData.ContainsKey("lApproval") Then
                         ' Targets the next approval step: a login at level 2 searches for level 3.
@@ -287,8 +287,8 @@ Public Class ApplyADM_Search
                 SendInput = SendInput + "<Input type=""hidden"" name=""approval"" value=""" + HttpUtility.HtmlEncode(Me.Item("approval")) + """>"
 
                 '多段階承認なら
-                If (Me(OGM.lMultiApproval).Equals("1")) Then
-                    If Me(OGM.lMultiApprovalLvl) = _dc_loginADM(ADM.lApproval) Then
+                If (_dc_loginOGM(OGM.lMultiApproval).Equals("1")) Then
+                    If _dc_loginOGM(OGM.lMultiApprovalLvl) = _dc_loginADM(ADM.lApproval) Then
                     Else
                         '最上位に合わせるのではなく申請者と同じにする。
                         If Not iApproval Then

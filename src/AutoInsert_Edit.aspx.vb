@@ -24,7 +24,7 @@ Public Class AutoInsert_Edit
                     Case 0
                         bError = True
                     Case 2, 5
-                        If Not Me(OGM.iAutoInsertFlg).Equals("1") Then
+                        If Not _dc_loginOGM(OGM.iAutoInsertFlg).Equals("1") Then
                             bError = True
                         End If
                     Case 1

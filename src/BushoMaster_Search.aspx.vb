@@ -30,7 +30,7 @@ Public Class BushoMaster_Search
                     blnErr = True
                 Case 2
                     '一般管理者（受注＆発送）
-                    If Not Me(OGM.iPatternFlg).Equals("1") Then
+                    If Not _dc_loginOGM(OGM.iPatternFlg).Equals("1") Then
                         blnErr = True
                     End If
                 Case 3
@@ -41,7 +41,7 @@ Public Class BushoMaster_Search
                     blnErr = True
                 Case 5
                     '一般管理者（発送データ作成のみ）
-                    If Not Me(OGM.iPatternFlg).Equals("1") Then
+                    If Not _dc_loginOGM(OGM.iPatternFlg).Equals("1") Then
                         blnErr = True
                     End If
             End Select

@@ -60,7 +60,7 @@ Public Class ChangePassword_Edit
                 BackURL = "Login.aspx"
 
             Case 1
-                helpMsg &= "<p><Font color=""red""><B>" & getMessage("ChangePassword_str_Help05", New String() {Me(OGM.Password_Limit_Date)}) & "</B></Font></p>"
+                helpMsg &= "<p><Font color=""red""><B>" & getMessage("ChangePassword_str_Help05", New String() {_dc_loginOGM(OGM.Password_Limit_Date)}) & "</B></Font></p>"
                 BackURL = "Login.aspx"
 
             Case Else

@@ -78,10 +78,10 @@ Public Class DratatiaAgencyADM_Import
 
             ' 一覧
             dcWhereCondition = New Dictionary(Of String, String)
-            dcWhereCondition.Add(tblDratatiaAgency.sOrgaID, Me(OGM.sOrgaID))
+            dcWhereCondition.Add(tblDratatiaAgency.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
             cDratatiaAgency.DBSelect(cDratatiaAgency.createWhere(dcWhereCondition))
 
-            sOrgaID = Me(OGM.sOrgaID)
+            sOrgaID = _dc_loginOGM(OGM.sOrgaID)
 
             Dim sEncode As New UTF8Encoding(False)
             cReader = New StreamReader(clsCommon.getBaseDirectory.ToString & "js\_DratatiaAgency.js", sEncode)
@@ -106,7 +106,7 @@ Public Class DratatiaAgencyADM_Import
             cWriter.Close()
             clsLog.Debug("[" & sCreateFilePath & "]作成終了")
         Catch ex As Exception
-            clsLog.Err("[sOrgaID=" & Me(OGM.sOrgaID) & "]JS作成に失敗")
+            clsLog.Err("[sOrgaID=" & _dc_loginOGM(OGM.sOrgaID) & "]JS作成に失敗")
         End Try
     End Sub
 

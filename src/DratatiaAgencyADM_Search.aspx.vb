@@ -17,7 +17,7 @@ Public Class DratatiaAgencyADM_Search
 
         ' 外金フラグがパケット外金の場合
         If clsSettingXML._dcXMLValue(ConfigKeys.DratatiaAgency).Equals("ON") Then
-            If Me(OGM.iGaikinFlg).Equals("3") Or Me(OGM.iGaikinFlg).Equals("4") Then
+            If _dc_loginOGM(OGM.iGaikinFlg).Equals("3") Or _dc_loginOGM(OGM.iGaikinFlg).Equals("4") Then
             End If
         End If
 

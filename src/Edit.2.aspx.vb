@@ -45,8 +45,8 @@ Public Partial Class Edit
         '「restoreSerachURL」Dictionaryから・・・具体的にはbrowserDataを精査し、前回の状態を再現する。
         If clsSettingXML._dcXMLValue(ConfigKeys.EditChangeSyain).Equals("ON") AndAlso _
            dc_loginOGM.ContainsKey(OGM.lEditChangeSyain) AndAlso _
-           Me(OGM.lEditChangeSyain).Equals("1") AndAlso _
-           (Me(OGM.iGaikinFlg).Equals("1") Or Me(OGM.iGaikinFlg).Equals("2")) AndAlso _
+           _dc_loginOGM(OGM.lEditChangeSyain).Equals("1") AndAlso _
+           (_dc_loginOGM(OGM.iGaikinFlg).Equals("1") Or _dc_loginOGM(OGM.iGaikinFlg).Equals("2")) AndAlso _
            Me("Edit_ChangeSyain_Mode").Equals("1") Then
 
             '外勤クラブ用名刺編集連続遷移処理
@@ -96,7 +96,7 @@ Public Partial Class Edit
         If clsSettingXML._dcXMLValue(ConfigKeys.DratatiaFuto).Equals("ON") _
                 And clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") _
                 Then
-            If Me(OGM.iGaikinFlg) = "4" Then
+            If _dc_loginOGM(OGM.iGaikinFlg) = "4" Then
                 'オーダー制御（場所、オプション区分）用キー　隠し項目
                 extraHidden = "<input type=""hidden"" name=""hdn_txtPatternID"" id=""hdn_txtPatternID"" value=""" & System.Web.HttpUtility.HtmlEncode(Me("hdn_txtPatternID")) & """>"
             End If
@@ -121,7 +121,7 @@ Public Partial Class Edit
 
                 If clsSettingXML._dcXMLValue(ConfigKeys.DratatiaAgency).Equals("ON") Then
                     '自動入稿の場合　編集区分の判定
-                    If Me(OGM.iGaikinFlg) = "3" And newRow(MSD.lPrintSide) = "0" Then
+                    If _dc_loginOGM(OGM.iGaikinFlg) = "3" And newRow(MSD.lPrintSide) = "0" Then
 
                         Dim dcMSDdefaultValue As New Dictionary(Of String, String)
                         '初期値作成
@@ -188,10 +188,10 @@ Public Partial Class Edit
 
                 'javascript上にて生成された取得判定値の設定
                 '社員が入力できる場合ならば取得判定値を設定する。
-                clsLog.Debug("企業字取り設定 : " & Me(OGM.iJidori))
+                clsLog.Debug("企業字取り設定 : " & _dc_loginOGM(OGM.iJidori))
 
                 '企業字取りがONならば、常に取得判定を１にする。
-                If Me(OGM.iJidori) = 1 Then
+                If _dc_loginOGM(OGM.iJidori) = 1 Then
                     If dbMSD.TableValue.Rows(0).Item(MSD.sJidori) Is DBNull.Value Then
                         dbMSD.TableValue.Rows(0).Item(MSD.sJidori) = "0"
                     End If
@@ -248,7 +248,7 @@ Public Partial Class Edit
 
                     If clsSettingXML._dcXMLValue(ConfigKeys.AutoInsert).Equals("ON") Then
                         If clsSettingXML._dcXMLValue(ConfigKeys.AutoInsertUraAutoSave).Equals("ON") Then
-                            If Me(OGM.iAutoInsertFlg) = "1" Then
+                            If _dc_loginOGM(OGM.iAutoInsertFlg) = "1" Then
                                 If tmp_sidex = 0 Then
                                     AutoInsertProc(dbMSD, True)
                                 End If
@@ -296,7 +296,7 @@ Public Partial Class Edit
 
                     '編集連続遷移処理制御情報テーブル 内容作成
                     If Me("Edit_ChangeSyain_Mode").Equals("1") And clsSettingXML._dcXMLValue(ConfigKeys.EditChangeSyain).Equals("ON") Then
-                        If Me(OGM.lEditChangeSyain).Equals("1") Then
+                        If _dc_loginOGM(OGM.lEditChangeSyain).Equals("1") Then
                             dbEditRRK = New clsDataTable(tblEditChangeSyainList.tablename, dbMSD.dbconnect)
                         End If
                     End If
@@ -310,7 +310,7 @@ Public Partial Class Edit
 
                     '編集連続遷移処理制御情報テーブル 登録処理
                     If Me("Edit_ChangeSyain_Mode").Equals("1") And clsSettingXML._dcXMLValue(ConfigKeys.EditChangeSyain).Equals("ON") Then
-                        If Me(OGM.lEditChangeSyain).Equals("1") Then
+                        If _dc_loginOGM(OGM.lEditChangeSyain).Equals("1") Then
 
                             '登録用キーの設定と登録
                             If blnResult Then
@@ -380,8 +380,8 @@ Public Partial Class Edit
                     If clsSettingXML._dcXMLValue(ConfigKeys.BushoMaster_BushoMaster).Equals("1") And clsSettingXML._dcXMLValue(ConfigKeys.BushoMaster_Uramen).Equals("1") Then
                         '裏面部署設定有り、裏面具備ありの場合
 
-                        clsLog.Debug("_dc_loginOGM(OGM.iBushoMaster)=" & Me(OGM.iBushoMaster))
-                        If Me(OGM.iBushoMaster).Equals("1") Then
+                        clsLog.Debug("_dc_loginOGM(OGM.iBushoMaster)=" & _dc_loginOGM(OGM.iBushoMaster))
+                        If _dc_loginOGM(OGM.iBushoMaster).Equals("1") Then
                             '企業部署マスター利用グループ
 
                             clsLog.Debug("dbMSD.TableValue.Rows(0).Item(MSD.lPrintSide)=" & dbMSD.TableValue.Rows(0).Item(MSD.lPrintSide))
@@ -765,7 +765,7 @@ Public Partial Class Edit
         makeHTML(dbMSD, newRow)
 
         '編集区分がEDITで正規OGM_KEYなら
-        If Not dcMSDKey(MSD.lPrintSide).Equals(dcPTM(PTM.iSide)) And Not dcMSDKey(MSD.sOrgaID).Equals(Me(OGM.sOrgaID)) Then
+        If Not dcMSDKey(MSD.lPrintSide).Equals(dcPTM(PTM.iSide)) And Not dcMSDKey(MSD.sOrgaID).Equals(_dc_loginOGM(OGM.sOrgaID)) Then
             ' 裏マスタチェック
             Edit_SendErrPage("%Edit_Msg_Error002%" & vbCrLf & "%Edit_Msg_Error007%" & vbCrLf & "%Edit_Msg_Error008%", 1)
 

@@ -81,7 +81,7 @@ Partial Public Class Edit
         'AddBy230314 For 部署で対象従業員を自動追加 ----------------------------------------------------------------------------------------------------- Start --
         'sOrgaIDチェック!!
 
-        sOrgaID = clsCommon.sqlStrFilter(Me(OGM.sOrgaID), False)
+        sOrgaID = clsCommon.sqlStrFilter(_dc_loginOGM(OGM.sOrgaID), False)
         ' Filtering the already filtered value a second time must leave it unchanged. If it still
         ' changes, the organization ID is rejected and the error page is sent.
         sOrgaID2 = clsCommon.sqlStrFilter(sOrgaID, False)
@@ -166,7 +166,7 @@ Partial Public Class Edit
         Dim DairitenMasterjs As String = ""
         If clsSettingXML._dcXMLValue(ConfigKeys.DratatiaAgency).Equals("ON") Then
             ' The agency script is added only for gaikin flag 3 or 4 on the front side.
-            If (Me(OGM.iGaikinFlg) = "3" Or Me(OGM.iGaikinFlg) = "4") And rowMSD(MSD.lPrintSide) = "0" Then
+            If (_dc_loginOGM(OGM.iGaikinFlg) = "3" Or _dc_loginOGM(OGM.iGaikinFlg) = "4") And rowMSD(MSD.lPrintSide) = "0" Then
                 DairitenMasterjs = "<script src=""../js/%sOrgaID%/%sOrgaID%_DratatiaAgency0.js?%JSrandom%""></script>"
             End If
         End If
@@ -176,7 +176,7 @@ Partial Public Class Edit
         '2023.01.13
         Dim DratatiaFutoSelect As String = ""
         If clsSettingXML._dcXMLValue(ConfigKeys.DratatiaFuto).Equals("ON") And clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
-            If Me(OGM.iGaikinFlg) = "4" Then
+            If _dc_loginOGM(OGM.iGaikinFlg) = "4" Then
                 DratatiaFutoSelect = "<script src=""../js/selectpattern.js?%JSrandom%""></script>"
             End If
         End If
@@ -198,7 +198,7 @@ Partial Public Class Edit
         Dim sApplyOrder As String = "btnApply"
         Dim sApplyValue As String = "%Edit_OrderApply%"
 
-        If clsCommon.EnableApplyFlow(Me(OGM.iDirectOrder), Me(OGM.lMultiApproval)) Then
+        If clsCommon.EnableApplyFlow(_dc_loginOGM(OGM.iDirectOrder), _dc_loginOGM(OGM.lMultiApproval)) Then
 
             ' With the approval flow enabled, only a user with competence 0 and apply flow 1 gets
             ' the order button, and everyone else applies.
@@ -212,8 +212,8 @@ Partial Public Class Edit
         Else
             ' Without the flow, direct order 2 gives every user the order button, while direct
             ' order 1 gives it only to users with competence 0.
-            If (Me(OGM.iDirectOrder).Equals("1") And _dc_loginADM(ADM.iCompetence).Equals("0")) _
-                    Or (Me(OGM.iDirectOrder).Equals("2")) Then
+            If (_dc_loginOGM(OGM.iDirectOrder).Equals("1") And _dc_loginADM(ADM.iCompetence).Equals("0")) _
+                    Or (_dc_loginOGM(OGM.iDirectOrder).Equals("2")) Then
 
                 sApplyOrder = "btnOrder"
                 sApplyValue = "%Edit_Order%"
@@ -334,7 +334,7 @@ Partial Public Class Edit
             ' list copying and all four encrypted source keys were sent. Otherwise False lets the
             ' caller create a blank card.
             If (Me.item("Edit_Mode") = "0") And dcMSDKey.Item(MSD.lPrintSide).Equals("0") Then
-                If (Me(OGM.iMSDListCopyNew) = "1") Then
+                If (_dc_loginOGM(OGM.iMSDListCopyNew) = "1") Then
                     '一覧で複製をしていなかった場合のみ、さらに追加の場合ONにする
                     If (Me.item("Copy_sOrgaID") <> "") And (Me.item("Copy_sSyainNo") <> "") And (Me.item("Copy_sMeishiNo") <> "") And (Me.item("Copy_lKigawari") <> "") Then
 

@@ -34,7 +34,7 @@ Partial Public Class Edit
         '</2018/02/23>
         '----------------------------------------------------------------------------------------------------
         If clsSettingXML._dcXMLValue(DM_Common.ConfigKeys.ADMNewAddLink).Equals("ON") Then
-            If Me(OGM.lADMNewADDLink).Equals("1") Then
+            If _dc_loginOGM(OGM.lADMNewADDLink).Equals("1") Then
                 '-----(170704_デザイン登録対応)-----Start
                 setPreview_HTML_UseOfficeCodeMaster(dbMSD, rowMSD, dcCodeMaster)
                 '-----(170704_デザイン登録対応)-----End
@@ -55,7 +55,7 @@ Partial Public Class Edit
 
         Select Case _dc_loginADM(ADM.iCompetence)
             Case "0"
-                If Me(OGM.iInputRestrictIppan).Equals("1") Then
+                If _dc_loginOGM(OGM.iInputRestrictIppan).Equals("1") Then
                     ' The access value picks the template suffix. Access "0" with
                     ' iInputRestrictIppan "1" on print side "0" gives "Edit_Form_0_I.html". Access
                     ' "1" or "4" with iInputRestrictShonin "1" gives "Edit_Form_0_S.html". Any
@@ -63,7 +63,7 @@ Partial Public Class Edit
                     strIPPANCode = "_I" '上書き内容が違う様に見える表示をしているが異なる項目に対して同じ値を入力項目とて公開しているため上書き出力のファイルを分離する
                 End If
             Case "1", "4"
-                If Me(OGM.iInputRestrictShonin).Equals("1") Then
+                If _dc_loginOGM(OGM.iInputRestrictShonin).Equals("1") Then
                     strIPPANCode = "_S" '上書き内容が違う様に見える表示をしているが異なる項目に対して同じ値を入力項目とて公開しているため上書き出力のファイルを分離する
 
                 End If
@@ -74,7 +74,7 @@ Partial Public Class Edit
         ' 2重枠・網掛け罫線処理
         If clsSettingXML._dcXMLValue(DM_Common.ConfigKeys.DoubleLine).Equals("ON") Then
             If rowMSD(MSD.lPrintSide) = "0" Then
-                Select Case Me(OGM.iGaikinFlg)
+                Select Case _dc_loginOGM(OGM.iGaikinFlg)
                     Case "1", "2"
                         _doubleLine = clsDratatia.CheckDoubleLinePTMColumn(rowMSD(MSD.sOrgaID), rowMSD(MSD.lPatternID))
 
@@ -114,7 +114,7 @@ Partial Public Class Edit
         dbMuke.DBSelect(dbMuke.createWhere(dcWhereMuke, False, True, False, False), "", "", Nothing, 0, True)
 
         ' Integer.Parse throws if iModeOfRubi is empty or not numeric.
-        Dim iRubiMode = Integer.Parse(Me(OGM.iModeOfRubi))
+        Dim iRubiMode = Integer.Parse(_dc_loginOGM(OGM.iModeOfRubi))
         Dim saColumns As List(Of String) = clsWebCommon.makeEditColumns(dbMuke.TableValue.Select(), iRubiMode)
         Dim strDFLT As New StringBuilder
         strDFLT.AppendLine("//遷移時初期値代入")
@@ -374,7 +374,7 @@ Partial Public Class Edit
         '<機能03パターン分類変更を参照する>
         Dim strPatternBunrui As String = ""
         If clsSettingXML._dcXMLValue(DM_Common.ConfigKeys.PatternBunrui).Equals("ON") Then
-            If Me(OGM.lPtnBunrui).Equals("1") Then
+            If _dc_loginOGM(OGM.lPtnBunrui).Equals("1") Then
                 '分類変更項目を入れる
                 strPatternBunrui = getPatternBunruiListStr(rowMSD)
             End If
@@ -389,7 +389,7 @@ Partial Public Class Edit
         Next
 
         If clsSettingXML._dcXMLValue(DM_Common.ConfigKeys.DratatiaFuto).Equals("ON") And clsSettingXML._dcXMLValue(DM_Common.ConfigKeys.OGMGaikinAdd).Equals("ON") Then '<OGMGaikinAdd 外禁追加>
-            If Me(OGM.iGaikinFlg) = "4" Then
+            If _dc_loginOGM(OGM.iGaikinFlg) = "4" Then
                 Dim _patternlistimage = String.Empty
                 setReplace_Value("%PATTERNLISTIMAGE%", _patternlistimage)
 
@@ -406,7 +406,7 @@ Partial Public Class Edit
             _patternlistimage2 &= "&windowStatus=1');"">"
         End If
         If clsSettingXML._dcXMLValue(DM_Common.ConfigKeys.DratatiaFuto).Equals("ON") And clsSettingXML._dcXMLValue(DM_Common.ConfigKeys.OGMGaikinAdd).Equals("ON") Then '<OGMGaikinAdd 外禁追加>
-            If Me(OGM.iGaikinFlg) = "4" Then
+            If _dc_loginOGM(OGM.iGaikinFlg) = "4" Then
                 ' For iGaikinFlg "4", under both settings, the pattern search button is always
                 ' blank, whatever PATTERN_LIST_IMAGE says.
                 _patternlistimage2 = ""
@@ -421,14 +421,14 @@ Partial Public Class Edit
             Dim strErrMsg As String = ""
 
 
-            strSelectParts = "sOrgaID='" & Me(OGM.sOrgaID) & "'"
+            strSelectParts = "sOrgaID='" & _dc_loginOGM(OGM.sOrgaID) & "'"
             cSelPrtPermission = New clsDataTable(tblSelPrtPermission.tablename, DBConnection)
             cSelPrtPermission.DBSelect(strSelectParts, "", "", Nothing, 0, True)
             ' A selected part listed for the organization in the permission table must also be
             ' listed for this user's office code. Parts not in the table at all are unrestricted.
             For i As Integer = 1 To 4
                 If rowMSD("sPartsSentaku" & i) <> "" Then
-                    strSelectParts = "sOrgaID='" & Me(OGM.sOrgaID) & "' and sFile='" & rowMSD("sPartsSentaku" & i) & "'"
+                    strSelectParts = "sOrgaID='" & _dc_loginOGM(OGM.sOrgaID) & "' and sFile='" & rowMSD("sPartsSentaku" & i) & "'"
                     If cSelPrtPermission.TableValue.Select(strSelectParts).Count > 0 Then
                         strSelectParts &= " and sKyotenCode='" & dcmsdADM(ADM.sKyotenCode) & "'" '<事業所コード追加>
                         If cSelPrtPermission.TableValue.Select(strSelectParts).Count = 0 Then
@@ -457,7 +457,7 @@ Partial Public Class Edit
                 Dim dcPRT As Dictionary(Of String, String) = cOtherPRT.getRow2dc(Nothing)
                 For i As Integer = 1 To 4
                     If dcPRT("sPartsSentaku" & i) <> "" Then
-                        strSelectParts = "sOrgaID='" & Me(OGM.sOrgaID) & "' and sFile='" & dcPRT("sPartsSentaku" & i) & "'"
+                        strSelectParts = "sOrgaID='" & _dc_loginOGM(OGM.sOrgaID) & "' and sFile='" & dcPRT("sPartsSentaku" & i) & "'"
                         If cSelPrtPermission.TableValue.Select(strSelectParts).Count > 0 Then
                             strSelectParts &= " and sKyotenCode='" & dcmsdADM(ADM.sKyotenCode) & "'" '<事業所コード追加>
                             If cSelPrtPermission.TableValue.Select(strSelectParts).Count = 0 Then
@@ -551,7 +551,7 @@ Partial Public Class Edit
         '<営業所（DB操作
         Dim dbAddMaster As New clsDataTable(tableNameList.tblAddMaster, DBConnection)
         Dim dcAddMasterWhere As New Dictionary(Of String, String)
-        dcAddMasterWhere.Add(tblAddMaster.sOrgaID, Me(OGM.sOrgaID))
+        dcAddMasterWhere.Add(tblAddMaster.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
 
         ' Offices are listed by lSort, then sOfficeID.
         dbAddMaster.DBSelect(dbAddMaster.createWhere(dcAddMasterWhere, False, True, True, False), "lSort,sOfficeID", "", Nothing, 0, True)
@@ -598,7 +598,7 @@ Partial Public Class Edit
         Dim strMenCheckScript As String = ""
 
         If clsSettingXML._dcXMLValue(DM_Common.ConfigKeys.RyomenOnly).Equals("ON") Then
-            If Me(OGM.iMenCheck) = "1" Then
+            If _dc_loginOGM(OGM.iMenCheck) = "1" Then
                 '片面だけの申請をさせない場合に以下の処理が挟まる
                 strKatamen_Disable = "disabled"
 
@@ -626,7 +626,7 @@ Partial Public Class Edit
         End If
 
 
-        If Me(OGM.iJidori) = 1 Then
+        If _dc_loginOGM(OGM.iJidori) = 1 Then
             setReplace_Value("%sJidori%", IIf(clsCommon.DBNull2String(rowMSD(MSD.sJidori)) = "1", "checked=""checked""", ""))   '<自取り空文字表示>
         Else
             setReplace_Value("%sJidori%", "")   '<自取り空文字表示>
@@ -668,7 +668,7 @@ Partial Public Class Edit
         Dim strMSDDataRef_E As String = ""
         If clsSettingXML._dcXMLValue(DM_Common.ConfigKeys.EditFormCopyNew).Equals("ON") Then
             ' A copy-new opened from the order reference screen hides the following script block.
-            If Me(OGM.iMSDListCopyNew) = "1" Then ' ４．申込内容参照（請求書）画面でコピー新規した場合にEdit.aspxを起動時、以降のスクリプトは実行してはいけない 
+            If _dc_loginOGM(OGM.iMSDListCopyNew) = "1" Then ' ４．申込内容参照（請求書）画面でコピー新規した場合にEdit.aspxを起動時、以降のスクリプトは実行してはいけない 
                 strMSDDataRef_S = "<!--"
                 strMSDDataRef_E = "-->"
             End If

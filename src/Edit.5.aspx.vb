@@ -45,7 +45,7 @@ Partial Public Class Edit
                     sScript = sScript & gTab(3) & "try{document.frm.sNameMei.value = """";}catch(e){}" & vbCrLf
                     sScript = sScript & gTab(3) & "try{document.frm.sNameMei.disabled = true;}catch(e){}" & vbCrLf
                 ElseIf sColumn = "Rubi" Then
-                    If Me(OGM.iModeOfRubi) = "1" Then
+                    If _dc_loginOGM(OGM.iModeOfRubi) = "1" Then
                         For i As Integer = 1 To 10
                             sScript = sScript & gTab(3) & "try{document.frm.Rubi" & i & ".value = """";}catch(e){}" & vbCrLf
                             sScript = sScript & gTab(3) & "try{document.frm.Rubi" & i & ".disabled = true;}catch(e){}" & vbCrLf
@@ -96,7 +96,7 @@ Partial Public Class Edit
                     sScript = sScript & gTab(4) & "sNeedMsg = sNeedMsg + '" & sColName & "\n';" & vbCrLf
                     sScript = sScript & gTab(3) & "}" & vbCrLf
                 ElseIf sColumn = "Rubi" Then
-                    If Me(OGM.iModeOfRubi) = "1" Then
+                    If _dc_loginOGM(OGM.iModeOfRubi) = "1" Then
                         ' With mono rubi, the field counts as missing only when all ten fields
                         ' Rubi1 to Rubi10 are empty.
                         sScript = sScript & gTab(3) & "if ( "
@@ -291,8 +291,8 @@ Partial Public Class Edit
         Dim sPrintSide As String = dcMSDKey(MSD.lPrintSide)
         clsLog.Debug("printSide=" & sPrintSide, Nothing)
 
-        If Me(OGM.iEditNewEmailRefFromADM) = 1 Then
-            If Me(OGM.DelAtMark) = 1 Then
+        If _dc_loginOGM(OGM.iEditNewEmailRefFromADM) = 1 Then
+            If _dc_loginOGM(OGM.DelAtMark) = 1 Then
                 ' Only the part before the first "@" is kept.
                 Dim m() As String = dcmsdADM(ADM.sEMail).Split("@")
                 If m.Length > 0 Then
@@ -340,7 +340,7 @@ Partial Public Class Edit
             rowMSD(MSD.lPrintSide) = "1"
 
             If clsSettingXML._dcXMLValue(ConfigKeys.BushoMaster_BushoMaster).Equals("1") Then
-                If Me(OGM.iBushoMaster).Equals("1") Then
+                If _dc_loginOGM(OGM.iBushoMaster).Equals("1") Then
                     ' The back-side department is taken from the front record's department.
                     If clsSettingXML._dcXMLValue(ConfigKeys.BushoMaster_Uramen).Equals("1") And dcKey(MSK.sBusho).Length>0 Then
                         TGS_UramenBusho_SetDataRow(rowMSD, dcKey(MSK.sBusho))
@@ -407,7 +407,7 @@ Partial Public Class Edit
         dbMSD.TableValue.Rows.Add(rowMSD)
 
         If clsSettingXML._dcXMLValue(ConfigKeys.AutoInsert).Equals("ON") Then
-            If Me(OGM.iAutoInsertFlg) = "1" Then
+            If _dc_loginOGM(OGM.iAutoInsertFlg) = "1" Then
                 If sPrintSide.Equals("1") Then
                     AutoInsertProc(dbMSD, False)
                 End If
@@ -504,7 +504,7 @@ Partial Public Class Edit
     ''' </summary>
     Private Sub SentakuImgExistCheck(ByRef rowMSD As DataRow, ByRef dcMSD As Dictionary(Of String, String), lType As Integer, sColumn As String)
         If dcMSD(sColumn) <> "" Then
-            Dim sFile As String = clsWebCommon.getBaseDirectory() & "cgi\" & "Parts\" & Me(OGM.sOrgaID) & "\" & dcMSD(MSD.lPatternID) & "\" & lType & "\" & dcMSD(sColumn)
+            Dim sFile As String = clsWebCommon.getBaseDirectory() & "cgi\" & "Parts\" & _dc_loginOGM(OGM.sOrgaID) & "\" & dcMSD(MSD.lPatternID) & "\" & lType & "\" & dcMSD(sColumn)
             Try
                 If Not IO.File.Exists(sFile) Then
                     clsLog.Debug("選択イメージなし:" & sFile, Nothing)

@@ -17,7 +17,7 @@ Partial Public Class Edit
         ' unless the ADMNewAddLink setting is "ON" and the organisation flag is "1".
         If clsSettingXML._dcXMLValue(ConfigKeys.ADMNewAddLink).Equals("ON") Then
             'オフィスコードから住所情報取得フラグが1の時、更新
-            If Me(OGM.lADMNewADDLink).Equals("1") Then
+            If _dc_loginOGM(OGM.lADMNewADDLink).Equals("1") Then
                 clsLog.Debug("オフィスコードから住所情報を取得")
 
                 ' Rows(0) requires dbMSD to hold at least one row. This value picks which set of
@@ -261,8 +261,8 @@ Partial Public Class Edit
         If clsSettingXML._dcXMLValue(ConfigKeys.EditChangeSyain).Equals("ON") Then
             ' ContainsKey is tested first because organisations without this column must fall
             ' through. Only iGaikinFlg "1" or "2" enables continuous editing.
-            If Me.dc_loginOGM.ContainsKey(OGM.lEditChangeSyain) AndAlso Me(OGM.lEditChangeSyain).Equals("1") AndAlso
-                (Me(OGM.iGaikinFlg).Equals("1") Or Me(OGM.iGaikinFlg).Equals("2")) Then
+            If Me.dc_loginOGM.ContainsKey(OGM.lEditChangeSyain) AndAlso _dc_loginOGM(OGM.lEditChangeSyain).Equals("1") AndAlso
+                (_dc_loginOGM(OGM.iGaikinFlg).Equals("1") Or _dc_loginOGM(OGM.iGaikinFlg).Equals("2")) Then
 
                 clsLog.Debug("名刺連続編集フラグ Edit_ChangeSyain_Mode: " & Me("Edit_ChangeSyain_Mode"))
                 ' In continuous mode, the template part between %S_SyainNo% and %E_SyainNo%

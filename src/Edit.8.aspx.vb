@@ -130,7 +130,7 @@ Partial Public Class Edit
                                 ' any other mode checks only the family and given readings. Either
                                 ' way the group is turned on only by sRubiSei or sRubiMei being in
                                 ' the layout.
-                                If Me(OGM.iModeOfRubi).ToString.Equals("1") Then
+                                If _dc_loginOGM(OGM.iModeOfRubi).ToString.Equals("1") Then
                                     sInputCheckScript = "bRtn= InputCheckInstr(""" & sMess & """,document.frm." & MSD.sRubi1 & ",""" & sCodeInput & """,true); if(bRtn== false){ return false;}" & vbCrLf
                                     sInputCheckScript = sInputCheckScript & "bRtn= InputCheckInstr(""" & sMess & """,document.frm." & MSD.sRubi2 & ",""" & sCodeInput & """,true); if(bRtn== false){ return false;}" & vbCrLf
                                     sInputCheckScript = sInputCheckScript & "bRtn= InputCheckInstr(""" & sMess & """,document.frm." & MSD.sRubi3 & ",""" & sCodeInput & """,true); if(bRtn== false){ return false;}" & vbCrLf

@@ -36,7 +36,7 @@ Partial Public Class Edit
         If clsSettingXML._dcXMLValue(ConfigKeys.PatternMDRT).Equals("ON") Then
             ' Only the back side (lPrintSide "1") is narrowed by the front side's lPatternMDRT.
             If rowMSD(MSD.lPrintSide) = "1" Then
-                Select Case Me(OGM.iGaikinFlg)
+                Select Case _dc_loginOGM(OGM.iGaikinFlg)
                     Case "1", "2"
                         'MSDの情報を取り込んでいるので、sProcessing,sState,lAddDataIDでのチェックは行わない。
                         '修正済みかどうかの判断は、その他の情報で行う
@@ -64,7 +64,7 @@ Partial Public Class Edit
                         ' With iGaikinFlg "1", rows with lPatternMDRT 2 are also allowed, and a
                         ' front pattern of 2 adds no filter at all. With "2", only the front
                         ' pattern's exact value is allowed.
-                        If Me(OGM.iGaikinFlg) = "1" Then
+                        If _dc_loginOGM(OGM.iGaikinFlg) = "1" Then
                             'lMDRT=2の時はすべて表示（削除フラグを参照するため）
                             If rowPTMomote(PTM.lPatternMDRT) <> "2" Then
                                 where_ptn = where_ptn & " AND (" & PTM.lPatternMDRT & "=" & rowPTMomote(PTM.lPatternMDRT) & " or " & PTM.lPatternMDRT & "= 2 )"
@@ -92,7 +92,7 @@ Partial Public Class Edit
             If row_ptn.Item(PTM.lID).Equals(rowMSD(MSD.lPatternID)) Then
                 sb.Append("SELECTED ")
                 If clsSettingXML._dcXMLValue(ConfigKeys.PatternBunrui).Equals("ON") Then
-                    If Me(OGM.lPtnBunrui).Equals("1") Then
+                    If _dc_loginOGM(OGM.lPtnBunrui).Equals("1") Then
                         sPatternBunrui = row_ptn.Item(PTM.sPtnBunrui)
                     End If
                 End If
@@ -104,7 +104,7 @@ Partial Public Class Edit
         ' that group's patterns. If no row matched lPatternID, sPatternBunrui stays "" and the
         ' full list is kept.
         If clsSettingXML._dcXMLValue(ConfigKeys.PatternBunrui).Equals("ON") Then
-            If (Me(OGM.lPtnBunrui).Equals("1")) Then
+            If (_dc_loginOGM(OGM.lPtnBunrui).Equals("1")) Then
                 If sPatternBunrui <> "" Then
                     sb.Clear()
                     For Each row_ptn As DataRow In dbPTM.TableValue.Rows
@@ -178,7 +178,7 @@ Partial Public Class Edit
         Dim sb As New StringBuilder
         ' Part images live under the organisation, pattern and part index. A missing directory
         ' gives an empty list.
-        Dim sbasePath As String = clsCommon.getBaseDirectory() & "cgi\" & "Parts\" & Me(OGM.sOrgaID) & "\" & rowMSD(MSD.lPatternID) & "\" & index.ToString & "\"
+        Dim sbasePath As String = clsCommon.getBaseDirectory() & "cgi\" & "Parts\" & _dc_loginOGM(OGM.sOrgaID) & "\" & rowMSD(MSD.lPatternID) & "\" & index.ToString & "\"
         If Not Directory.Exists(sbasePath) Then
             Return ""
         End If
@@ -200,7 +200,7 @@ Partial Public Class Edit
                 ' cSelPrtPermission and dcmsdADM must be loaded whenever this setting is ON.
                 If clsSettingXML._dcXMLValue(ConfigKeys.MYPlusSelectPartsPermission).Equals("ON") Then
                     Dim Wheresstr As String = ""
-                    Wheresstr = "sOrgaID='" & Me(OGM.sOrgaID) & "' and sFile='" & fi.Name & "'"
+                    Wheresstr = "sOrgaID='" & _dc_loginOGM(OGM.sOrgaID) & "' and sFile='" & fi.Name & "'"
                     If cSelPrtPermission.TableValue.Select(Wheresstr).Count > 0 Then
                         Wheresstr &= " and sKyotenCode='" & dcmsdADM(ADM.sKyotenCode) & "'"
                         If cSelPrtPermission.TableValue.Select(Wheresstr).Count > 0 Then
@@ -379,7 +379,7 @@ Partial Public Class Edit
             If Not (Me("Edit_Mode").Equals("0") Or Me("Edit_Mode").Equals("14")) Then
 
                 'ルビモードの調整
-                Dim rubiMode As String = Me(OGM.iModeOfRubi)
+                Dim rubiMode As String = _dc_loginOGM(OGM.iModeOfRubi)
                 Dim rubiSeiNew As String = ""
                 Dim rubiMeiNew As String = ""
 
@@ -439,7 +439,7 @@ Partial Public Class Edit
                     Case Else
                         Dim rubiSeiFmt As String = Me(MSD.sRubiSei)
                         Dim rubiMeiFmt As String = Me(MSD.sRubiMei)
-                        clsCommon.formatRubiString(rubiMode, rubiSeiFmt, rubiMeiFmt, dbMSD.getRow2dc(rowMSD), Integer.Parse(Me(OGM.iSizeOfRubi)))
+                        clsCommon.formatRubiString(rubiMode, rubiSeiFmt, rubiMeiFmt, dbMSD.getRow2dc(rowMSD), Integer.Parse(_dc_loginOGM(OGM.iSizeOfRubi)))
                         rowMSD.Item(MSD.sRubiSei) = rubiSeiFmt
                         rowMSD.Item(MSD.sRubiMei) = rubiMeiFmt
                 End Select
@@ -511,7 +511,7 @@ Partial Public Class Edit
         Next
         rowMSD.Item(MSD.sGaiji) = String.Join("|", ls_sGaiji.ToArray)
 
-        If Me(OGM.iJidori) = 1 Then
+        If _dc_loginOGM(OGM.iJidori) = 1 Then
             If Me(MSD.sJidori) = "" Then
                 rowMSD(MSD.sJidori) = ""
             End If

@@ -273,7 +273,7 @@ Partial Public Class Edit_InputApply
             Dim li_Futan As String() = {"", "checked", ""}
 
             'OGM.lHiyoFutan
-            Select Case Me(OGM.lHiyoFutan)
+            Select Case _dc_loginOGM(OGM.lHiyoFutan)
                 Case "2"
                     li_Futan(1) = ""
                     li_Futan(2) = "checked"
@@ -301,11 +301,11 @@ Partial Public Class Edit_InputApply
                     ' Personal is offered for organisation types "1" and "3", and company for "2"
                     ' and "3". The ids lHiyoFutan0 and lHiyoFutan1 are what the check script looks
                     ' up.
-                    Select Case Me(OGM.lHiyoFutan)
+                    Select Case _dc_loginOGM(OGM.lHiyoFutan)
                         Case "1", "3"
                             retHtml &= gTab(5) & "<label class=""label-radio"" for=""lHiyoFutan0""><input class=""lHiyoFutan"" type=""radio"" name=""lHiyoFutan"" id=""lHiyoFutan0"" " & IIf(dc_loginOGM(OGM.iSelectShonin) = "1", "onchange=""JavaScript:HiyoFutanChange(1);""", "") & " value=""1"" " & li_Futan(1) & ">個人負担</label>" & vbCrLf
                     End Select
-                    Select Case Me(OGM.lHiyoFutan)
+                    Select Case _dc_loginOGM(OGM.lHiyoFutan)
                         Case "2", "3"
                             retHtml &= gTab(5) & "<label class=""label-radio"" for=""lHiyoFutan1""><input class=""lHiyoFutan"" type=""radio"" name=""lHiyoFutan"" id=""lHiyoFutan1"" " & IIf(dc_loginOGM(OGM.iSelectShonin) = "1", "onchange=""JavaScript:HiyoFutanChange(2);""", "") & " value=""2"" " & li_Futan(2) & ">企業負担</label>" & vbCrLf
                     End Select
@@ -323,7 +323,7 @@ Partial Public Class Edit_InputApply
                             onLoad = "HiyoFutanChange(2);"
                         Case Else
                             'OGM.lHiyoFutan
-                            Select Case Me(OGM.lHiyoFutan)
+                            Select Case _dc_loginOGM(OGM.lHiyoFutan)
                                 Case "2"
                                     onLoad = "HiyoFutanChange(2);"
                                 Case Else
@@ -410,7 +410,7 @@ Partial Public Class Edit_InputApply
             make_KyotenCodeMYHtml &= gTab(3) & "</div>" & vbCrLf
             make_KyotenCodeMYHtml &= gTab(2) & "</div>" & vbCrLf
 
-            Dim sOrgaID As String = Me(OGM.sOrgaID)
+            Dim sOrgaID As String = _dc_loginOGM(OGM.sOrgaID)
             Dim srcPath As String = getBaseDirectory() & "js\" & sOrgaID & "\" & sOrgaID & "_KyotenMasterMY" & ".js"
 
             ' The script tag is emitted only when the per-organisation file exists on disk.
@@ -438,9 +438,9 @@ Partial Public Class Edit_InputApply
             sScript &= gTab(2) & "var kyoten = """";" & vbCrLf
             sScript &= gTab(2) & "var HiyoFutan = """";" & vbCrLf
             sScript &= gTab(2) & "let elements;" & vbCrLf
-            Dim sOrgaID As String = Me(OGM.sOrgaID)
+            Dim sOrgaID As String = _dc_loginOGM(OGM.sOrgaID)
 
-            Dim LoadHfCode1 As String = Me(OGM.lHiyoFutan)
+            Dim LoadHfCode1 As String = _dc_loginOGM(OGM.lHiyoFutan)
             Dim jsFilePath2 As String = getBaseDirectory() & "js\" & sOrgaID & "\" & sOrgaID & "_KyotenMasterMY" & ".js"
 
             If File.Exists(jsFilePath2) Then
@@ -537,7 +537,7 @@ Partial Public Class Edit_InputApply
         ' The hidden field carries the change mode into the next post only when the request
         ' already had it, the setting is ON and the organisation allows it.
         If Me("Edit_ChangeSyain_Mode").Equals("1") And clsSettingXML._dcXMLValue(ConfigKeys.EditChangeSyain).Equals("ON") Then
-            If Me(OGM.lEditChangeSyain).Equals("1") Then
+            If _dc_loginOGM(OGM.lEditChangeSyain).Equals("1") Then
                 sHtml = "<input type=""hidden"" name=""Edit_ChangeSyain_Mode"" value=""1"">"
             End If
         End If

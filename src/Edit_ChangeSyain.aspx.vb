@@ -17,10 +17,10 @@ Public Class Edit_ChangeSyainSelect
         If Not clsSettingXML._dcXMLValue(ConfigKeys.EditChangeSyain).Equals("ON") Then
             Response.Redirect(clsWebCommon.SendErrPage("%Common_Msg_Err003%", "MenuOrderSystem.aspx", Nothing, Nothing, "", ""))
         End If
-        If Not Me(OGM.lEditChangeSyain).Equals("1") Then
+        If Not _dc_loginOGM(OGM.lEditChangeSyain).Equals("1") Then
             Response.Redirect(clsWebCommon.SendErrPage("%Common_Msg_Err003%", "MenuOrderSystem.aspx", Nothing, Nothing, "", ""))
         End If
-        If Not Me(OGM.iGaikinFlg).Equals("1") And Not Me(OGM.iGaikinFlg).Equals("2") Then
+        If Not _dc_loginOGM(OGM.iGaikinFlg).Equals("1") And Not _dc_loginOGM(OGM.iGaikinFlg).Equals("2") Then
             Response.Redirect(clsWebCommon.SendErrPage("%Common_Msg_Err003%", "MenuOrderSystem.aspx", Nothing, Nothing, "", ""))
         End If
         If Me.isMobile Then
@@ -53,7 +53,7 @@ Public Class Edit_ChangeSyainSelect
             End If
             If clsSettingXML._dcXMLValue(ConfigKeys.EditChangeSyain).Equals("ON") Then
                 If Me.dc_loginOGM.ContainsKey(OGM.lEditChangeSyain) Then
-                    If Me(OGM.lEditChangeSyain).Equals("1") Then
+                    If _dc_loginOGM(OGM.lEditChangeSyain).Equals("1") Then
                         If _dc_loginADM(OGM.iGaikinFlg).Equals("1") Or _dc_loginADM(OGM.iGaikinFlg).Equals("2") Then
                             'OGM.lEditChangeSyainが1でもOGM.iGaikinFlgが1か、2なら機能利用不可
                             Response.Redirect(clsWebCommon.SendErrPage("%Common_Msg_Err%", "MenuOrderSystem.aspx", Nothing, Nothing, "", ""))
@@ -184,7 +184,7 @@ Public Class Edit_ChangeSyainSelect
             Case "lOrderStatus"
                 '   ステータスが申請中なら注文状況に追加する
                 tdStr = clsWebCommon.set_orderStatus(clsCommon.DBNull2String((row(ColumnName))))
-                If Me(OGM.lMultiApproval).Equals("1") And row(ColumnName).ToString.Equals("1") Then
+                If _dc_loginOGM(OGM.lMultiApproval).Equals("1") And row(ColumnName).ToString.Equals("1") Then
                     tdStr = tdStr & ("[" & row(MSD.lApproval) & "]")
                 End If
 
@@ -219,10 +219,10 @@ Public Class Edit_ChangeSyainSelect
                 tdStr &= "<button class=""center edit btn btn-primary btn-sm" & disabled & """  type=""button"" name=""btnEdit"" onclick=""JavaScript:editMSD('" & rowCount.ToString & "'," & clsCommon.DBNull2String(row("lOrderStatus")) & ");"" /><span class=""icon-pencil""></span></button>" & vbCrLf
 
                 If clsSettingXML._dcXMLValue(ConfigKeys.InputRestrictNoEdit).Equals("ON") Then
-                    If _dc_loginADM(ADM.iCompetence) = 0 And Me(OGM.iInputRestrictIppan) = 2 Then
+                    If _dc_loginADM(ADM.iCompetence) = 0 And _dc_loginOGM(OGM.iInputRestrictIppan) = 2 Then
                         tdStr = ""
                     End If
-                    If _dc_loginADM(ADM.iCompetence) = 1 And Me(OGM.iInputRestrictShonin) = 2 Then
+                    If _dc_loginADM(ADM.iCompetence) = 1 And _dc_loginOGM(OGM.iInputRestrictShonin) = 2 Then
                         tdStr = ""
                     End If
                 End If

@@ -9,10 +9,10 @@ Public Class Edit_ChangeSyainStart
         If Not clsSettingXML._dcXMLValue(ConfigKeys.EditChangeSyain).Equals("ON") Then
             Response.Redirect(clsWebCommon.SendErrPage("%Common_Msg_Err003%", "MenuOrderSystem.aspx", Nothing, Nothing, "", ""))
         End If
-        If Not Me(OGM.lEditChangeSyain).Equals("1") Then
+        If Not _dc_loginOGM(OGM.lEditChangeSyain).Equals("1") Then
             Response.Redirect(clsWebCommon.SendErrPage("%Common_Msg_Err003%", "MenuOrderSystem.aspx", Nothing, Nothing, "", ""))
         End If
-        If Not Me(OGM.iGaikinFlg).Equals("1") And Not Me(OGM.iGaikinFlg).Equals("2") Then
+        If Not _dc_loginOGM(OGM.iGaikinFlg).Equals("1") And Not _dc_loginOGM(OGM.iGaikinFlg).Equals("2") Then
             Response.Redirect(clsWebCommon.SendErrPage("%Common_Msg_Err003%", "MenuOrderSystem.aspx", Nothing, Nothing, "", ""))
         End If
 

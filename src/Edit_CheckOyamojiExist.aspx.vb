@@ -72,7 +72,7 @@ Public Class Edit_CheckOyamojiExist
         Dim whereStr As String = ""
         Try
             '外字タイプ
-            Dim gaijiType As Integer = Integer.Parse(Me(OGM.iGaijiFontType))
+            Dim gaijiType As Integer = Integer.Parse(_dc_loginOGM(OGM.iGaijiFontType))
             whereStr = "lGaijiType = '" & gaijiType & "' AND "
 
             Dim oyamojiWhere As String = ""

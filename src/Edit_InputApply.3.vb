@@ -33,7 +33,7 @@ Partial Public Class Edit_InputApply
         If sMode = "" OrElse sMode = "approval" OrElse sMode = "edit" Then
             Dim dbADM As clsDataTable = New clsDataTable(ADM.tableName, Nothing)
             Dim dcWhere As New Dictionary(Of String, String)
-            dcWhere.Add(ADM.sOrgaID, Me(OGM.sOrgaID))
+            dcWhere.Add(ADM.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
             dcWhere.Add(ADM.sSyainNo, inputFormMSD.Item(MSD.sSyainNo))
             dbADM.DBSelect(dbADM.createWhere(dcWhere))
 
@@ -51,19 +51,19 @@ Partial Public Class Edit_InputApply
                 Dim dbApporveADM As clsDataTable = New clsDataTable(ADM.tableName, Nothing)
                 Dim sWhere_sq As String = ""
                 For i = 0 To (vKanriID.Count - 1)
-                    sWhere_sq = " sOrgaID='" & Replace(Me(OGM.sOrgaID), "'", "''") & "'"
+                    sWhere_sq = " sOrgaID='" & Replace(_dc_loginOGM(OGM.sOrgaID), "'", "''") & "'"
 
 
-                    clsLog.Debug("_dc_loginOGM(OGM.lMultiApproval)=" & Me(OGM.lMultiApproval))
-                    If Me(OGM.lMultiApproval) = 1 Then
+                    clsLog.Debug("_dc_loginOGM(OGM.lMultiApproval)=" & _dc_loginOGM(OGM.lMultiApproval))
+                    If _dc_loginOGM(OGM.lMultiApproval) = 1 Then
                         ' 承認者の機能権限とシングル承認権限
                         clsLog.Debug("_dc_loginADM(ADM.iCompetence)=" & _dc_loginADM(ADM.iCompetence))
                         If _dc_loginADM(ADM.iCompetence) = 0 Then
                             sWhere_sq &= " and lApproval=1"
                         Else
-                            clsLog.Debug("_dc_loginOGM(OGM.lMultiApprovalLvl)=" & Me(OGM.lMultiApprovalLvl))
+                            clsLog.Debug("_dc_loginOGM(OGM.lMultiApprovalLvl)=" & _dc_loginOGM(OGM.lMultiApprovalLvl))
                             clsLog.Debug("_dc_loginADM(ADM.lApproval)=" & _dc_loginADM(ADM.lApproval))
-                            If (Me(OGM.lMultiApprovalLvl) = _dc_loginADM(ADM.lApproval)) Then
+                            If (_dc_loginOGM(OGM.lMultiApprovalLvl) = _dc_loginADM(ADM.lApproval)) Then
                                 sWhere_sq &= " AND lApproval = " & _dc_loginADM(ADM.lApproval)
                             Else
                                 sWhere_sq &= " AND lApproval = " & (_dc_loginADM(ADM.lApproval) + 1)
@@ -183,7 +183,7 @@ Partial Public Class Edit_InputApply
 
         Dim dbYosack As New clsDataTable(MSK.tableName, Nothing)
         Dim dcWhere_MSK As New Dictionary(Of String, String)
-        dcWhere_MSK.Add(MSK.sOrgaID, Me(OGM.sOrgaID))
+        dcWhere_MSK.Add(MSK.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
         dcWhere_MSK.Add(MSK.sSyainNo, inputFormMSD.Item(MSD.sSyainNo))
         dcWhere_MSK.Add(MSK.sMeishiNo, inputFormMSD.Item(MSD.sMeishiNo))
         dcWhere_MSK.Add(MSK.lKigawari, 0)
@@ -226,7 +226,7 @@ Partial Public Class Edit_InputApply
 
         Dim dbADM2 As clsDataTable = New clsDataTable(ADM.tableName, Nothing)
         Dim dcWhere2 As New Dictionary(Of String, String)
-        dcWhere2.Add(ADM.sOrgaID, Me(OGM.sOrgaID))
+        dcWhere2.Add(ADM.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
         dcWhere2.Add(ADM.sSyainNo, inputFormMSD.Item(MSD.sSyainNo))
         dbADM2.DBSelect(dbADM2.createWhere(dcWhere2))
 

@@ -43,10 +43,10 @@ Partial Public Class Edit_InputApply
     Protected Function make_SeikyuHtml(ByVal index As Integer, ByVal dcMSD As Dictionary(Of String, String)) As String
         Dim retStr As String = ""
 
-        If Me(OGM.iSeikyu).Equals("1") Then
+        If _dc_loginOGM(OGM.iSeikyu).Equals("1") Then
             ' This is an exact, case-sensitive match against the page's organisation, while the
             ' comma lists below are compared case-insensitively against the login organisation.
-            If clsSettingXML._dcXMLValue(ConfigKeys.brimelixEditInput) = Me(OGM.sOrgaID) Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.brimelixEditInput) = _dc_loginOGM(OGM.sOrgaID) Then
 
                 retStr += (New clsWebCommon).gTab(2) & "<div class=""form-group"">" & vbCrLf
                 retStr += (New clsWebCommon).gTab(3) & "<label class=""col-md-3 control-label"">%Edit_str_Seikyu%</label>" & vbCrLf
@@ -78,12 +78,12 @@ Partial Public Class Edit_InputApply
                 Dim RET_sKey As List(Of String)
 
                 ' The list is loaded once per page object and reused for every index, so all rows
-                ' share one query and one list filtered by Me(OGM.sOrgaID).
+                ' share one query and one list filtered by _dc_loginOGM(OGM.sOrgaID).
                 If IsNothing(dbSeikyu) Then
                     '2021.05.25
                     dbSeikyu = New clsDataTable(tableNameList.tblSeikyu, Me.DBConnection)
                     dc = New Dictionary(Of String, String)
-                    dc.Add(tblSeikyu.sOrgaID, Me(OGM.sOrgaID))
+                    dc.Add(tblSeikyu.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
                     dbSeikyu.DBSelect(dbSeikyu.createWhere(dc, False, True, True, False), "sOrgaID,lSort,sSeikyuCode", "", RET_sKey, 0, True)
                 End If
 
@@ -105,7 +105,7 @@ Partial Public Class Edit_InputApply
                             Dim strOGM() As String = clsSettingXML._dcXMLValue(ConfigKeys.seikyuCodeUnselected).Split(",")
                             For Each ogmVal As String In strOGM
                                 ' This compares with the login organisation, not
-                                ' Me(OGM.sOrgaID) used for the query. An ID listed twice adds
+                                ' _dc_loginOGM(OGM.sOrgaID) used for the query. An ID listed twice adds
                                 ' the blank option twice.
                                 If ogmVal.ToLower = Me.dc_loginOGM(OGM.sOrgaID).ToLower Then
                                     retStr += (New clsWebCommon).gTab(5) & "<OPTION VALUE="""">-----</OPTION>" & vbCrLf
@@ -200,7 +200,7 @@ Partial Public Class Edit_InputApply
         Dim Modify As String = ""
 
         ' The four cost-code fields and their checks exist only when iHiyoCode is "1".
-        If Me(OGM.iHiyoCode).Equals("1") Then
+        If _dc_loginOGM(OGM.iHiyoCode).Equals("1") Then
             Dim inputVal As String
             Dim flg As Boolean
 
@@ -427,7 +427,7 @@ Partial Public Class Edit_InputApply
         ' iCompetence = "0"). With "2" the order is always direct; with "1" it is direct only when
         ' the competence is "0", and "1" with competence "1" falls through to the mode checks. Or
         ' and And do not short-circuit, so every Item and dictionary lookup here is evaluated.
-        If Me(OGM.iDirectOrder).Equals("2") Or Me(OGM.iDirectOrder).Equals("1") And Me._dc_loginADM(ADM.iCompetence).Equals("0") Then
+        If _dc_loginOGM(OGM.iDirectOrder).Equals("2") Or _dc_loginOGM(OGM.iDirectOrder).Equals("1") And Me._dc_loginADM(ADM.iCompetence).Equals("0") Then
             flgDirect = True
         End If
 

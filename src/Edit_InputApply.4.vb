@@ -179,9 +179,9 @@ Partial Public Class Edit_InputApply
         If clsSettingXML._dcXMLValue(ConfigKeys.BELNEZA_TokureiShinsei) <> "1" Then
             Exit Function
         End If
-        clsLog.Debug("_dc_loginOGM(OGM.iTokureiShinsei)=" & Me(OGM.iTokureiShinsei), Nothing)
+        clsLog.Debug("_dc_loginOGM(OGM.iTokureiShinsei)=" & _dc_loginOGM(OGM.iTokureiShinsei), Nothing)
 
-        If Me(OGM.iTokureiShinsei) <> 1 Then
+        If _dc_loginOGM(OGM.iTokureiShinsei) <> 1 Then
             Exit Function
         End If
 
@@ -355,10 +355,10 @@ Partial Public Class Edit_InputApply
             End If
         End If
 
-        If Me(OGM.iHaiso).Equals("1") Then
+        If _dc_loginOGM(OGM.iHaiso).Equals("1") Then
             ' The timestamp query string differs on every render, so the browser fetches the
             ' script again each time.
-            setReplace_Value("%HaisoJS%", "<script src=""../js/" & Me(OGM.sOrgaID) & "/" & Me("sOrgaID") & "_Haiso.js?" & Format(Now, "yyyyMMddHHmmssfffff") & """></script>")
+            setReplace_Value("%HaisoJS%", "<script src=""../js/" & _dc_loginOGM(OGM.sOrgaID) & "/" & Me("sOrgaID") & "_Haiso.js?" & Format(Now, "yyyyMMddHHmmssfffff") & """></script>")
         End If
 
         result &= clsCommon.gTab(2) & "<div class=""form-group haisoname"">" & vbCrLf
@@ -404,7 +404,7 @@ Partial Public Class Edit_InputApply
         If IsNothing(dbHaiso) = True Then
             dbHaiso = New clsDataTable(tableNameList.tblHaiso, DBConnection)
             Dim dicKeyValue2 As New Dictionary(Of String, String)
-            dicKeyValue2.Add(tblHaiso.sOrgaID, Me(OGM.sOrgaID))
+            dicKeyValue2.Add(tblHaiso.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
             Dim where As String = dbHaiso.createWhere(dicKeyValue2, False, True, True, False)
             dbHaiso.DBSelect(where, "sOrgaID,lSort,sHaisoCode", "", Nothing, 0, True)
         End If

@@ -190,13 +190,13 @@ Partial Public Class Edit_InputApply
         Dim dataCopyScript As String = ""
 
         ' 複数申請の場合だけデータコピーを行う。
-        If Me(OGM.sOrgaID).Contains(",") Then
+        If _dc_loginOGM(OGM.sOrgaID).Contains(",") Then
             ' The loop starts at 1 and copies each field from the first application, element 0,
             ' into every other one.
             dataCopyScript &= gTab(2) & "for (i = 1; i < document.frm.sOrgaID.length; i++) {" & vbCrLf
             dataCopyScript &= gTab(3) & "document.frm.lMoskmNum[i].selectedIndex=document.frm.lMoskmNum[0].selectedIndex;" & vbCrLf
             dataCopyScript &= gTab(3) & "document.frm.sBikoHacchu_text[i].value=document.frm.sBikoHacchu_text[0].value;" & vbCrLf
-            If Me(OGM.iHaiso).Equals("1") Then
+            If _dc_loginOGM(OGM.iHaiso).Equals("1") Then
                 If clsSettingXML._dcXMLValue(ConfigKeys.NorrarixHaisoSelect).Equals("ON") Then
                     dataCopyScript &= gTab(3) & "document.frm.lDeliveryType[i].value=document.frm.lDeliveryType[0].value;" & vbCrLf
                     ' This is called after the type is copied and before the delivery fields. Any
@@ -215,10 +215,10 @@ Partial Public Class Edit_InputApply
                 dataCopyScript &= gTab(3) & "document.frm.sHaisoAdd3_text[i].value=document.frm.sHaisoAdd3_text[0].value;" & vbCrLf
                 dataCopyScript &= gTab(3) & "document.frm.sHaisoContact_text[i].value=document.frm.sHaisoContact_text[0].value;" & vbCrLf
             End If
-            If Me(OGM.iSeikyu).Equals("1") Then
+            If _dc_loginOGM(OGM.iSeikyu).Equals("1") Then
                 dataCopyScript &= gTab(3) & "document.frm.sSeikyuCode[i].value=document.frm.sSeikyuCode[0].value;" & vbCrLf
                 '請求先名称もコピー
-                If clsSettingXML._dcXMLValue(ConfigKeys.brimelixEditInput) = Me(OGM.sOrgaID) Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.brimelixEditInput) = _dc_loginOGM(OGM.sOrgaID) Then
                     dataCopyScript &= gTab(3) & "document.frm.sSeikyuName_text[i].value=document.frm.sSeikyuName_text[0].value;" & vbCrLf
                 End If
             End If
@@ -229,7 +229,7 @@ Partial Public Class Edit_InputApply
                 dataCopyScript &= gTab(3) & "document.frm.sSeikyuName3_text[i].value=document.frm.sSeikyuName3_text[0].value;" & vbCrLf
                 dataCopyScript &= gTab(3) & "document.frm.sSeikyuContact_text[i].value=document.frm.sSeikyuContact_text[0].value;" & vbCrLf
             End If
-            If Me(OGM.lHaisoType).Equals("1") Then
+            If _dc_loginOGM(OGM.lHaisoType).Equals("1") Then
                 dataCopyScript &= gTab(3) & "document.frm.lHaisoType[i].value=document.frm.lHaisoType[0].value;" & vbCrLf
             End If
             ' This uses the login organization's iSeikyu, whereas the billing copy above uses the
@@ -253,7 +253,7 @@ Partial Public Class Edit_InputApply
                 dataCopyScript &= gTab(3) & "document.frm.sKyotenName[i].value = document.frm.sKyotenName[0].value;" & vbCrLf
             End If
             If clsSettingXML._dcXMLValue(ConfigKeys.MelrevanHiyoCode).Equals("ON") Then
-                If Me(OGM.iHiyoCode).Equals("1") Then
+                If _dc_loginOGM(OGM.iHiyoCode).Equals("1") Then
                     dataCopyScript &= gTab(3) & "document.frm.sBumonCode[i].value  = document.frm.sBumonCode[0].value;" & vbCrLf
                     dataCopyScript &= gTab(3) & "document.frm.sTantouNo[i].value   = document.frm.sTantouNo[0].value;" & vbCrLf
                     dataCopyScript &= gTab(3) & "document.frm.sKanriCode[i].value  = document.frm.sKanriCode[0].value;" & vbCrLf

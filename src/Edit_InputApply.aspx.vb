@@ -101,7 +101,7 @@ Partial Public Class Edit_InputApply
                                 '管理者DBを参照する
                                 Dim objADM As New clsDataTable(ADM.tableName)
                                 Dim dcWhereADM As New Dictionary(Of String, String)
-                                dcWhereADM.Add(ADM.sOrgaID, Me(OGM.sOrgaID))
+                                dcWhereADM.Add(ADM.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
                                 dcWhereADM.Add(ADM.sSyainNo, dcMSD(MSD.sSeikyuSyainNo))
                                 Dim i As Integer = objADM.DBSelectCount(objADM.createWhere(dcWhereADM))
                                 If i > 0 Then
@@ -113,7 +113,7 @@ Partial Public Class Edit_InputApply
                                 '管理者DBを参照する
                                 Dim objADM As New clsDataTable(ADM.tableName)
                                 Dim dcWhereADM As New Dictionary(Of String, String)
-                                dcWhereADM.Add(ADM.sOrgaID, Me(OGM.sOrgaID))
+                                dcWhereADM.Add(ADM.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
                                 dcWhereADM.Add(ADM.sSyainNo, dcMSD(MSD.sSeikyuSyainNo))
                                 Dim i As Integer = objADM.DBSelectCount(objADM.createWhere(dcWhereADM))
                                 If i > 0 Then

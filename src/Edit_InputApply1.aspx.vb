@@ -30,7 +30,7 @@ Partial Public Class Edit_InputApply : Inherits Edit_PageBase
 
         ' "1" turns on the delivery section. Otherwise the manual-entry name field or nothing is
         ' built.
-        If Me(OGM.iHaiso).Equals("1") Then
+        If _dc_loginOGM(OGM.iHaiso).Equals("1") Then
             'codeを半角英数字にする仕様のため、クリアフラグを立てる
             Dim sClearHaisoCode As Boolean = False
 
@@ -76,10 +76,10 @@ Partial Public Class Edit_InputApply : Inherits Edit_PageBase
 
             ' The timestamp query string changes on every render, so the browser fetches the
             ' organisation's delivery script fresh instead of reusing a cached copy.
-            setReplace_Value("%HaisoJS%", "<script src=""../js/" & Me(OGM.sOrgaID) & "/" & Me("sOrgaID") & "_Haiso.js?" & Format(Now, "yyyyMMddHHmmssfffff") & """></script>")
+            setReplace_Value("%HaisoJS%", "<script src=""../js/" & _dc_loginOGM(OGM.sOrgaID) & "/" & Me("sOrgaID") & "_Haiso.js?" & Format(Now, "yyyyMMddHHmmssfffff") & """></script>")
 
             ''ヒアリング（配送機能有、発注時選択がなしの場合選択肢を表示しない）
-            If clsSettingXML._dcXMLValue(ConfigKeys.brimelixEditInput) = Me(OGM.sOrgaID) Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.brimelixEditInput) = _dc_loginOGM(OGM.sOrgaID) Then
 
                 ' In this branch the pick-list is not shown. Only the name is a visible text box,
                 ' and every other delivery input is hidden and posted empty.
@@ -177,7 +177,7 @@ Partial Public Class Edit_InputApply : Inherits Edit_PageBase
                 If IsNothing(dbHaiso) Then
                     dbHaiso = New clsDataTable(tableNameList.tblHaiso, DBConnection)
                     Dim where_info As New Dictionary(Of String, String)
-                    where_info.Add(tblHaiso.sOrgaID, Me(OGM.sOrgaID))
+                    where_info.Add(tblHaiso.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
                     dbHaiso.DBSelect(dbHaiso.createWhere(where_info, False, True, True, False), "sOrgaID,lSort,sHaisoCode", "", Nothing, 0, True)
                 End If
                 ' With no registered destinations the form cannot be built, so the user is sent to

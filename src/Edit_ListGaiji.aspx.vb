@@ -217,7 +217,7 @@ Public Class Edit_ListGaiji
         Dim tmpWhere As String = ""
         Dim sKeyName As String = ""
         Dim sKeyValue As String = ""
-        Dim gaijiType As Integer = Integer.Parse(Me(OGM.iGaijiFontType))
+        Dim gaijiType As Integer = Integer.Parse(_dc_loginOGM(OGM.iGaijiFontType))
 
         tmpWhere = "lGaijiType = '" & gaijiType & "'"
 

@@ -48,7 +48,7 @@ Public Class Edit_ListRefMSD
 
         Dim tmpGaikin As Boolean = True
         If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
-            If Me(OGM.iGaikinFlg).Equals("1") Or Me(OGM.iGaikinFlg).Equals("2") Then
+            If _dc_loginOGM(OGM.iGaikinFlg).Equals("1") Or _dc_loginOGM(OGM.iGaikinFlg).Equals("2") Then
                 tmpGaikin = False
             End If
         End If

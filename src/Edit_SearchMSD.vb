@@ -30,12 +30,12 @@ Public Class Edit_SearchMSD
         Dim NEW_s As String = ""
         Dim NEW_e As String = ""
         If (clsSettingXML._dcXMLValue(ConfigKeys.InputRestrictNoEdit).Equals("ON")) Then
-            If _dc_loginADM(ADM.iCompetence) = 0 And Me(OGM.iInputRestrictIppan) = 2 Then
+            If _dc_loginADM(ADM.iCompetence) = 0 And _dc_loginOGM(OGM.iInputRestrictIppan) = 2 Then
                 ' 個人ログインで制限あり
                 NEW_s = "<!--"
                 NEW_e = "-->"
             End If
-            If _dc_loginADM(ADM.iCompetence) = 1 And Me(OGM.iInputRestrictShonin) = 2 Then
+            If _dc_loginADM(ADM.iCompetence) = 1 And _dc_loginOGM(OGM.iInputRestrictShonin) = 2 Then
                 ' 承認ログインで制限あり
                 NEW_s = "<!--"
                 NEW_e = "-->"
@@ -99,7 +99,7 @@ Public Class Edit_SearchMSD
         '****************************************************
         ' 仕様№9C１２対応                  2007/06/08  START
         If clsSettingXML._dcXMLValue(ConfigKeys.EditFormCopyNew).Equals("ON") Then
-            If (Me(OGM.iMSDListCopyNew) = "1") Then
+            If (_dc_loginOGM(OGM.iMSDListCopyNew) = "1") Then
                 SYAIN_REFERENCE_S = "<!-- "
                 SYAIN_REFERENCE_E = " --> "
             End If

@@ -188,10 +188,10 @@ Partial Public Class Edit
             If dcDefaultGaiji.Keys.Contains(i) Then
 
                 Dim gaiji1 As String = dcDefaultGaiji.Item(i)
-                Dim dir = clsWebCommon.getGaijiImagePath(Me(OGM.iGaijiFontType), gaiji1)
+                Dim dir = clsWebCommon.getGaijiImagePath(_dc_loginOGM(OGM.iGaijiFontType), gaiji1)
                 ' The first two characters of the code name the subfolder, so codes must be at
                 ' least two characters long.
-                imgPath = "../GaijiImg/" & Me(OGM.iGaijiFontType) & "/" & gaiji1.Substring(0, 2) & "/" & gaiji1 & ".jpg"
+                imgPath = "../GaijiImg/" & _dc_loginOGM(OGM.iGaijiFontType) & "/" & gaiji1.Substring(0, 2) & "/" & gaiji1 & ".jpg"
 
             End If
 
@@ -244,7 +244,7 @@ Partial Public Class Edit
     Protected Sub setRubiValue(ByVal dbMSD As clsMSDTable, ByVal rowMSD As DataRow, ByVal checkMSD As Dictionary(Of String, String), ByRef sbDefaultValue As System.Text.StringBuilder, ByRef sbDBCheckValue As System.Text.StringBuilder)
 
 
-        Dim ModeOfRubi As Integer = Integer.Parse(Me(OGM.iModeOfRubi))
+        Dim ModeOfRubi As Integer = Integer.Parse(_dc_loginOGM(OGM.iModeOfRubi))
         If ModeOfRubi = 1 Then
             Dim setRubiSei As String = rowMSD.Item(MSD.sRubiSei)
             Dim setRubiMei As String = rowMSD.Item(MSD.sRubiMei)

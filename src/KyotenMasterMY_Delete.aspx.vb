@@ -78,7 +78,7 @@ Public Class KyotenMasterMY_Delete
         Dim bolRet As Boolean = MyBase.delete_MainProc()
         If bolRet = True Then
             '拠点JS作成
-            If clsCommon.lf_MakeKyotenMasterMYJS(Me(OGM.sOrgaID), DBConnection) = False Then
+            If clsCommon.lf_MakeKyotenMasterMYJS(_dc_loginOGM(OGM.sOrgaID), DBConnection) = False Then
                 setMSG("%KyotenMaster_Msg_Err001%")
                 bolRet = False
             End If

@@ -127,7 +127,7 @@ Public Class KyotenMasterMY_Edit
             If editMode = "U" Then
 
                 dcWhere = New Dictionary(Of String, String)
-                dcWhere.Add(KyotenMasterMYTable.sOrgaID, Me(OGM.sOrgaID))
+                dcWhere.Add(KyotenMasterMYTable.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
                 dcWhere.Add(KyotenMasterMYTable.sKyotenCode, paramKyotenCode)
 
                 strWhere = EditString.createWhere(dcWhere)
@@ -148,7 +148,7 @@ Public Class KyotenMasterMY_Edit
         'XML対応　終わり
 
         '隠し部品
-        setReplace_Value("%ORGAID%", HtmlEncode(Me(OGM.sOrgaID)))
+        setReplace_Value("%ORGAID%", HtmlEncode(_dc_loginOGM(OGM.sOrgaID)))
 
         '画面項目
         setReplace_Value("%KYOTENCODEVALUE%", HtmlEncode(KyotenCode))

@@ -66,7 +66,7 @@ Public Class KyotenMasterMY_Import
         ' itself is not undone here.
         Try
             '拠点JS作成
-            If clsCommon.lf_MakeKyotenMasterMYJS(Me(OGM.sOrgaID), DBConnection) = False Then
+            If clsCommon.lf_MakeKyotenMasterMYJS(_dc_loginOGM(OGM.sOrgaID), DBConnection) = False Then
                 If sMSG <> String.Empty Then sMSG &= "<BR>"
                 sMSG &= "%KyotenMaster_Msg_Err011%"
             End If

@@ -95,7 +95,7 @@ Public Class KyotenMasterMY_Register
             'ユニークキー取得
             Dim sKyotenCode As String = Me(KyotenMasterMYTable.sKyotenCode)
             Dim dcKoushin As New Dictionary(Of String, String)
-            dcKoushin.Add(KyotenMasterMYTable.sOrgaID, Me(OGM.sOrgaID))
+            dcKoushin.Add(KyotenMasterMYTable.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
             dcKoushin.Add(KyotenMasterMYTable.sKyotenCode, sKyotenCode)
             dcKoushin.Add(KyotenMasterMYTable.sKyotenName, Me(KyotenMasterMYTable.sKyotenName))
 
@@ -104,7 +104,7 @@ Public Class KyotenMasterMY_Register
                 Case "I"
                     '登録(Insert)
                     Dim ukey As New Dictionary(Of String, String)
-                    ukey.Add(KyotenMasterMYTable.sOrgaID, Me(OGM.sOrgaID))
+                    ukey.Add(KyotenMasterMYTable.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
                     Dim where As String = dbValue.createWhere(ukey)
 
                 Case "U"
@@ -146,7 +146,7 @@ Public Class KyotenMasterMY_Register
                 Case "U"
                     '編集(Update)
                     Dim dcWhereU As New Dictionary(Of String, String)
-                    dcWhereU.Add(KyotenMasterMYTable.sOrgaID, Me(OGM.sOrgaID))
+                    dcWhereU.Add(KyotenMasterMYTable.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
                     dcWhereU.Add(KyotenMasterMYTable.sKyotenCode, sKyotenCode)
                     Dim sWhere As String = dbValue.createWhere(dcWhereU)
                     blnRet = dbValue.DBUpdate(sWhere, False)
@@ -164,7 +164,7 @@ Public Class KyotenMasterMY_Register
                 dbValue.DBCommit() '登録完了
                 Try
                     '拠点一覧作成
-                    If clsCommon.lf_MakeKyotenMasterMYJS(Me(OGM.sOrgaID), DBConnection) = False Then
+                    If clsCommon.lf_MakeKyotenMasterMYJS(_dc_loginOGM(OGM.sOrgaID), DBConnection) = False Then
                         setMSG("%KyotenMaster_Msg_Err001%")
                         blnRet = False
                     End If

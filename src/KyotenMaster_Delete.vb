@@ -119,7 +119,7 @@ Public Class KyotenMaster_Delete : Inherits Delete_PageBase
 
         funcRet = MyBase.delete_MainProc()
         If funcRet = True Then
-            If Not clsCommon.lf_MakeKyotenMasterJS(Me(OGM.sOrgaID), DBConnection) Then
+            If Not clsCommon.lf_MakeKyotenMasterJS(_dc_loginOGM(OGM.sOrgaID), DBConnection) Then
                 setMSG("%KyotenMaster_Msg_Err001%")
                 funcRet = False
             End If 'lf_MakeKyotenMasterJS
@@ -128,7 +128,7 @@ Public Class KyotenMaster_Delete : Inherits Delete_PageBase
         If funcRet = True Then
             '*****************************
             '入力画面作成
-            Dim cMakeEditInputForm As New clsMakeEditInputForm(Me(OGM.sOrgaID), _
+            Dim cMakeEditInputForm As New clsMakeEditInputForm(_dc_loginOGM(OGM.sOrgaID), _
                                                                "", _
                                                                DBConnection)
 

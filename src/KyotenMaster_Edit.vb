@@ -143,7 +143,7 @@ Public Class KyotenMaster_Edit
             If (editMode = "U") Then
                 clsLog.Debug("KyotenMasterTableテーブル読み込み start", Nothing)
                 Dim keyStr As New Dictionary(Of String, String)
-                keyStr.Add(KyotenMasterTable.sOrgaID, Me(OGM.sOrgaID))
+                keyStr.Add(KyotenMasterTable.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
                 keyStr.Add(KyotenMasterTable.sID, paramID)
                 keyStr.Add(KyotenMasterTable.iSide, paramSide)
 
@@ -193,7 +193,7 @@ Public Class KyotenMaster_Edit
         '備考
         setReplace_Value("%TEXTVALUE%", sText)
 
-        setReplace_Value("%ORGAID%", System.Net.WebUtility.HtmlEncode(Me(OGM.sOrgaID)))
+        setReplace_Value("%ORGAID%", System.Net.WebUtility.HtmlEncode(_dc_loginOGM(OGM.sOrgaID)))
 
         setReplace_Value("%IDVALUE%", System.Net.WebUtility.HtmlEncode(strID))
 
@@ -273,7 +273,7 @@ Public Class KyotenMaster_Edit
         clsLog.Debug("KyotenMasterTableテーブル読み込み start", Nothing)
 
         Dim key As New Dictionary(Of String, String)
-        key.Add(KyotenMasterTable.sOrgaID, Me(OGM.sOrgaID))
+        key.Add(KyotenMasterTable.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
         key.Add(KyotenMasterTable.iSide, CStr(iSide))
         strSql = dbList.createWhere(key, False, True, True, False)
         dbList.DBSelect(strSql, "", "", Nothing, 0, True)

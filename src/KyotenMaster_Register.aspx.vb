@@ -105,7 +105,7 @@ Public Class KyotenMaster_Register
             nsID = Me.Item(KyotenMasterTable.sID)
             niSide = Me.Item(KyotenMasterTable.iSide)
 
-            ncKey.Add(KyotenMasterTable.sOrgaID, Me(OGM.sOrgaID))
+            ncKey.Add(KyotenMasterTable.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
             ncKey.Add(KyotenMasterTable.sID, nsID)
 
             ncKey.Add(KyotenMasterTable.iSide, Val(Me.Item(KyotenMasterTable.iSide)))
@@ -132,7 +132,7 @@ Public Class KyotenMaster_Register
 
                 Dim dcKeyParent As New Dictionary(Of String, String)
                 Dim sWhere As String
-                dcKeyParent.Add(KyotenMasterTable.sOrgaID, Me(OGM.sOrgaID))
+                dcKeyParent.Add(KyotenMasterTable.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
                 dcKeyParent.Add(KyotenMasterTable.sID, sParentID)
                 '	Where文生成
                 sWhere = dt.createWhere(dcKeyParent, False)
@@ -172,7 +172,7 @@ Public Class KyotenMaster_Register
                 Case "I"
                 '   新規追加
                     Dim dc_where_KyotenMaster As New Dictionary(Of String, String)
-                    dc_where_KyotenMaster.Add(KyotenMasterTable.sOrgaID, Me(OGM.sOrgaID))
+                    dc_where_KyotenMaster.Add(KyotenMasterTable.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
                     Dim sWhere_KyotenMaster As String = dbValue.createWhere(dc_where_KyotenMaster)
 
                 Case "U"
@@ -215,7 +215,7 @@ Public Class KyotenMaster_Register
             Case "U" '修正の場合、キーにてレコードを更新（UpdateＤＢ）
 
             Dim nc_where_KyotenMaster As New Dictionary(Of String, String)
-            nc_where_KyotenMaster.Add(KyotenMasterTable.sOrgaID, Me(OGM.sOrgaID))
+            nc_where_KyotenMaster.Add(KyotenMasterTable.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
             nc_where_KyotenMaster.Add(KyotenMasterTable.sID, nsID)
             nc_where_KyotenMaster.Add(KyotenMasterTable.iSide, niSide)
             Dim sWhere_KyotenMaster As String = dbValue.createWhere(nc_where_KyotenMaster)
@@ -234,7 +234,7 @@ Public Class KyotenMaster_Register
             '孫拠点マスタ用JS更新
             Try
                 ' JSファイル作成処理
-                If Not clsCommon.lf_MakeKyotenMasterJS(Me(OGM.sOrgaID), Me.DBConnection) Then
+                If Not clsCommon.lf_MakeKyotenMasterJS(_dc_loginOGM(OGM.sOrgaID), Me.DBConnection) Then
                     Me.setMSG("%KyotenMaster_Msg_Err001%") '   JSファイルの生成に失敗しました。
                     bRegist = False
                 End If
@@ -249,7 +249,7 @@ Public Class KyotenMaster_Register
 
             If bRegist Then
             '   入稿用入力フォーム生成
-            Dim func_MEF As New clsMakeEditInputForm(Me(OGM.sOrgaID), "", Me.DBConnection)
+            Dim func_MEF As New clsMakeEditInputForm(_dc_loginOGM(OGM.sOrgaID), "", Me.DBConnection)
                 If Not func_MEF.makeInputFormMain(Me.DBConnection) Then
                     Me.setMSG("%KyotenMaster_Msg_Err002%") '   入力用フォームの生成に失敗しました。
                     bRegist = False
@@ -305,7 +305,7 @@ Public Class KyotenMaster_Register
         If Not sParentID = "" Then
             '   既にある親をセットしようとしている場合
 
-            dc.Add(KyotenMasterTable.sOrgaID, Me(OGM.sOrgaID))
+            dc.Add(KyotenMasterTable.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
             dc.Add(KyotenMasterTable.sParentID, sParentID)
             '   Where文生成
             sWhere = dt_Parent.createWhere(dc, False)

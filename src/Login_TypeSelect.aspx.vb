@@ -34,7 +34,7 @@ Public Class Login_TypeSelect
         '_dc_loginOGMにORGA_IDで検索・結果取得
         Dim orgaID_futsu As String = ""         '通常用
         Dim orgaID_mdrt As String = ""          'MDRT用
-        Dim orgaID As String = Me(OGM.sOrgaID)
+        Dim orgaID As String = _dc_loginOGM(OGM.sOrgaID)
         ' This fills both company IDs and loads both company records, or redirects to the error
         ' page if either record is missing.
         get_orgaID(orgaID, orgaID_futsu, orgaID_mdrt)
@@ -100,11 +100,11 @@ Public Class Login_TypeSelect
         ' The flag tells which of the pair the login ID is. With flag 1, "ABC" gives the MDRT ID
         ' "ABC_mdrt". Any other flag leaves both ByRef values as they were passed in.
         Select Case True
-            Case Me(OGM.iGaikinFlg).Equals("1")
+            Case _dc_loginOGM(OGM.iGaikinFlg).Equals("1")
                 '通常が入力された想定(ExtraLogin)
                 orgaID = orgaID_login
                 orgaID_mdrt = orgaID_login & "_mdrt"
-            Case Me(OGM.iGaikinFlg).Equals("2")
+            Case _dc_loginOGM(OGM.iGaikinFlg).Equals("2")
                 'MDRTが入力された想定
                 orgaID = orgaID_login.Substring(0, orgaID_login.Length - 5)
                 orgaID_mdrt = orgaID_login

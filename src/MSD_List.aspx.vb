@@ -87,7 +87,7 @@ Public Class MSD_List
         '外勤対応
         If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
             ' This reads iGaikinFlg from the request, not from the login's OGM record.
-            If Me(OGM.iGaikinFlg).Equals("3") Then
+            If _dc_loginOGM(OGM.iGaikinFlg).Equals("3") Then
                 ViewData.Clear()
                 With ViewData
                     .AddRange({MSD.sFree4, "%Edit_ListMSD_str_BoshuniCode%", clsCommon.ListFlg.spHidden, clsCommon.htmlPosition.left})

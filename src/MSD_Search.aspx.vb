@@ -22,9 +22,9 @@ Public Class MSD_Search
                         bError = True
                     Case 1
                         '1:管理者のみ許可する
-                        If Not (Me(OGM.ShoninCheck_MSD).Equals("1") Or Me(OGM.ShoninCheck_MSD).Equals("2")) Then bError = True
+                        If Not (_dc_loginOGM(OGM.ShoninCheck_MSD).Equals("1") Or _dc_loginOGM(OGM.ShoninCheck_MSD).Equals("2")) Then bError = True
                     Case 2, 5
-                        If Not Me(OGM.iGenkoFlg).Equals("1") Then bError = True
+                        If Not _dc_loginOGM(OGM.iGenkoFlg).Equals("1") Then bError = True
                     Case 4
                     Case Else
                         '含まれていないuseridはすべて無視.
@@ -83,7 +83,7 @@ Public Class MSD_Search
                 Case 0
                     isImportDisp = False
                 Case 1
-                    isImportDisp = Me(OGM.ShoninCheck_MSD).Equals("2")
+                    isImportDisp = _dc_loginOGM(OGM.ShoninCheck_MSD).Equals("2")
                 Case 2, 5
                     isImportDisp = dc_loginOGM(OGM.iGenkoImportFlg).Equals("1")
                 Case 4
@@ -187,7 +187,7 @@ Public Class MSD_Search
         Dim E As String = ""
         '検索ボタンそのものを取り消す
         If clsSettingXML._dcXMLValue(ConfigKeys.MSDKanri_DairiImportOnly).Equals("1") Then
-            If (Me(OGM.ShoninCheck_MSD).Equals("1") Or Me(OGM.ShoninCheck_MSD).Equals("2")) Then
+            If (_dc_loginOGM(OGM.ShoninCheck_MSD).Equals("1") Or _dc_loginOGM(OGM.ShoninCheck_MSD).Equals("2")) Then
                 If _dc_loginADM(ADM.iCompetence).Equals("4") Then
                     S = "<!--"
                     E = "-->"

@@ -491,11 +491,10 @@ Partial Public MustInherit Class Master_PageBase
     ''' <param name="key">指定された変数名</param>
     ''' <returns>ログイン情報等</returns>
     ''' <remarks></remarks>
-    Default Public ReadOnly Property _dc_loginOGM(ByVal key As String) As String
+    Public ReadOnly Property _dc_loginOGM(ByVal key As String) As String
         Get
             ' A missing key returns "" and writes an error log rather than throwing. Any
-            ' exception, such as dc_loginOGM still being Nothing, also returns "". Because this is
-            ' the default property, Me(key) in this class reads through it.
+            ' exception, such as dc_loginOGM still being Nothing, also returns "".
             Dim ret As String = ""
             Try
                 If (dc_loginOGM.Keys.Contains(key)) Then
@@ -595,7 +594,7 @@ Partial Public MustInherit Class Master_PageBase
             Next
 
             '組織情報に置き換え
-            disp = disp.Replace("%sOrgaName%", HttpUtility.HtmlEncode(Me("sName")))
+            disp = disp.Replace("%sOrgaName%", HttpUtility.HtmlEncode(_dc_loginOGM("sName")))
         Else
             'その他、なにも表示しない
             disp = Nothing
@@ -625,8 +624,8 @@ Partial Public MustInherit Class Master_PageBase
         ' The company folder is used only when that exact file exists there. Otherwise the common
         ' cgi\html file is loaded.
         If dc_loginOGM.Keys.Contains("sOrgaID") Then
-            If File.Exists(strHTMLpath & Me("sOrgaID") & "\" & HTMLFileName) Then
-                strHTMLpath = strHTMLpath & Me("sOrgaID") & "\"
+            If File.Exists(strHTMLpath & _dc_loginOGM("sOrgaID") & "\" & HTMLFileName) Then
+                strHTMLpath = strHTMLpath & _dc_loginOGM("sOrgaID") & "\"
             End If
         End If
 

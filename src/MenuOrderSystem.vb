@@ -305,7 +305,7 @@ Public Class MenuOrderSystem
     Protected Sub set_MenuInfo()
         ' The div wrapper is added only when the notice text is non-blank after Trim.
         If clsSettingXML._dcXMLValue(ConfigKeys.MenuCompanyOshirase).Equals("ON") Then
-            MENUINFO += clsCommon.gTab(7) & Me(OGM.sOshirase)
+            MENUINFO += clsCommon.gTab(7) & _dc_loginOGM(OGM.sOshirase)
             If MENUINFO.Trim() <> "" Then
                 MENUINFO = clsCommon.gTab(6) & "<div id=""menu_info"">" & vbCrLf & MENUINFO & vbCrLf
                 MENUINFO += clsCommon.gTab(6) & "</div>" & vbCrLf
@@ -322,7 +322,7 @@ Public Class MenuOrderSystem
 
         ' The setting holds one organization ID, compared as a string with the logged-in
         ' organization. Only that organization gets the form-submit link with %SYAINNO% filled.
-        If clsSettingXML._dcXMLValue(ConfigKeys.brimelixEditInput) = Me(OGM.sOrgaID) Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.brimelixEditInput) = _dc_loginOGM(OGM.sOrgaID) Then
             '入力者が追加される
             linkUrl = "javascript:document.EditList.submit();"
             setReplace_Value("%SYAINNO%", dc_loginADM(ADM.sSyainNo))
@@ -330,7 +330,7 @@ Public Class MenuOrderSystem
 
         ' For this second organization the same switch applies only to competence "0", also
         ' compared as a string.
-        If clsSettingXML._dcXMLValue(ConfigKeys.DratatiaDirectOrderIppanOrg) = Me(OGM.sOrgaID) Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.DratatiaDirectOrderIppanOrg) = _dc_loginOGM(OGM.sOrgaID) Then
             If dc_loginADM(ADM.iCompetence).Equals("0") Then
                 '入力者が追加される
                 linkUrl = "javascript:document.EditList.submit();"
@@ -377,7 +377,7 @@ Public Class MenuOrderSystem
         ' When EnableApplyFlow is True the link is set here. For iDirectOrder "2" the method then
         ' exits, so that value gets the link only through this check. Any other value gets the
         ' link below whatever this check returned.
-        If clsCommon.EnableApplyFlow(Me(OGM.iDirectOrder), Me(OGM.lMultiApproval)) = True Then
+        If clsCommon.EnableApplyFlow(_dc_loginOGM(OGM.iDirectOrder), _dc_loginOGM(OGM.lMultiApproval)) = True Then
             '検索ページ表示
             ORDER = set_Title(dc_loginOGM(OGM.sMenuStringB), dc_loginOGM(OGM.sInfoStringB), "Order_SearchMSD.aspx")
         End If
@@ -413,12 +413,12 @@ Public Class MenuOrderSystem
 
                 Case 1, 4
                     '承認権限：MSD
-                    If Not ((Me(OGM.ShoninCheck_MSD).Equals("1")) Or (Me(OGM.ShoninCheck_MSD).Equals("2"))) Then
+                    If Not ((_dc_loginOGM(OGM.ShoninCheck_MSD).Equals("1")) Or (_dc_loginOGM(OGM.ShoninCheck_MSD).Equals("2"))) Then
                         Exit Sub
                     End If
 
                 Case 2, 5
-                    If Not (Me(OGM.iGenkoFlg).Equals("1")) Then
+                    If Not (_dc_loginOGM(OGM.iGenkoFlg).Equals("1")) Then
                         Exit Sub
                     End If
                 Case Else ' 3
@@ -448,18 +448,18 @@ Public Class MenuOrderSystem
 
                 Case 1
                     '承認権限：ADM
-                    If Not ((Me(OGM.ShoninCheck_ADM).Equals("1")) Or (Me(OGM.ShoninCheck_ADM).Equals("2"))) Then
+                    If Not ((_dc_loginOGM(OGM.ShoninCheck_ADM).Equals("1")) Or (_dc_loginOGM(OGM.ShoninCheck_ADM).Equals("2"))) Then
                         Exit Sub
                     End If
 
                 Case 2, 5
-                    If Not (Me(OGM.iSyainFlg).Equals("1")) Then
+                    If Not (_dc_loginOGM(OGM.iSyainFlg).Equals("1")) Then
                         Exit Sub
                     End If
 
                 Case 4  '代理店が見れるように制御（可制御）入れ込む
                     If clsSettingXML._dcXMLValue(ConfigKeys.ADM_DairiShinseiSyainMaster).Equals("ON") Then
-                        If Not ((Me(OGM.ShoninCheck_ADM).Equals("1")) Or (Me(OGM.ShoninCheck_ADM).Equals("2"))) Then
+                        If Not ((_dc_loginOGM(OGM.ShoninCheck_ADM).Equals("1")) Or (_dc_loginOGM(OGM.ShoninCheck_ADM).Equals("2"))) Then
                             Exit Sub
                         End If
                     Else
@@ -491,7 +491,7 @@ Public Class MenuOrderSystem
 
                 Case 2, 5
                     ' 社員‐特権 ※仮
-                    If Not (Me(OGM.iPatternFlg).Equals("1")) Then
+                    If Not (_dc_loginOGM(OGM.iPatternFlg).Equals("1")) Then
                         Exit Sub
                     End If
                 Case 1
@@ -827,7 +827,7 @@ Public Class MenuOrderSystem
         ' never reached.
         If (clsSettingXML._dcXMLValue(ConfigKeys.DratatiaAgency).Equals("ON")) Then
             ' 代理店専用ONの場合
-            If (Me(OGM.iGaikinFlg).Equals("3") Or Me(OGM.iGaikinFlg).Equals("4")) Then
+            If (_dc_loginOGM(OGM.iGaikinFlg).Equals("3") Or _dc_loginOGM(OGM.iGaikinFlg).Equals("4")) Then
                 ' 4:手渡し対応
                 IsMF = True
             End If
@@ -1155,7 +1155,7 @@ Public Class MenuOrderSystem
         If _
          (clsSettingXML._dcXMLValue(ConfigKeys.ADMNewAddLink).Equals("ON") _
          AndAlso dc_loginOGM.ContainsKey(OGM.lADMNewADDLink)) Then
-            If Me(OGM.lADMNewADDLink).Equals("1") Then
+            If _dc_loginOGM(OGM.lADMNewADDLink).Equals("1") Then
                 Try
                     Select Case Integer.Parse(dc_loginADM(ADM.iCompetence))
                         Case 0

@@ -37,7 +37,7 @@ Public Class OGM_Edit
                 dc.Add(OGM.sOrgaID, "0")
             Else
                 '' 編集Mode
-                dc.Add(OGM.sOrgaID, Me(OGM.sOrgaID))
+                dc.Add(OGM.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
             End If
             Dim sWhere As String = tbl.createWhere(dc)
             tbl.DBSelect(sWhere)

@@ -48,7 +48,7 @@ Public Class OGM_Register
         sethiddenValue(hiddenValue)
 
 
-        setOrgaID(Me(OGM.sOrgaID))
+        setOrgaID(_dc_loginOGM(OGM.sOrgaID))
 
         Dim CS As String = ""
         Dim CE As String = ""
@@ -257,106 +257,106 @@ ExitFunction:
     Protected Sub set_DefaultValue()
 
         'メニュー表示文言Aがセットされていない場合、デフォルトを設定
-        If Me(OGM.sMenuStringA).Equals("") Then
+        If _dc_loginOGM(OGM.sMenuStringA).Equals("") Then
             browserData(OGM.sMenuStringA) = getMessage("OGM_Edit_str_MenuStringA")
         End If
-        If Me(OGM.sInfoStringA).Equals("") Then
+        If _dc_loginOGM(OGM.sInfoStringA).Equals("") Then
             browserData(OGM.sInfoStringA) = getMessage("OGM_Edit_str_InfoStringA")
         End If
 
         'メニュー表示文言Bがセットされていない場合、デフォルトを設定
-        If Me(OGM.sMenuStringB).Equals("") Then
+        If _dc_loginOGM(OGM.sMenuStringB).Equals("") Then
             browserData(OGM.sMenuStringB) = getMessage("OGM_Edit_str_MenuStringB")
         End If
-        If Me(OGM.sInfoStringB).Equals("") Then
+        If _dc_loginOGM(OGM.sInfoStringB).Equals("") Then
             browserData(OGM.sInfoStringB) = getMessage("OGM_Edit_str_InfoStringB")
         End If
 
         'メニュー表示文言Cがセットされていない場合、デフォルトを設定
-        If Me(OGM.sMenuStringC).Equals("") Then
+        If _dc_loginOGM(OGM.sMenuStringC).Equals("") Then
             browserData(OGM.sMenuStringC) = getMessage("OGM_Edit_str_MenuStringC")
         End If
-        If Me(OGM.sInfoStringC).Equals("") Then
+        If _dc_loginOGM(OGM.sInfoStringC).Equals("") Then
             browserData(OGM.sInfoStringC) = getMessage("OGM_Edit_str_InfoStringC")
         End If
 
         'メニュー表示文言Dがセットされていない場合、デフォルトを設定
-        If Me(OGM.sMenuStringD).Equals("") Then
+        If _dc_loginOGM(OGM.sMenuStringD).Equals("") Then
             browserData(OGM.sMenuStringD) = getMessage("OGM_Edit_str_MenuStringD")
         End If
-        If Me(OGM.sInfoStringD).Equals("") Then
+        If _dc_loginOGM(OGM.sInfoStringD).Equals("") Then
             browserData(OGM.sInfoStringD) = getMessage("OGM_Edit_str_InfoStringD")
         End If
 
         'メニュー表示文言Eがセットされていない場合、デフォルトを設定
-        If Me(OGM.sMenuStringE).Equals("") Then
+        If _dc_loginOGM(OGM.sMenuStringE).Equals("") Then
             browserData(OGM.sMenuStringE) = getMessage("OGM_Edit_str_MenuStringE")
         End If
-        If Me(OGM.sInfoStringE).Equals("") Then
+        If _dc_loginOGM(OGM.sInfoStringE).Equals("") Then
             browserData(OGM.sInfoStringE) = getMessage("OGM_Edit_str_InfoStringE")
         End If
 
         'メニュー表示文言Fがセットされていない場合、デフォルトを設定
-        If Me(OGM.sMenuStringF).Equals("") Then
+        If _dc_loginOGM(OGM.sMenuStringF).Equals("") Then
             browserData(OGM.sMenuStringF) = getMessage("OGM_Edit_str_MenuStringF")
         End If
-        If Me(OGM.sInfoStringF).Equals("") Then
+        If _dc_loginOGM(OGM.sInfoStringF).Equals("") Then
             browserData(OGM.sInfoStringF) = getMessage("OGM_Edit_str_InfoStringF")
         End If
 
         'メニュー表示文言Gがセットされていない場合、デフォルトを設定
-        If Me(OGM.sMenuStringG).Equals("") Then
+        If _dc_loginOGM(OGM.sMenuStringG).Equals("") Then
             browserData(OGM.sMenuStringG) = getMessage("OGM_Edit_str_MenuStringG")
         End If
-        If Me(OGM.sInfoStringG).Equals("") Then
+        If _dc_loginOGM(OGM.sInfoStringG).Equals("") Then
             browserData(OGM.sInfoStringG) = getMessage("OGM_Edit_str_InfoStringG")
         End If
 
         'メニュー表示文言Hがセットされていない場合、デフォルトを設定
-        If Me(OGM.sMenuStringH).Equals("") Then
+        If _dc_loginOGM(OGM.sMenuStringH).Equals("") Then
             browserData(OGM.sMenuStringH) = getMessage("OGM_Edit_str_MenuStringH")
         End If
-        If Me(OGM.sInfoStringH).Equals("") Then
+        If _dc_loginOGM(OGM.sInfoStringH).Equals("") Then
             browserData(OGM.sInfoStringH) = getMessage("OGM_Edit_str_InfoStringH")
         End If
 
         'メニュー表示文言Iがセットされていない場合、デフォルトを設定
-        If Me(OGM.sMenuStringI).Equals("") Then
+        If _dc_loginOGM(OGM.sMenuStringI).Equals("") Then
             browserData(OGM.sMenuStringI) = getMessage("OGM_Edit_str_MenuStringI")
         End If
-        If Me(OGM.sInfoStringI).Equals("") Then
+        If _dc_loginOGM(OGM.sInfoStringI).Equals("") Then
             browserData(OGM.sInfoStringI) = getMessage("OGM_Edit_str_InfoStringI")
         End If
 
         'メニュー表示文言Jがセットされていない場合、デフォルトを設定
-        If Me(OGM.sMenuStringJ).Equals("") Then
+        If _dc_loginOGM(OGM.sMenuStringJ).Equals("") Then
             browserData(OGM.sMenuStringJ) = getMessage("OGM_Edit_str_MenuStringJ")
         End If
-        If Me(OGM.sInfoStringJ).Equals("") Then
+        If _dc_loginOGM(OGM.sInfoStringJ).Equals("") Then
             browserData(OGM.sInfoStringJ) = getMessage("OGM_Edit_str_InfoStringJ")
         End If
 
         'メニュー表示文言Kがセットされていない場合、デフォルトを設定
-        If Me(OGM.sMenuStringK).Equals("") Then
+        If _dc_loginOGM(OGM.sMenuStringK).Equals("") Then
             browserData(OGM.sMenuStringK) = getMessage("OGM_Edit_str_MenuStringK")
         End If
-        If Me(OGM.sInfoStringK).Equals("") Then
+        If _dc_loginOGM(OGM.sInfoStringK).Equals("") Then
             browserData(OGM.sInfoStringK) = getMessage("OGM_Edit_str_InfoStringK")
         End If
 
         'メニュー表示文言Lがセットされていない場合、デフォルトを設定
-        If Me(OGM.sMenuStringL).Equals("") Then
+        If _dc_loginOGM(OGM.sMenuStringL).Equals("") Then
             browserData(OGM.sMenuStringL) = getMessage("OGM_Edit_str_MenuStringL")
         End If
-        If Me(OGM.sInfoStringL).Equals("") Then
+        If _dc_loginOGM(OGM.sInfoStringL).Equals("") Then
             browserData(OGM.sInfoStringL) = getMessage("OGM_Edit_str_InfoStringL")
         End If
 
         'メニュー表示文言Mがセットされていない場合、デフォルトを設定
-        If Me(OGM.sMenuStringM).Equals("") Then
+        If _dc_loginOGM(OGM.sMenuStringM).Equals("") Then
             browserData(OGM.sMenuStringM) = getMessage("OGM_Edit_str_MenuStringM")
         End If
-        If Me(OGM.sInfoStringM).Equals("") Then
+        If _dc_loginOGM(OGM.sInfoStringM).Equals("") Then
             browserData(OGM.sInfoStringM) = getMessage("OGM_Edit_str_InfoStringM")
         End If
 
@@ -781,7 +781,7 @@ ExitFunction:
             Dim fNAme As String = ""
 
             'create Parts folder
-            fNAme = basePath + "\cgi\Parts\" & Me(OGM.sOrgaID) & "\"
+            fNAme = basePath + "\cgi\Parts\" & _dc_loginOGM(OGM.sOrgaID) & "\"
             clsLog.Debug("Partsフォルダ内フォルダ作成 : " & fNAme)
             If isInsideFolder(basePath + "\cgi\Parts\", fNAme) = False OrElse clsCommon.createFolder(fNAme) = False Then
                 set_OGMProc = False
@@ -789,7 +789,7 @@ ExitFunction:
             End If
 
             'create Parts folder
-            fNAme = basePath + "\cgi\Parts\" & Me(OGM.sOrgaID) & "\Koyu\"
+            fNAme = basePath + "\cgi\Parts\" & _dc_loginOGM(OGM.sOrgaID) & "\Koyu\"
             clsLog.Debug("Partsフォルダ内フォルダ内固有イメージフォルダ: " & fNAme)
             If isInsideFolder(basePath + "\cgi\Parts\", fNAme) = False OrElse clsCommon.createFolder(fNAme) = False Then
                 set_OGMProc = False
@@ -797,7 +797,7 @@ ExitFunction:
             End If
 
             'create GHS folder
-            fNAme = basePath + "\cgi\PatternSTD\" & Me(OGM.sOrgaID) & "\"
+            fNAme = basePath + "\cgi\PatternSTD\" & _dc_loginOGM(OGM.sOrgaID) & "\"
             clsLog.Debug("PatternSTDフォルダ内フォルダ作成 : " & fNAme)
             If isInsideFolder(basePath + "\cgi\PatternSTD\", fNAme) = False OrElse clsCommon.createFolder(fNAme) = False Then
                 set_OGMProc = False
@@ -805,7 +805,7 @@ ExitFunction:
             End If
 
             'create rule folder
-            fNAme = basePath + "\cgi\rule\" & Me(OGM.sOrgaID) & "\"
+            fNAme = basePath + "\cgi\rule\" & _dc_loginOGM(OGM.sOrgaID) & "\"
             clsLog.Debug("ruleフォルダ内フォルダ作成 : " & fNAme)
             If isInsideFolder(basePath + "\cgi\rule\", fNAme) = False OrElse clsCommon.createFolder(fNAme) = False Then
                 set_OGMProc = False
@@ -813,7 +813,7 @@ ExitFunction:
             End If
 
             'create html folder
-            fNAme = basePath + "\cgi\html\" & Me(OGM.sOrgaID) & "\"
+            fNAme = basePath + "\cgi\html\" & _dc_loginOGM(OGM.sOrgaID) & "\"
             clsLog.Debug("htmlフォルダ内フォルダ作成 : " & fNAme)
             If isInsideFolder(basePath + "\cgi\html\", fNAme) = False OrElse clsCommon.createFolder(fNAme) = False Then
                 set_OGMProc = False
@@ -821,7 +821,7 @@ ExitFunction:
             End If
 
             'create js folder
-            fNAme = basePath + "\js\" & Me(OGM.sOrgaID) & "\"
+            fNAme = basePath + "\js\" & _dc_loginOGM(OGM.sOrgaID) & "\"
             clsLog.Debug("htmlフォルダ内フォルダ作成 : " & fNAme)
             If isInsideFolder(basePath + "\js\", fNAme) = False OrElse clsCommon.createFolder(fNAme) = False Then
                 set_OGMProc = False
@@ -829,7 +829,7 @@ ExitFunction:
             End If
 
             clsLog.Debug("htmlフォルダ内フォルダ作成 : " & fNAme)
-            If create_FGF(Me(OGM.sOrgaID)) = False Then
+            If create_FGF(_dc_loginOGM(OGM.sOrgaID)) = False Then
                 set_OGMProc = False
                 Exit Function
             End If
@@ -841,7 +841,7 @@ ExitFunction:
 
             ' 外勤追加機能ON
             If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
-                If Me(OGM.iGaikinFlg).Equals("1") Or Me(OGM.iGaikinFlg).Equals("1") Then
+                If _dc_loginOGM(OGM.iGaikinFlg).Equals("1") Or _dc_loginOGM(OGM.iGaikinFlg).Equals("1") Then
                     set_OGMProc = set_OGMProc_Dratatia()
                 End If
             End If
@@ -869,11 +869,11 @@ ExitFunction:
 
             ' sOrgaIDが外勤MDRTの場合switch企業IDにIDをセット。
             Dim switchOrgaID As String = ""
-            If Me(OGM.iGaikinFlg) = "2" Then
+            If _dc_loginOGM(OGM.iGaikinFlg) = "2" Then
                 ' sOrgaIDが外勤MDRTの場合switch企業IDに通常の企業ID
-                switchOrgaID = Me(OGM.sOrgaID).Substring(0, Me(OGM.sOrgaID).Length - 5)
+                switchOrgaID = _dc_loginOGM(OGM.sOrgaID).Substring(0, _dc_loginOGM(OGM.sOrgaID).Length - 5)
             Else
-                switchOrgaID = Me(OGM.sOrgaID) & "_mdrt"
+                switchOrgaID = _dc_loginOGM(OGM.sOrgaID) & "_mdrt"
             End If
 
 
@@ -1010,7 +1010,7 @@ ExitFunction:
         create_EditForm = False
 
         'フォームの自動作成
-        Dim _MakeInputForm As New clsMakeEditInputForm(Me(OGM.sOrgaID), "", DBConnection)
+        Dim _MakeInputForm As New clsMakeEditInputForm(_dc_loginOGM(OGM.sOrgaID), "", DBConnection)
 
         create_EditForm = _MakeInputForm.makeInputFormMain(DBConnection)
 

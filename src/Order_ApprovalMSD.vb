@@ -88,7 +88,7 @@ Public Class Order_ApprovalMSD
 
             If clsSettingXML._dcXMLValue(ConfigKeys.OrderOshirase).Equals("ON") Then
                 sOshirase &= clsCommon.gTab(6) & "<div class=""order_oshirase"">" & vbCrLf
-                sOshirase &= clsCommon.gTab(7) & Me(OGM.sOshirase) & vbCrLf
+                sOshirase &= clsCommon.gTab(7) & _dc_loginOGM(OGM.sOshirase) & vbCrLf
                 sOshirase &= clsCommon.gTab(6) & "</div>" & vbCrLf
             End If
 
@@ -127,7 +127,7 @@ Public Class Order_ApprovalMSD
             End If
             If clsSettingXML._dcXMLValue(ConfigKeys.OrderOshirase).Equals("ON") Then
                 sOshirase &= clsCommon.gTab(6) & "<div class=""order_oshirase"">" & vbCrLf
-                sOshirase &= clsCommon.gTab(7) & Me(OGM.sOshirase) & vbCrLf
+                sOshirase &= clsCommon.gTab(7) & _dc_loginOGM(OGM.sOshirase) & vbCrLf
                 sOshirase &= clsCommon.gTab(6) & "</div>" & vbCrLf
             End If
         Else
@@ -175,7 +175,7 @@ Public Class Order_ApprovalMSD
 
         ' With the apply flow on, a user with iCompetence "0" follows their own iApplyFlow ("1"
         ' orders directly). Anyone else orders directly only when getApprovalLevel returns 0.
-        If clsCommon.EnableApplyFlow(Me(OGM.iDirectOrder), Me(OGM.lMultiApproval)) Then
+        If clsCommon.EnableApplyFlow(_dc_loginOGM(OGM.iDirectOrder), _dc_loginOGM(OGM.lMultiApproval)) Then
             If _dc_loginADM(ADM.iCompetence).Equals("0") Then
                 '営業マンの場合は、iApplyFlowを参照
                 If _dc_loginADM(ADM.iApplyFlow).Equals("1") Then
@@ -200,12 +200,12 @@ Public Class Order_ApprovalMSD
             '一般社員でダイレクト発注なしならFalse
             '営業マンは、自分が申請するので階層承認
             '----------------------------------
-            If (Me(OGM.iDirectOrder).Equals("2") Or (Me(OGM.iDirectOrder).Equals("1") And Integer.Parse(_dc_loginADM(ADM.iCompetence)).Equals(0))) Then
+            If (_dc_loginOGM(OGM.iDirectOrder).Equals("2") Or (_dc_loginOGM(OGM.iDirectOrder).Equals("1") And Integer.Parse(_dc_loginADM(ADM.iCompetence)).Equals(0))) Then
                 isOrder = True
             Else
                 ' With lMultiApproval "0" or iCompetence 3 no level is looked up, so isOrder stays
                 ' True and the order is placed.
-                If Not (Me(OGM.lMultiApproval).Equals("0") Or Integer.Parse(_dc_loginADM(ADM.iCompetence)).Equals(3)) Then
+                If Not (_dc_loginOGM(OGM.lMultiApproval).Equals("0") Or Integer.Parse(_dc_loginADM(ADM.iCompetence)).Equals(3)) Then
                     approval = clsCommon.getApprovalLevel(dc_loginADM, dc_loginOGM, dcmsdADM, True, DBConnection)
                     If (approval > 0) Then
                         rowMSK.Item(MSK.lApproval) = approval
@@ -283,7 +283,7 @@ Public Class Order_ApprovalMSD
         Dim PreApprovalSyainNo As String = ""
         ' The chosen approver is saved before the column loop can overwrite sShoninSyainNo. It is
         ' written back after placement when multi-level approval is off.
-        If Me(OGM.iSelectShonin).Equals("1") Then
+        If _dc_loginOGM(OGM.iSelectShonin).Equals("1") Then
             PreApprovalSyainNo = rowMSK(MSK.sShoninSyainNo)
         End If
 
@@ -342,7 +342,7 @@ Public Class Order_ApprovalMSD
                 rowMSK.Item(MSK.dMoskmDate) = clsWebCommon.make_OrderDateFurikae(dc_loginOGM, Date.Now, DBConnection)
             End If
 
-            rowMSK.Item(MSK.sMoskmKaisyaNm) = Me(OGM.sName)
+            rowMSK.Item(MSK.sMoskmKaisyaNm) = _dc_loginOGM(OGM.sName)
             rowMSK.Item(MSK.sMoskmKaisyaBusyo) = _dc_loginADM(ADM.sBusho)
             rowMSK.Item(MSK.sMoskmNameSei) = _dc_loginADM(ADM.sNameSei)
             rowMSK.Item(MSK.sMoskmNameMei) = _dc_loginADM(ADM.sNameMei)
@@ -425,7 +425,7 @@ Public Class Order_ApprovalMSD
             ' Candidate approvers at the given level, excluding the login user.
             ds = clsCommon.getApplyADMListDictionary(dc_loginADM, dc_loginOGM, dcmsdADM, "", CStr(approval), DBConnection)
             '承認対象者の指定がなければ、該当のものでよい。
-            If Not Me(OGM.iSelectShonin).Equals("0") Or clsSettingXML._dcXMLValue(ConfigKeys.Welbetor_SelectShonin).Equals("1") Then
+            If Not _dc_loginOGM(OGM.iSelectShonin).Equals("0") Or clsSettingXML._dcXMLValue(ConfigKeys.Welbetor_SelectShonin).Equals("1") Then
 
                 Dim bShoninExist As Boolean = False
                 '選択した承認者が存在するか
@@ -521,7 +521,7 @@ Public Class Order_ApprovalMSD
             dsMailTo = New List(Of Dictionary(Of String, String))
             ' iSendMailToShoninKanryo "1" mails the applicant found from shinseiSyainNo. Any other
             ' value mails the card owner in dcmsdADM.
-            If Me(OGM.iSendMailToShoninKanryo).Equals("1") Then
+            If _dc_loginOGM(OGM.iSendMailToShoninKanryo).Equals("1") Then
                 '申請本人へ承認完了メール送信
                 clsLog.Debug("企業マスタ iSendMailToShoninKanryo：1　申請者に承認完了メールを送信", Nothing)
                 Dim bSendMail As Boolean = False
@@ -544,7 +544,7 @@ Public Class Order_ApprovalMSD
                         Dim dbSyinshei As New clsDataTable(ADM.tableName, DBConnection)
                         Dim dcShinsei As New Dictionary(Of String, String)
                         dcShinsei.Add(ADM.sSyainNo, shinseiSyainNo)
-                        dcShinsei.Add(ADM.sOrgaID, Me(OGM.sOrgaID))
+                        dcShinsei.Add(ADM.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
                         dbSyinshei.DBSelect(dbSyinshei.createWhere(dcShinsei, False, True, True, False), "", "", Nothing, 0, True)
                         If dbSyinshei.TableValue.Rows.Count > 0 Then
                             dsMailTo.Add(dbSyinshei.getRow2dc(Nothing))
@@ -576,7 +576,7 @@ Public Class Order_ApprovalMSD
 
             ' Approver selection targets only the chosen approver. Solnero_ExclusionKanriID "1"
             ' switches it off and falls back to all approvers at the level.
-            If Me(OGM.iSelectShonin).Equals("1") Or clsSettingXML._dcXMLValue(ConfigKeys.Welbetor_SelectShonin).Equals("1") Then
+            If _dc_loginOGM(OGM.iSelectShonin).Equals("1") Or clsSettingXML._dcXMLValue(ConfigKeys.Welbetor_SelectShonin).Equals("1") Then
                 bSelectShoninMail = True
                 '管理IDが存在しない場合承認者指定機能無しで動作するように
                 If clsSettingXML._dcXMLValue(ConfigKeys.Solnero_ExclusionKanriID).Equals("1") Then
@@ -586,7 +586,7 @@ Public Class Order_ApprovalMSD
             clsLog.Debug("承認者指定　bSelectShoninMail=" & bSelectShoninMail, Nothing)
             If bSelectShoninMail Then
                 '承認者選択機能ON
-                If Me(OGM.iGaikinFlg).Equals("3") And clsSettingXML._dcXMLValue(ConfigKeys.SelectShonin_CheckOrSearch).Equals("1") Then
+                If _dc_loginOGM(OGM.iGaikinFlg).Equals("3") And clsSettingXML._dcXMLValue(ConfigKeys.SelectShonin_CheckOrSearch).Equals("1") Then
                     '代理店
 
                     Dim sWhere As String = ""
@@ -798,7 +798,7 @@ Public Class Order_ApprovalMSD
         Dim sGUID As String = System.Guid.NewGuid().ToString
         '生成されたuuidは36文字あります。
 
-        drRRK.Item(RRK_EX.sOrderNo) = Me(OGM.sOrgaID) & "_" & dtNow.ToString("yyyyMMddHHmm") & sGUID.Substring(0, 4) & "_" & drRRK.Item(RRK_EX.nRowNo)
+        drRRK.Item(RRK_EX.sOrderNo) = _dc_loginOGM(OGM.sOrgaID) & "_" & dtNow.ToString("yyyyMMddHHmm") & sGUID.Substring(0, 4) & "_" & drRRK.Item(RRK_EX.nRowNo)
 
         ' The order number is sOrgaID, "_", 12 time digits, 4 GUID characters, "_" and nRowNo.
         ' With a 10-character sOrgaID that is 28 characters before the row number, so the cut to
@@ -812,7 +812,7 @@ Public Class Order_ApprovalMSD
 
         ' sOrderNo is read after the cut, so the caller sees the stored value.
         sOrderNo = drRRK.Item(RRK_EX.sOrderNo)
-        drRRK.Item(RRK_EX.sOrgaName) = Me(OGM.sName)
+        drRRK.Item(RRK_EX.sOrgaName) = _dc_loginOGM(OGM.sName)
         drRRK.Item(RRK_EX.sApp_OrgaID) = _dc_loginADM(ADM.sOrgaID)
         drRRK.Item(RRK_EX.sApp_SyainNo) = _dc_loginADM(ADM.sSyainNo)
         drRRK.Item(RRK_EX.sApp_Busho) = _dc_loginADM(ADM.sBusho)
@@ -869,16 +869,16 @@ Public Class Order_ApprovalMSD
         sWhere = sWhere & " and lKigawari=0"
         dbGNK.DBSelect(sWhere, "", "", Nothing, 0, True)
 
-        If Me(OGM.iShimeDateFlg).Equals("1") Then
+        If _dc_loginOGM(OGM.iShimeDateFlg).Equals("1") Then
             ' The ship date is computed only when iShimeDateFlg is "1".
             drRRK.Item(RRK_EX.dHasoDate) = Format(clsWebCommon.make_ScheduleHassoDate(dc_loginADM, dc_loginOGM, Date.Now, drRRK.Item(RRK_EX.lHaisoType), Nothing, DBConnection), clsWebCommon.dateFormat)
         End If
         Dim dcProduct As Dictionary(Of String, String) = Nothing
         Dim dcPrice As Dictionary(Of String, String) = Nothing
 
-        If Me(OGM.iProductMasterFlg).Equals("1") Then
+        If _dc_loginOGM(OGM.iProductMasterFlg).Equals("1") Then
             ' A missing back pattern counts as ID 0.
-            dcProduct = clsWebCommon.getProductRow(Me(OGM.sOrgaID), drRRK.Item(RRK_EX.lPatternID), IIf(IsDBNull(drRRK.Item(RRK_EX.ura_lPatternID)), 0, drRRK.Item(RRK_EX.ura_lPatternID)), Nothing, Nothing, DBConnection)
+            dcProduct = clsWebCommon.getProductRow(_dc_loginOGM(OGM.sOrgaID), drRRK.Item(RRK_EX.lPatternID), IIf(IsDBNull(drRRK.Item(RRK_EX.ura_lPatternID)), 0, drRRK.Item(RRK_EX.ura_lPatternID)), Nothing, Nothing, DBConnection)
             If clsSettingXML._dcXMLValue(ConfigKeys.FennevanMode).Equals("ON") Then
                 ' Price = unit price × lMoskmNum, e.g. 1200 × 3 = 3600. rowMSK still holds the
                 ' quantity here, because MSD_Proc zeroes it only after this method returns.
@@ -886,7 +886,7 @@ Public Class Order_ApprovalMSD
             Else
                 Dim dbPRC As New clsDataTable(tblPriceTable.tableName, DBConnection)
                 Dim dc As New Dictionary(Of String, String)
-                dc.Add(tblPriceTable.sOrgaID, Me(OGM.sOrgaID))
+                dc.Add(tblPriceTable.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
                 dc.Add(tblPriceTable.sProductCode, dcProduct.Item(tblPriceTable.sProductCode))
                 ' The price row is matched on an lHakoNum exactly equal to the ordered quantity.
                 dc.Add(tblPriceTable.lHakoNum, rowMSK.Item(MSK.lMoskmNum))
@@ -935,7 +935,7 @@ Public Class Order_ApprovalMSD
 
                     End If
                     If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
-                        If Me(OGM.iGaikinFlg) = 4 Then
+                        If _dc_loginOGM(OGM.iGaikinFlg) = 4 Then
                             bKoukaiMasterInsert = False
 
                         End If
@@ -1191,7 +1191,7 @@ Public Class Order_ApprovalMSD
         rowRRK.Item("Daicho_lTanka") = dcProduct("lTanka")
         rowRRK.Item("Daicho_sOrgaID") = sOrgaID
 
-        rowRRK.Item("Daicho_sCompany") = Me(OGM.sName)
+        rowRRK.Item("Daicho_sCompany") = _dc_loginOGM(OGM.sName)
         rowRRK.Item("Daicho_sOrderNo") = Me.Item("sOrderNo")
         rowRRK.Item("Daicho_dOrderDate") = rowRRK.Item("dMoskmDate")
         rowRRK.Item("Daicho_dNoki") = Me.Item("sNoki")
@@ -1228,7 +1228,7 @@ Public Class Order_ApprovalMSD
     Protected Sub setPTMData(ByRef rowRRK As DataRow, patternID As String, printside As Integer, headStr As String)
         Dim dbPTM As New clsDataTable(PTM.tableName, DBConnection)
         Dim dc1 As New Dictionary(Of String, String)
-        dc1.Add(PTM.sOrgaID, Me(OGM.sOrgaID))
+        dc1.Add(PTM.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
         dc1.Add(PTM.lID, patternID)
         dc1.Add(PTM.iSide, printside)
         Dim dc As Dictionary(Of String, String)
@@ -1287,7 +1287,7 @@ Public Class Order_ApprovalMSD
                     End If
 
                     If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
-                        If Me(OGM.iGaikinFlg) = 4 Then
+                        If _dc_loginOGM(OGM.iGaikinFlg) = 4 Then
                             bDirectOutput = True
                         End If
                     End If
@@ -1311,19 +1311,19 @@ Public Class Order_ApprovalMSD
         Dim ToAddress As List(Of String)
         ToAddress = New List(Of String)
         ' The first order address is always used; the second and third only when filled in.
-        ToAddress.Add(Me(OGM.sEMailForOrder))
-        If Not Me(OGM.sEMailForOrder2).Equals("") Then
-            ToAddress.Add(Me(OGM.sEMailForOrder2))
+        ToAddress.Add(_dc_loginOGM(OGM.sEMailForOrder))
+        If Not _dc_loginOGM(OGM.sEMailForOrder2).Equals("") Then
+            ToAddress.Add(_dc_loginOGM(OGM.sEMailForOrder2))
         End If
-        If Not Me(OGM.sEMailForOrder3).Equals("") Then
-            ToAddress.Add(Me(OGM.sEMailForOrder3))
+        If Not _dc_loginOGM(OGM.sEMailForOrder3).Equals("") Then
+            ToAddress.Add(_dc_loginOGM(OGM.sEMailForOrder3))
         End If
 
         Dim sSubject As String = ""
         Dim sMailTypeName As String = "SendOrderData"
         Dim sMailBody As String = clsWebCommon.getMailTemplate(sMailTypeName, stringResources, sSubject)
 
-        sSubject = sSubject & "[" & Me(OGM.sName) & "]"
+        sSubject = sSubject & "[" & _dc_loginOGM(OGM.sName) & "]"
         sMailBody = sMailBody.Replace("%ORDERMAILINFO%", sOrderMailInfo)
 
         Dim sToAddressList_Order As New List(Of String)
@@ -1362,7 +1362,7 @@ Public Class Order_ApprovalMSD
                             bOrderSend = False
                         End If
                         If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
-                            If Me(OGM.iGaikinFlg) = 4 Then
+                            If _dc_loginOGM(OGM.iGaikinFlg) = 4 Then
                                 bOMfileSendOK = True
                                 bOrderSend = True
                             End If
@@ -1372,7 +1372,7 @@ Public Class Order_ApprovalMSD
                 clsLog.Debug("bOrderSend=" & bOrderSend, Nothing)
                 If bOrderSend Then
                     If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
-                        If Me(OGM.iGaikinFlg) = 4 Then
+                        If _dc_loginOGM(OGM.iGaikinFlg) = 4 Then
                             ' For iGaikinFlg 4 with OGMGaikinAdd, 名刺 in the subject and body is
                             ' replaced by 封筒.
                             sSubject = sSubject.Replace("名刺", "封筒")
@@ -1382,7 +1382,7 @@ Public Class Order_ApprovalMSD
                     bOMfileSendOK = mailer.SendMail(ToAddress, sSubject, sMailBody, strZIPfile)
                 End If
                 If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
-                    If Me(OGM.iGaikinFlg) = 4 Then
+                    If _dc_loginOGM(OGM.iGaikinFlg) = 4 Then
                         sSubjectOrderResult = sSubjectOrderResult.Replace("名刺", "封筒")
                         sMailBodyOrderResult = sMailBodyOrderResult.Replace("名刺", "封筒")
                     End If
@@ -1399,7 +1399,7 @@ Public Class Order_ApprovalMSD
                 End If
 
                 ' The production-side mail does not affect the result.
-                If Me(OGM.lPrintSideMail).Equals("1") Then
+                If _dc_loginOGM(OGM.lPrintSideMail).Equals("1") Then
                     clsLog.Debug("製作サイドへのメール送信がONのため、企業マスタに登録されている製作サイドにメール送信する", Nothing)
                     Dim sToAddressList_Seisaku As New List(Of String)
                     setPrintSideMail_ADMSeisaku(sToAddressList_Seisaku, sToAddressList_Order)
@@ -1426,7 +1426,7 @@ Public Class Order_ApprovalMSD
 
         Dim sMailAddress As String
         Dim dic As New Dictionary(Of String, String)
-        dic.Add(ADM.sOrgaID, Me(OGM.sOrgaID))
+        dic.Add(ADM.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
         dic.Add(ADM.iCompetence, "3")
         dbADM.DBSelect(dbADM.createWhere(dic, False, True, True, False), "", "", Nothing, 0, True)
         For Each row As DataRow In dbADM.TableValue.Rows
@@ -1453,7 +1453,7 @@ Public Class Order_ApprovalMSD
             sMailBody = sMailBody.Replace("%SHOHINBUSHO%", _dc_loginADM(ADM.sBusho))
             Dim sShohinName As String = _dc_loginADM(ADM.sNameSei) & " " & _dc_loginADM(ADM.sNameMei)
             If clsSettingXML._dcXMLValue(ConfigKeys.FennevanProduct) = "ON" Then
-                If clsSettingXML._dcXMLValue(ConfigKeys.brimelixEditInput) = Me(OGM.sOrgaID) Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.brimelixEditInput) = _dc_loginOGM(OGM.sOrgaID) Then
                     sShohinName = sShohinName & vbCrLf & "トール番号　　　：　" & Me("sTollNo")
                 End If
                 sMailBody = sMailBody.Replace("%ORDERNO%", Me("sOrderNo"))
@@ -1487,12 +1487,12 @@ Public Class Order_ApprovalMSD
             End If
 
             sMailBody = sMailBody.Replace("%SHOHINNAME%", sShohinName)
-            sMailBody = sMailBody.Replace("%ORGAID%", Me(OGM.sOrgaID))
-            sMailBody = sMailBody.Replace("%ORGANAME%", Me(OGM.sName))
+            sMailBody = sMailBody.Replace("%ORGAID%", _dc_loginOGM(OGM.sOrgaID))
+            sMailBody = sMailBody.Replace("%ORGANAME%", _dc_loginOGM(OGM.sName))
             sMailBody = sMailBody.Replace("%SYAINNO%", _dc_loginADM(ADM.sSyainNo))
             sMailBody = sMailBody.Replace("%EMAIL%", _dc_loginADM(ADM.sEMail))
             If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
-                If Me(OGM.iGaikinFlg).Equals("1") Or Me(OGM.iGaikinFlg).Equals("2") Then
+                If _dc_loginOGM(OGM.iGaikinFlg).Equals("1") Or _dc_loginOGM(OGM.iGaikinFlg).Equals("2") Then
                     ' For iGaikinFlg 1 or 2, the label 社員番号 is replaced by 募集人コード.
                     sMailBody = sMailBody.Replace("社員番号", "募集人コード")
                 End If
@@ -1516,7 +1516,7 @@ Public Class Order_ApprovalMSD
                     If row5(RRK_EX.sBikoHacchu) <> "" Then
                         sOrderDetailRecord = sOrderDetailRecord & row5(RRK_EX.sBikoHacchu) & vbCrLf
                     End If
-                    If Me(OGM.iHaiso).Equals("1") Then
+                    If _dc_loginOGM(OGM.iHaiso).Equals("1") Then
                         Dim sHaiso As String = row5(RRK_EX.sHaisoCode)
                         If clsSettingXML._dcXMLValue(ConfigKeys.EditInputApply_DispHaisoName).Equals("ON") Then
                             If row5(RRK_EX.sHaisoName) <> "" Then
@@ -1554,7 +1554,7 @@ Public Class Order_ApprovalMSD
                         sHaiso = sHaiso & vbCrLf
                         sOrderDetailRecord = sOrderDetailRecord & sHaiso
                     End If
-                    If Me(OGM.iSeikyu).Equals("1") Then
+                    If _dc_loginOGM(OGM.iSeikyu).Equals("1") Then
                         Dim sSeikyu As String = row5(RRK_EX.sSeikyuCode)
 
                         If row5(RRK_EX.sSeikyuName) <> "" Then
@@ -1588,10 +1588,10 @@ Public Class Order_ApprovalMSD
                     dicMAILVAL.Add("ura_sPatternName", getMessage("Order_ApprovalMSD_str_Pattern") & getMessage("Order_ApprovalMSD_str_Ura"))
                     dicMAILVAL.Add("sBusho", getMessage("Order_ApprovalMSD_str_Busho"))
 
-                    If Me(OGM.iSeikyu).Equals("1") Then
+                    If _dc_loginOGM(OGM.iSeikyu).Equals("1") Then
                         dicMAILVAL.Add("sSeikyuCode", getMessage("Order_ApprovalMSD_str_SeikyuCode"))
                     End If
-                    If Me(OGM.iHaiso).Equals("1") Then
+                    If _dc_loginOGM(OGM.iHaiso).Equals("1") Then
                         dicMAILVAL.Add("sHaisoCode", getMessage("Order_ApprovalMSD_str_HaisoCode"))
                     End If
                     dicMAILVAL.Add("sBikoHacchu", getMessage("Order_ApprovalMSD_str_Biko"))
@@ -1668,7 +1668,7 @@ Public Class Order_ApprovalMSD
                                 End If
                             Case MSD.lHaisoType
                                 '配送方法
-                                If Me(OGM.lHaisoType).Equals("1") And clsSettingXML._dcXMLValue(ConfigKeys.HaisoTypeStr).ToString.Length > 0 Then
+                                If _dc_loginOGM(OGM.lHaisoType).Equals("1") And clsSettingXML._dcXMLValue(ConfigKeys.HaisoTypeStr).ToString.Length > 0 Then
 
                                     Dim sHaisoType As String = ""
 
@@ -1821,7 +1821,7 @@ Public Class Order_ApprovalMSD
                         bKoukaiMasterInsert = False
                     End If
                     If clsSettingXML._dcXMLValue(ConfigKeys.Online_OnlineMode).Equals("1") Then
-                        If Me(OGM.iGaikinFlg) = 4 Then
+                        If _dc_loginOGM(OGM.iGaikinFlg) = 4 Then
                             bKoukaiMasterInsert = False
                         End If
                     End If
@@ -1845,7 +1845,7 @@ Public Class Order_ApprovalMSD
             clsLog.Debug("lsSettingXML._dcXMLValue(ConfigKeys.PBPlusV2Connect)=" & clsSettingXML._dcXMLValue(ConfigKeys.PBPlusV2TargetOrgaID), Nothing)
             ' An empty target list sends every organization.
             If sPBPlus2TargetOrgaID.Length > 0 Then
-                bPBPlus2Target = lf_PBPlus2TargetCheck(sPBPlus2TargetOrgaID, Me(OGM.sOrgaID))
+                bPBPlus2Target = lf_PBPlus2TargetCheck(sPBPlus2TargetOrgaID, _dc_loginOGM(OGM.sOrgaID))
             Else
                 bPBPlus2Target = True
             End If
@@ -2062,7 +2062,7 @@ Public Class Order_ApprovalMSD
             ' Without PBPlusV2DefGenkoID, the lIDSeisaku of the front pattern is used.
             Dim dbPTM As New clsDataTable(PTM.tableName, DBConnection)
             Dim dc As New Dictionary(Of String, String)
-            dc.Add(PTM.sOrgaID, Me(OGM.sOrgaID))
+            dc.Add(PTM.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
             dc.Add(PTM.lID, dRRKExRow(RRK_EX.lPatternID))
             dc.Add(PTM.iSide, "0")
             dbPTM.DBSelect(dbPTM.createWhere(dc, False, True, True, False), "", "", Nothing, 0, True)
@@ -2138,7 +2138,7 @@ Public Class Order_ApprovalMSD
     ''' </summary>
     Protected Function TokureiShoninCheck(rowMSK As DataRow, dbMSD As clsDataTable) As Boolean
         TokureiShoninCheck = False
-        If Me(OGM.iTokureiShinsei).Equals("1") Then
+        If _dc_loginOGM(OGM.iTokureiShinsei).Equals("1") Then
             Dim bTokurei As Boolean = False
             Dim dbMSDOms As New clsDataTable(MSD.tableName, dbMSD.dbconnect)
             Dim dcSel As New Dictionary(Of String, String)

@@ -555,8 +555,8 @@ Public Class Order_CheckDef
                             ' returned, not HTML-encoded here.
                             sHTML = sHTML &
                                     "<TR><TH>" & aTitle(prnSide) & getViewName(taisyoColumn, prnSide) & "</TH><TD><div style=""display: table;"">" &
-                                            clsCommon.set_Gaiji(tRRK.TableValue.Rows(0).Item(sColumn), tRRK.TableValue.Rows(0).Item(GlobalConst.RRK_EX.sOrgaID), prnSide, Me(GlobalConst.OGM.iGaijiFontType), DBConnection) & "</TD><TD><div style=""display: table;"">" &
-                                            clsCommon.set_Gaiji(targetTable.TableValue.Rows(0).Item(taisyoColumn), targetTable.TableValue.Rows(0).Item(GlobalConst.MSD.sOrgaID), prnSide, Me(GlobalConst.OGM.iGaijiFontType), DBConnection) & "</TD></TR>" & vbNewLine
+                                            clsCommon.set_Gaiji(tRRK.TableValue.Rows(0).Item(sColumn), tRRK.TableValue.Rows(0).Item(GlobalConst.RRK_EX.sOrgaID), prnSide, _dc_loginOGM(GlobalConst.OGM.iGaijiFontType), DBConnection) & "</TD><TD><div style=""display: table;"">" &
+                                            clsCommon.set_Gaiji(targetTable.TableValue.Rows(0).Item(taisyoColumn), targetTable.TableValue.Rows(0).Item(GlobalConst.MSD.sOrgaID), prnSide, _dc_loginOGM(GlobalConst.OGM.iGaijiFontType), DBConnection) & "</TD></TR>" & vbNewLine
 
                         End If
                     Case Else

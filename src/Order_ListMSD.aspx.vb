@@ -37,7 +37,7 @@ Public Class Order_ListMSD
         ' Sets dc_FlgMSK when this page must be refused. In either branch it is set for the three
         ' listed roles. When the apply flow is off, it is also set for any role if iDirectOrder is
         ' "1" or "2". Integer.Parse throws on a non-numeric competence value.
-        If clsCommon.EnableApplyFlow(Me(OGM.iDirectOrder), Me(OGM.lMultiApproval)) Then
+        If clsCommon.EnableApplyFlow(_dc_loginOGM(OGM.iDirectOrder), _dc_loginOGM(OGM.lMultiApproval)) Then
             Select Case Integer.Parse(dc_loginADM(ADM.iCompetence))
                 Case clsCommon.iCompetence.ippan, clsCommon.iCompetence.dairiShinsei, clsCommon.iCompetence.dairiKanri
                     '従業員・代理申請者・代理承認者
@@ -54,7 +54,7 @@ Public Class Order_ListMSD
                 Case clsCommon.iCompetence.dairiKanri
                     dc_FlgMSK = True
             End Select
-            If (Me(OGM.iDirectOrder).Equals("1") Or Me(OGM.iDirectOrder).Equals("2")) Then
+            If (_dc_loginOGM(OGM.iDirectOrder).Equals("1") Or _dc_loginOGM(OGM.iDirectOrder).Equals("2")) Then
                 '管理者直接発注・直接発注いずれかの時、ログイン装置は発注装置
                 '権限をすべて識格納者でみる
                 dc_FlgMSK = True
@@ -92,7 +92,7 @@ Public Class Order_ListMSD
         ' With OGMGaikinAdd "ON", the sMeishiNo column is dropped for iGaikinFlg "1" and "2". The
         ' action_change column further down is dropped only for "2".
         If (clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON")) Then
-            If (Me(OGM.iGaikinFlg).Equals("1") Or Me(OGM.iGaikinFlg).Equals("2")) Then
+            If (_dc_loginOGM(OGM.iGaikinFlg).Equals("1") Or _dc_loginOGM(OGM.iGaikinFlg).Equals("2")) Then
                 HiddenFlg = False
             End If
         End If
@@ -113,7 +113,7 @@ Public Class Order_ListMSD
 
         '20210818 募集人コード
         If (clsSettingXML._dcXMLValue(ConfigKeys.DratatiaAgency).Equals("ON")) Then
-            If (Me(OGM.iGaikinFlg) = "3") Then
+            If (_dc_loginOGM(OGM.iGaikinFlg) = "3") Then
                 tempColumns.Clear()
                 ' Because the name contains "action", this column renders without a matching table
                 ' column. See Make_LINE.
@@ -128,7 +128,7 @@ Public Class Order_ListMSD
 
         '名刺種別追加
         If (clsSettingXML._dcXMLValue(ConfigKeys.PatternMDRT).Equals("ON")) Then
-            If (Me(OGM.iGaikinFlg) = "2") Then
+            If (_dc_loginOGM(OGM.iGaikinFlg) = "2") Then
                 tempColumns.Clear()
                 tempColumns.AddRange(New String() {"action_lPatternMDRT", "名刺種別", clsCommon.ListFlg.spHidden, clsCommon.htmlPosition.left})
                 tableColumns.Add(New List(Of String)(tempColumns))
@@ -136,7 +136,7 @@ Public Class Order_ListMSD
         End If
 
         '上長を選択させて発注するがONの時、上長列を表示
-        If ((Me(OGM.iSelectShonin).Equals("1")) And (Integer.Parse(_dc_loginADM(ADM.iCompetence)).Equals(clsCommon.iCompetence.shonin))) Then
+        If ((_dc_loginOGM(OGM.iSelectShonin).Equals("1")) And (Integer.Parse(_dc_loginADM(ADM.iCompetence)).Equals(clsCommon.iCompetence.shonin))) Then
             tempColumns.Clear()
             tempColumns.AddRange(New String() {MSD.sShoninSyainNo, "%Order_str_ShoninSyainNo%", clsCommon.ListFlg.noAction, clsCommon.htmlPosition.left})
             tableColumns.Add(New List(Of String)(tempColumns))
@@ -157,7 +157,7 @@ Public Class Order_ListMSD
 
         HiddenFlg = True
         If (clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON")) Then
-            If (Me(OGM.iGaikinFlg) = "2") Then
+            If (_dc_loginOGM(OGM.iGaikinFlg) = "2") Then
                 HiddenFlg = False
             End If
         End If
@@ -168,7 +168,7 @@ Public Class Order_ListMSD
         End If
 
         '20220726 両面
-        If ((clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON")) AndAlso (Me(OGM.iGaikinFlg).Equals("1"))) Then
+        If ((clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON")) AndAlso (_dc_loginOGM(OGM.iGaikinFlg).Equals("1"))) Then
             'マルチオプションON且つ一般金銭の場合は選択形式で表示
             tempColumns.Clear()
             tempColumns.AddRange(New String() {"lPrintSide", "片面/両面", clsCommon.ListFlg.spHidden, clsCommon.htmlPosition.center})
@@ -185,7 +185,7 @@ Public Class Order_ListMSD
         dc_FlgMSK = False
 
         ' 直接発注IDがOの時にステータスが非表示になる
-        If (Me(OGM.iDirectOrder).Equals("0")) Then dc_FlgMSK = True
+        If (_dc_loginOGM(OGM.iDirectOrder).Equals("0")) Then dc_FlgMSK = True
 
         '■XMLの制御＞変更
         If (clsSettingXML._dcXMLValue(ConfigKeys.OrderListHiddenListOrderStatus).Equals("ON")) Then
@@ -225,7 +225,7 @@ Public Class Order_ListMSD
         End If
         ' 20220301 INSERT END
 
-        If ((Me(OGM.iProductMasterFlg).Equals("1")) And ((Me(OGM.iDirectOrder).Equals("1")) Or (Me(OGM.iDirectOrder).Equals("2")))) Then
+        If ((_dc_loginOGM(OGM.iProductMasterFlg).Equals("1")) And ((_dc_loginOGM(OGM.iDirectOrder).Equals("1")) Or (_dc_loginOGM(OGM.iDirectOrder).Equals("2")))) Then
 
             tempColumns.Clear()
             tempColumns.AddRange(New String() {"action_shohinNm", "%Order_str_ShoninName%", clsCommon.ListFlg.view, clsCommon.htmlPosition.left})
@@ -276,7 +276,7 @@ Public Class Order_ListMSD
         '20190304
         If clsSettingXML._dcXMLValue(ConfigKeys.ADMNewAddLink).Equals("ON") _
             AndAlso dc_loginOGM.ContainsKey(OGM.lADMNewADDLink) _
-            AndAlso Me(OGM.lADMNewADDLink).Equals("1") Then
+            AndAlso _dc_loginOGM(OGM.lADMNewADDLink).Equals("1") Then
             ' Dictionary.Add throws on a repeated key, so each detail field may be added only once
             ' along any path through this method.
             tempHaisoValue.Add(ADM.sOfficeCode, "%Edit_ListMSD_str_OfficeCode%")
@@ -288,7 +288,7 @@ Public Class Order_ListMSD
         tempFlg = False
         ' The lHaisoType field is added only when lHaisoType is "1", this setting is "ON", iHaiso
         ' is "1" and BELNEZA_TokureiShinsei is not "1".
-        If Me(OGM.lHaisoType).Equals("1") Then
+        If _dc_loginOGM(OGM.lHaisoType).Equals("1") Then
             If clsSettingXML._dcXMLValue(ConfigKeys.SelectHaisoTypeOnHaisoMaster).Equals("ON") Then
                 tempFlg = True
             End If
@@ -309,12 +309,12 @@ Public Class Order_ListMSD
         Dim dispHaisoContact As Boolean = dispHaisoColumn.Contains("sTel")
 
         'クレジットカード決済の場合
-        If Me(OGM.iSeikyu).Equals("1") Then
+        If _dc_loginOGM(OGM.iSeikyu).Equals("1") Then
             tempHaisoValue.Add(MSD.sSeikyuCode, "%Order_str_SeikyuCode%")
             tempHaisoValue.Add(MSD.sSeikyuName, "%Order_str_SeikyuName%")
         End If
 
-        If Me(OGM.iHaiso).Equals("1") Then
+        If _dc_loginOGM(OGM.iHaiso).Equals("1") Then
 
             ' When this setting is "1", all seven delivery fields are shown.
             ' HaisoMasterDispColumn, sHaisoCode and lHaisoType are then ignored.
@@ -395,7 +395,7 @@ Public Class Order_ListMSD
             ' When this setting is "1", every column chosen above is discarded and replaced by the
             ' fixed set from DispSet_Welbetor.
             tableColumns.Clear()
-            Call DispSet_Welbetor(tableColumns, Me(OGM.sOrgaID), Me(OGM.iDirectOrder))
+            Call DispSet_Welbetor(tableColumns, _dc_loginOGM(OGM.sOrgaID), _dc_loginOGM(OGM.iDirectOrder))
         End If
         ' 20190510 Adds End
 
@@ -404,7 +404,7 @@ Public Class Order_ListMSD
             ' This runs after the block above, so when both settings are on, this column set is
             ' the one rendered, and everything added before this point is dropped.
             tableColumns.Clear()
-            Call clsDratatia.DispSet_Dratatia(tableColumns, Me(OGM.sOrgaID), CInt(Me(OGM.iGaikinFlg)))
+            Call clsDratatia.DispSet_Dratatia(tableColumns, _dc_loginOGM(OGM.sOrgaID), CInt(_dc_loginOGM(OGM.iGaikinFlg)))
         End If
 
         Call Make_ListHTML(MSD.tableName, tableColumns, tempHaisoValue, 1, 0)
@@ -431,7 +431,7 @@ Public Class Order_ListMSD
 
         ' The reject button is left out for the dairiShinsei role, compared as its numeric string,
         ' and also when iDirectOrder is "2".
-        If (Not (_dc_loginADM(ADM.iCompetence).Equals(CInt(clsCommon.iCompetence.dairiShinsei).ToString()) Or Me(OGM.iDirectOrder).Equals("2"))) Then
+        If (Not (_dc_loginADM(ADM.iCompetence).Equals(CInt(clsCommon.iCompetence.dairiShinsei).ToString()) Or _dc_loginOGM(OGM.iDirectOrder).Equals("2"))) Then
             '(▲)却下※却下は操作者除く、代理申請以外のエンティティに表示
             '直接発注(2)の時は表示しない
             sBtnReject = sBtnReject & "<input id=""btnReject"" class=""btn btn-main btn-sub disabled"" type=""button"" value=""却下"" name=""btnReject"" onclick=""JavaScript:EditProcMulti('R');"" />"
@@ -802,12 +802,12 @@ Public Class Order_ListMSD
 
         rtnDC = dcInner
 
-        If (Me(OGM.iGaikinFlg).Equals("1") Or Me(OGM.iGaikinFlg).Equals("2")) Then
+        If (_dc_loginOGM(OGM.iGaikinFlg).Equals("1") Or _dc_loginOGM(OGM.iGaikinFlg).Equals("2")) Then
             '肩書、資格No、最終学歴 非表示
             Dim dc As Dictionary(Of String, String)
             dc = New Dictionary(Of String, String)
 
-            Select Case Me(OGM.iGaikinFlg)
+            Select Case _dc_loginOGM(OGM.iGaikinFlg)
                 Case "1" '一般金銭
                     dc.Add(MSD.sAddressNm3, "オフィス")
                     dc.Add(MSD.sBusyoNm1, "肩書")

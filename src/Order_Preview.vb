@@ -58,7 +58,7 @@ Partial Public Class Order_Preview
         If clsSettingXML._dcXMLValue(ConfigKeys.ADMNewAddLink).Equals("ON") Then
             ' The office-code builder runs only when the ADMNewAddLink setting is "ON" and the OGM
             ' lADMNewADDLink flag is "1". Every other combination uses the plain makePreviewRow.
-            If Me(OGM.lADMNewADDLink).Equals("1") Then
+            If _dc_loginOGM(OGM.lADMNewADDLink).Equals("1") Then
 
                 For Each drPreviewRow As DataRow In dbMSD.TableValue.Rows
                     previewRowsCode &= makePreviewRow_UseOfficeCodeMaster(drPreviewRow)
@@ -220,7 +220,7 @@ Partial Public Class Order_Preview
                     If Not dcMSD(outputKey).Equals("") Then
                         ' An empty sGaiji stays "" and is hidden. Integer.Parse throws on a
                         ' non-numeric lPrintSide.
-                        outputValue = set_Gaiji(dcMSD(MSD.sGaiji), dcMSD(MSD.sOrgaID), Integer.Parse(dcMSD(MSD.lPrintSide)), Me(OGM.iGaijiFontType), DBConnection)
+                        outputValue = set_Gaiji(dcMSD(MSD.sGaiji), dcMSD(MSD.sOrgaID), Integer.Parse(dcMSD(MSD.lPrintSide)), _dc_loginOGM(OGM.iGaijiFontType), DBConnection)
                     End If
                 Case MSD.lPatternID
                     ' The pattern is looked up by organisation, pattern ID and print side
@@ -251,7 +251,7 @@ Partial Public Class Order_Preview
             Dim sMei As String = dcMSD(MSD.sRubiMei)
             Dim boldModeID As Integer = 1
             ' The bold flag is True only when OGM iModeOfRubi is exactly "1".
-            Dim setBoldFlag As Boolean = (boldModeID.ToString.Equals(Me(OGM.iModeOfRubi)))
+            Dim setBoldFlag As Boolean = (boldModeID.ToString.Equals(_dc_loginOGM(OGM.iModeOfRubi)))
             clsCommon.unFormatRubi(setBoldFlag, sSei, sMei, dcMSD)
 
             ' Sei and Mei are joined with no separator. The same applies to Name below.
@@ -279,7 +279,7 @@ Partial Public Class Order_Preview
         Dim Navi As String = String.Empty
 
         If clsSettingXML._dcXMLValue(ConfigKeys.ADMNewAddLink).Equals("ON") Then
-            If Me(OGM.lADMNewADDLink).Equals("1") Then
+            If _dc_loginOGM(OGM.lADMNewADDLink).Equals("1") Then
 
                 clsLog.Debug("オフィスコードから住所情報を取得", Nothing)
 

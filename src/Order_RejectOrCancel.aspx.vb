@@ -18,7 +18,7 @@ Public Class Order_RejectOrCancel : Inherits RegisterApplyMSD_PageBase
         rowOrderMSK = rowMSK
         rejectCause = clsCommon.decodeEscapeComma(splitBrowserData(MSK.sBikoHacchu))
         SetRejectCause(rejectCause, rowMSK)
-        If Me(OGM.lMultiApproval).Equals("1") Then
+        If _dc_loginOGM(OGM.lMultiApproval).Equals("1") Then
             If Integer.Parse(_dc_loginADM(ADM.iCompetence)).Equals(3) = False Then
                 approval = clsCommon.getApprovalLevel(Me.dc_loginADM, Me.dc_loginOGM, dcmsdADM, True, DBConnection)
             End If
@@ -93,7 +93,7 @@ SkipResultMail:
             Dim dcSyainNo As New Dictionary(Of String, String)
             If shinseiSyainNo <> "" Then
                 dcSyainNo.Add(ADM.sSyainNo, shinseiSyainNo)
-                dcSyainNo.Add(ADM.sOrgaID, Me(OGM.sOrgaID))
+                dcSyainNo.Add(ADM.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
                 dbApprovalADM.DBSelect(dbApprovalADM.createWhere(dcSyainNo))
             End If
             If dbApprovalADM.TableValue.Rows.Count < 1 Then
@@ -113,9 +113,9 @@ SkipResultMail:
 
                 '承認者選択するかどうか
                 Dim bMultiMail As Boolean = True
-                If Me(OGM.iSelectShonin).Equals("1") Then bMultiMail = False
+                If _dc_loginOGM(OGM.iSelectShonin).Equals("1") Then bMultiMail = False
                 '最初に承認者を選択してもらうため、通常１人のみ
-                If Me(OGM.iSelectShonin).Equals("1") And clsSettingXML._dcXMLValue(ConfigKeys.DratatiaShoninShitei).Equals("1") Then
+                If _dc_loginOGM(OGM.iSelectShonin).Equals("1") And clsSettingXML._dcXMLValue(ConfigKeys.DratatiaShoninShitei).Equals("1") Then
                     If rowMSK(MSK.sShoninSyainNo).ToString.Length = 0 Then
                         bMultiMail = True
                     End If
@@ -229,12 +229,12 @@ SkipResultMail:
         Dim dcWhereADM As Dictionary(Of String, String)
 
         'メール送信先判定（0：名刺持ち主　1：申請者）
-        If Me(OGM.iSendMailToShinseiUketsuke).Equals("1") Then
+        If _dc_loginOGM(OGM.iSendMailToShinseiUketsuke).Equals("1") Then
             '申請者にメール送信
             dbADM = New clsDataTable(ADM.tableName, DBConnection)
             dcWhereADM = New Dictionary(Of String, String)
             dcWhereADM.Add(ADM.sSyainNo, rowOrderMSK(MSK.sShinseiSyainNo))
-            dcWhereADM.Add(ADM.sOrgaID, Me(OGM.sOrgaID))
+            dcWhereADM.Add(ADM.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
             dbADM.DBSelect(dbADM.createWhere(dcWhereADM))
             dcADM = dbADM.getRow2dc
             clsLog.Debug("企業マスタの申請受付メール送信先が申請者のため、申請者にメール送信する。申請者社員番号：" & dcADM(ADM.sSyainNo))
@@ -255,13 +255,13 @@ SkipResultMail:
 
         '申請受付メール送信先設定が(2)かつ申請者、名刺持ち主両方にメールを送信する場合は申請者にも送信する
         If clsSettingXML._dcXMLValue(ConfigKeys.SendMailToShinseiUketsukeBoth).Equals("ON") And
-                Me(OGM.iSendMailToShinseiUketsuke).Equals("2") Then
+                _dc_loginOGM(OGM.iSendMailToShinseiUketsuke).Equals("2") Then
             clsLog.Debug("申請者と名刺持ち主両方にメール送信する。名刺持ち主は送信先対象に追加済のため、申請者を送信対象に追加する")
             '申請者にメール送信
             dbADM = New clsDataTable(ADM.tableName, DBConnection)
             dcWhereADM = New Dictionary(Of String, String)
             dcWhereADM.Add(ADM.sSyainNo, rowOrderMSK(MSK.sShinseiSyainNo))
-            dcWhereADM.Add(ADM.sOrgaID, Me(OGM.sOrgaID))
+            dcWhereADM.Add(ADM.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
             dbADM.DBSelect(dbADM.createWhere(dcWhereADM))
             dcADM = dbADM.getRow2dc
             If clsWebCommon.isSendMailADM(dcADM, dc_loginOGM) Then
@@ -322,7 +322,7 @@ SkipResultMail:
 
         ''外金対応
         If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
-            If Me(OGM.iGaikinFlg).Equals("1") Or Me(OGM.iGaikinFlg).Equals("2") Then
+            If _dc_loginOGM(OGM.iGaikinFlg).Equals("1") Or _dc_loginOGM(OGM.iGaikinFlg).Equals("2") Then
                 '置換対象が2か所あるため個々に設定はしない
                 msgBody = msgBody.Replace("社員番号", "募集人コード")
             End If

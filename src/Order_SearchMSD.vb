@@ -10,7 +10,7 @@ Public Class Order_SearchMSD : Inherits MasterSearch_pageBase
         HTMLFileName = "Order_SearchMSD.html"
         Dim bCheck = False
 
-        If EnableApplyFlow(Me(OGM.iDirectOrder), Me(OGM.lMultiApproval)) Then
+        If EnableApplyFlow(_dc_loginOGM(OGM.iDirectOrder), _dc_loginOGM(OGM.lMultiApproval)) Then
             ' Integer.Parse throws if the stored competence is not numeric.
             Select Case Integer.Parse(dc_loginADM(ADM.iCompetence))
                 Case clsCommon.iCompetence.ippan, clsCommon.iCompetence.dairiShinsei
@@ -24,7 +24,7 @@ Public Class Order_SearchMSD : Inherits MasterSearch_pageBase
                     bCheck = True
             End Select
 
-            If Me(OGM.iDirectOrder).Equals("1") Or Me(OGM.iDirectOrder).Equals("2") Then bCheck = True
+            If _dc_loginOGM(OGM.iDirectOrder).Equals("1") Or _dc_loginOGM(OGM.iDirectOrder).Equals("2") Then bCheck = True
         End If
 
         ' A true bCheck means refusal. With the apply flow off, ippan, dairiShinsei and
@@ -126,7 +126,7 @@ Public Class Order_SearchMSD : Inherits MasterSearch_pageBase
         End If
 
         ' 入力ラジオをhiddenにする場合　2023/06/17 押印書類管理
-        If Me(OGM.iSelectShonin).Equals("1") Or Me(OGM.iDirectOrder).Equals("2") Then
+        If _dc_loginOGM(OGM.iSelectShonin).Equals("1") Or _dc_loginOGM(OGM.iDirectOrder).Equals("2") Then
             sHiddenOrderStatus_Start = "<!--"
             sHiddenOrderStatus_End = "-->"
             ' "//" comments out one script line in the template.
@@ -143,7 +143,7 @@ Public Class Order_SearchMSD : Inherits MasterSearch_pageBase
         End If
 
         ' 状態ラジオボタンの選択と発注時表示設定 2023/03/22
-        If Me(OGM.iSelectShonin).Equals("1") And clsSettingXML._dcXMLValue(ConfigKeys.SearchOrderStatusOnOrder_SearchMSD).Equals("ON") Then
+        If _dc_loginOGM(OGM.iSelectShonin).Equals("1") And clsSettingXML._dcXMLValue(ConfigKeys.SearchOrderStatusOnOrder_SearchMSD).Equals("ON") Then
             sInputOrderStatusNoTouched_S = "<!--"
             sInputOrderStatusNoTouched_E = "-->"
             sHiddenOrderStatus_Start_yet = "<!--"     ' 2024/07/24
@@ -244,7 +244,7 @@ Public Class Order_SearchMSD : Inherits MasterSearch_pageBase
         ' 承認レベルのチェック
         Dim lvCheck As String = ""
         Dim lvCheckScrpt As String = ""
-        If Me(OGM.lMultiApproval).Equals("1") And Me(OGM.iSelectShonin).Equals("0") Then
+        If _dc_loginOGM(OGM.lMultiApproval).Equals("1") And _dc_loginOGM(OGM.iSelectShonin).Equals("0") Then
             If Not (_dc_loginADM(ADM.iCompetence).Equals("3")) Then
                 ' Any non-empty posted lvCheck keeps the box checked.
                 Dim lvChecked = CStr(IIf(Me("lvCheck").Equals(""), "", "checked"))
@@ -261,7 +261,7 @@ Public Class Order_SearchMSD : Inherits MasterSearch_pageBase
 
         Dim input_sShoninSyainNo = ""
         Dim onSubmit_sShoninSyainNo = ""
-        If Me(OGM.iSelectShonin).Equals("1") Then
+        If _dc_loginOGM(OGM.iSelectShonin).Equals("1") Then
             input_sShoninSyainNo = "<input type=""hidden"" name=""sShoninSyainNo"" value=""" & _dc_loginADM(ADM.sSyainNo) & """ />"
             ' On submit, an empty or "0" status clears the approver employee number before
             ' sending.
@@ -276,7 +276,7 @@ Public Class Order_SearchMSD : Inherits MasterSearch_pageBase
 
         ' 承認レベル
         Dim approvalLevel = ""
-        If Me(OGM.lMultiApproval).Equals("1") And Not (_dc_loginADM(ADM.iCompetence).Equals("3")) Then
+        If _dc_loginOGM(OGM.lMultiApproval).Equals("1") And Not (_dc_loginADM(ADM.iCompetence).Equals("3")) Then
             approvalLevel = _dc_loginADM(ADM.lApproval)
         End If
         setReplace_Value("%APPROVALLEVEL%", approvalLevel)

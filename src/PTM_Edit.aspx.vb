@@ -44,7 +44,7 @@ Public Class PTM_Edit
                     Case 0  '0 : 照会
                         bError = True
                     Case 2, 5  '2 : 照会＆更新, 5 : オペレータモード
-                        If Not Me(OGM.iPatternFlg).Equals("1") Then
+                        If Not _dc_loginOGM(OGM.iPatternFlg).Equals("1") Then
                             bError = True
                         End If
                     Case 1 '1 : 照会＆更新＆削除
@@ -532,7 +532,7 @@ Public Class PTM_Edit
         If clsSettingXML._dcXMLValue(ConfigKeys.PatternMDRT).Equals("ON") Then
             ' Exactly one of the three blocks is uncommented when PatternMDRT is ON. All three
             ' stay commented out when it is OFF.
-            Select Case Me(OGM.iGaikinFlg)
+            Select Case _dc_loginOGM(OGM.iGaikinFlg)
                 Case "1"        '外勤
 
                     sOptionGaiken_S = ""
@@ -609,7 +609,7 @@ Public Class PTM_Edit
         If clsSettingXML._dcXMLValue(ConfigKeys.PatternBunrui).Equals("ON") Then
             ' Pattern classification needs both the config flag and the OGM flag. The key itself
             ' is seeded by the config flag alone.
-            If Me(OGM.lPtnBunrui).Equals("1") Then
+            If _dc_loginOGM(OGM.lPtnBunrui).Equals("1") Then
                 'OGM.lPtnBunruiが1ならパターン分類をON
                 sPtnBunrui_S = ""
                 sPtnBunrui_E = ""

@@ -61,7 +61,7 @@ Public Class PaymentMaster_Edit
             Next
         Else
             If Me.isMode_I Then
-                row.Add(tblPaymentMaster.sOrgaID, Me(OGM.sOrgaID))
+                row.Add(tblPaymentMaster.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
 
                 row.Add(tblPaymentMaster.sID, "")
 
@@ -69,7 +69,7 @@ Public Class PaymentMaster_Edit
 
             Else
                 Dim where As Dictionary(Of String, String) = New Dictionary(Of String, String)
-                where.Add(tblPaymentMaster.sOrgaID, Me(OGM.sOrgaID))
+                where.Add(tblPaymentMaster.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
                 where.Add(tblPaymentMaster.sID, Me(tblPaymentMaster.sID))
                 where.Add(tblPaymentMaster.sPaymentNumber, Me(tblPaymentMaster.sPaymentNumber))
                 table1.DBSelect(table1.createWhere(where))

@@ -182,7 +182,7 @@ Public Class Product_Edit
                     clsLog.Debug("tblProductテーブル読み込み start")
 
                     ' Where条件の作成
-                    htKeys.Add(tblProduct.sOrgaID, Me(OGM.sOrgaID))
+                    htKeys.Add(tblProduct.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
                     htKeys.Add(tblProduct.sProductCode, paramProductCode)
                     sWhere = EditProduct.createWhere(htKeys, False, True, True, False)
 
@@ -371,7 +371,7 @@ Public Class Product_Edit
 
             ' Whereの作成(tblProductPTMテーブル用)
             htKeys.Clear()
-            htKeys.Add(BizCardDB.tblProductPTM.sOrgaID, Me(OGM.sOrgaID))
+            htKeys.Add(BizCardDB.tblProductPTM.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
             htKeys.Add(BizCardDB.tblProductPTM.sProductCode, sProductCode)
             htKeys.Add(BizCardDB.tblProductPTM.lPrintSide, CStr(lPrintSide))
 
@@ -540,7 +540,7 @@ Public Class Product_Edit
 
             ' Whereの作成(tblPriceTableテーブル用)
             htKeys.Clear()
-            htKeys.Add(BizCardDB.tblPriceTable.sOrgaID, Me(OGM.sOrgaID))
+            htKeys.Add(BizCardDB.tblPriceTable.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
             htKeys.Add(BizCardDB.tblPriceTable.sProductCode, sProductCode)
 
             sWhere = dtPriceTable.createWhere(htKeys, False, True, True, False)
@@ -676,7 +676,7 @@ Public Class Product_Edit
 
         setReplace_Value("%HINMEICODEVALUE%", targetProductCodeView)
         setReplace_Value("%NAMEVALUE%", targetNameView)
-        setReplace_Value("%ORGAID%", Me(OGM.sOrgaID))
+        setReplace_Value("%ORGAID%", _dc_loginOGM(OGM.sOrgaID))
         setReplace_Value("%printsidevalue_0%", CStr(IIf(setPrintSideVal = PrintSide.Omote, "CHECKED", "")))
         setReplace_Value("%printsidevalue_1%", CStr(IIf(setPrintSideVal = PrintSide.Ura, "CHECKED", "")))
         If clsSettingXML._dcXMLValue(ConfigKeys.ProductMaster_HaisoType).Equals("1") Then

@@ -89,7 +89,7 @@ Public Class Product_Register
     Protected Overrides Function register_MainProc() As Boolean
         clsLog.Debug("register_MainProc start")
         Dim RegFlg As Boolean = False
-        clsLog.Debug("sOrgaID = " & Me(OGM.sOrgaID))
+        clsLog.Debug("sOrgaID = " & _dc_loginOGM(OGM.sOrgaID))
         clsLog.Debug("sProductCode = " & Me(tblProduct.sProductCode))
         clsLog.Debug("sName = " & Me(tblProduct.sName))
         clsLog.Debug("lPrintSide = " & Me(tblProduct.lPrintSide))
@@ -125,7 +125,7 @@ Public Class Product_Register
             ' Val turns empty or non-numeric input into 0.
             Dim lPrintSide As Integer = Val(Me(tblProduct.lPrintSide))
             Dim DicCol As New Dictionary(Of String, String)
-            DicCol.Add(tblProduct.sOrgaID, Me(OGM.sOrgaID))
+            DicCol.Add(tblProduct.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
             DicCol.Add(tblProduct.sProductCode, Me(tblProduct.sProductCode))
             DicCol.Add(tblProduct.sName, Me(tblProduct.sName))
             DicCol.Add(tblProduct.lPrintSide, CStr(lPrintSide))
@@ -265,7 +265,7 @@ Public Class Product_Register
             If PTM <> "on" Then
                 For lPTMCount As Long = 0 To MAXPTMCount
                     Dim DicColList As New Dictionary(Of String, String)
-                    DicColList.Add(tblProduct.sOrgaID, Me(OGM.sOrgaID))
+                    DicColList.Add(tblProduct.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
                     DicColList.Add(tblProductPTM.sProductCode, Me(tblProduct.sProductCode))
                     DicColList.Add(tblProductPTM.lPrintSide, CStr(lPTMIDCount))
                     DicColList.Add(tblProductPTM.lID, Val(aryPTMID(lPTMCount)))
@@ -308,7 +308,7 @@ Public Class Product_Register
         Dim RegFlg As Boolean = False
         Dim DicCol As New Dictionary(Of String, String)
         clsLog.Debug("KGMテーブル読み込み start")
-        DicCol.Add(KGM.sOrgaID, Me(OGM.sOrgaID))
+        DicCol.Add(KGM.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
         WhereCode = dbKGM.createWhere(DicCol)
         dbKGM.DBSelect(WhereCode)
         lHakoNumMAX = dbKGM.TableValue.Rows.Count
@@ -321,7 +321,7 @@ Public Class Product_Register
         For lHakoNum As Long = 0 To lHakoNumMAX - 1
             Dim DicColList As New Dictionary(Of String, String)
             Dim strValue As String = Me("txtPrice" & dbKGM.TableValue.Rows(lHakoNum)(KGM.lHakoNum))
-            DicColList.Add(ADM.sOrgaID, Me(OGM.sOrgaID))
+            DicColList.Add(ADM.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
             DicColList.Add(tblPriceTable.sProductCode, Me(tblProduct.sProductCode))
             DicColList.Add(tblPriceTable.lHakoNum, dbKGM.TableValue.Rows(lHakoNum)(KGM.lHakoNum))
             DicColList.Add(tblPriceTable.lPrice, Val(strValue))

@@ -63,14 +63,14 @@ Public Class Quotation_Delete
         clsLog.Debug("delete_MainProc start", Nothing)
         Dim result As Boolean = MyBase.delete_MainProc()
         If result Then
-            If Not clsCommon.lf_MakeGenkoMasterJS(Me(OGM.sOrgaID), DBConnection) Then
+            If Not clsCommon.lf_MakeGenkoMasterJS(_dc_loginOGM(OGM.sOrgaID), DBConnection) Then
                 setMSG("%Quotation_Msg_Err001%")
                 result = False
             End If
         End If
 
         If result Then
-            Dim mefc As New clsMakeEditInputForm(Me(OGM.sOrgaID), "", DBConnection)
+            Dim mefc As New clsMakeEditInputForm(_dc_loginOGM(OGM.sOrgaID), "", DBConnection)
             If mefc.makeInputFormMain(DBConnection) = False Then
                 setMSG("%Quotation_Msg_Err002%")
                 result = False

@@ -213,7 +213,7 @@ Public Class Quotation_Edit : Inherits Edit_PageBase
 
                     'ID条件設定
                     Dim multiWhere As New Dictionary(Of String, String)
-                    multiWhere.Add(QuotationTable.sOrgaID, Me(OGM.sOrgaID))
+                    multiWhere.Add(QuotationTable.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
                     multiWhere.Add(QuotationTable.lID, paramID)
 
                     strWhere = EditString.createWhere(multiWhere, False, True, True, False)
@@ -258,7 +258,7 @@ Public Class Quotation_Edit : Inherits Edit_PageBase
         ' ダブルライン設定がONの場合
         If clsSettingXML._dcXMLValue(ConfigKeys.DoubleLine).Equals("ON") Then
             ' すでに営業外フラグが立っている場合は入り口左上の情報を表示
-            Select Case Me(OGM.iGaikinFlg)
+            Select Case _dc_loginOGM(OGM.iGaikinFlg)
                 Case "1", "2"
 
                     DoubleLineS = ""
@@ -282,7 +282,7 @@ Public Class Quotation_Edit : Inherits Edit_PageBase
         setLogoFile(EditString)
 
         ' 組織CD
-        setReplace_Value("%ORGAID%", Me(OGM.sOrgaID))
+        setReplace_Value("%ORGAID%", _dc_loginOGM(OGM.sOrgaID))
 
         'ID設定
         setReplace_Value("%IDVALUE%", WebUtility.HtmlEncode(strID))
@@ -341,7 +341,7 @@ Public Class Quotation_Edit : Inherits Edit_PageBase
         clsLog.Debug("QuotationTableテーブル読み込み start", Nothing)
 
         Dim multiWhere As New Dictionary(Of String, String)
-        multiWhere.Add(QuotationTable.sOrgaID, Me(OGM.sOrgaID))
+        multiWhere.Add(QuotationTable.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
         multiWhere.Add(QuotationTable.iSide, iSide)
         strWhere = ListQuotation.createWhere(multiWhere, False, True, True, False)
 
@@ -584,7 +584,7 @@ Public Class Quotation_Edit : Inherits Edit_PageBase
                     iCheckOmote = "checked"
 
                     'DB読み込みExec 表面
-                    objMultiWhere.Add(PTM.sOrgaID, Me(OGM.sOrgaID))
+                    objMultiWhere.Add(PTM.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
                     objMultiWhere.Add(PTM.iSide, "0")
                     strWHERE = ListPTM.createWhere(objMultiWhere, False, True, True, False)
 
@@ -613,7 +613,7 @@ Public Class Quotation_Edit : Inherits Edit_PageBase
 
                     'DB読み込みExec 裏面
                     objMultiWhere.Clear()
-                    objMultiWhere.Add(PTM.sOrgaID, Me(OGM.sOrgaID))
+                    objMultiWhere.Add(PTM.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
                     objMultiWhere.Add(PTM.iSide, "1")
                     strWHERE = ListPTM.createWhere(objMultiWhere, False, True, True, False)
 
@@ -641,7 +641,7 @@ Public Class Quotation_Edit : Inherits Edit_PageBase
                     iCheckUra = "checked"
 
                     'DB読み込みExec 表面
-                    objMultiWhere.Add(PTM.sOrgaID, Me(OGM.sOrgaID))
+                    objMultiWhere.Add(PTM.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
                     objMultiWhere.Add(PTM.iSide, "0")
                     strWHERE = ListPTM.createWhere(objMultiWhere, False, True, True, False)
 
@@ -677,7 +677,7 @@ Public Class Quotation_Edit : Inherits Edit_PageBase
 
                     'DB読み込みExec 裏面
                     objMultiWhere.Clear()
-                    objMultiWhere.Add(PTM.sOrgaID, Me(OGM.sOrgaID))
+                    objMultiWhere.Add(PTM.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
                     objMultiWhere.Add(PTM.iSide, "1")
                     strWHERE = ListPTM.createWhere(objMultiWhere, False, True, True, False)
 
@@ -702,7 +702,7 @@ Public Class Quotation_Edit : Inherits Edit_PageBase
                 iCheckOmote = "checked"
 
                 'DB読み込みExec 表面
-                objMultiWhere.Add(PTM.sOrgaID, Me(OGM.sOrgaID))
+                objMultiWhere.Add(PTM.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
                 objMultiWhere.Add(PTM.iSide, "0")
                 strWHERE = ListPTM.createWhere(objMultiWhere, False, True, True, False)
 
@@ -722,7 +722,7 @@ Public Class Quotation_Edit : Inherits Edit_PageBase
 
                 'DB読み込みExec 裏面
                 objMultiWhere.Clear()
-                objMultiWhere.Add(PTM.sOrgaID, Me(OGM.sOrgaID))
+                objMultiWhere.Add(PTM.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
                 objMultiWhere.Add(PTM.iSide, "1")
                 strWHERE = ListPTM.createWhere(objMultiWhere, False, True, True, False)
 

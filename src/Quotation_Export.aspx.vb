@@ -29,7 +29,7 @@ Public Class Quotation_Export
 
         '「擬音設定」が「両方」If sDoubleLine ="ON"の場合
         If clsSettingXML._dcXMLValue(ConfigKeys.DoubleLine).Equals("ON") Then
-            Select Case Me(OGM.iGaikinFlg)
+            Select Case _dc_loginOGM(OGM.iGaikinFlg)
                 Case "1", "2" 'ベトナムとフィリピン
                     Exit Select
                 Case Else 'その他　デフォルトは日本

@@ -44,13 +44,13 @@ Public Class Quotation_Import
     Public Overrides Sub completeProc()
         Dim msg As String = String.Empty
         MyBase.completeProc()
-        Dim mefc As New clsMakeEditInputForm(Me(OGM.sOrgaID), "", DBConnection)
+        Dim mefc As New clsMakeEditInputForm(_dc_loginOGM(OGM.sOrgaID), "", DBConnection)
         If mefc.makeInputFormMain(DBConnection) = False Then
             msg = "%Quotation_Msg_Err004%<br>%Quotation_Msg_Err005%<BR>"
         End If
 
         Try
-            If Not clsCommon.lf_MakeGenkoMasterJS(Me(OGM.sOrgaID), DBConnection) Then
+            If Not clsCommon.lf_MakeGenkoMasterJS(_dc_loginOGM(OGM.sOrgaID), DBConnection) Then
                 If msg <> String.Empty Then
                     msg &= "<BR>"
                 End If

@@ -110,7 +110,7 @@ Public Class Quotation_Register
             '   登録
             Dim nlID As Long = 0
             Dim ncKey As New Dictionary(Of String, String)
-            ncKey.Add(QuotationTable.sOrgaID, Me(OGM.sOrgaID))
+            ncKey.Add(QuotationTable.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
 
             ncKey.Add(QuotationTable.iSide, Val(Me.Item(QuotationTable.iSide)))
             ncKey.Add(QuotationTable.lSort, Val(Me.Item(QuotationTable.lSort)))
@@ -122,7 +122,7 @@ Public Class Quotation_Register
             If clsSettingXML._dcXMLValue(ConfigKeys.DoubleLine).Equals("ON") Then
                 '   二段書体なら
                 '   糸目のフラグを調べてセット
-                Select Case Me(OGM.iGaikinFlg)
+                Select Case _dc_loginOGM(OGM.iGaikinFlg)
                     Case "1", "2"
                         ncKey.Add(QuotationTable.sTextA, Me.Item(QuotationTable.sTextA))
                     Case Else
@@ -158,7 +158,7 @@ Public Class Quotation_Register
 
                 Dim dcKeyParent As New Dictionary(Of String, String)
                 Dim sWhere As String
-                dcKeyParent.Add(QuotationTable.sOrgaID, Me(OGM.sOrgaID))
+                dcKeyParent.Add(QuotationTable.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
                 dcKeyParent.Add(QuotationTable.lID, lParentID)
                 '	Where文生成
                 sWhere = dt.createWhere(dcKeyParent, False)
@@ -205,7 +205,7 @@ Public Class Quotation_Register
                 Case "I"
                 '   新規追加
                     Dim dc_where_Quotation As New Dictionary(Of String, String)
-                    dc_where_Quotation.Add(QuotationTable.sOrgaID, Me(OGM.sOrgaID))
+                    dc_where_Quotation.Add(QuotationTable.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
                     Dim sWhere_Quotation As String = dbValue.createWhere(dc_where_Quotation)
 
                     nlID = dt.DBSelectMaxColumnValue(QuotationTable.lID, sWhere_Quotation) + 1
@@ -252,7 +252,7 @@ Public Class Quotation_Register
             Case "U" '修正の場合、キーにてレコードを更新（UpdateＤＢ）
 
             Dim nc_where_Quotation As New Dictionary(Of String, String)
-            nc_where_Quotation.Add(QuotationTable.sOrgaID, Me(OGM.sOrgaID))
+            nc_where_Quotation.Add(QuotationTable.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
             nc_where_Quotation.Add(QuotationTable.lID, nlID)
             Dim sWhere_Quotation As String = dbValue.createWhere(nc_where_Quotation)
             bRegist = dbValue.DBUpdate(sWhere_Quotation, False)
@@ -270,7 +270,7 @@ Public Class Quotation_Register
             '元掲載データ用JS更新
             Try
             ' JSファイル作成処理
-                If Not clsCommon.lf_MakeGenkoMasterJS(Me(OGM.sOrgaID), Me.DBConnection) Then
+                If Not clsCommon.lf_MakeGenkoMasterJS(_dc_loginOGM(OGM.sOrgaID), Me.DBConnection) Then
                     Me.setMSG("%Quotation_Msg_Err001%") '   JSファイルの生成に失敗しました。
                     bRegist = False
                 End If
@@ -285,7 +285,7 @@ Public Class Quotation_Register
 
             If bRegist Then
             '   入稿用入力フォーム生成
-            Dim func_MEF As New clsMakeEditInputForm(Me(OGM.sOrgaID), "", Me.DBConnection)
+            Dim func_MEF As New clsMakeEditInputForm(_dc_loginOGM(OGM.sOrgaID), "", Me.DBConnection)
                 If Not func_MEF.makeInputFormMain(Me.DBConnection) Then
                     Me.setMSG("%Quotation_Msg_Err002%") '   入力用フォームの生成に失敗しました。
                     bRegist = False
@@ -334,7 +334,7 @@ Public Class Quotation_Register
         If Not lParentID = 0 Then
             '   既にある親をセットしようとしている場合
 
-            dc.Add(QuotationTable.sOrgaID, Me(OGM.sOrgaID))
+            dc.Add(QuotationTable.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
             dc.Add(QuotationTable.lParentID, lParentID)
             '   Where文生成
             sWhere = dt_Parent.createWhere(dc, False)

@@ -67,7 +67,7 @@ Public Class RRK_Export
 
         If clsSettingXML._dcXMLValue(ConfigKeys.DratatiaFuto).Equals("ON") _
             And clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
-            If Me(OGM.iGaikinFlg).Equals("4") Then
+            If _dc_loginOGM(OGM.iGaikinFlg).Equals("4") Then
                 ' The labels go into a new dictionary because assigning values while enumerating
                 ' sortKeys would invalidate the enumerator. Key order is kept, so column order
                 ' stays the same.
@@ -83,7 +83,7 @@ Public Class RRK_Export
         End If
         '2020/10/30 ADD 名刺なしの場合sSyainNo⇒アカウントコードに表示変更する S ---------------------------------------------------
         If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
-            If Me(OGM.iGaikinFlg).Equals("1") Or Me(OGM.iGaikinFlg).Equals("2") Then
+            If _dc_loginOGM(OGM.iGaikinFlg).Equals("1") Or _dc_loginOGM(OGM.iGaikinFlg).Equals("2") Then
                 ' The indexer adds sSyainNo when the header file does not list it. The column is
                 ' then exported and placed last, because createDataTable_ExportRRK keeps only keys
                 ' present in this dictionary.
@@ -440,7 +440,7 @@ Public Class RRK_Export
                     rec(RRK_EX.lState) = getMessage("RRK_str_State0")
             End Select
             If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
-                If Me(OGM.iGaikinFlg).Equals("0") Then
+                If _dc_loginOGM(OGM.iGaikinFlg).Equals("0") Then
                     Select Case rec(RRK_EX.lHaisoType)
                         Case "0"
                             rec(RRK_EX.lHaisoType) = "通常"
@@ -449,9 +449,9 @@ Public Class RRK_Export
 
                 ' With the flag at 1–3, "0" and "1" get fixed labels. With flag 0, only "0" is
                 ' relabelled. Any other flag leaves the code unchanged.
-                If Me(OGM.iGaikinFlg).Equals("1") _
-                    Or Me(OGM.iGaikinFlg).Equals("2") _
-                    Or Me(OGM.iGaikinFlg).Equals("3") _
+                If _dc_loginOGM(OGM.iGaikinFlg).Equals("1") _
+                    Or _dc_loginOGM(OGM.iGaikinFlg).Equals("2") _
+                    Or _dc_loginOGM(OGM.iGaikinFlg).Equals("3") _
                     Then
                     Select Case rec(RRK_EX.lHaisoType)
                         Case "0"

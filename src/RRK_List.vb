@@ -64,7 +64,7 @@ Public Class RRK_List : Inherits List_PageBase
             bAcceptanceButtonAuth = "<!--"
             aAcceptanceButtonAuth = "-->"
         End If
-        If dc_loginOGM(OGM.sOrgaID) <> "0" AndAlso Me(OGM.iAcceptance) <> "1" Then
+        If dc_loginOGM(OGM.sOrgaID) <> "0" AndAlso _dc_loginOGM(OGM.iAcceptance) <> "1" Then
             bAcceptanceButtonAuth = "<!--"
             aAcceptanceButtonAuth = "-->"
         End If
@@ -285,14 +285,14 @@ Public Class RRK_List : Inherits List_PageBase
                 Dim swhOGM As Dictionary(Of String, String) = New Dictionary(Of String, String)
                 Dim dcOGM As New Dictionary(Of String, String)
 
-                If Me(OGM.sOrgaID) = "0" Then
+                If _dc_loginOGM(OGM.sOrgaID) = "0" Then
                     swhOGM.Add(OGM.sOrgaID, clsCommon.DBNull2String(row(RRK_EX.sOrgaID)))
                     objDTOGM.createWhere(swhOGM, False, True, True, False)
                     objDTOGM.DBSelect(objDTOGM.createWhere(swhOGM, False, True, True, False), "", "", Nothing, 0, True)
                     dcOGM = objDTOGM.getRow2dc(Nothing)
                     sOrgaAcceptance = clsCommon.DBNull2String(dcOGM(OGM.iAcceptance))
                 Else
-                    sOrgaAcceptance = Me(OGM.iAcceptance)
+                    sOrgaAcceptance = _dc_loginOGM(OGM.iAcceptance)
                 End If
                 sDelivered = clsCommon.DBNull2String(row(RRK_EX.iDelivered)) '納品記録
                 sState = clsCommon.DBNull2String(row(RRK_EX.lState)) '状態
@@ -352,7 +352,7 @@ Public Class RRK_List : Inherits List_PageBase
             Case "action_DratatiaAgency"
 
                 If clsSettingXML._dcXMLValue(ConfigKeys.DratatiaAgency).Equals("ON") Then
-                    If Me(OGM.iGaikinFlg) = "3" Then
+                    If _dc_loginOGM(OGM.iGaikinFlg) = "3" Then
                         sBuf = HttpUtility.HtmlEncode(clsCommon.DBNull2String(row(MSD.sFree4)))
                     End If
                 End If
@@ -506,7 +506,7 @@ Public Class RRK_List : Inherits List_PageBase
             End If
         End If
         If Find = True Then
-            If clsWebCommon.isKanri(Integer.Parse(_dc_loginADM(ADM.iCompetence))) And (Me(OGM.iKigawariFlg).Equals("1") Or Me(OGM.sOrgaID).Equals("0")) Then
+            If clsWebCommon.isKanri(Integer.Parse(_dc_loginADM(ADM.iCompetence))) And (_dc_loginOGM(OGM.iKigawariFlg).Equals("1") Or _dc_loginOGM(OGM.sOrgaID).Equals("0")) Then
                 lstm.Clear()
                 lstm.AddRange({RRK_EX.lKigawari, "%RRK_str_Kigawari%", clsCommon.ListFlg.spHidden, clsCommon.htmlPosition.center})
                 lRet.Add(New List(Of String)(lstm))
@@ -518,7 +518,7 @@ Public Class RRK_List : Inherits List_PageBase
         setReplace_Value("%KIGAWARI_HEAD%", sKigawari)
 
         If clsSettingXML._dcXMLValue(ConfigKeys.DratatiaAgency).Equals("ON") Then
-            If Me(OGM.iGaikinFlg) = "3" Then
+            If _dc_loginOGM(OGM.iGaikinFlg) = "3" Then
                 lstm.Clear()
                 lstm.AddRange({"action_DratatiaAgency", "募集人コード", clsCommon.ListFlg.spHidden, clsCommon.htmlPosition.left})
                 lRet.Add(New List(Of String)(lstm))
@@ -549,7 +549,7 @@ Public Class RRK_List : Inherits List_PageBase
         Else
 
             '納品日表示あれば該当をコメントアウト
-            If Me(OGM.iShimeDateFlg).Equals("1") Then
+            If _dc_loginOGM(OGM.iShimeDateFlg).Equals("1") Then
 
                 lstm.Clear()
                 lstm.AddRange({RRK_EX.dHasoDate, "%Edit_str_DeliveryDate%", clsCommon.ListFlg.view, clsCommon.htmlPosition.center})
@@ -689,7 +689,7 @@ Public Class RRK_List : Inherits List_PageBase
 
         'PBPlus用ボタンリストに出す
         If clsSettingXML._dcXMLValue(ConfigKeys.PBPlusConnect).Equals("ON") Then
-            If Me(OGM.sOrgaID).Equals("0") Or Me(OGM.iPBPlusConnect).Equals("1") Then
+            If _dc_loginOGM(OGM.sOrgaID).Equals("0") Or _dc_loginOGM(OGM.iPBPlusConnect).Equals("1") Then
 
                 lstm.Clear()
                 lstm.AddRange({"action_RRKPBPlus", "PBPlus連携", clsCommon.ListFlg.spHidden, clsCommon.htmlPosition.center})
@@ -907,7 +907,7 @@ Public Class RRK_List : Inherits List_PageBase
 
         '2020/09/30追加（表面のみの場合も対象とする）
         If clsSettingXML._dcXMLValue(ConfigKeys.Online).Equals("ON") And clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
-            If clsSettingXML._dcXMLValue(ConfigKeys.Online_OnlineMode).Equals("1") And Me(OGM.iGaikinFlg) <> 4 Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.Online_OnlineMode).Equals("1") And _dc_loginOGM(OGM.iGaikinFlg) <> 4 Then
                 If row(RRK_EX.lOnlineMode).Equals(0) Then sBuf = "　"
             Else
                 sBuf = "　"
@@ -930,7 +930,7 @@ Public Class RRK_List : Inherits List_PageBase
         clsLog.Debug("clsSettingXML._dcXMLValue(ConfigKeys.Online_OnlineMode)=" & clsSettingXML._dcXMLValue(ConfigKeys.Online_OnlineMode))
         '2020/09/30追加（表面のみの場合も対象とする）
         If clsSettingXML._dcXMLValue(ConfigKeys.Online).Equals("ON") And clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
-            If clsSettingXML._dcXMLValue(ConfigKeys.Online_OnlineMode).Equals("1") And Me(OGM.iGaikinFlg) <> 4 Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.Online_OnlineMode).Equals("1") And _dc_loginOGM(OGM.iGaikinFlg) <> 4 Then
                 clsLog.Debug("row(RRK_EX.lOnlineMode)=" & row(RRK_EX.lOnlineMode))
                 If row(RRK_EX.lOnlineMode).Equals(0) Then sBuf = "　"
             Else
@@ -954,7 +954,7 @@ Public Class RRK_List : Inherits List_PageBase
         clsLog.Debug("clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd)=" & clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd))
         clsLog.Debug("clsSettingXML._dcXMLValue(ConfigKeys.Online_OnlineMode)=" & clsSettingXML._dcXMLValue(ConfigKeys.Online_OnlineMode))
         If clsSettingXML._dcXMLValue(ConfigKeys.Online).Equals("ON") And clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
-            If clsSettingXML._dcXMLValue(ConfigKeys.Online_OnlineMode).Equals("1") And Me(OGM.iGaikinFlg) <> 4 Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.Online_OnlineMode).Equals("1") And _dc_loginOGM(OGM.iGaikinFlg) <> 4 Then
                 If row(RRK_EX.lOnlineMode).Equals(0) Then sBuf = "　"
             Else
                 sBuf = "　"
@@ -998,7 +998,7 @@ Public Class RRK_List : Inherits List_PageBase
     Protected Function isHiddenBox(Optional ByVal bCancelButton As Boolean = False) As Boolean
         Dim bRet As Boolean = True
         '権限がシステム管理者または組織「0」の場合は表示する（一括削除ボタンをかくすため）
-        If Integer.Parse(_dc_loginADM(ADM.iCompetence)).Equals(3) Or Me(OGM.sOrgaID).Equals("0") Then
+        If Integer.Parse(_dc_loginADM(ADM.iCompetence)).Equals(3) Or _dc_loginOGM(OGM.sOrgaID).Equals("0") Then
             bRet = False
         End If
         If clsSettingXML._dcXMLValue(ConfigKeys.RirekiNohinNotification).Equals("ON") Then

@@ -90,7 +90,7 @@ Public Class RRK_Register
             Dim dcOption As String = String.Empty
             Dim iAcceptance As String
             For Each row As DataRow In dbValue.TableValue.Rows
-                If row(RRK_EX.sOrgaID).Equals(Me(OGM.sOrgaID)) Or Me(OGM.sOrgaID).Equals("0") Then
+                If row(RRK_EX.sOrgaID).Equals(_dc_loginOGM(OGM.sOrgaID)) Or _dc_loginOGM(OGM.sOrgaID).Equals("0") Then
                     dcOption = dcOption & "nRowNo='" & row(RRK_EX.nRowNo) & "'"
                     iAcceptance = Me.Item(RRK_EX.iAcceptance)
                     Select Case iAcceptance
@@ -128,7 +128,7 @@ Public Class RRK_Register
         Else
             dbValue.DBSelect(where, "", "", Nothing, 0, True)
             For Each row As DataRow In dbValue.TableValue.Rows
-                If row(RRK_EX.sOrgaID).Equals(Me(OGM.sOrgaID)) Or Me(OGM.sOrgaID).Equals("0") Then
+                If row(RRK_EX.sOrgaID).Equals(_dc_loginOGM(OGM.sOrgaID)) Or _dc_loginOGM(OGM.sOrgaID).Equals("0") Then
                     row(RRK_EX.dLastPrintDate) = Me.Item(RRK_EX.dLastPrintDate)
                     If clsSettingXML._dcXMLValue(ConfigKeys.LorsaraRRKStatus).Equals("1") Then
                     Else

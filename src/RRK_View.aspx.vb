@@ -332,7 +332,7 @@ Public Class RRK_View
         Dim strKey_E = "-->"
 
         If clsSettingXML._dcXMLValue(ConfigKeys.MelrevanHiyoCode).Equals("ON") Then
-            If Me(OGM.sOrgaID) = "0" Or Me(OGM.iHiyoCode).Equals("1") Then
+            If _dc_loginOGM(OGM.sOrgaID) = "0" Or _dc_loginOGM(OGM.iHiyoCode).Equals("1") Then
                 strkey_S = ""
                 strKey_E = ""
             End If

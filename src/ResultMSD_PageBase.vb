@@ -56,7 +56,7 @@ Public MustInherit Class ResultMSD_PageBase
         ' The history table is opened only when both the setting and the organisation flag are on.
         ' Otherwise it stays Nothing, and every later use checks for that.
         If clsSettingXML._dcXMLValue(ConfigKeys.EditChangeSyain).Equals("ON") Then
-            If Me(OGM.lEditChangeSyain).Equals("1") Then
+            If _dc_loginOGM(OGM.lEditChangeSyain).Equals("1") Then
                 dbEditChangeSyainList = New clsDataTable(tblEditChangeSyainList.tablename, DBConnection)
             End If
         End If
@@ -184,7 +184,7 @@ Public MustInherit Class ResultMSD_PageBase
                 End If
 
                 If clsSettingXML._dcXMLValue(ConfigKeys.EditChangeSyain).Equals("ON") Then
-                    If Me(OGM.lEditChangeSyain).Equals("1") Then
+                    If _dc_loginOGM(OGM.lEditChangeSyain).Equals("1") Then
                         ' Stale edit history is cleared only for a line that succeeded. A failure
                         ' here is only logged and never stops the commit.
                         If msdResult Then
@@ -196,7 +196,7 @@ Public MustInherit Class ResultMSD_PageBase
                                 Dim resultDeleteTblEditChangeSyainList As Boolean
                                 Dim keyEditChangeSyainList As New Dictionary(Of String, String)
                                 Dim whereEditChangeSyainList As String = String.Empty
-                                keyEditChangeSyainList.Add(tblEditChangeSyainList.sOrgaID, Me(OGM.sOrgaID))
+                                keyEditChangeSyainList.Add(tblEditChangeSyainList.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
                                 keyEditChangeSyainList.Add(tblEditChangeSyainList.sSyainNo, _dc_loginADM(ADM.sSyainNo))
                                 keyEditChangeSyainList.Add(tblEditChangeSyainList.sEdit_OrgaID, CStr(row(MSK.sOrgaID)))
                                 keyEditChangeSyainList.Add(tblEditChangeSyainList.sEdit_MeishiNo, CStr(row(MSK.sMeishiNo)))
@@ -210,7 +210,7 @@ Public MustInherit Class ResultMSD_PageBase
                                 If dbEditChangeSyainList.TableValue.Rows.Count > 0 Then
                                     Dim dcSelectTblEditSyainList As Dictionary(Of String, String) = dbEditChangeSyainList.getRow2dc
                                     keyEditChangeSyainList.Clear()
-                                    keyEditChangeSyainList.Add(tblEditChangeSyainList.sOrgaID, Me(OGM.sOrgaID))
+                                    keyEditChangeSyainList.Add(tblEditChangeSyainList.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
                                     keyEditChangeSyainList.Add(tblEditChangeSyainList.sSyainNo, _dc_loginADM(ADM.sSyainNo))
                                     keyEditChangeSyainList.Add(tblEditChangeSyainList.lNo, dcSelectTblEditSyainList(tblEditChangeSyainList.lNo))
 
@@ -441,7 +441,7 @@ Public MustInherit Class ResultMSD_PageBase
                 ' This runs after all substitutions, so it also rewrites the label inside values
                 ' that were already inserted.
                 If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
-                    If Me(OGM.iGaikinFlg).Equals("1") Or Me(OGM.iGaikinFlg).Equals("2") Then
+                    If _dc_loginOGM(OGM.iGaikinFlg).Equals("1") Or _dc_loginOGM(OGM.iGaikinFlg).Equals("2") Then
                         MailText = MailText.Replace("社員番号", "募集人コード")
                     End If
                 End If
@@ -485,7 +485,7 @@ Public MustInherit Class ResultMSD_PageBase
         mailMsg = mailMsg.Replace("%SHINSEISYAINNAME%", _dc_loginADM("sNameSei") & " " & _dc_loginADM("sNameMei"))
 
         If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
-            If Me(OGM.iGaikinFlg).Equals("1") Or Me(OGM.iGaikinFlg).Equals("2") Then
+            If _dc_loginOGM(OGM.iGaikinFlg).Equals("1") Or _dc_loginOGM(OGM.iGaikinFlg).Equals("2") Then
                 mailMsg = mailMsg.Replace("社員番号", "募集人コード")
             End If
         End If

@@ -80,7 +80,7 @@ Public MustInherit Class Result_PageBase
     Protected Sub setOrgaID(ByVal sOrgaID As String)
         '置換設定(現在の所属)
         If sOrgaID.Equals("") Then
-            Me.setReplace_Value("%sOrgaID%", Me(OGM.sOrgaID))
+            Me.setReplace_Value("%sOrgaID%", _dc_loginOGM(OGM.sOrgaID))
         Else
             Dim arrsOrga = sOrgaID.Split(","c)
             Dim top As String = ""
@@ -90,10 +90,10 @@ Public MustInherit Class Result_PageBase
                 top = sOrgaID
             End If
 
-            If Me(OGM.sOrgaID).ToLower.Equals(top.ToLower) Or Me(OGM.sOrgaID).Equals("0") Then
+            If _dc_loginOGM(OGM.sOrgaID).ToLower.Equals(top.ToLower) Or _dc_loginOGM(OGM.sOrgaID).Equals("0") Then
 
             Else
-                Response.Redirect(clsWebCommon.SendErrPage("%DataCheck_Msg_Err005%" & Me(OGM.sOrgaID)))
+                Response.Redirect(clsWebCommon.SendErrPage("%DataCheck_Msg_Err005%" & _dc_loginOGM(OGM.sOrgaID)))
             End If
             Me.setReplace_Value("%sOrgaID%", top)
         End If

@@ -53,7 +53,7 @@ Public Class SAPUserADM_Search
         Dim dicSeikyuValue As Dictionary(Of String, String) = New Dictionary(Of String, String)
 
         '検索条件はOrgaID、SeikyuCode
-        dicSeikyuWhere.Add(tblSeikyu.sOrgaID, Me(OGM.sOrgaID))
+        dicSeikyuWhere.Add(tblSeikyu.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
         dicSeikyuWhere.Add(tblSeikyu.sSeikyuCode, SeikyuCode)
 
         dbSeikyu.DBSelect(dbSeikyu.createWhere(dicSeikyuWhere))

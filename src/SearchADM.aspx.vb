@@ -79,7 +79,7 @@ Public Class Edit_SearchADM
         Dim copy_lPrintSide As String = ""
         Dim copy_lKigawari As String = ""
 
-        If clsSettingXML._dcXMLValue(ConfigKeys.EditFormCopyNew).Equals("ON") AndAlso Me(OGM.iMSDListCopyNew) = "1" Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.EditFormCopyNew).Equals("ON") AndAlso _dc_loginOGM(OGM.iMSDListCopyNew) = "1" Then
             copy_sOrgaID = Me("Copy_sOrgaID")
             copy_sSyainNo = Me("Copy_sSyainNo")
             copy_sMeishiNo = Me("Copy_sMeishiNo")

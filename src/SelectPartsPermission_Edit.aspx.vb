@@ -62,7 +62,7 @@ Public Class SelectPartsPermission_Edit
             Next
         Else
             If Me.isMode_I Then
-                dc.Add(tblSelPrtPermission.sOrgaID, Me(OGM.sOrgaID))
+                dc.Add(tblSelPrtPermission.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
 
                 dc.Add(tblSelPrtPermission.sPartsID, "")
 
@@ -72,7 +72,7 @@ Public Class SelectPartsPermission_Edit
 
             Else
                 Dim where As Dictionary(Of String, String) = New Dictionary(Of String, String)
-                where.Add(tblSelPrtPermission.sOrgaID, Me(OGM.sOrgaID))
+                where.Add(tblSelPrtPermission.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
                 where.Add(tblSelPrtPermission.sPartsID, Me(tblSelPrtPermission.sPartsID))
                 table1.DBSelect(table1.createWhere(where))
                 dc = table1.getRow2dc()

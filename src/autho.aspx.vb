@@ -1,0 +1,69 @@
+''' <summary>
+''' ログイン認証
+''' Login.aspx, Authentication.aspx and Saml_Connect.aspx send the organization and employee here.
+''' The passwords are checked against OGM and ADM, the session table gets the login, and the
+''' order menu opens.
+''' </summary>
+Public Class autho
+    Inherits PageBase
+
+    Public Overrides Sub mainProc()
+        Dim sOrgaID As String = Me("sOrgaID")
+        If sOrgaID.Equals("") Then
+            sOrgaID = Me("selOrgaID")
+        End If
+
+        '企業の確認
+        Dim dbOGM As New clsDataTable(OGM.tableName, DBConnection)
+        Dim dcWhere As New Dictionary(Of String, String)
+        dcWhere.Add(OGM.sOrgaID, sOrgaID)
+        dbOGM.DBSelect(dbOGM.createWhere(dcWhere))
+        If dbOGM.TableValue.Rows.Count = 0 Then
+            Response.Redirect(clsWebCommon.SendErrPage("%Autho_Err_Msg01%", "Login.aspx"))
+        End If
+        Dim dcOGM As Dictionary(Of String, String) = dbOGM.getRow2dc()
+        If Not dcOGM(OGM.sPassword).Equals(cKey.HashPassword(Me("sOrgaPassword"), dcOGM(OGM.salt))) Then
+            Response.Redirect(clsWebCommon.SendErrPage("%Autho_Msg_Error002%", "Login.aspx"))
+        End If
+
+        '社員の確認
+        Dim dbADM As New clsDataTable(ADM.tableName, DBConnection)
+        dcWhere.Add(ADM.sSyainNo, Me("sSyainNo"))
+        dbADM.DBSelect(dbADM.createWhere(dcWhere))
+        If dbADM.TableValue.Rows.Count = 0 Then
+            Response.Redirect(clsWebCommon.SendErrPage("%Autho_Err_Msg01%", "Login.aspx"))
+        End If
+        Dim dcADM As Dictionary(Of String, String) = dbADM.getRow2dc()
+        If Not dcADM(ADM.sPassword).Equals(cKey.HashPassword(Me("sSyainPassword"), dcADM(ADM.salt))) Then
+            Response.Redirect(clsWebCommon.SendErrPage("%Autho_Msg_Error002%", "Login.aspx"))
+        End If
+
+        'セッションテーブルに登録
+        Dim dbSession As New clsDataTable(tblSession.tableName, DBConnection)
+        For Each kv As KeyValuePair(Of String, String) In dcWhere
+            Dim row As DataRow = dbSession.TableValue.NewRow
+            row(tblSession.sSessionID) = Session.SessionID
+            row(tblSession.sKey) = kv.Key
+            row(tblSession.sValue) = kv.Value
+            row(tblSession.LastDate) = Date.Now
+            dbSession.TableValue.Rows.Add(row)
+        Next
+        dbSession.DBBeginTransaction()
+        If Not dbSession.DBUpsert() Then
+            dbSession.DBRollBack()
+            Response.Redirect(clsWebCommon.SendErrPage("%Common_Msg_Err010%", "Login.aspx"))
+        End If
+        dbSession.DBCommit()
+
+        Response.Redirect("MenuOrderSystem.aspx")
+    End Sub
+
+    Protected Overrides Sub startProc()
+        Session.RemoveAll()
+    End Sub
+
+    Protected Overrides Function setBackFunction() As String
+        Return "Login.aspx"
+    End Function
+
+End Class

@@ -477,8 +477,7 @@ Public MustInherit Class ResultMSD_PageBase
         mailMsg = mailMsg.Replace("%ORGAID%", Me.Item("sOrgaID"))
         mailMsg = mailMsg.Replace("%SYAIN%", dcADM("sSyainNo"))
         mailMsg = mailMsg.Replace("%MEISHINO%", dcMSD("sMeishiNo"))
-        ' lPAPR_MODE "1" selects the PrintSide0 text. Any other value selects PrintSide1.
-        mailMsg = mailMsg.Replace("%PRINTSIDE%", getMessage(CStr(IIf(dcMSD("lPAPR_MODE").Equals("1"), "ResultMSD_PageBase_str_PrintSide0", "ResultMSD_PageBase_str_PrintSide1"))))
+        mailMsg = mailMsg.Replace("%PRINTSIDE%", getMessage(CStr(IIf(dcMSD("lPAPR_MODE").Equals("1"), "ResultMSD_PageBase_str_PrintSide1", "ResultMSD_PageBase_str_PrintSide0"))))
         mailMsg = mailMsg.Replace("%HAKO%", dcMSD("lMoskmNum"))
         mailMsg = mailMsg.Replace("%BIKO%", dcMSD("sBikoHacchu"))
         mailMsg = mailMsg.Replace("%SHINSEISYAINNO%", _dc_loginADM("sSyainNo"))

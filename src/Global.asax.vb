@@ -12,7 +12,7 @@ Public Class Global_asax
         ' redirect still runs.
         Dim objErr As Exception = Server.GetLastError().InnerException
         If Not IsNothing(objErr) Then clsLog.Err(objErr.Message, objErr)
-        Response.Redirect(clsWebCommon.SendErrPage("システムエラー", "", Nothing, Nothing, "", ""))
+        Response.Redirect("~/cgi/" & clsWebCommon.SendErrPage("システムエラー", "", Nothing, Nothing, "", ""))
     End Sub
     Sub Application_PreSendRequestHeaders()
         ' レスポンスヘッダの削除(セキュリティのため)

@@ -59,6 +59,8 @@ Public Class ChangePassword_Register
         browserData.Item(ADM.sPassword) = Me("pswNew1")
         browserData.Item(ADM.changePass) = "0"
         browserData.Item(ADM.changePassDate) = Date.Now.ToShortDateString
+        'ログイン者の行の更新(ADM_Registerの更新モード)
+        browserData.Item("Edit_Mode") = "U"
 
         '合致する情報がある場合の処理
         set_PageDataProc("Login.aspx", "Login.aspx", "%ChangePassword_Edit_Title%")

@@ -1,7 +1,8 @@
 #!/usr/bin/env bash
 # Starts BizCardWEB on 127.0.0.1, in order: the database (MariaDB and the SQL Server stand-in, by
-# db/start-db.sh), the SMTP sink, fastcgi-mono-server4 with the application "/" on src/, and nginx
-# on port 8080 in front of it; then waits for the sign-in page and prints its address.
+# db/start-db.sh), the SMTP sink, the directory server (slapd), fastcgi-mono-server4 with the
+# application "/" on src/, and nginx on port 8080 in front of it; then waits for the sign-in page
+# and prints its address.
 # Usage: ./start.sh [start|stop]    Run files and logs go to .run/.
 set -euo pipefail
 ROOT=$(cd "$(dirname "$0")" && pwd)
@@ -38,6 +39,7 @@ wait_port() {
 stop() {
   stop_pid "$RUN/nginx.pid"
   stop_pid "$RUN/fastcgi.pid"
+  stop_pid "$RUN/slapd.pid"
   stop_pid "$RUN/smtp.pid"
   if [ -x "$ROOT/db/start-db.sh" ]; then "$ROOT/db/start-db.sh" stop; fi
 }
@@ -66,6 +68,28 @@ if [ -x "$ROOT/db/start-db.sh" ]; then "$ROOT/db/start-db.sh"; fi
 PYTHONUNBUFFERED=1 nohup /usr/bin/python3 -m aiosmtpd -n -l 127.0.0.1:$SMTP_PORT >"$RUN/smtp.log" 2>&1 &
 echo $! >"$RUN/smtp.pid"
 wait_port $SMTP_PORT
+
+# 2b. The directory server that Authentication.aspx signs users in against (web.config LDServerString):
+#     Debian's slapd with a fresh database of db/directory.ldif, administrator cn=admin (LDConnectionUserPwd).
+if [ -x /usr/sbin/slapd ]; then
+  rm -rf "$RUN/ldap" && mkdir -p "$RUN/ldap"
+  cat >"$RUN/slapd.conf" <<CONF
+include /etc/ldap/schema/core.schema
+include /etc/ldap/schema/cosine.schema
+include /etc/ldap/schema/inetorgperson.schema
+pidfile $RUN/slapd.pid
+modulepath /usr/lib/ldap
+moduleload back_mdb
+database mdb
+suffix "dc=bizcard,dc=local"
+rootdn "cn=admin,dc=bizcard,dc=local"
+rootpw ldapadmin
+directory $RUN/ldap
+CONF
+  /usr/sbin/slapadd -f "$RUN/slapd.conf" -l "$ROOT/db/directory.ldif" >"$RUN/slapd.log" 2>&1
+  /usr/sbin/slapd -f "$RUN/slapd.conf" -h ldap://127.0.0.1:389/ >>"$RUN/slapd.log" 2>&1
+  wait_port 389
+fi
 
 # 3. The ASP.NET host. MONO_IOMAP=all lets the code's backslash paths stand.
 MONO_IOMAP=all nohup fastcgi-mono-server4 --applications=/:"$SRC" --socket=tcp:127.0.0.1:$FCGI_PORT \

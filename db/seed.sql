@@ -46,3 +46,22 @@ INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `s
   `sEMail`, `sKanriID`, `sHiKanriID`, `lastLoginDate`, `changePassDate`)
 VALUES ('demo', 'pwuser', 'ee5ded87834bec97e413c272388a7cb1d876a4221daa3495f639c2eee16b519e', 'Tg2Yn5Ex', 0, '営業部', '変更', '次郎',
   'pwuser@localhost', '0', '0', '1990-01-01 00:00:00', NOW());
+
+-- J1: the organization that Authentication.aspx signs directory users into (web.config OrgaID / OrgaPass
+-- "LdapOrga1"), and its employee ldapuser (web.config SyainPass "LdapSyain1"), who is uid=ldapuser in the
+-- test directory (db/directory.ldif).
+INSERT INTO `OGM` (`sOrgaID`, `sPassword`, `salt`, `sName`, `Password_Length_min`, `Password_Length_max`)
+VALUES ('ldap', '745676db3f7504c2324dc265b12890b39972451571b0267e9ff58ebc5e10041f', 'Qa7Zc4Vb', 'ディレクトリ株式会社', 8, 20);
+INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
+  `sEMail`, `sKanriID`, `sHiKanriID`, `lastLoginDate`, `changePassDate`)
+VALUES ('ldap', 'ldapuser', 'c4b7c4f29d1c3a004c4c2698a79c285fc7e80b22bc93d840969092aea5bc47a3', 'Hj6Kd9Ps', 0, '', 'ディレクトリ', '利用者',
+  'ldapuser@localhost', '0', '0', '1990-01-01 00:00:00', NOW());
+
+-- J1: an organization under maintenance (iMaintenanceFlg 1; organization password Mente1234) and its
+-- employee m01 / Mente5678, whom every signed-in page sends to the maintenance notice.
+INSERT INTO `OGM` (`sOrgaID`, `sPassword`, `salt`, `sName`, `iMaintenanceFlg`, `Password_Length_min`, `Password_Length_max`)
+VALUES ('mente', '6f1631589afd7b32c8344e2ea4cf85bf4998e331458e22ec5367df3d1ae51228', 'Rb8Nw3Kc', 'メンテナンス株式会社', 1, 8, 20);
+INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
+  `sEMail`, `sKanriID`, `sHiKanriID`, `lastLoginDate`, `changePassDate`)
+VALUES ('mente', 'm01', '91497b7594d8aa588257296fcf513aefe39d66964a2a09ccb8fadefdc713e13f', 'Fs4Jm7Ud', 0, '', 'メンテ', '太郎',
+  'm01@localhost', '0', '0', '1990-01-01 00:00:00', NOW());

@@ -34,6 +34,7 @@ Public Class Login_Seisaku
         SessionDelete()
 
         ' 新規書面登録者用の処理
+        setReplace_Value("%SIGNIN_ORGA%", SIGNIN_ORGA)
         If clsSettingXML._dcXMLValue(ConfigKeys.SignUp) = "ON" Then
 
             ' Both settings write the same link. If either one is ON the link is shown, and if

@@ -1,0 +1,86 @@
+Imports System.IO
+Imports System.Net
+Imports System.Net.Http
+Imports System.Text.RegularExpressions
+Imports BizCardWEB
+
+''' <summary>J3: the signed-in user changes the password (seeded user demo / pwuser, password Pwchange1).</summary>
+Public Class ChangePasswordTests
+
+    ''' <summary>Opens the change form for the signed-in user and sends it with the given passwords.</summary>
+    Private Shared Function ChangePassword(browser As WebClient, oldPassword As String, newPassword As String) As HttpResponseMessage
+        Dim form As String = WebClient.Text(browser.GetPage("ChangePassword_Edit.aspx"))
+        Dim token As String = Regex.Match(form, "name=""Token"" value=""([^""]*)""").Groups(1).Value
+        Return browser.Post("ChangePassword_Register.aspx", "Token", token, "Edit_Mode", "",
+                            "pswOld", oldPassword, "pswNew1", newPassword, "pswNew2", newPassword)
+    End Function
+
+    Private Shared Function SignsIn(password As String) As Boolean
+        Dim response = New WebClient().SignIn("demo", "demo", "pwuser", password)
+        Return response.Headers.Location.OriginalString.EndsWith("MenuOrderSystem.aspx")
+    End Function
+
+    <Fact>
+    Public Sub NewPasswordSignsInAndTheOldOneNoLongerDoes()
+        Dim browser As New WebClient()
+        browser.SignIn("demo", "demo", "pwuser", "Pwchange1")
+        Assert.Contains("データを正常に登録しました", WebClient.Text(ChangePassword(browser, "Pwchange1", "Renewed77")))
+
+        Assert.True(SignsIn("Renewed77"))
+        Assert.False(SignsIn("Pwchange1"))
+
+        Dim again As New WebClient()
+        again.SignIn("demo", "demo", "pwuser", "Renewed77")
+        Assert.Contains("データを正常に登録しました", WebClient.Text(ChangePassword(again, "Renewed77", "Pwchange1")))
+        Assert.True(SignsIn("Pwchange1"))
+    End Sub
+
+    <Fact>
+    Public Sub WrongCurrentPasswordIsSentBackToTheForm()
+        Dim browser As New WebClient()
+        browser.SignIn("demo", "demo", "pwuser", "Pwchange1")
+        Dim response = ChangePassword(browser, "Wrong1234", "Renewed88")
+        Dim html As String = browser.Follow(response)
+
+        Assert.Contains("現在のパスワードが正しくありません", html)
+        Assert.Contains("action=""ChangePassword_Edit.aspx""", html)
+        Assert.True(SignsIn("Pwchange1"))
+    End Sub
+
+    <Fact>
+    Public Sub SamePasswordAgainIsRefused()
+        Dim browser As New WebClient()
+        browser.SignIn("demo", "demo", "pwuser", "Pwchange1")
+
+        Assert.Contains("パスワードの変更に失敗しました", browser.Follow(ChangePassword(browser, "Pwchange1", "Pwchange1")))
+    End Sub
+
+    <Theory>
+    <InlineData("pwuser", "%Password_Strength_Msg_Err001%")>
+    <InlineData("pwmail99", "%Password_Strength_Msg_Err001%")>
+    <InlineData("Ab1", "%Password_Strength_Msg_Err002_0%8%Password_Strength_Msg_Err002_1%20%Password_Strength_Msg_Err002_2%")>
+    <InlineData("abcdefghij", "%Password_Strength_Msg_Err003_1%[%Password_Strength_str_Alphabetical%][%Password_Strength_str_Numeric%]%Password_Strength_Msg_Err003_2%")>
+    <InlineData("Abcdefg12", "")>
+    Public Sub PasswordFollowsTheOrganizationsRules(password As String, expected As String)
+        clsSettingXML.ini(ConfigPath())
+        Dim organization As New Dictionary(Of String, String) From {
+            {"Password_Length_min", "8"}, {"Password_Length_max", "20"},
+            {"Password_inputType_EStr", "1"}, {"Password_inputType_Num", "1"}, {"Password_inputType_sym", "0"}}
+        Dim user As New Dictionary(Of String, String) From {{"sSyainNo", "pwuser"}, {"sEMail", "pwmail99@localhost"}}
+        Dim message As String = ""
+
+        Dim passed As Boolean = clsCommon.isPasswordStrength(password, organization, user, message)
+
+        Assert.Equal(expected, message)
+        Assert.Equal(expected = "", passed)
+    End Sub
+
+    ''' <summary>The program's settings file, src/Config/BCPConfig.xml, found upwards from the test's folder.</summary>
+    Private Shared Function ConfigPath() As String
+        Dim folder As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
+        Do Until File.Exists(Path.Combine(folder.FullName, "src", "Config", "BCPConfig.xml"))
+            folder = folder.Parent
+        Loop
+        Return Path.Combine(folder.FullName, "src", "Config", "BCPConfig.xml")
+    End Function
+End Class

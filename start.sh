@@ -53,6 +53,9 @@ mkdir -p "$RUN"
 # The web application: build it into src/bin.
 dotnet build "$SRC/BizCardWEB.vbproj" -nologo -v q >"$RUN/build.log" 2>&1 \
   || { grep -E "error " "$RUN/build.log" | sort -u | head -50 >&2; echo "build failed: $RUN/build.log" >&2; exit 1; }
+# The import program the Import pages start (importDos.exe, delimportDos.exe), copied to src/.
+dotnet build "$ROOT/importDos/importDos.vbproj" -nologo -v q >>"$RUN/build.log" 2>&1 \
+  || { grep -E "error " "$RUN/build.log" | sort -u | head -50 >&2; echo "build failed: $RUN/build.log" >&2; exit 1; }
 
 # Folders the code writes to under its base directory (src/).
 mkdir -p "$SRC/Log" "$SRC/Import" "$SRC/work/order" "$SRC/export" \

@@ -38,6 +38,7 @@ Public Class ADMExp_Import
 
                 'Sessionにstart時に設定した値をセットする
                 TIME = Me("StartTime")
+                setReplace_Value("%TIME%", TIME)
                 sFILENAME = Me("fileName")
 
                 'データ取込終了チェック

@@ -32,6 +32,7 @@ Public MustInherit Class DelImport_PageBase : Inherits Result_PageBase
             If Me("isSecond").Equals("true") Then
                 '回2以降動作中の処理継続
                 TIME = Me("StartTime")
+                setReplace_Value("%TIME%", TIME)
                 sFILENAME = Me("fileName")
                 If Not sFILENAME.Equals(Path.GetFileName(sFILENAME)) Then
                     Throw New ArgumentException("fileName")

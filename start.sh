@@ -57,6 +57,8 @@ dotnet build "$SRC/BizCardWEB.vbproj" -nologo -v q >"$RUN/build.log" 2>&1 \
 # Folders the code writes to under its base directory (src/).
 mkdir -p "$SRC/Log" "$SRC/Import" "$SRC/work/order" "$SRC/export" \
   "$SRC/upload/PersonnelData" "$SRC/upload/TempFile"
+# The code writes exports to "Export\" and "\export\": one folder under both names.
+[ -e "$SRC/Export" ] || ln -s export "$SRC/Export"
 
 # 1. MariaDB and the SQL Server stand-in.
 if [ -x "$ROOT/db/start-db.sh" ]; then "$ROOT/db/start-db.sh"; fi

@@ -229,7 +229,7 @@ Public Class ADD_Edit
         Dim val As String = ""
         Dim readonly_class As String = ""
         If isMode_I Then
-            val &= "<input type=""text"" class=""ime_off form-control""  MAXLENGTH=""50"" SIZE=""12"" NAME=""sOfficeID"" VALUE="""" >" & vbCrLf
+            val &= "<input type=""text"" class=""ime_off form-control""  MAXLENGTH=""50"" SIZE=""12"" NAME=""sOfficeID"" VALUE=""%OFFICEIDVALUE%"" >" & vbCrLf
         Else
             ' This markup carries the %OFFICEIDVALUE% token, for which setValue registers the
             ' encoded office ID.

@@ -38,9 +38,10 @@ Public MustInherit Class Result_PageBase
 
         Dim cs = ""
         Dim ce = ""
-        ' When backUrlList does not contain "list" (case ignored), the list link in the template
-        ' is wrapped in HTML comment markers and so hidden.
-        If backUrlList.ToLower.Contains("list") = False Then
+        ' When backUrlList contains neither "list" nor "edit" (case ignored), the list link in the
+        ' template is wrapped in HTML comment markers and so hidden. A failed register sends it to
+        ' the edit page, where it is the re-edit button.
+        If backUrlList.ToLower.Contains("list") = False And backUrlList.ToLower.Contains("edit") = False Then
             cs = "<!-- "
             ce = " -->"
         End If

@@ -257,6 +257,7 @@ Public Class ADMExp_Import
         sWorkFileName = sDirectory & "\tmp_" & sFileName
         clsLog.Debug("sWorkFileName=" & sWorkFileName, Nothing)
         Dim sWork As System.IO.StreamWriter = New System.IO.StreamWriter(sWorkFileName, False)
+        sWork.NewLine = vbCrLf
         Dim sWriteString As String
         sWriteString = "sOrgaID,sSyainNo,sPassword,iCompetence,sBusho,sNameSei,sNameMei,sEMail,sKanriID,iRecvAplyMail,lApproval,sFirstName,sLastName,sJigyosho,sBiko,sSoshiki2,sSoshiki4,sYakushoku,sKeitai,sTel,sFax,sDialIn,sYubin,sAddress1,sAddress2,sJyochoSyainNo"
 

@@ -65,7 +65,7 @@ Public Class ADM_Upload
         Me.setReplace_Value("%UPLOADED_FILE%", CType(sRelativeADMFileName, String))
         Me.setReplace_Value("%UPLOADED_BUTTON%", CType(strBtn, String))
 
-        Dim sReturnUrl As String = "MenuOrderSys.exe"
+        Dim sReturnUrl As String = "MenuOrderSystem.aspx"
 
         Me.setReplace_Value("%RETURN_URL%", CType(sReturnUrl, String))
 

@@ -34,6 +34,16 @@ Public Class WebClient
         Return response.Content.ReadAsStringAsync().Result
     End Function
 
+    ''' <summary>Posts a form with one uploaded file (multipart/form-data), as a file input sends it.</summary>
+    Public Function PostFile(page As String, fileField As String, fileName As String, content As Byte(), ParamArray fields As String()) As HttpResponseMessage
+        Dim form As New MultipartFormDataContent()
+        For i As Integer = 0 To fields.Length - 1 Step 2
+            form.Add(New StringContent(fields(i + 1)), fields(i))
+        Next
+        form.Add(New ByteArrayContent(content), fileField, fileName)
+        Return _client.PostAsync(BaseUrl & page, form).Result
+    End Function
+
     ''' <summary>Signs in through the sign-in form's target, as Login.html posts it.</summary>
     Public Function SignIn(orgaID As String, orgaPassword As String, syainNo As String, password As String) As HttpResponseMessage
         Return Post("autho.aspx", "sOrgaID", orgaID, "sOrgaPassword", orgaPassword, "sSyainNo", syainNo, "sSyainPassword", password)

@@ -35,3 +35,7 @@ VALUES
 -- J16: a visit destination of its own for the export test.
 INSERT INTO `tblAddMaster` (`sOrgaID`, `sOfficeID`, `sOfficeName`, `lPrintSide`, `lSort`, `sAddressNm1`, `lType`)
 VALUES ('demo', 'T16X', '出力用T16', 0, 0, '東京都港区', 1);
+
+-- J18: an automatic input rule of its own for the export test.
+INSERT INTO `tblAutoInsert` (`sOrgaID`, `lNo`, `lMode`, `sDBName`, `sBeforeConvert`, `sUpdateDBName`, `sAfterConvert`)
+VALUES ('demo', 800, 1, 'sBusyoNm1', '出力T18', 'sYakuNm1', '出力担当T18');

@@ -72,3 +72,12 @@ VALUES ('demo', 'T16X', '出力用T16', 0, 0, '東京都港区', 1);
 -- J18: an automatic input rule of its own for the export test.
 INSERT INTO `tblAutoInsert` (`sOrgaID`, `lNo`, `lMode`, `sDBName`, `sBeforeConvert`, `sUpdateDBName`, `sAfterConvert`)
 VALUES ('demo', 800, 1, 'sBusyoNm1', '出力T18', 'sYakuNm1', '出力担当T18');
+
+-- J35: a manager of demo (iCompetence 2, the competence the logo selection permission pages let in),
+-- ppuser / Parts1234, and one permission row that the list and export show.
+INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
+  `sEMail`, `sKanriID`, `sHiKanriID`, `lastLoginDate`, `changePassDate`)
+VALUES ('demo', 'ppuser', 'daef26be744c9f57e94e0a03648cceda0102b66cc729a792ac3c510196db086a', 'Pp4Kd8Wq', 2, '総務部', '部品', '管理',
+  'ppuser@localhost', '0', '0', '1990-01-01 00:00:00', NOW());
+INSERT INTO `tblSelPrtPermission` (`sOrgaID`, `sPartsID`, `sKyotenCode`, `sFile`)
+VALUES ('demo', 'P35X', 'K35X', 'logo_x.png');

@@ -908,9 +908,9 @@ Public Class MenuOrderSystem
          ) Then
 
             Try
-                ' Competence 3 only.
+                ' Competences 2, 4 and 5, the ones the list's pages let in.
                 Select Case Integer.Parse(dc_loginADM(ADM.iCompetence))
-                    Case 3
+                    Case 2, 4, 5
                         ' メニュー表示する
                     Case Else
                         Return

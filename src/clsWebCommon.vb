@@ -1255,10 +1255,6 @@ Public Class clsWebCommon
                                     End If
                                 End If
 
-                                If clsSettingXML._dcXMLValue(ConfigKeys.MYPlusSelectPartsPermission).Equals("ON") Then
-                                    dc.Add("SelectPartsPermission_Search.aspx", "◆ロゴ選択許可リスト")
-                                End If
-
                                 If clsSettingXML._dcXMLValue(ConfigKeys.KyotenMasterMode).Equals("ON") Then
                                     dc.Add("KyotenMaster_Search.aspx", clsCommon.replaceEscapeBR(dc_loginOGM("sMenuStringN")))
                                 End If
@@ -1303,6 +1299,9 @@ Public Class clsWebCommon
                                 End If
                                 If dc_loginOGM("iQuotationFlg").Equals("1") Then
                                     dc.Add("Quotation_Search.aspx", label_Quotation_Search)
+                                End If
+                                If clsSettingXML._dcXMLValue(ConfigKeys.MYPlusSelectPartsPermission).Equals("ON") Then
+                                    dc.Add("SelectPartsPermission_Search.aspx", "◆ロゴ選択許可リスト")
                                 End If
                                 If clsSettingXML._dcXMLValue(ConfigKeys.AutoInsert).Equals("ON") Then
                                     If dc_loginOGM("iAutoInsertFlg").Equals("1") Then
@@ -1363,6 +1362,9 @@ Public Class clsWebCommon
                             End If
                             If dc_loginOGM(OGM.ShoninCheck_ADM).Equals("1") Or dc_loginOGM(OGM.ShoninCheck_ADM).Equals("2") Then
                                 dc.Add("ADM_Search.aspx", label_ADM_Search)
+                            End If
+                            If clsSettingXML._dcXMLValue(ConfigKeys.MYPlusSelectPartsPermission).Equals("ON") Then
+                                dc.Add("SelectPartsPermission_Search.aspx", "◆ロゴ選択許可リスト")
                             End If
                         End If
 

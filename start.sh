@@ -61,7 +61,7 @@ dotnet build "$ROOT/importDos/importDos.vbproj" -nologo -v q >>"$RUN/build.log" 
 
 # Folders the code writes to under its base directory (src/).
 mkdir -p "$SRC/Log" "$SRC/Import" "$SRC/work/order" "$SRC/export" \
-  "$SRC/upload/PersonnelData" "$SRC/upload/TempFile"
+  "$SRC/upload/PersonnelData" "$SRC/upload/TempFile" "$SRC/cgi/html/back"
 # The code writes exports to "Export\" and "\export\": one folder under both names.
 [ -e "$SRC/Export" ] || ln -s export "$SRC/Export"
 

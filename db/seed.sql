@@ -81,3 +81,6 @@ VALUES ('demo', 'ppuser', 'daef26be744c9f57e94e0a03648cceda0102b66cc729a792ac3c5
   'ppuser@localhost', '0', '0', '1990-01-01 00:00:00', NOW());
 INSERT INTO `tblSelPrtPermission` (`sOrgaID`, `sPartsID`, `sKyotenCode`, `sFile`)
 VALUES ('demo', 'P35X', 'K35X', 'logo_x.png');
+
+-- J36: the notice that LoginInfo_Edit edits (row 1) and writes to cgi/html/Login_Info.htm for the sign-in pages.
+INSERT INTO `tblOshirase` (`lID`, `lMode`, `sInfo`) VALUES (1, 0, 'システムからのお知らせはありません。');

@@ -195,11 +195,18 @@ Public Class Quotation_Edit : Inherits Edit_PageBase
             '編集用データテーブルに１レコード追加
             Dim newRow As DataRow = EditString.TableValue.NewRow()
             For Each item As String In EditString.GetColumns
-                newRow(item) = Me(item)
+                '親項目は刷面ごとの lParentID0 / lParentID1 で届く。空の数値の列(新規の lID など)は 0 にする
+                If item.Equals(QuotationTable.lParentID) Then
+                    newRow(item) = Val(Me(item & Me(QuotationTable.iSide)))
+                ElseIf EditString.TableValue.Columns(item).DataType Is GetType(String) Then
+                    newRow(item) = Me(item)
+                Else
+                    newRow(item) = Val(Me(item))
+                End If
             Next
             EditString.TableValue.Rows.Add(newRow)
 
-            strID = EditString.TableValue.Rows(0)(QuotationTable.lID)
+            strID = Me(QuotationTable.lID)
             strPTM = EditString.TableValue.Rows(0)(QuotationTable.sType)
             strPTMDisabled = WebUtility.HtmlEncode(EditString.TableValue.Rows(0)(QuotationTable.sDisplay))
             strBranchText = WebUtility.HtmlEncode(EditString.TableValue.Rows(0)(QuotationTable.sText))

@@ -208,7 +208,7 @@ Public Class Quotation_Register
                     dc_where_Quotation.Add(QuotationTable.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
                     Dim sWhere_Quotation As String = dbValue.createWhere(dc_where_Quotation)
 
-                    nlID = dt.DBSelectMaxColumnValue(QuotationTable.lID, sWhere_Quotation) + 1
+                    nlID = dt.DBSelectMaxColumnValue(QuotationTable.lID, sWhere_Quotation, 0) + 1
                 Case "U"
 
                     nlID = Val(Me.Item(QuotationTable.lID))

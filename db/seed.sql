@@ -84,3 +84,31 @@ VALUES ('demo', 'P35X', 'K35X', 'logo_x.png');
 
 -- J36: the notice that LoginInfo_Edit edits (row 1) and writes to cgi/html/Login_Info.htm for the sign-in pages.
 INSERT INTO `tblOshirase` (`lID`, `lMode`, `sInfo`) VALUES (1, 0, 'システムからのお知らせはありません。');
+
+-- J32: two organizations of their own for the quotation master tests, each with an administrator
+-- (iCompetence 3): q32 (items registered through the pages, starting from none) and q32x (export and
+-- import, with one item that the export finds); organization password Quot3232, q32admin / Quot1234.
+INSERT INTO `OGM` (`sOrgaID`, `sPassword`, `salt`, `sName`, `Password_Length_min`, `Password_Length_max`,
+  `sMenuStringL`, `sInfoStringL`)
+VALUES ('q32', 'e7fafa1b766ddf8766194f9c0051d9ae9923739b0206a09171f91e2e39ef079e', 'Qt3Rg5Lm', '引用試験株式会社', 8, 20,
+  '引用マスタ', '見積・引用項目を管理します。'),
+  ('q32x', 'e7fafa1b766ddf8766194f9c0051d9ae9923739b0206a09171f91e2e39ef079e', 'Qt3Rg5Lm', '引用取込試験株式会社', 8, 20,
+  '引用マスタ', '見積・引用項目を管理します。');
+INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
+  `sEMail`, `sKanriID`, `sHiKanriID`, `lastLoginDate`, `changePassDate`)
+VALUES ('q32', 'q32admin', '0d60530b6a682558f59ec5082fca43eee7b3022f78cdfe41717d4c7d9014b9fa', 'Qa8Wn2Zs', 3, '総務部', '引用', '管理',
+  'q32admin@localhost', '0', '0', '1990-01-01 00:00:00', NOW()),
+  ('q32x', 'q32admin', '0d60530b6a682558f59ec5082fca43eee7b3022f78cdfe41717d4c7d9014b9fa', 'Qa8Wn2Zs', 3, '総務部', '引用', '取込',
+  'q32admin@localhost', '0', '0', '1990-01-01 00:00:00', NOW());
+INSERT INTO `QuotationTable` (`sOrgaID`, `lID`, `iSide`, `lSort`, `lParentID`, `lLevel`, `sType`, `sDisplay`, `sText`)
+VALUES ('q32x', 500, 1, 9, 0, 1, 'sSikakuNm2', '出力T32', '出力用T32');
+
+-- J33: billing codes of demo that the SAP users' corporate codes name (T33法人A for registering, T33管理 for
+-- the billing user search), a SAP user under T33管理, and one that the export finds.
+INSERT INTO `tblSeikyu` (`sOrgaID`, `sSeikyuCode`, `sSeikyuName`, `lSort`)
+VALUES ('demo', 'S33', 'T33法人A', 0), ('demo', 'S33ADM', 'T33管理', 0);
+INSERT INTO `tblSAPUser` (`sOrgaID`, `sCorporateCode`, `sSeikyuCode`, `sSyainNo`, `sName`)
+VALUES ('demo', 'T33管理', 'S33ADM', 'U33A', '利用T33'), ('demo', 'T33出力', '', 'U33X', '出力T33');
+
+-- J34: a billing code of demo that the export finds.
+INSERT INTO `tblSeikyu` (`sOrgaID`, `sSeikyuCode`, `sSeikyuName`, `lSort`) VALUES ('demo', 'S34X', '出力T34', 9);

@@ -1,0 +1,128 @@
+Imports System.Text.RegularExpressions
+
+''' <summary>J33: the SAP users (tblSAPUser) that the production side keeps for an organization, and the
+''' search of an organization's SAP users under one of its billing codes.</summary>
+Public Class J33SAPUserTests
+
+    Private Shared Function Seisaku() As WebClient
+        Return SignedIn("0", "Seisaku0", "seisaku", "Seisaku1234")
+    End Function
+
+    ''' <summary>Registers through the edit page, which names the mode field Edit&amp;#95;Mode (the page puts the mode in place of the text Edit_Mode).</summary>
+    Private Shared Function Register(browser As WebClient, mode As String, nRowNo As String, ParamArray fields As String()) As String
+        Dim edit As String = WebClient.Text(browser.Post("SAPUser_Edit.aspx", "Edit_Mode", mode, "backPage", "SAPUser_List.aspx", "sOrgaID", "demo", "nRowNo", nRowNo))
+        Assert.Contains("name=""Edit&#95;Mode"" value=""" & mode & """", edit)
+        Return WebClient.Text(browser.Post("SAPUser_Register.aspx", {"Token", TokenOf(edit), "Edit_Mode", mode, "backPage", "SAPUser_List.aspx", "sOrgaID", "demo", "nRowNo", nRowNo}.Concat(fields).ToArray()))
+    End Function
+
+    Private Shared Function List(browser As WebClient, syainNo As String) As String
+        Return WebClient.Text(browser.Post("SAPUser_List.aspx", "Search", "SAPUser_Search.aspx", "sOrgaID", "demo", "sSyainNo", syainNo))
+    End Function
+
+    Private Shared Function RowNumbers(listed As String) As List(Of String)
+        Return Regex.Matches(listed, "NAME=""nRowNo"" value=""(\d+)""").Cast(Of Match).Select(Function(m) m.Groups(1).Value).ToList()
+    End Function
+
+    <Fact>
+    Public Sub ProductionSideRegistersEditsAndDeletesSAPUsers()
+        Dim browser As WebClient = Seisaku()
+        Assert.Contains("href=""SelectOrga.aspx?md=8""", WebClient.Text(browser.GetPage("MenuOrderSystem.aspx")))
+        Assert.Contains("action=""SAPUser_search.aspx""", WebClient.Text(browser.GetPage("SelectOrga.aspx?md=8")))
+        Assert.Contains("name=""sOrgaID"" value=""demo""", WebClient.Text(browser.Post("SAPUser_search.aspx", "sOrgaID", "demo")))
+
+        Assert.Contains("データを正常に登録しました。", Register(browser, "I", "", "sCorporateCode", "T33法人A", "sSyainNo", "T33P1", "sName", "山田T33"))
+        Assert.Contains("データを正常に登録しました。", Register(browser, "I", "", "sCorporateCode", "T33法人B", "sSyainNo", "T33P2", "sName", "鈴木T33"))
+        Dim numbers As List(Of String) = RowNumbers(List(browser, "T33P"))
+        Assert.Equal(2, numbers.Count)
+
+        ' The list is ordered by corporate code: T33法人A (山田) first, T33法人B (鈴木) second.
+        Dim edit As String = WebClient.Text(browser.Post("SAPUser_Edit.aspx", "Edit_Mode", "U", "sOrgaID", "demo", "nRowNo", numbers(1)))
+        Assert.Contains("value=""鈴木T33""", edit)
+        Assert.Contains("データを正常に登録しました。", Register(browser, "U", numbers(1), "sCorporateCode", "T33法人B", "sSyainNo", "T33P2", "sName", "鈴木花子T33"))
+        Assert.Contains("このデータは正常に削除されました。", WebClient.Text(browser.Post("SAPUser_Delete.aspx", "sOrgaID", "demo", "nRowNo", numbers(0), "backPage", "SAPUser_List.aspx")))
+
+        Dim listed As String = List(browser, "T33P")
+        Assert.Contains("鈴木花子T33", listed)
+        Assert.DoesNotContain("山田T33", listed)
+    End Sub
+
+    <Fact>
+    Public Sub RegisterTakesTheBillingCodeTheCorporateCodeNamesAndRefusesATwin()
+        Dim browser As WebClient = Seisaku()
+        Assert.Contains("データを正常に登録しました。", Register(browser, "I", "", "sCorporateCode", "T33法人A", "sSyainNo", "T33D", "sName", "佐藤T33"))
+        Dim result As String = Register(browser, "I", "", "sCorporateCode", "T33法人A", "sSyainNo", "T33D", "sName", "二重T33")
+        Assert.Contains("該当のデータは既に登録されています。", result)
+        Assert.Contains("action=""SAPUser_Edit.aspx""", result)
+
+        Dim connection As clsDBConnection = OpenDatabase()
+        Dim table As New clsDataTable(tblSAPUser.tableName, connection)
+        table.DBSelect(table.createWhere(New Dictionary(Of String, String) From {{"sOrgaID", "demo"}, {"sSyainNo", "T33D"}}))
+        connection.DBClose()
+        Assert.Equal(1, table.TableValue.Rows.Count)
+        Assert.Equal("S33", table.TableValue.Rows(0)("sSeikyuCode"))
+        Assert.Equal("佐藤T33", table.TableValue.Rows(0)("sName"))
+    End Sub
+
+    <Fact>
+    Public Sub ExportLeavesOutRowNumberAndBillingCode()
+        Dim page As String = WebClient.Text(Seisaku().Post("SAPUser_Export.aspx", "Search", "SAPUser_Search.aspx", "sOrgaID", "demo", "sSyainNo", "U33X", "backPage", "SAPUser_List.aspx"))
+        Assert.Contains("件数: 1", page)
+        Dim csv As String = ExportedFile(page)
+        Assert.StartsWith(ChrW(&HFEFF) & "sOrgaID,sCorporateCode,sSyainNo,sName" & vbCrLf, csv)
+        Assert.Contains("""demo"",""T33出力"",""U33X"",""出力T33""", csv)
+    End Sub
+
+    <Fact>
+    Public Sub ImportRegistersTheFileAndRefusesRowsOfAnotherOrganization()
+        Dim browser As WebClient = Seisaku()
+        Dim header As String = "sOrgaID,sCorporateCode,sSyainNo,sName" & vbCrLf
+        Dim page As String = ImportAndWait(browser, "SAPUser_Import.aspx?sOrgaID=demo", "sap.csv", header &
+            "demo,T33法人A,T33I1,取込一T33" & vbCrLf & "demo,T33法人C,T33I2,取込二T33" & vbCrLf)
+        Assert.Contains("取込処理が完了しました。", page)
+        Dim listed As String = List(browser, "T33I")
+        Assert.Contains("取込一T33", listed)
+        Assert.Contains("取込二T33", listed)
+
+        page = WebClient.Text(browser.PostFile("SAPUser_Import.aspx", "userfile", "sap.csv",
+            New Text.UTF8Encoding(False).GetBytes(header & "ldap,T33法人A,T33I3,他社T33" & vbCrLf), "sOrgaID", "demo"))
+        Assert.Contains("ログイン中の企業と異なる企業IDのデータは取り込めません。", page)
+        Assert.DoesNotContain("他社T33", List(browser, "T33I3"))
+    End Sub
+
+    <Fact>
+    Public Sub BillingUserSearchListsTheSAPUsersOfTheBillingCode()
+        Dim browser As WebClient = SignedIn()
+        Dim token As String = TokenOf(WebClient.Text(browser.Post("ADD_Edit.aspx", "Edit_Mode", "I", "sOrgaID", "demo")))
+
+        Dim search As String = WebClient.Text(browser.GetPage("SAPUserADM_Search.aspx?Token=" & token & "&sSeikyuCode=S33ADM&i=2&sSyainNologin=admin"))
+        Assert.Contains("name=""sSeikyuName"" value=""T33管理""", search)
+        Assert.Contains("name=""&#84;oken"" value=""" & token & """", search)
+        Assert.Contains("name=""&#73;ndex"" value=""2""", search)
+
+        Dim listed As String = WebClient.Text(browser.Post("SAPUserADM_List.aspx", "Search", "SAPUserADM_Search.aspx", "Token", token, "Index", "2",
+            "sOrgaID", "demo", "sSeikyuCode", "S33ADM", "sSeikyuName", "T33管理", "sSyainNo", "", "sNameSei", "", "sNameMei", ""))
+        Assert.Contains(">利用T33<input type=""hidden"" name=""Name"" value=""利用T33"" />", listed)
+        Assert.Contains("NAME=""sSyainNo"" value=""U33A""", listed)
+        Assert.DoesNotContain("出力T33", listed)
+    End Sub
+
+    <Fact>
+    Public Sub BillingUserSearchWithoutTheEditTokenGoesToTheErrorPage()
+        Dim response = SignedIn().GetPage("SAPUserADM_Search.aspx?Token=none&sSeikyuCode=S33ADM&i=1")
+        Assert.Equal(Net.HttpStatusCode.Found, response.StatusCode)
+        Assert.Contains("Common_Msg_Err003", response.Headers.Location.ToString())
+    End Sub
+
+    <Fact>
+    Public Sub ListSearchesByPartAndTheOrganizationExactly()
+        Dim connection As clsDBConnection = OpenDatabase()
+        Dim check As DataCheck_base = DataCheck_base.GetInstance(tblSAPUser.tableName)
+        check.Proc_init(New Dictionary(Of String, String) From {{"sOrgaID", "0"}}, New Dictionary(Of String, String) From {{"sOrgaID", "0"}},
+                        New Dictionary(Of String, String) From {{"Search", "SAPUser_Search.aspx"}, {"sOrgaID", "demo"}, {"sSyainNo", "U3"}, {"sName", ""}})
+        Dim where As String = check.createPageWhere(New clsDataTable(tblSAPUser.tableName, connection))
+        connection.DBClose()
+        Assert.Contains("sSyainNo LIKE N'%U3%'", where)
+        Assert.Contains("sOrgaID = N'demo'", where)
+        Assert.DoesNotContain("sName", where)
+    End Sub
+End Class

@@ -27,7 +27,7 @@ Public Class ADM_Search : Inherits MasterSearch_pageBase
     ''' <summary>
     ''' インデクサ(SELECT_IRECVAPLYMAILVALUE用)非共有
     ''' </summary>
-    Default Public ReadOnly Property _SELECT_IRECVAPLYMAILVALUE(ByVal Num As Integer) As String
+    Public ReadOnly Property _SELECT_IRECVAPLYMAILVALUE(ByVal Num As Integer) As String
         Get
             If SELECT_IRECVAPLYMAILVALUE.Count > Num Then
                 Return SELECT_IRECVAPLYMAILVALUE(Num)

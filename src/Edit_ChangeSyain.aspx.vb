@@ -101,13 +101,10 @@ Public Class Edit_ChangeSyainSelect
 
                 Dim linputvalue As String = ""
 
-                linputvalue &= "<Input type=""hidden"" name=""lOrderStatus"" value=""" & Me.dcRedirectInput("lOrderStatus") & """>"
-
                 For Each str As String In dcRedirectInput.Keys
                     linputvalue &= "<Input type=""hidden"" name=""" & str & """ value=""" & Me.dcRedirectInput(str) & """>"
                 Next
 
-                linputvalue &= "<input type=""hidden"" value=""Edit_ChangeSyainStart.aspx"" name=""backPage"" />"
                 linputvalue &= "<input type=""hidden"" name=""Edit_Mode"" value=""0"">"
                 linputvalue &= "<input type=""hidden"" name=""Proc_Mode"" value=""D""/>"
                 linputvalue &= "<input type=""hidden"" name=""mode"" value=""apply"">"
@@ -156,12 +153,12 @@ Public Class Edit_ChangeSyainSelect
             dbMSD = New clsMSDTable("", Me.DBConnection)
         End If
         If IsNothing(dbProduct) Then
-            If (Me.Item("iProductMasterFlg").Equals("1") And (Me.Item("iDirectOrder").Equals("1") Or Me.Item("iDirectOrder").Equals("2"))) Then
+            If (_dc_loginOGM(OGM.iProductMasterFlg).Equals("1") And (_dc_loginOGM(OGM.iDirectOrder).Equals("1") Or _dc_loginOGM(OGM.iDirectOrder).Equals("2"))) Then
                 dbProduct = New clsDataTable("tblProduct", Me.DBConnection)
                 dbProductPTM = New clsDataTable("tblProductPTM", Me.DBConnection)
 
                 Dim productWhere As New Dictionary(Of String, String)
-                productWhere.Add("sOrgaID", Me.Item("sOrgaID"))
+                productWhere.Add("sOrgaID", _dc_loginOGM(OGM.sOrgaID))
                 dbProduct.DBSelect(dbProduct.createWhere(productWhere, False, True, True, False), "", "", Nothing, 0, True)
                 dbProductPTM.DBSelect(dbProductPTM.createWhere(productWhere, False, True, True, False), "", "", Nothing, 0, True)
             End If
@@ -170,7 +167,7 @@ Public Class Edit_ChangeSyainSelect
             Me.dbMakeInputForm = New clsDataTable("MakeInputForm", Me.DBConnection)
 
             Dim rdbWhere As New Dictionary(Of String, String)
-            rdbWhere.Add("sOrgaID", Me.Item("sOrgaID"))
+            rdbWhere.Add("sOrgaID", _dc_loginOGM(OGM.sOrgaID))
             Dim sortcolumn As String = "lPrintSide,lSort"
             dbMakeInputForm.DBSelect(dbMakeInputForm.createWhere(rdbWhere, False, True, True, False), sortcolumn, "", Nothing, 0, True)
         End If

@@ -97,19 +97,19 @@ Partial Public MustInherit Class ListMSD_PageBase
     Protected Overrides Sub setBackValue()
 
         ' Every value is HTML-encoded because it is placed straight into template placeholders.
-        Dim sSyainNo As String = Web.HttpUtility.HtmlEncode(Me.browserData("sSyainNo"))
-        Dim sMeishiNo As String = Web.HttpUtility.HtmlEncode(Me.browserData("sMeishiNo"))
+        Dim sSyainNo As String = Web.HttpUtility.HtmlEncode(Me("sSyainNo"))
+        Dim sMeishiNo As String = Web.HttpUtility.HtmlEncode(Me("sMeishiNo"))
 
-        Dim selMSD1 As String = Web.HttpUtility.HtmlEncode(Me.browserData("selMSD1"))
-        Dim selMSD2 As String = Web.HttpUtility.HtmlEncode(Me.browserData("selMSD2"))
-        Dim selMSD3 As String = Web.HttpUtility.HtmlEncode(Me.browserData("selMSD3"))
-        Dim selMSD4 As String = Web.HttpUtility.HtmlEncode(Me.browserData("selMSD4"))
-        Dim selMSD5 As String = Web.HttpUtility.HtmlEncode(Me.browserData("selMSD5"))
-        Dim txtMSD1 As String = Web.HttpUtility.HtmlEncode(Me.browserData("txtMSD1"))
-        Dim txtMSD2 As String = Web.HttpUtility.HtmlEncode(Me.browserData("txtMSD2"))
-        Dim txtMSD3 As String = Web.HttpUtility.HtmlEncode(Me.browserData("txtMSD3"))
-        Dim txtMSD4 As String = Web.HttpUtility.HtmlEncode(Me.browserData("txtMSD4"))
-        Dim txtMSD5 As String = Web.HttpUtility.HtmlEncode(Me.browserData("txtMSD5"))
+        Dim selMSD1 As String = Web.HttpUtility.HtmlEncode(Me("selMSD1"))
+        Dim selMSD2 As String = Web.HttpUtility.HtmlEncode(Me("selMSD2"))
+        Dim selMSD3 As String = Web.HttpUtility.HtmlEncode(Me("selMSD3"))
+        Dim selMSD4 As String = Web.HttpUtility.HtmlEncode(Me("selMSD4"))
+        Dim selMSD5 As String = Web.HttpUtility.HtmlEncode(Me("selMSD5"))
+        Dim txtMSD1 As String = Web.HttpUtility.HtmlEncode(Me("txtMSD1"))
+        Dim txtMSD2 As String = Web.HttpUtility.HtmlEncode(Me("txtMSD2"))
+        Dim txtMSD3 As String = Web.HttpUtility.HtmlEncode(Me("txtMSD3"))
+        Dim txtMSD4 As String = Web.HttpUtility.HtmlEncode(Me("txtMSD4"))
+        Dim txtMSD5 As String = Web.HttpUtility.HtmlEncode(Me("txtMSD5"))
 
         Me.setReplace_Value("%sSyainNo%", sSyainNo)
         Me.setReplace_Value("%sMeishiNo%", sMeishiNo)
@@ -124,8 +124,8 @@ Partial Public MustInherit Class ListMSD_PageBase
         Me.setReplace_Value("%TXTMSD4Value%", txtMSD4)
         Me.setReplace_Value("%TXTMSD5Value%", txtMSD5)
 
-        Me.setReplace_Value("%lOrderStatus%", Web.HttpUtility.HtmlEncode(Me.browserData(clsDefineBrowserDataName.lOrderStatus)))
-        Me.setReplace_Value("%lvCheck%", Web.HttpUtility.HtmlEncode(Me.browserData(clsDefineBrowserDataName.lvCheck)))
+        Me.setReplace_Value("%lOrderStatus%", Web.HttpUtility.HtmlEncode(Me(clsDefineBrowserDataName.lOrderStatus)))
+        Me.setReplace_Value("%lvCheck%", Web.HttpUtility.HtmlEncode(Me(clsDefineBrowserDataName.lvCheck)))
 
     End Sub
 
@@ -159,12 +159,12 @@ Partial Public MustInherit Class ListMSD_PageBase
         ' gates action_shohinNm, so they are always loaded when that case uses them.
         If IsNothing(dbProduct) Then
             '編集フォームの場合は商品マスターを参照
-            If Me.browserData(clsDefineBrowserDataName.iProductMasterFlg).Equals("1") And
-            (Me.browserData(clsDefineBrowserDataName.iDirectOrder).Equals("1") Or Me.browserData(clsDefineBrowserDataName.iDirectOrder).Equals("2")) Then
+            If _dc_loginOGM(OGM.iProductMasterFlg).Equals("1") And
+            (_dc_loginOGM(OGM.iDirectOrder).Equals("1") Or _dc_loginOGM(OGM.iDirectOrder).Equals("2")) Then
                 dbProduct = New clsDataTable("tblProduct", DBConnection)
                 dbProductPTM = New clsDataTable("tblProductPTM", DBConnection)
                 Dim cr As New Dictionary(Of String, String)
-                cr.Add("sOrgaID", Me.browserData(clsDefineBrowserDataName.sOrgaID))
+                cr.Add("sOrgaID", _dc_loginOGM(OGM.sOrgaID))
                 dbProduct.DBSelect(dbProduct.createWhere(cr, False, True, True), , , , , True)
                 dbProductPTM.DBSelect(dbProductPTM.createWhere(cr, False, True, True), , , , , False)
             End If
@@ -174,7 +174,7 @@ Partial Public MustInherit Class ListMSD_PageBase
         If IsNothing(dbMakeInputForm) Then
             dbMakeInputForm = New clsDataTable("MakeInputForm", DBConnection)
             Dim cr As New Dictionary(Of String, String)
-            cr.Add("sOrgaID", Me.browserData("sOrgaID"))
+            cr.Add("sOrgaID", _dc_loginOGM(OGM.sOrgaID))
             ' This is loaded once per page and ordered by lPrintSide, then lSort.
             dbMakeInputForm.DBSelect(dbMakeInputForm.createWhere(cr, False, True, True), "lPrintSide,lSort", , , , False)
         End If
@@ -186,18 +186,18 @@ Partial Public MustInherit Class ListMSD_PageBase
             ' The whole pattern list is selected again on every cell call when PatternMDRT is ON
             ' and iGaikinFlg is "2" or "4". action_PatternName and makeElementDratatiaWhite500
             ' narrow dbPTM to a single pattern, and action_lPatternMDRT filters the full list.
-            If browserData(OGM.iGaikinFlg) = "2" Or
-                browserData(OGM.iGaikinFlg) = "4" Then
+            If _dc_loginOGM(OGM.iGaikinFlg) = "2" Or
+                _dc_loginOGM(OGM.iGaikinFlg) = "4" Then
                 'パターンマスタを読み込む
                 If IsNothing(dbPTM) Then
                     dbPTM = New clsDataTable(PTM.tableName, DBConnection)
                     Dim PTMcr As New Dictionary(Of String, String)
-                    PTMcr.Add("sOrgaID", Me.browserData("sOrgaID"))
+                    PTMcr.Add("sOrgaID", _dc_loginOGM(OGM.sOrgaID))
                     PTMcr.Add("iSide", "0")
                     dbPTM.DBSelect(dbPTM.createWhere(PTMcr, False, True, True), , , , , True)
                 Else
                     Dim PTMcr As New Dictionary(Of String, String)
-                    PTMcr.Add("sOrgaID", Me.browserData("sOrgaID"))
+                    PTMcr.Add("sOrgaID", _dc_loginOGM(OGM.sOrgaID))
                     PTMcr.Add("iSide", "0")
                     dbPTM.DBSelect(dbPTM.createWhere(PTMcr, False, True, True), , , , , True)
                 End If
@@ -212,7 +212,7 @@ Partial Public MustInherit Class ListMSD_PageBase
             Case clsDefineDBTableName.MSD.lOrderStatus  '状態
                 str = clsWebCommon.set_orderStatus(clsCommon.DBNull2String(row(ColumnName)))
                 '複数承認運用の場合
-                If Me.browserData(OGM.lMultiApproval).Equals("1") And row(ColumnName).ToString.Equals("1") Then
+                If _dc_loginOGM(OGM.lMultiApproval).Equals("1") And row(ColumnName).ToString.Equals("1") Then
                     str &= "[" & row(MSD.lApproval) & "]"
                 End If
                 Exit Select
@@ -341,8 +341,8 @@ Partial Public MustInherit Class ListMSD_PageBase
                 Exit Select
 
             Case clsDefineDBTableName.MSD.action_shohinNm       '商品名
-                If Me.browserData(clsDefineBrowserDataName.iProductMasterFlg).Equals("1") And
-                (Me.browserData(clsDefineBrowserDataName.iDirectOrder).Equals("1") Or Me.browserData(clsDefineBrowserDataName.iDirectOrder).Equals("2")) Then
+                If _dc_loginOGM(OGM.iProductMasterFlg).Equals("1") And
+                (_dc_loginOGM(OGM.iDirectOrder).Equals("1") Or _dc_loginOGM(OGM.iDirectOrder).Equals("2")) Then
 
                     Dim strWhere As New Dictionary(Of String, String)
                     Dim dcUramenRes As New Dictionary(Of String, String)
@@ -356,7 +356,7 @@ Partial Public MustInherit Class ListMSD_PageBase
                         lPatternIDUra = dcUramenRes.Item("lPatternID")
                     End If
 
-                    Dim dcProduct As Dictionary(Of String, String) = clsWebCommon.getProductRow(Me.browserData(clsDefineBrowserDataName.sOrgaID),
+                    Dim dcProduct As Dictionary(Of String, String) = clsWebCommon.getProductRow(_dc_loginOGM(OGM.sOrgaID),
                                                                                            row("lPatternID"),
                                                                                            lPatternIDUra,
                                                                                            dbProduct,
@@ -406,10 +406,10 @@ Partial Public MustInherit Class ListMSD_PageBase
 
                     ' CDbl raises an InvalidCastException when iCompetence or iInputRestrict* is
                     ' blank or not numeric.
-                    If CDbl(Me._dc_loginADM(ADM.iCompetence)) = 0 And CDbl(Me.browserData(OGM.iInputRestrictIppan)) = 2 Then
+                    If CDbl(Me._dc_loginADM(ADM.iCompetence)) = 0 And CDbl(_dc_loginOGM(OGM.iInputRestrictIppan)) = 2 Then
                         str = ""
                     End If
-                    If CDbl(Me._dc_loginADM(ADM.iCompetence)) = 1 And CDbl(Me.browserData(OGM.iInputRestrictShonin)) = 2 Then
+                    If CDbl(Me._dc_loginADM(ADM.iCompetence)) = 1 And CDbl(_dc_loginOGM(OGM.iInputRestrictShonin)) = 2 Then
                         str = ""
                     End If
 
@@ -457,7 +457,7 @@ Partial Public MustInherit Class ListMSD_PageBase
                     If clsSettingXML._dcXMLValue(ConfigKeys.RyomenOnly).Equals("ON") Then
                         ' Under RyomenOnly, a card with no back face gets an error only when
                         ' iMenCheck is "1".
-                        If browserData(OGM.iMenCheck) = "1" Then
+                        If _dc_loginOGM(OGM.iMenCheck) = "1" Then
                             'エラー
                             errMsg = errMsg & "片面名刺は申請・注文出来ません。編集画面でうら面を登録してから申請・注文して下さい。"
                             errMsg = errMsg & "&#13;"
@@ -638,7 +638,7 @@ Partial Public MustInherit Class ListMSD_PageBase
                 'パターンマスタ参照
 
                 If clsSettingXML._dcXMLValue(ConfigKeys.PatternMDRT).Equals("ON") Then
-                    If browserData(OGM.iGaikinFlg) = "2" Then
+                    If _dc_loginOGM(OGM.iGaikinFlg) = "2" Then
 
                         str = ""
                         If IsNothing(dbPTM) = False Then
@@ -668,7 +668,7 @@ Partial Public MustInherit Class ListMSD_PageBase
                 '製品選択、JS読み込み、DB格納処理
                 'アポインタ
                 If clsSettingXML._dcXMLValue(ConfigKeys.DratatiaAgency).Equals("ON") Then
-                    If browserData(OGM.iGaikinFlg) = "3" Then
+                    If _dc_loginOGM(OGM.iGaikinFlg) = "3" Then
                         str = Web.HttpUtility.HtmlEncode(clsCommon.DBNull2String(row(MSD.sFree4)))
                     End If
                 End If
@@ -678,14 +678,14 @@ Partial Public MustInherit Class ListMSD_PageBase
             Case clsDefineDBTableName.MSD.action_PatternName
 
                 ''パターン名表示（名刺データは印刷仕分の結果を見ております）
-                If browserData(OGM.iGaikinFlg) = "4" Then
+                If _dc_loginOGM(OGM.iGaikinFlg) = "4" Then
                     str = ""
 
                     '◆パターンマスター
                     If IsNothing(dbPTM) Then
                         dbPTM = New clsDataTable(PTM.tableName, DBConnection)
                         Dim PTMcr As New Dictionary(Of String, String)
-                        PTMcr.Add("sOrgaID", Me.browserData("sOrgaID"))
+                        PTMcr.Add("sOrgaID", _dc_loginOGM(OGM.sOrgaID))
                         PTMcr.Add("iSide", "0")
                         dbPTM.DBSelect(dbPTM.createWhere(PTMcr, False, True, True), , , , , False)
                     End If
@@ -693,7 +693,7 @@ Partial Public MustInherit Class ListMSD_PageBase
                     '◆パターンマスターから取得
                     If IsNothing(dbPTM) = False Then
                         Dim dcSelPTM As New Dictionary(Of String, String)
-                        dcSelPTM.Add("sOrgaID", Me.browserData(OGM.sOrgaID))
+                        dcSelPTM.Add("sOrgaID", _dc_loginOGM(OGM.sOrgaID))
                         dcSelPTM.Add("iSide", "0")
                         dcSelPTM.Add("lID", CStr(row("lPatternID")))
                         ' This select replaces dbPTM's rows with the one pattern being named. Any
@@ -731,7 +731,7 @@ Partial Public MustInherit Class ListMSD_PageBase
                             dbADM = New clsDataTable(ADM.tableName, DBConnection)
                         End If
                         Dim crADM As New Dictionary(Of String, String)
-                        crADM.Add("sOrgaID", Me.browserData(OGM.sOrgaID))
+                        crADM.Add("sOrgaID", _dc_loginOGM(OGM.sOrgaID))
                         crADM.Add("sSyainNo", CStr(strShoninSyainNo))
                         dbADM.DBSelect(dbADM.createWhere(crADM), , , , , False)
 
@@ -789,7 +789,7 @@ Partial Public MustInherit Class ListMSD_PageBase
                 If dcRow.Item(selParts) <> "" Then
                     ' Single quotes are doubled because the values are placed directly inside SQL
                     ' string literals.
-                    wk = tblSelPrtPermission.sOrgaID & "='" & Replace(Me.browserData(OGM.sOrgaID), "'", "''") & "' and " _
+                    wk = tblSelPrtPermission.sOrgaID & "='" & Replace(_dc_loginOGM(OGM.sOrgaID), "'", "''") & "' and " _
                                                         & tblSelPrtPermission.sFile & "='" & Replace(dcRow.Item(selParts), "'", "''") & "'"
 
                     If dbSelPrt.DBSelectCount(wk) > 0 Then
@@ -806,7 +806,7 @@ Partial Public MustInherit Class ListMSD_PageBase
             If dcRowUra.Count > 0 Then
                 If dcRowUra.ContainsKey(selParts) Then
                     If dcRowUra.Item(selParts) <> "" Then
-                        wk = tblSelPrtPermission.sOrgaID & "='" & Replace(Me.browserData(OGM.sOrgaID), "'", "''") & "' and " _
+                        wk = tblSelPrtPermission.sOrgaID & "='" & Replace(_dc_loginOGM(OGM.sOrgaID), "'", "''") & "' and " _
                                                          & tblSelPrtPermission.sFile & "='" & Replace(dcRowUra.Item(selParts), "'", "''") & "'"
                         If dbSelPrt.DBSelectCount(wk) > 0 Then
                             wk = wk & " and " & tblSelPrtPermission.sKyotenCode & "='" & Replace(sKyotenCode, "'", "''") & "'"
@@ -867,7 +867,7 @@ Partial Public MustInherit Class ListMSD_PageBase
         ' accepted but front "0" with back "1" is rejected. With flag "2", any mismatch is
         ' rejected.
         Dim TorokuFlag As Boolean = False
-        Dim GaikinFlg As String = Me.browserData(OGM.iGaikinFlg)
+        Dim GaikinFlg As String = _dc_loginOGM(OGM.iGaikinFlg)
 
         'なにもしない（通常）
         Select Case GaikinFlg
@@ -984,9 +984,9 @@ Partial Public MustInherit Class ListMSD_PageBase
         'マスタのチェック
         Dim m_DBTbl As clsDataTable
         Dim crMSD As New Dictionary(Of String, String)
-        crMSD.Add("sOrgaID", Me.browserData("sOrgaID"))
+        crMSD.Add("sOrgaID", _dc_loginOGM(OGM.sOrgaID))
 
-        If browserData("iHaiso").Equals("1") Then
+        If _dc_loginOGM(OGM.iHaiso).Equals("1") Then
             m_DBTbl = New clsDataTable("tblHaiso", Me.DBConnection)
             ' Delivery and billing masters are required only when iHaiso or iSeikyu is "1".
             If m_DBTbl.DBSelectCount(m_DBTbl.createWhere(crMSD), False) <= 0 Then
@@ -994,7 +994,7 @@ Partial Public MustInherit Class ListMSD_PageBase
             End If
         End If
 
-        If browserData("iSeikyu").Equals("1") Then
+        If _dc_loginOGM(OGM.iSeikyu).Equals("1") Then
             m_DBTbl = New clsDataTable("tblSeikyu", Me.DBConnection)
             If m_DBTbl.DBSelectCount(m_DBTbl.createWhere(crMSD), False) <= 0 Then
                 str_Error = str_Error & "%ListMSD_PageBase_str_SeikyuMaster%" & vbCrLf
@@ -1014,7 +1014,7 @@ Partial Public MustInherit Class ListMSD_PageBase
         Dim str1 As String = ""
 
 
-        If browserData("iSeikyu").Equals("1") Then
+        If _dc_loginOGM(OGM.iSeikyu).Equals("1") Then
 
             ' str uses the indexed form chkCnt[i] for several checked rows. str1 uses the plain
             ' form for a page with a single row, where a lone field of that name is not a
@@ -1024,7 +1024,7 @@ Partial Public MustInherit Class ListMSD_PageBase
 
         End If
 
-        If browserData("iHaiso").Equals("1") Then
+        If _dc_loginOGM(OGM.iHaiso).Equals("1") Then
 
             str = str & clsCommon.gTab(3) & "document.input.sHaisoCode.value += document.frm.sHaisoCode[chkCnt[i]].value;" & vbCrLf
             str = str & clsCommon.gTab(3) & "document.input.sHaisoName.value += document.frm.sHaisoName[chkCnt[i]].value;" & vbCrLf
@@ -1045,7 +1045,7 @@ Partial Public MustInherit Class ListMSD_PageBase
 
             ' lHaisoType is copied only when the browser value lHaisoType is "1", and only inside
             ' the iHaiso block.
-            If browserData("lHaisoType").Equals("1") Then
+            If _dc_loginOGM(OGM.lHaisoType).Equals("1") Then
                 str = str & clsCommon.gTab(3) & "document.input.lHaisoType.value += document.frm.lHaisoType[chkCnt[i]].value;" & vbCrLf
                 str1 = str1 & clsCommon.gTab(3) & "document.input.lHaisoType.value += document.frm.lHaisoType.value;" & vbCrLf
             End If
@@ -1060,7 +1060,7 @@ Partial Public MustInherit Class ListMSD_PageBase
     Protected Sub make_HaisoCheckScript()
         Dim str As String = ""
 
-        If browserData("iHaiso").Equals("1") Then
+        If _dc_loginOGM(OGM.iHaiso).Equals("1") Then
             str = clsWebCommon.make_HaisoCheckScript
         End If
 
@@ -1070,7 +1070,7 @@ Partial Public MustInherit Class ListMSD_PageBase
     Protected Sub make_SeikyuCheckScript()
         Dim str As String = ""
 
-        If browserData("iSeikyu").Equals("1") Then
+        If _dc_loginOGM(OGM.iSeikyu).Equals("1") Then
             str = clsWebCommon.make_SeikyuCheckScript
         End If
 
@@ -1114,7 +1114,7 @@ Partial Public MustInherit Class ListMSD_PageBase
             If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
                 ' When OGMGaikinAdd is ON, the lOnlineMode field is left out for the iGaikinFlg
                 ' value clsCommon.enmGaikin.Futo.
-                If Me.browserData(OGM.iGaikinFlg) = clsCommon.enmGaikin.Futo Then
+                If _dc_loginOGM(OGM.iGaikinFlg) = clsCommon.enmGaikin.Futo Then
                     str = ""
                 End If
             End If

@@ -34,37 +34,37 @@ VALUES
 
 -- J8, J9: cards to find and edit, the external characters to put into them, and an organization
 -- (gaikin, password "demo") whose manager edits employees' cards one after another (continuous edit).
--- Employees yamada01 and yoshida01 sign in with User1234, gaikin's mgr01 with Admin1234 (same salts
--- and hashes as user01 and admin). yoshida01's card is the one the external-character test changes.
+-- Employees yamada01 and yamazaki01 sign in with User1234, gaikin's mgr01 with Admin1234 (same salts
+-- and hashes as user01 and admin). yamazaki01's card is the one the external-character test changes.
 INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
   `sEMail`, `sKanriID`, `sHiKanriID`, `iRecvAplyMail`, `changePass`, `notLogin`, `password_mistake`,
   `accountLock_Time`, `lastLoginDate`, `changePassDate`)
 VALUES
   ('demo', 'yamada01', 'c0a9694b5723891f128d3e7a0098065d7fe2279031d26017d9e0df87a1539061', 'W2nH8cJd', 0, '総務部', '山田', '花子',
    'yamada01@localhost', '0', '0', 0, 0, 0, 0, '1990-01-01 00:00:00', '1990-01-01 00:00:00', NOW()),
-  ('demo', 'yoshida01', 'c0a9694b5723891f128d3e7a0098065d7fe2279031d26017d9e0df87a1539061', 'W2nH8cJd', 0, '開発部', '吉田', '一郎',
-   'yoshida01@localhost', '0', '0', 0, 0, 0, 0, '1990-01-01 00:00:00', '1990-01-01 00:00:00', NOW());
+  ('demo', 'yamazaki01', 'c0a9694b5723891f128d3e7a0098065d7fe2279031d26017d9e0df87a1539061', 'W2nH8cJd', 0, '開発部', '山崎', '一郎',
+   'yamazaki01@localhost', '0', '0', 0, 0, 0, 0, '1990-01-01 00:00:00', '1990-01-01 00:00:00', NOW());
 
 INSERT INTO `MSK` (`sOrgaID`, `sSyainNo`, `sMeishiNo`, `lKigawari`, `lOrderStatus`, `sBusho`, `dSCDAY`) VALUES
   ('demo', 'user01', '1', 0, 0, '営業部', '2024-04-01 09:00:00'),
   ('demo', 'yamada01', '1', 0, 0, '総務部', '2024-04-01 09:00:00'),
-  ('demo', 'yoshida01', '1', 0, 0, '開発部', '2024-04-01 09:00:00');
+  ('demo', 'yamazaki01', '1', 0, 0, '開発部', '2024-04-01 09:00:00');
 INSERT INTO `GNK` (`sOrgaID`, `sSyainNo`, `sMeishiNo`, `lPrintSide`, `lKigawari`, `lPatternID`, `sKaisyaNm`, `sBusyoNm1`,
   `sYakuNm1`, `sNameSei`, `sNameMei`, `sRubiSei`, `sRubiMei`, `sEmail`, `sFree1`) VALUES
   ('demo', 'user01', '1', 0, 0, 1, 'デモ株式会社', '営業部', '課長', '社員', '太郎', 'しゃいん', 'たろう', 'user01@localhost', ''),
   ('demo', 'user01', '1', 1, 0, 3, '', '', '', '', '', '', '', '', 'いつもありがとうございます'),
   ('demo', 'yamada01', '1', 0, 0, 1, 'デモ株式会社', '総務部', '主任', '山田', '花子', 'やまだ', 'はなこ', 'yamada01@localhost', ''),
-  ('demo', 'yoshida01', '1', 0, 0, 1, 'デモ株式会社', '開発部', '', '吉田', '一郎', 'よしだ', 'いちろう', 'yoshida01@localhost', '');
+  ('demo', 'yamazaki01', '1', 0, 0, 1, 'デモ株式会社', '開発部', '', '山崎', '一郎', 'やまざき', 'いちろう', 'yamazaki01@localhost', '');
 INSERT INTO `ADR` (`sOrgaID`, `sSyainNo`, `sMeishiNo`, `lPrintSide`, `lKigawari`, `sYubin1`, `sAddressA1`, `sTelA1`) VALUES
   ('demo', 'user01', '1', 0, 0, '100-0001', '東京都千代田区千代田1-1', '03-0000-0001'),
   ('demo', 'yamada01', '1', 0, 0, '100-0001', '東京都千代田区千代田1-1', '03-0000-0002'),
-  ('demo', 'yoshida01', '1', 0, 0, '100-0001', '東京都千代田区千代田1-1', '03-0000-0003');
+  ('demo', 'yamazaki01', '1', 0, 0, '100-0001', '東京都千代田区千代田1-1', '03-0000-0003');
 
--- External characters of the login organizations' font type 0; their pictures are src/GaijiImg/0/F0/<code>.jpg.
+-- External characters of font type 0 (髙 﨑 德 邊 邉); their pictures are src/GaijiImg/0/F0/<code>.jpg.
 INSERT INTO `tblGaiji` (`sFontCode`, `sYomi`, `sOyamoji`, `lKakuNum`, `lGaijiType`, `sConvFontCode`) VALUES
   ('F040', 'たか', '高', 10, 0, 'F040'),
   ('F041', 'さき', '崎', 11, 0, 'F041'),
-  ('F042', 'よし', '吉', 6, 0, 'F042'),
+  ('F042', 'とく', '徳', 15, 0, 'F042'),
   ('F043', 'なべ', '辺', 19, 0, 'F043'),
   ('F044', 'なべ', '辺', 17, 0, 'F044');
 

@@ -278,11 +278,11 @@ Public Class Edit_InputGaiji
             If chr_code <> String.Empty Then
 
                 'Windowsフォントに外字があるか判定
-                Dim Bitmap As String = clsWebCommon.getGaijiImagePath(Me("iGaijiFontType"), chr_code)
+                Dim Bitmap As String = clsWebCommon.getGaijiImagePath(_dc_loginOGM(OGM.iGaijiFontType), chr_code)
                 ' Images are grouped by font type and the first two characters of the code. For
                 ' example, code "ABCD" maps to "../GaijiImg/<font>/AB/ABCD.jpg", so the code must
                 ' have at least two characters.
-                ImagePath = "../GaijiImg/" & Me("iGaijiFontType") & "/" & chr_code.Substring(0, 2) & "/" & chr_code & ".jpg"
+                ImagePath = "../GaijiImg/" & _dc_loginOGM(OGM.iGaijiFontType) & "/" & chr_code.Substring(0, 2) & "/" & chr_code & ".jpg"
 
             Else
                 ImagePath = "../images/GaijiBlank.gif"

@@ -1,0 +1,158 @@
+Imports System.IO
+Imports System.Net
+Imports System.Text.RegularExpressions
+Imports BizCardWEB
+
+''' <summary>
+''' J9: an administrator finds an employee's card and opens it in the edit page, starts a new card for
+''' an employee, and edits the cards of organization gaikin one after another (seeded employees yamada01
+''' of demo, g001 and g002 of gaikin with their manager mgr01).
+''' </summary>
+Public Class ChooseCardTests
+
+    Private Shared ReadOnly SearchFields As String() = {
+        "Search", "Edit_SearchMSD.aspx", "lPrintSide", "0", "backPage", "Edit_SearchMSD.aspx", "lOrderStatus", "", "lvCheck", "",
+        "sMeishiNo", "", "selMSD1", "", "txtMSD1", "", "selMSD2", "", "txtMSD2", "", "selMSD3", "", "txtMSD3", "",
+        "selMSD4", "", "txtMSD4", "", "selMSD5", "", "txtMSD5", ""}
+
+    ''' <summary>Sends the card search form of Edit_SearchMSD.aspx with the given employee number.</summary>
+    Private Shared Function ListCards(browser As WebClient, syainNo As String) As String
+        browser.GetPage("Edit_SearchMSD.aspx")
+        Return WebClient.Text(browser.Post("Edit_ListMSD.aspx", SearchFields.Concat({"sSyainNo", syainNo}).ToArray()))
+    End Function
+
+    ''' <summary>The hidden key values of the rows of a list page's form frm, by key name.</summary>
+    Private Shared Function RowKeys(html As String, name As String) As List(Of String)
+        Dim form As String = html.Substring(html.IndexOf("<form name=""frm"""))
+        form = form.Substring(0, form.IndexOf("</form>"))
+        Return Regex.Matches(form, "NAME=""" & name & """ value=""([^""]*)""", RegexOptions.IgnoreCase).Cast(Of Match)().Select(Function(m) m.Groups(1).Value).ToList()
+    End Function
+
+    ''' <summary>The five card keys of row i, as the list's edit button hands them to Edit.aspx.</summary>
+    Private Shared Function EditFields(html As String, i As Integer, ParamArray more As String()) As String()
+        Dim fields As New List(Of String)
+        For Each key As String In {"sOrgaID", "sSyainNo", "sMeishiNo", "lPrintSide", "lKigawari"}
+            fields.AddRange({key, RowKeys(html, key)(i)})
+        Next
+        fields.AddRange(more)
+        Return fields.ToArray()
+    End Function
+
+    Private Shared Function Decrypt(value As String) As String
+        clsSettingXML.ini(ConfigPath())
+        Dim cipher As New clsCipher_Decording()
+        cipher.ini()
+        Return cipher.DecryptString(value)
+    End Function
+
+    <Fact>
+    Public Sub AdministratorFindsAnEmployeesCardAndOpensItInTheEditPage()
+        Dim browser As New WebClient()
+        browser.SignIn("demo", "demo", "admin", "Admin1234")
+        Dim list As String = ListCards(browser, "yamada")
+
+        Assert.Contains("山田 花子", list)
+        Assert.DoesNotContain(">user01<", list)
+        Assert.DoesNotMatch("%[A-Za-z][A-Za-z0-9_]*%", list)
+        Assert.Equal({"demo", "yamada01", "1", "0", "0"},
+                     {"sOrgaID", "sSyainNo", "sMeishiNo", "lPrintSide", "lKigawari"}.Select(Function(k) Decrypt(RowKeys(list, k)(0))).ToArray())
+
+        Dim edit = browser.Post("Edit.aspx", EditFields(list, 0, "Edit_Mode", "0", "backPage", "Edit_ListMSD.aspx"))
+        Assert.Equal(HttpStatusCode.OK, edit.StatusCode)
+        Assert.Contains("山田", WebClient.Text(edit))
+    End Sub
+
+    <Fact>
+    Public Sub EmployeeListsOnlyOwnCards()
+        Dim browser As New WebClient()
+        browser.SignIn("demo", "demo", "yamada01", "User1234")
+
+        Dim own As String = ListCards(browser, "")
+        Assert.Contains("山田 花子", own)
+        Assert.Equal(1, RowKeys(own, "sSyainNo").Select(Function(v) Decrypt(v)).Distinct().Count())
+        Assert.Contains("該当するデータがありません", ListCards(browser, "user01"))
+    End Sub
+
+    <Fact>
+    Public Sub AdministratorStartsANewCardForAnEmployee()
+        Dim browser As New WebClient()
+        browser.SignIn("demo", "demo", "admin", "Admin1234")
+        Assert.Contains("action=""Edit_ListADM.aspx""", WebClient.Text(browser.GetPage("Edit_SearchADM.aspx?backPage=Edit_SearchMSD.aspx")))
+        Dim list As String = WebClient.Text(browser.Post("Edit_ListADM.aspx", "Search", "Edit_SearchADM.aspx", "sSyainNo", "", "sNameSei", "山田",
+                                                         "sNameMei", "", "sBusho", "", "sEMail", "", "iCompetence", "", "sKanriID", "", "sHiKanriID", ""))
+
+        Assert.Contains(">yamada01<", list)
+        Assert.Equal("yamada01", Decrypt(RowKeys(list, "sSyainNo")(0)))
+        Assert.Equal("", RowKeys(list, "sMeishiNo")(0))
+
+        Dim edit = browser.Post("Edit.aspx", EditFields(list, 0, "Edit_Mode", "0", "backPage", "Edit_SearchMSD.aspx"))
+        Assert.Equal(HttpStatusCode.OK, edit.StatusCode)
+        Assert.Contains("山田", WebClient.Text(edit))
+    End Sub
+
+    <Fact>
+    Public Sub ContinuousEditJumpsToTheEditPageOfTheOneCardFound()
+        Dim browser As New WebClient()
+        browser.SignIn("gaikin", "demo", "mgr01", "Admin1234")
+        Assert.Contains("action=""Edit_ChangeSyainSelect.aspx""", WebClient.Text(browser.GetPage("Edit_ChangeSyainStart.aspx")))
+        Dim fields As String() = {"Search", "Edit_ChangeSyainStart.aspx", "lPrintSide", "0", "sMeishiNo", "", "selMSD1", "", "txtMSD1", ""}
+
+        Dim both As String = WebClient.Text(browser.Post("Edit_ChangeSyainSelect.aspx", fields.Concat({"sSyainNo", "g00"}).ToArray()))
+        Assert.Contains("佐藤 次郎", both)
+        Assert.Contains("鈴木 三郎", both)
+
+        Dim jump As String = WebClient.Text(browser.Post("Edit_ChangeSyainSelect.aspx", fields.Concat({"sSyainNo", "g002"}).ToArray()))
+        Assert.Contains("<form name=""jump"" action=""Edit.aspx""", jump)
+        Assert.Contains("name=""Edit_ChangeSyain_Mode"" value=""1""", jump)
+        Assert.Single(Regex.Matches(jump, "name=""backPage"""))
+        Assert.Single(Regex.Matches(jump, "name=""lOrderStatus"""))
+        Assert.Equal("g002", Decrypt(Regex.Match(jump, "name=""sSyainNo"" value=""([^""]*)""").Groups(1).Value))
+    End Sub
+
+    <Fact>
+    Public Sub EditedCardsListShowsOnlyTheCardsOfThisRound()
+        Dim browser As New WebClient()
+        browser.SignIn("gaikin", "demo", "mgr01", "Admin1234")
+        Dim html As String = WebClient.Text(browser.GetPage("Edit_ChangeSyainList.aspx?EditChange=1"))
+
+        Assert.Contains("佐藤 次郎", html)
+        Assert.DoesNotContain("鈴木 三郎", html)
+        Assert.Contains("EditProcMulti('A')", html)
+    End Sub
+
+    <Fact>
+    Public Sub ContinuousEditIsRefusedToAnOrganizationWithoutIt()
+        Dim browser As New WebClient()
+        browser.SignIn("demo", "demo", "admin", "Admin1234")
+        Dim response = browser.GetPage("Edit_ChangeSyainStart.aspx")
+
+        Assert.Contains("ErrPage.aspx", response.Headers.Location.OriginalString)
+        Assert.Contains("この機能は使用できない設定になっています", browser.Follow(response))
+    End Sub
+
+    <Fact>
+    Public Sub ReferenceCardIsChosenFromTheEditPageOnly()
+        Dim browser As New WebClient()
+        browser.SignIn("demo", "demo", "admin", "Admin1234")
+        Assert.Contains("この機能は使用できない設定になっています", browser.Follow(browser.GetPage("Edit_SearchRefMSD.aspx")))
+
+        Dim list As String = ListCards(browser, "user01")
+        browser.Post("Edit.aspx", EditFields(list, 0, "Edit_Mode", "0", "backPage", "Edit_ListMSD.aspx"))
+        Assert.Contains("action=""Edit_ListRefMSD.aspx""", WebClient.Text(browser.GetPage("Edit_SearchRefMSD.aspx?hiddenApplyFlg=0&backPage_search=Edit_ListMSD.aspx")))
+        Dim refs As String = WebClient.Text(browser.Post("Edit_ListRefMSD.aspx", "Search", "Edit_SearchRefMSD.aspx", "reference", "1", "flgList", "1",
+                                                         "lPrintSide", "0", "hiddenApplyFlg", "0", "backPage_search", "Edit_ListMSD.aspx", "sSyainNo", "yamada01", "sMeishiNo", ""))
+
+        Assert.Contains("山田 花子", refs)
+        Assert.Contains("name=""Edit_Mode"" value=""14""", refs)
+        Assert.Equal("yamada01", Decrypt(RowKeys(refs, "sSyainNo")(0)))
+    End Sub
+
+    ''' <summary>The program's settings file, src/Config/BCPConfig.xml, found upwards from the test's folder.</summary>
+    Private Shared Function ConfigPath() As String
+        Dim folder As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
+        Do Until File.Exists(Path.Combine(folder.FullName, "src", "Config", "BCPConfig.xml"))
+            folder = folder.Parent
+        Loop
+        Return Path.Combine(folder.FullName, "src", "Config", "BCPConfig.xml")
+    End Function
+End Class

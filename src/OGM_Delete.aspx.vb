@@ -17,6 +17,10 @@ Public Class OGM_Delete
         setReplace_Value("%MENU_TITLE%", menuIndex)
         Me.setOrgaID(Me("SearchOrgaID"))
         Me.sethiddenValue(hiddenValue)
+        setReplace_Value("%CS%", "")
+        setReplace_Value("%CE%", "")
+        setReplace_Value("%New_S%", "")
+        setReplace_Value("%New_E%", "")
     End Sub
 
     Public Overrides Sub result_initProc()

@@ -37,7 +37,7 @@ Public Class OGM_Edit
                 dc.Add(OGM.sOrgaID, "0")
             Else
                 '' 編集Mode
-                dc.Add(OGM.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
+                dc.Add(OGM.sOrgaID, Me(OGM.sOrgaID))
             End If
             Dim sWhere As String = tbl.createWhere(dc)
             tbl.DBSelect(sWhere)
@@ -709,6 +709,7 @@ Public Class OGM_Edit
             clearFirstPreviewScript += gTab(1) + "document.frm.iDispPreviewOnFirstTime[0].value=1;" + vbCrLf
             clearFirstPreviewScript += gTab(1) + "document.frm.iDispPreviewOnFirstTime[1].value=0;" + vbCrLf
 
+            setReplace_Value("%FIRSTPREVIEW%", firstPreview)
             Dim FirstPreviewModeFlg(1) As String
             FirstPreviewModeFlg = {"", ""}
             Dim sDispPreviewOnFirstTime As Integer = 0
@@ -1496,6 +1497,8 @@ Public Class OGM_Edit
         'Password_inputType
         If dc_EditOGM(OGM.Password_inputType_EStr).Equals("1") Then
             setReplace_Value("%passtype_estr%", "checked")
+        Else
+            setReplace_Value("%passtype_estr%", "")
         End If
         Dim s As String = ""
         If dc_EditOGM(OGM.Password_inputType_Num).Equals("1") Then

@@ -781,7 +781,7 @@ ExitFunction:
             Dim fNAme As String = ""
 
             'create Parts folder
-            fNAme = basePath + "\cgi\Parts\" & _dc_loginOGM(OGM.sOrgaID) & "\"
+            fNAme = basePath + "\cgi\Parts\" & Me(OGM.sOrgaID) & "\"
             clsLog.Debug("Partsフォルダ内フォルダ作成 : " & fNAme)
             If isInsideFolder(basePath + "\cgi\Parts\", fNAme) = False OrElse clsCommon.createFolder(fNAme) = False Then
                 set_OGMProc = False
@@ -789,7 +789,7 @@ ExitFunction:
             End If
 
             'create Parts folder
-            fNAme = basePath + "\cgi\Parts\" & _dc_loginOGM(OGM.sOrgaID) & "\Koyu\"
+            fNAme = basePath + "\cgi\Parts\" & Me(OGM.sOrgaID) & "\Koyu\"
             clsLog.Debug("Partsフォルダ内フォルダ内固有イメージフォルダ: " & fNAme)
             If isInsideFolder(basePath + "\cgi\Parts\", fNAme) = False OrElse clsCommon.createFolder(fNAme) = False Then
                 set_OGMProc = False
@@ -797,7 +797,7 @@ ExitFunction:
             End If
 
             'create GHS folder
-            fNAme = basePath + "\cgi\PatternSTD\" & _dc_loginOGM(OGM.sOrgaID) & "\"
+            fNAme = basePath + "\cgi\PatternSTD\" & Me(OGM.sOrgaID) & "\"
             clsLog.Debug("PatternSTDフォルダ内フォルダ作成 : " & fNAme)
             If isInsideFolder(basePath + "\cgi\PatternSTD\", fNAme) = False OrElse clsCommon.createFolder(fNAme) = False Then
                 set_OGMProc = False
@@ -805,7 +805,7 @@ ExitFunction:
             End If
 
             'create rule folder
-            fNAme = basePath + "\cgi\rule\" & _dc_loginOGM(OGM.sOrgaID) & "\"
+            fNAme = basePath + "\cgi\rule\" & Me(OGM.sOrgaID) & "\"
             clsLog.Debug("ruleフォルダ内フォルダ作成 : " & fNAme)
             If isInsideFolder(basePath + "\cgi\rule\", fNAme) = False OrElse clsCommon.createFolder(fNAme) = False Then
                 set_OGMProc = False
@@ -813,7 +813,7 @@ ExitFunction:
             End If
 
             'create html folder
-            fNAme = basePath + "\cgi\html\" & _dc_loginOGM(OGM.sOrgaID) & "\"
+            fNAme = basePath + "\cgi\html\" & Me(OGM.sOrgaID) & "\"
             clsLog.Debug("htmlフォルダ内フォルダ作成 : " & fNAme)
             If isInsideFolder(basePath + "\cgi\html\", fNAme) = False OrElse clsCommon.createFolder(fNAme) = False Then
                 set_OGMProc = False
@@ -821,7 +821,7 @@ ExitFunction:
             End If
 
             'create js folder
-            fNAme = basePath + "\js\" & _dc_loginOGM(OGM.sOrgaID) & "\"
+            fNAme = basePath + "\js\" & Me(OGM.sOrgaID) & "\"
             clsLog.Debug("htmlフォルダ内フォルダ作成 : " & fNAme)
             If isInsideFolder(basePath + "\js\", fNAme) = False OrElse clsCommon.createFolder(fNAme) = False Then
                 set_OGMProc = False
@@ -829,7 +829,7 @@ ExitFunction:
             End If
 
             clsLog.Debug("htmlフォルダ内フォルダ作成 : " & fNAme)
-            If create_FGF(_dc_loginOGM(OGM.sOrgaID)) = False Then
+            If create_FGF(Me(OGM.sOrgaID)) = False Then
                 set_OGMProc = False
                 Exit Function
             End If
@@ -1010,7 +1010,7 @@ ExitFunction:
         create_EditForm = False
 
         'フォームの自動作成
-        Dim _MakeInputForm As New clsMakeEditInputForm(_dc_loginOGM(OGM.sOrgaID), "", DBConnection)
+        Dim _MakeInputForm As New clsMakeEditInputForm(Me(OGM.sOrgaID), "", DBConnection)
 
         create_EditForm = _MakeInputForm.makeInputFormMain(DBConnection)
 

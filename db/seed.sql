@@ -46,3 +46,25 @@ INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `s
   `sEMail`, `sKanriID`, `sHiKanriID`, `lastLoginDate`, `changePassDate`)
 VALUES ('demo', 'pwuser', 'ee5ded87834bec97e413c272388a7cb1d876a4221daa3495f639c2eee16b519e', 'Tg2Yn5Ex', 0, '営業部', '変更', '次郎',
   'pwuser@localhost', '0', '0', '1990-01-01 00:00:00', NOW());
+
+-- J13: users of demo that the users-master tests edit, delete and delete-import (password T13pass01).
+INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
+  `sEMail`, `sKanriID`, `sHiKanriID`, `lastLoginDate`, `changePassDate`)
+VALUES
+  ('demo', 't13edit', 'd8c9a064f643bac33e3f630da349c32235948a47c96bf76f854b9271f6283b88', 'Tk3Lm9Qa', 0, '営業部', '編集', '前',
+   't13edit@localhost', 'K13', '0', '1990-01-01 00:00:00', NOW()),
+  ('demo', 't13del', 'd8c9a064f643bac33e3f630da349c32235948a47c96bf76f854b9271f6283b88', 'Tk3Lm9Qa', 0, '営業部', '削除', '予定',
+   't13del@localhost', 'K13', '0', '1990-01-01 00:00:00', NOW()),
+  ('demo', 't13delimp', 'd8c9a064f643bac33e3f630da349c32235948a47c96bf76f854b9271f6283b88', 'Tk3Lm9Qa', 0, '営業部', '一括', '削除',
+   't13delimp@localhost', 'K13', '0', '1990-01-01 00:00:00', NOW());
+
+-- J15: an organization of its own for the card data tests (w6msd, organization password W6msd123), its
+-- administrator w6admin / W6Admin12 (iCompetence 3) and a front pattern (layout src/cgi/patternstd/w6msd/w6_omote.lof).
+INSERT INTO `OGM` (`sOrgaID`, `sPassword`, `salt`, `sName`, `sEMailForOrder`, `Password_Length_min`, `Password_Length_max`)
+VALUES ('w6msd', '30f873b051b93d348643da14be0c6d6a53492aa5058aa028845a0cdd9946c456', 'Q7wE3rTy', 'カードデータ検証', 'order@localhost', 8, 20);
+INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
+  `sEMail`, `sKanriID`, `sHiKanriID`, `lastLoginDate`, `changePassDate`)
+VALUES ('w6msd', 'w6admin', 'ea4a73113ca99df381771c23d8ff4abf80a464227f322f337a9056419646abe8', 'Zx8Cv2Bn', 3, '管理部', '検証', '管理',
+  'w6admin@localhost', '0', '0', '1990-01-01 00:00:00', NOW());
+INSERT INTO `PTM` (`sOrgaID`, `lID`, `iSide`, `lIDSeisaku`, `lSort`, `T`, `F`, `lPatternType`, `dUpdate`)
+VALUES ('w6msd', 1, 0, 1, 1, '検証（おもて）', 'w6_omote', 1, '2024-01-01 00:00:00');

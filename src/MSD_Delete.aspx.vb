@@ -149,12 +149,13 @@ Public Class MSD_Delete
                 Dim strWhere As String = ""
                 ' Single quotes are doubled so that a value such as a'b stays inside the SQL
                 ' string literal.
-                strWhere = MSD.sOrgaID & "='" & Replace(strOrgaID(i), "'", "''") & "'"
-                strWhere = strWhere & " and " & MSD.sSyainNo & "='" & Replace(strSyainNo(i), "'", "''") & "'"
-                strWhere = strWhere & " and " & MSD.sMeishiNo & "='" & Replace(strMeishiNo(i), "'", "''") & "'"
+                strWhere = "MSD." & MSD.sOrgaID & "='" & Replace(strOrgaID(i), "'", "''") & "'"
+                strWhere = strWhere & " and MSD." & MSD.sSyainNo & "='" & Replace(strSyainNo(i), "'", "''") & "'"
+                strWhere = strWhere & " and MSD." & MSD.sMeishiNo & "='" & Replace(strMeishiNo(i), "'", "''") & "'"
                 ' Only rows with lPrintSide 0 and lKigawari 0 are counted.
-                strWhere = strWhere & " and " & MSD.lPrintSide & "=0"
-                strWhere = strWhere & " and " & MSD.lKigawari & "=0"
+                strWhere = strWhere & " and MSD." & MSD.lPrintSide & "=0"
+                strWhere = strWhere & " and MSD." & MSD.lKigawari & "=0"
+                strWhere = strWhere & " and MSD.sOrgaID = ADM.sOrgaID and MSD.sSyainNo = ADM.sSyainNo"
                 ' selectMAX counts the keys that matched at least one row, not the number of rows
                 ' matched.
                 If dbValue.DBSelectCount(strWhere, True) > 0 Then selectMAX = selectMAX + 1

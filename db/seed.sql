@@ -68,3 +68,10 @@ VALUES ('w6msd', 'w6admin', 'ea4a73113ca99df381771c23d8ff4abf80a464227f322f337a9
   'w6admin@localhost', '0', '0', '1990-01-01 00:00:00', NOW());
 INSERT INTO `PTM` (`sOrgaID`, `lID`, `iSide`, `lIDSeisaku`, `lSort`, `T`, `F`, `lPatternType`, `dUpdate`)
 VALUES ('w6msd', 1, 0, 1, 1, '検証（おもて）', 'w6_omote', 1, '2024-01-01 00:00:00');
+-- J16: a visit destination of its own for the export test.
+INSERT INTO `tblAddMaster` (`sOrgaID`, `sOfficeID`, `sOfficeName`, `lPrintSide`, `lSort`, `sAddressNm1`, `lType`)
+VALUES ('demo', 'T16X', '出力用T16', 0, 0, '東京都港区', 1);
+
+-- J18: an automatic input rule of its own for the export test.
+INSERT INTO `tblAutoInsert` (`sOrgaID`, `lNo`, `lMode`, `sDBName`, `sBeforeConvert`, `sUpdateDBName`, `sAfterConvert`)
+VALUES ('demo', 800, 1, 'sBusyoNm1', '出力T18', 'sYakuNm1', '出力担当T18');

@@ -257,106 +257,106 @@ ExitFunction:
     Protected Sub set_DefaultValue()
 
         'メニュー表示文言Aがセットされていない場合、デフォルトを設定
-        If _dc_loginOGM(OGM.sMenuStringA).Equals("") Then
+        If Me(OGM.sMenuStringA).Equals("") Then
             browserData(OGM.sMenuStringA) = getMessage("OGM_Edit_str_MenuStringA")
         End If
-        If _dc_loginOGM(OGM.sInfoStringA).Equals("") Then
+        If Me(OGM.sInfoStringA).Equals("") Then
             browserData(OGM.sInfoStringA) = getMessage("OGM_Edit_str_InfoStringA")
         End If
 
         'メニュー表示文言Bがセットされていない場合、デフォルトを設定
-        If _dc_loginOGM(OGM.sMenuStringB).Equals("") Then
+        If Me(OGM.sMenuStringB).Equals("") Then
             browserData(OGM.sMenuStringB) = getMessage("OGM_Edit_str_MenuStringB")
         End If
-        If _dc_loginOGM(OGM.sInfoStringB).Equals("") Then
+        If Me(OGM.sInfoStringB).Equals("") Then
             browserData(OGM.sInfoStringB) = getMessage("OGM_Edit_str_InfoStringB")
         End If
 
         'メニュー表示文言Cがセットされていない場合、デフォルトを設定
-        If _dc_loginOGM(OGM.sMenuStringC).Equals("") Then
+        If Me(OGM.sMenuStringC).Equals("") Then
             browserData(OGM.sMenuStringC) = getMessage("OGM_Edit_str_MenuStringC")
         End If
-        If _dc_loginOGM(OGM.sInfoStringC).Equals("") Then
+        If Me(OGM.sInfoStringC).Equals("") Then
             browserData(OGM.sInfoStringC) = getMessage("OGM_Edit_str_InfoStringC")
         End If
 
         'メニュー表示文言Dがセットされていない場合、デフォルトを設定
-        If _dc_loginOGM(OGM.sMenuStringD).Equals("") Then
+        If Me(OGM.sMenuStringD).Equals("") Then
             browserData(OGM.sMenuStringD) = getMessage("OGM_Edit_str_MenuStringD")
         End If
-        If _dc_loginOGM(OGM.sInfoStringD).Equals("") Then
+        If Me(OGM.sInfoStringD).Equals("") Then
             browserData(OGM.sInfoStringD) = getMessage("OGM_Edit_str_InfoStringD")
         End If
 
         'メニュー表示文言Eがセットされていない場合、デフォルトを設定
-        If _dc_loginOGM(OGM.sMenuStringE).Equals("") Then
+        If Me(OGM.sMenuStringE).Equals("") Then
             browserData(OGM.sMenuStringE) = getMessage("OGM_Edit_str_MenuStringE")
         End If
-        If _dc_loginOGM(OGM.sInfoStringE).Equals("") Then
+        If Me(OGM.sInfoStringE).Equals("") Then
             browserData(OGM.sInfoStringE) = getMessage("OGM_Edit_str_InfoStringE")
         End If
 
         'メニュー表示文言Fがセットされていない場合、デフォルトを設定
-        If _dc_loginOGM(OGM.sMenuStringF).Equals("") Then
+        If Me(OGM.sMenuStringF).Equals("") Then
             browserData(OGM.sMenuStringF) = getMessage("OGM_Edit_str_MenuStringF")
         End If
-        If _dc_loginOGM(OGM.sInfoStringF).Equals("") Then
+        If Me(OGM.sInfoStringF).Equals("") Then
             browserData(OGM.sInfoStringF) = getMessage("OGM_Edit_str_InfoStringF")
         End If
 
         'メニュー表示文言Gがセットされていない場合、デフォルトを設定
-        If _dc_loginOGM(OGM.sMenuStringG).Equals("") Then
+        If Me(OGM.sMenuStringG).Equals("") Then
             browserData(OGM.sMenuStringG) = getMessage("OGM_Edit_str_MenuStringG")
         End If
-        If _dc_loginOGM(OGM.sInfoStringG).Equals("") Then
+        If Me(OGM.sInfoStringG).Equals("") Then
             browserData(OGM.sInfoStringG) = getMessage("OGM_Edit_str_InfoStringG")
         End If
 
         'メニュー表示文言Hがセットされていない場合、デフォルトを設定
-        If _dc_loginOGM(OGM.sMenuStringH).Equals("") Then
+        If Me(OGM.sMenuStringH).Equals("") Then
             browserData(OGM.sMenuStringH) = getMessage("OGM_Edit_str_MenuStringH")
         End If
-        If _dc_loginOGM(OGM.sInfoStringH).Equals("") Then
+        If Me(OGM.sInfoStringH).Equals("") Then
             browserData(OGM.sInfoStringH) = getMessage("OGM_Edit_str_InfoStringH")
         End If
 
         'メニュー表示文言Iがセットされていない場合、デフォルトを設定
-        If _dc_loginOGM(OGM.sMenuStringI).Equals("") Then
+        If Me(OGM.sMenuStringI).Equals("") Then
             browserData(OGM.sMenuStringI) = getMessage("OGM_Edit_str_MenuStringI")
         End If
-        If _dc_loginOGM(OGM.sInfoStringI).Equals("") Then
+        If Me(OGM.sInfoStringI).Equals("") Then
             browserData(OGM.sInfoStringI) = getMessage("OGM_Edit_str_InfoStringI")
         End If
 
         'メニュー表示文言Jがセットされていない場合、デフォルトを設定
-        If _dc_loginOGM(OGM.sMenuStringJ).Equals("") Then
+        If Me(OGM.sMenuStringJ).Equals("") Then
             browserData(OGM.sMenuStringJ) = getMessage("OGM_Edit_str_MenuStringJ")
         End If
-        If _dc_loginOGM(OGM.sInfoStringJ).Equals("") Then
+        If Me(OGM.sInfoStringJ).Equals("") Then
             browserData(OGM.sInfoStringJ) = getMessage("OGM_Edit_str_InfoStringJ")
         End If
 
         'メニュー表示文言Kがセットされていない場合、デフォルトを設定
-        If _dc_loginOGM(OGM.sMenuStringK).Equals("") Then
+        If Me(OGM.sMenuStringK).Equals("") Then
             browserData(OGM.sMenuStringK) = getMessage("OGM_Edit_str_MenuStringK")
         End If
-        If _dc_loginOGM(OGM.sInfoStringK).Equals("") Then
+        If Me(OGM.sInfoStringK).Equals("") Then
             browserData(OGM.sInfoStringK) = getMessage("OGM_Edit_str_InfoStringK")
         End If
 
         'メニュー表示文言Lがセットされていない場合、デフォルトを設定
-        If _dc_loginOGM(OGM.sMenuStringL).Equals("") Then
+        If Me(OGM.sMenuStringL).Equals("") Then
             browserData(OGM.sMenuStringL) = getMessage("OGM_Edit_str_MenuStringL")
         End If
-        If _dc_loginOGM(OGM.sInfoStringL).Equals("") Then
+        If Me(OGM.sInfoStringL).Equals("") Then
             browserData(OGM.sInfoStringL) = getMessage("OGM_Edit_str_InfoStringL")
         End If
 
         'メニュー表示文言Mがセットされていない場合、デフォルトを設定
-        If _dc_loginOGM(OGM.sMenuStringM).Equals("") Then
+        If Me(OGM.sMenuStringM).Equals("") Then
             browserData(OGM.sMenuStringM) = getMessage("OGM_Edit_str_MenuStringM")
         End If
-        If _dc_loginOGM(OGM.sInfoStringM).Equals("") Then
+        If Me(OGM.sInfoStringM).Equals("") Then
             browserData(OGM.sInfoStringM) = getMessage("OGM_Edit_str_InfoStringM")
         End If
 

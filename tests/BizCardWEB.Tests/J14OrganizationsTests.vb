@@ -28,8 +28,11 @@ Public Class J14OrganizationsTests
 
         Dim edit As String = WebClient.Text(browser.Post("OGM_Edit.aspx", "Edit_Mode", "U", "sOrgaID", "t14b", "backPage", "OGM_List.aspx"))
         Assert.Contains("value=""検証二号""", edit)
-        Assert.Contains("データを正常に登録しました。", Register(browser, "U", "t14b", "sName", "検証二号改", "sPassword", "", "adm_syainInputFlg", "0"))
+        Assert.Contains("データを正常に登録しました。", Register(browser, "U", "t14b", "sName", "検証二号改", "sPassword", "", "adm_syainInputFlg", "0", "sMenuStringA", "検証メニュー"))
         Assert.Contains(">検証二号改<", List(browser, "t14b"))
+        Dim edited As String = WebClient.Text(browser.Post("OGM_Edit.aspx", "Edit_Mode", "U", "sOrgaID", "t14b", "backPage", "OGM_List.aspx"))
+        Assert.Contains("name=""sMenuStringA"" value=""検証メニュー""", edited)
+        Assert.Contains("name=""sMenuStringB"" value=""メニューB""", edited)
         Assert.Equal("/cgi/MenuOrderSystem.aspx", New WebClient().SignIn("t14b", "T14orgb1", "t14admin", "T14Admin2").Headers.Location.OriginalString)
 
         Assert.Contains("このデータは正常に削除されました。", WebClient.Text(browser.Post("OGM_Delete.aspx", "sOrgaID", "t14a", "backPage", "OGM_List.aspx")))

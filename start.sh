@@ -55,10 +55,15 @@ mkdir -p "$RUN"
 # The web application: build it into src/bin.
 dotnet build "$SRC/BizCardWEB.vbproj" -nologo -v q >"$RUN/build.log" 2>&1 \
   || { grep -E "error " "$RUN/build.log" | sort -u | head -50 >&2; echo "build failed: $RUN/build.log" >&2; exit 1; }
+# The import program the Import pages start (importDos.exe, delimportDos.exe), copied to src/.
+dotnet build "$ROOT/importDos/importDos.vbproj" -nologo -v q >>"$RUN/build.log" 2>&1 \
+  || { grep -E "error " "$RUN/build.log" | sort -u | head -50 >&2; echo "build failed: $RUN/build.log" >&2; exit 1; }
 
 # Folders the code writes to under its base directory (src/).
 mkdir -p "$SRC/Log" "$SRC/Import" "$SRC/work/order" "$SRC/export" \
   "$SRC/upload/PersonnelData" "$SRC/upload/TempFile"
+# The code writes exports to "Export\" and "\export\": one folder under both names.
+[ -e "$SRC/Export" ] || ln -s export "$SRC/Export"
 
 # 1. MariaDB and the SQL Server stand-in.
 if [ -x "$ROOT/db/start-db.sh" ]; then "$ROOT/db/start-db.sh"; fi

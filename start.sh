@@ -54,6 +54,17 @@ mkdir -p "$RUN"
 dotnet build "$SRC/BizCardWEB.vbproj" -nologo -v q >"$RUN/build.log" 2>&1 \
   || { grep -E "error " "$RUN/build.log" | sort -u | head -50 >&2; echo "build failed: $RUN/build.log" >&2; exit 1; }
 
+# The renderer stand-in (stubs/renderer) for the native DLLs the preview imports: built with gcc
+# and mapped in for each DLL name through the assembly's .config, where Mono reads <dllmap>.
+gcc -shared -fPIC -O -o "$SRC/bin/librenderer.so" "$ROOT/stubs/renderer/renderer.c"
+{
+  echo "<configuration>"
+  for d in quarinor.dll foropentype.dll UtfToPdf.DLL DllAuto.dll dllauto.dll DllAuto_u.dll; do
+    echo "  <dllmap dll=\"$d\" target=\"$SRC/bin/librenderer.so\" />"
+  done
+  echo "</configuration>"
+} >"$SRC/bin/BizCardWEB.dll.config"
+
 # Folders the code writes to under its base directory (src/).
 mkdir -p "$SRC/Log" "$SRC/Import" "$SRC/work/order" "$SRC/export" \
   "$SRC/upload/PersonnelData" "$SRC/upload/TempFile"
@@ -101,6 +112,8 @@ http {
     listen 127.0.0.1:$HTTP_PORT;
     root $SRC;
     location ~* ^/(Config|Log|Import)/ { return 403; }
+    # jQuery, which the scripts the pages emit use, from Debian's libjs-jquery.
+    location /javascript/ { alias /usr/share/javascript/; }
     location / {
       if (\$bizcard_page != "") { rewrite ^ \$bizcard_page last; }
       fastcgi_pass 127.0.0.1:$FCGI_PORT;

@@ -31,3 +31,36 @@ VALUES
    'admin@localhost', '0', '0', 1, 0, 0, 0, '1990-01-01 00:00:00', '1990-01-01 00:00:00', NOW()),
   ('demo', 'user01', 'c0a9694b5723891f128d3e7a0098065d7fe2279031d26017d9e0df87a1539061', 'W2nH8cJd', 0, '営業部', '社員', '太郎',
    'user01@localhost', '0', '0', 0, 0, 0, 0, '1990-01-01 00:00:00', '1990-01-01 00:00:00', NOW());
+
+-- J7: card patterns (front std/simple, back std) with their layout files under src/cgi/patternstd/demo/,
+-- and the input form rows the edit page is built from (src/cgi/FGENTPL/Edit_Form_<side>.html).
+INSERT INTO `PTM` (`sOrgaID`, `lID`, `iSide`, `lIDSeisaku`, `lSort`, `T`, `F`, `lPatternType`, `dUpdate`) VALUES
+  ('demo', 1, 0, 1, 1, '標準（おもて）', 'std_omote', 1, '2024-01-01 00:00:00'),
+  ('demo', 2, 0, 2, 2, 'シンプル（おもて）', 'simple_omote', 1, '2024-01-01 00:00:00'),
+  ('demo', 3, 1, 3, 3, '標準（うら）', 'std_ura', 1, '2024-01-01 00:00:00');
+
+INSERT INTO `MakeInputForm` (`sOrgaID`, `lPrintSide`, `isHidden`, `lID`, `lSort`, `sColumn`, `ItemType`, `InputType`,
+  `sViewName`, `dispSize`, `minStrCount`, `iNeed`, `genkoType`) VALUES
+  ('demo', 0, 0, 1, 1, 'lPatternID', 5, 2, 'パターン', 0, 0, 0, 5),
+  ('demo', 0, 0, 2, 2, 'sKaisyaNm', 0, 2, '会社名', 40, 0, 0, 0),
+  ('demo', 0, 0, 3, 3, 'sBusyoNm1', 0, 2, '部署名', 40, 0, 0, 0),
+  ('demo', 0, 0, 4, 4, 'sYakuNm1', 0, 2, '役職', 40, 0, 0, 0),
+  ('demo', 0, 0, 5, 5, 'Name', 0, 2, '氏名', 20, 0, 1, 0),
+  ('demo', 0, 0, 6, 6, 'Rubi', 2, 2, 'ふりがな', 20, 0, 0, 2),
+  ('demo', 0, 0, 7, 7, 'sYubin1', 0, 0, '郵便番号', 8, 0, 0, 0),
+  ('demo', 0, 0, 8, 8, 'sAddressA1', 0, 2, '住所', 60, 0, 0, 0),
+  ('demo', 0, 0, 9, 9, 'sTelA1', 0, 1, '電話番号', 20, 0, 0, 0),
+  ('demo', 0, 0, 10, 10, 'sEmail', 0, 0, 'E-mail', 60, 0, 0, 0),
+  ('demo', 1, 0, 1, 1, 'lPatternID', 5, 2, 'パターン', 0, 0, 0, 5),
+  ('demo', 1, 0, 2, 2, 'sFree1', 0, 2, 'メッセージ1', 60, 0, 0, 0),
+  ('demo', 1, 0, 3, 3, 'sFree2', 0, 2, 'メッセージ2', 60, 0, 0, 0);
+
+-- J7: an approver of demo for applications (demo / kacho01, password Shonin1234, iCompetence 1), and the
+-- order quantities (boxes) an order chooses from.
+INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
+  `sEMail`, `sKanriID`, `sHiKanriID`, `iRecvAplyMail`, `lApproval`, `changePass`, `notLogin`, `password_mistake`,
+  `accountLock_Time`, `lastLoginDate`, `changePassDate`)
+VALUES
+  ('demo', 'kacho01', 'fa51edac9a1116db547a20a3a8dcb67f9652899e596b4383b8a58291582dad92', 'S5pQ7rTz', 1, '営業部', '課長', '一郎',
+   'kacho01@localhost', '0', '0', 1, 1, 0, 0, 0, '1990-01-01 00:00:00', '1990-01-01 00:00:00', NOW());
+INSERT INTO `KGM` (`sOrgaID`, `lHakoNum`, `iSort`) VALUES ('demo', 1, 1), ('demo', 2, 2), ('demo', 3, 3);

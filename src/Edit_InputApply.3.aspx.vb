@@ -9,7 +9,7 @@ Partial Public Class Edit_InputApply
         Dim line As String = ""
         ' The toll, order-number and deadline checks are emitted only for approval mode with
         ' FennevanProduct ON; otherwise the placeholder becomes empty.
-        If clsSettingXML._dcXMLValue(ConfigKeys.FennevanProduct) = "ON" And _dc_loginOGM("mode") = "approval" Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.FennevanProduct) = "ON" And _browserData("mode") = "approval" Then
 
             Dim btel As Boolean = False
             ' brimelixEditInput holds an organisation ID. Only a logged-in organisation equal to

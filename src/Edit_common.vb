@@ -238,14 +238,14 @@ Partial Public Class Edit
 
 #Region "ルビに関する関数"
     ''' <summary>
-    ''' Mode 1 writes separate sei and mei readings. Any other mode joins sei and mei with a comma,
+    ''' Modes other than 1 write separate sei and mei readings. Mode 1 joins sei and mei with a comma,
     ''' strips "@\" and writes one value per comma-separated part into Rubi1 to RubiMax.
     ''' </summary>
     Protected Sub setRubiValue(ByVal dbMSD As clsMSDTable, ByVal rowMSD As DataRow, ByVal checkMSD As Dictionary(Of String, String), ByRef sbDefaultValue As System.Text.StringBuilder, ByRef sbDBCheckValue As System.Text.StringBuilder)
 
 
         Dim ModeOfRubi As Integer = Integer.Parse(_dc_loginOGM(OGM.iModeOfRubi))
-        If ModeOfRubi = 1 Then
+        If ModeOfRubi <> 1 Then
             Dim setRubiSei As String = rowMSD.Item(MSD.sRubiSei)
             Dim setRubiMei As String = rowMSD.Item(MSD.sRubiMei)
             clsCommon.unFormatRubi(False, setRubiSei, setRubiMei, dbMSD.getRow2dc(rowMSD))
@@ -257,7 +257,7 @@ Partial Public Class Edit
             clsCommon.unFormatRubi(False, setRubiSei, setRubiMei, checkMSD)
             sbDBCheckValue.AppendLine("var check_sRubiSei = """ & HttpUtility.HtmlEncode(setRubiSei) & """;")
             sbDBCheckValue.AppendLine("var check_sRubiMei = """ & HttpUtility.HtmlEncode(setRubiMei) & """;")
-        ElseIf ModeOfRubi <> 1 Then
+        ElseIf ModeOfRubi = 1 Then
             Dim sDefaultRubi As String = rowMSD(MSD.sRubiSei) & "," & rowMSD(MSD.sRubiMei)    '名前ルビ項目(守る読込)
             sDefaultRubi = sDefaultRubi.Replace("@\", "")
 

@@ -462,8 +462,7 @@ Public MustInherit Class ResultMSD_PageBase
     End Function
 
     ''' <summary>
-    ''' Fills one card block of the template. Each call makes one ADM query. %ORGAID% comes from the
-    ''' page item, not from the card row.
+    ''' Fills one card block of the template. Each call makes one ADM query.
     ''' </summary>
     Protected Function msdMailReplace(ByVal mailMsg As String, ByVal dcMSD As Dictionary(Of String, String)) As String
         Dim dbADM As New clsDataTable("ADM", Me.DBConnection)
@@ -474,7 +473,7 @@ Public MustInherit Class ResultMSD_PageBase
         Dim dcADM As Dictionary(Of String, String) = dbADM.getRow2dc
         mailMsg = mailMsg.Replace("%APP%", dcADM("sNameSei") & " " & dcADM("sNameMei"))
 
-        mailMsg = mailMsg.Replace("%ORGAID%", Me.Item("sOrgaID"))
+        mailMsg = mailMsg.Replace("%ORGAID%", dcMSD("sOrgaID"))
         mailMsg = mailMsg.Replace("%SYAIN%", dcADM("sSyainNo"))
         mailMsg = mailMsg.Replace("%MEISHINO%", dcMSD("sMeishiNo"))
         ' lPAPR_MODE "1" selects the PrintSide0 text. Any other value selects PrintSide1.

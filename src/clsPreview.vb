@@ -183,7 +183,7 @@ Public Class clsPreview
                     Else
                         lofNm = dcPTM.Item("F")
                     End If
-                    sConvertedLofFilePath = getBaseDirectory() & "cgi\PatternSTD\" & drMSD_detail.Item("sOrgaID") & "\" & lofNm & ".LOF"
+                    sConvertedLofFilePath = getBaseDirectory() & "cgi\patternstd\" & drMSD_detail.Item("sOrgaID") & "\" & lofNm & ".lof"
                     clsLog.Debug("sConvertedLofFilePath = " & sConvertedLofFilePath)
                 End If
             End If
@@ -306,7 +306,7 @@ Public Class clsPreview
             clsLog.Debug("パターンファイル　lofName = " & lAutofilename)
         End If
 
-        Dim PrevLofPath As String = getBaseDirectory() & "cgi\PatternSTD\" & dcMSD("sOrgaID") & "\" & lAutofilename & ".LOF"
+        Dim PrevLofPath As String = getBaseDirectory() & "cgi\patternstd\" & dcMSD("sOrgaID") & "\" & lAutofilename & ".lof"
         ' This snapshot is taken after number conversion and list-name transfer but before
         ' rubiConvert. lof_Replace builds QR codes from it, so QR content carries the plain names
         ' without the {char!reading} markup.
@@ -1396,7 +1396,7 @@ Public Class clsPreview
     End Enum
 
     Protected Function makeUTF(lofPath As String, txtFilePath As String, linkFilePath As String, fontType As Long, HDC As Long) As Boolean
-        Dim ftfFile As String = getBaseDirectory() & "cgi\ftf\namecard_TT.ftf"
+        Dim ftfFile As String = getBaseDirectory() & "cgi\ftf\NameCard_TT.ftf"
         ' sFTFFile is ByRef and may now point at the gaiji-corrected copy.
         FTFGaijiPathChange(ftfFile)
         Try
@@ -1463,7 +1463,7 @@ Public Class clsPreview
 
         Dim hdc As Integer = 0
         ' The bitmap exists only to provide an HDC for gUtfFileToPdf.
-        Dim bitmap1 As New Bitmap(500, 500, Imaging.PixelFormat.Format64bppPArgb)     '生成するグラフィック
+        Dim bitmap1 As New Bitmap(500, 500, Imaging.PixelFormat.Format32bppPArgb)     '生成するグラフィック
         Dim g1 As Graphics = Graphics.FromImage(bitmap1)
         g1.Clear(Color.White)
         hdc = g1.GetHdc()
@@ -1486,6 +1486,7 @@ Public Class clsPreview
         Dim fontType As utf_fontType = IIf(clsSettingXML._dcXMLValue(ConfigKeys.Watermark).Equals("ON"), utf_fontType.Preview_utf_8, utf_fontType.utf_8)
         clsLog.Debug("UtfFileToPdfの実行")
         ret = gUtfFileToPdf(hdc, sPDFName, utfName, sFTFFile, fontType)
+        g1.ReleaseHdc()
         clsLog.Debug("gUtfFileToPdfからの返り値 : " & ret)
 
         ' gUtfFileToPdf reports success with 1, unlike DllAutoMain4, which uses 0.
@@ -1497,7 +1498,7 @@ Public Class clsPreview
         Dim ret As Integer
 
         Dim hdc As Integer = 0
-        Dim bitmap1 As New Bitmap(500, 500, Imaging.PixelFormat.Format64bppPArgb)     '生成するグラフィック
+        Dim bitmap1 As New Bitmap(500, 500, Imaging.PixelFormat.Format32bppPArgb)     '生成するグラフィック
         Dim g1 As Graphics = Graphics.FromImage(bitmap1)
         g1.Clear(Color.White)
         hdc = g1.GetHdc()
@@ -1519,6 +1520,7 @@ Public Class clsPreview
         Dim fontType As utf_fontType = utf_fontType.utf_8
         clsLog.Debug("UtfFileToPdfの実行")
         ret = gUtfFileToPdf(hdc, sPDFName, utfName, sFTFFile, fontType)
+        g1.ReleaseHdc()
         clsLog.Debug("gUtfFileToPdfからの返り値 : " & ret)
 
         Return ret.Equals(1)

@@ -32,12 +32,13 @@ VALUES
   ('demo', 'user01', 'c0a9694b5723891f128d3e7a0098065d7fe2279031d26017d9e0df87a1539061', 'W2nH8cJd', 0, '営業部', '社員', '太郎',
    'user01@localhost', '0', '0', 0, 0, 0, 0, '1990-01-01 00:00:00', '1990-01-01 00:00:00', NOW());
 
--- J7: card patterns (front std/simple, back std) with their layout files under src/cgi/patternstd/demo/,
+-- J7: card patterns (front std/simple, back std) with their layout files under src/cgi/patternstd/demo/
+-- (std_omote carries a contact QR code),
 -- and the input form rows the edit page is built from (src/cgi/FGENTPL/Edit_Form_<side>.html).
-INSERT INTO `PTM` (`sOrgaID`, `lID`, `iSide`, `lIDSeisaku`, `lSort`, `T`, `F`, `lPatternType`, `dUpdate`) VALUES
-  ('demo', 1, 0, 1, 1, '標準（おもて）', 'std_omote', 1, '2024-01-01 00:00:00'),
-  ('demo', 2, 0, 2, 2, 'シンプル（おもて）', 'simple_omote', 1, '2024-01-01 00:00:00'),
-  ('demo', 3, 1, 3, 3, '標準（うら）', 'std_ura', 1, '2024-01-01 00:00:00');
+INSERT INTO `PTM` (`sOrgaID`, `lID`, `iSide`, `lIDSeisaku`, `lSort`, `T`, `F`, `lPatternType`, `dUpdate`, `sQR1`) VALUES
+  ('demo', 1, 0, 1, 1, '標準（おもて）', 'std_omote', 1, '2024-01-01 00:00:00', '連絡先'),
+  ('demo', 2, 0, 2, 2, 'シンプル（おもて）', 'simple_omote', 1, '2024-01-01 00:00:00', ''),
+  ('demo', 3, 1, 3, 3, '標準（うら）', 'std_ura', 1, '2024-01-01 00:00:00', '');
 
 INSERT INTO `MakeInputForm` (`sOrgaID`, `lPrintSide`, `isHidden`, `lID`, `lSort`, `sColumn`, `ItemType`, `InputType`,
   `sViewName`, `dispSize`, `minStrCount`, `iNeed`, `genkoType`) VALUES

@@ -53,6 +53,8 @@ Public Class ImgPreview
             End If
 
             Response.WriteFile(fileName)
+        Catch ex As Threading.ThreadAbortException
+            Throw
         Catch ex As Exception
             Response.Redirect(clsWebCommon.SendErrPage("%ImgPreview_Msg_Error003%"))
         End Try

@@ -480,7 +480,7 @@ Public Class clsMakeVCard
         Dim bmp As System.Drawing.Bitmap = wtr.Write(sMakeText)
 
         Try
-            bmp.Save(sOutFile, imgFmt)
+            bmp.Save(sOutFile.Replace("\", IO.Path.DirectorySeparatorChar), imgFmt)
         Catch ex As Exception
             msg = "vCard用QRコードファイル[" & sOutFile & "]の生成に失敗しました。"
             msg &= ex.Message

@@ -1141,7 +1141,7 @@ LoadEnd:
         ' directory and name.
         sQRFile = sWorkDir & sBaseFileName & ".jpg"
         Try
-            bm.Save(sQRFile, Imaging.ImageFormat.Jpeg)
+            bm.Save(sQRFile.Replace("\", IO.Path.DirectorySeparatorChar), Imaging.ImageFormat.Jpeg)
             sMSG = "vCard用QRコードファイル[" & sQRFile & "]の生成に成功しました。"
             clsLog.Debug(sMSG)
         Catch ex As Exception

@@ -98,3 +98,11 @@ INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `s
   `sEMail`, `sKanriID`, `sHiKanriID`, `lastLoginDate`, `changePassDate`)
 VALUES ('mente', 'm01', '91497b7594d8aa588257296fcf513aefe39d66964a2a09ccb8fadefdc713e13f', 'Fs4Jm7Ud', 0, '', 'メンテ', '太郎',
   'm01@localhost', '0', '0', '1990-01-01 00:00:00', NOW());
+
+-- J7: an employee of demo whose cards the edit tests make (demo / edit01, password User1234: user01's hash and salt).
+INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
+  `sEMail`, `sKanriID`, `sHiKanriID`, `iRecvAplyMail`, `changePass`, `notLogin`, `password_mistake`,
+  `accountLock_Time`, `lastLoginDate`, `changePassDate`)
+VALUES
+  ('demo', 'edit01', 'c0a9694b5723891f128d3e7a0098065d7fe2279031d26017d9e0df87a1539061', 'W2nH8cJd', 0, '企画部', '編集', '次郎',
+   'edit01@localhost', '0', '0', 0, 0, 0, 0, '1990-01-01 00:00:00', '1990-01-01 00:00:00', NOW());

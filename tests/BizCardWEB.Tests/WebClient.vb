@@ -25,6 +25,11 @@ Public Class WebClient
         Return _client.PostAsync(BaseUrl & page, New FormUrlEncodedContent(form)).Result
     End Function
 
+    ''' <summary>Posts a body of its own, such as a file upload.</summary>
+    Public Function PostContent(page As String, content As HttpContent) As HttpResponseMessage
+        Return _client.PostAsync(BaseUrl & page, content).Result
+    End Function
+
     ''' <summary>Follows a redirect answer and returns the text of the page it leads to.</summary>
     Public Function Follow(response As HttpResponseMessage) As String
         Return _client.GetAsync(New Uri(New Uri(BaseUrl), response.Headers.Location)).Result.Content.ReadAsStringAsync().Result

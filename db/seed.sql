@@ -42,19 +42,20 @@ INSERT INTO `PTM` (`sOrgaID`, `lID`, `iSide`, `lIDSeisaku`, `lSort`, `T`, `F`, `
 
 INSERT INTO `MakeInputForm` (`sOrgaID`, `lPrintSide`, `isHidden`, `lID`, `lSort`, `sColumn`, `ItemType`, `InputType`,
   `sViewName`, `dispSize`, `minStrCount`, `iNeed`, `genkoType`) VALUES
-  ('demo', 0, 0, 1, 1, 'lPatternID', 5, 2, 'パターン', 0, 0, 0, 5),
-  ('demo', 0, 0, 2, 2, 'sKaisyaNm', 0, 2, '会社名', 40, 0, 0, 0),
-  ('demo', 0, 0, 3, 3, 'sBusyoNm1', 0, 2, '部署名', 40, 0, 0, 0),
-  ('demo', 0, 0, 4, 4, 'sYakuNm1', 0, 2, '役職', 40, 0, 0, 0),
-  ('demo', 0, 0, 5, 5, 'Name', 0, 2, '氏名', 20, 0, 1, 0),
-  ('demo', 0, 0, 6, 6, 'Rubi', 2, 2, 'ふりがな', 20, 0, 0, 2),
-  ('demo', 0, 0, 7, 7, 'sYubin1', 0, 0, '郵便番号', 8, 0, 0, 0),
-  ('demo', 0, 0, 8, 8, 'sAddressA1', 0, 2, '住所', 60, 0, 0, 0),
-  ('demo', 0, 0, 9, 9, 'sTelA1', 0, 1, '電話番号', 20, 0, 0, 0),
-  ('demo', 0, 0, 10, 10, 'sEmail', 0, 0, 'E-mail', 60, 0, 0, 0),
-  ('demo', 1, 0, 1, 1, 'lPatternID', 5, 2, 'パターン', 0, 0, 0, 5),
-  ('demo', 1, 0, 2, 2, 'sFree1', 0, 2, 'メッセージ1', 60, 0, 0, 0),
-  ('demo', 1, 0, 3, 3, 'sFree2', 0, 2, 'メッセージ2', 60, 0, 0, 0);
+  ('demo', 0, 0, 1, 10, 'lPatternID', 5, 2, 'パターン', 0, 0, 0, 5),
+  ('demo', 0, 0, 2, 20, 'sKaisyaNm', 0, 2, '会社名', 40, 0, 0, 0),
+  ('demo', 0, 0, 3, 30, 'sBusyoNm1', 0, 2, '部署名', 40, 0, 0, 0),
+  ('demo', 0, 0, 4, 40, 'sYakuNm1', 0, 2, '役職', 40, 0, 0, 0),
+  ('demo', 0, 0, 5, 50, 'Name', 0, 2, '氏名', 20, 0, 1, 0),
+  ('demo', 0, 0, 11, 55, 'sGaiji', 3, 2, '外字', 0, 0, 0, 3),
+  ('demo', 0, 0, 6, 60, 'Rubi', 2, 2, 'ふりがな', 20, 0, 0, 2),
+  ('demo', 0, 0, 7, 70, 'sYubin1', 0, 0, '郵便番号', 8, 0, 0, 0),
+  ('demo', 0, 0, 8, 80, 'sAddressA1', 0, 2, '住所', 60, 0, 0, 0),
+  ('demo', 0, 0, 9, 90, 'sTelA1', 0, 1, '電話番号', 20, 0, 0, 0),
+  ('demo', 0, 0, 10, 100, 'sEmail', 0, 0, 'E-mail', 60, 0, 0, 0),
+  ('demo', 1, 0, 1, 10, 'lPatternID', 5, 2, 'パターン', 0, 0, 0, 5),
+  ('demo', 1, 0, 2, 20, 'sFree1', 0, 2, 'メッセージ1', 60, 0, 0, 0),
+  ('demo', 1, 0, 3, 30, 'sFree2', 0, 2, 'メッセージ2', 60, 0, 0, 0);
 
 -- J7: an approver of demo for applications (demo / kacho01, password Shonin1234, iCompetence 1), and the
 -- order quantities (boxes) an order chooses from.

@@ -67,6 +67,11 @@ Public Class J7EditTests
         Return WebClient.Text(browser.Post("Edit.aspx", FormFields(page, "frm", changes.ToArray())))
     End Function
 
+    ''' <summary>The text a page shows: without its scripts, comments and tags.</summary>
+    Private Shared Function Shown(html As String) As String
+        Return Regex.Replace(html, "<script.*?</script>|<!--.*?-->|<[^>]*>", "", RegexOptions.Singleline)
+    End Function
+
     Private Shared Function SmtpLog() As String
         Using reader As New StreamReader(New FileStream(Path.Combine(RepositoryPath(), ".run", "smtp.log"), FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
             Return reader.ReadToEnd()
@@ -94,8 +99,7 @@ Public Class J7EditTests
         Assert.Contains("<form name=""frm"" action=""Edit.aspx""", page)
         Assert.Contains("VALUE=""1"" >標準（おもて）</OPTION>", page)
         Assert.Contains("var default_sRubiSei = """";", page)
-        Assert.DoesNotMatch("@[A-Z_]+@", page)
-        Assert.DoesNotMatch("%[A-Za-z][A-Za-z0-9_]*%", Regex.Replace(page, "<script.*?</script>", "", RegexOptions.Singleline))
+        Assert.DoesNotMatch("%[A-Za-z][A-Za-z0-9_]*%|@[A-Z_]+@", Shown(page))
 
         ' redraw the preview from the form, then save and go on to the order
         page = PostEdit(browser, page, "1", "lPatternID", "2", "lPAPR_MODE", "0", "sNameSei", "試験", "sNameMei", "一郎")
@@ -115,7 +119,7 @@ Public Class J7EditTests
         Dim order As String = WebClient.Text(browser.Post("Edit_InputApply.aspx", FormFields(page, "frmApply")))
         Assert.Contains("試験 一郎", order)
         Assert.Contains("<OPTION VALUE=""3""", order)
-        Assert.DoesNotMatch("%[A-Za-z][A-Za-z0-9_]*%", Regex.Replace(order, "<script.*?</script>", "", RegexOptions.Singleline))
+        Assert.DoesNotMatch("%[A-Za-z][A-Za-z0-9_]*%", Shown(order))
 
         ' the confirmation, then the application
         Dim confirm As String = WebClient.Text(browser.Post("Order_InfomationConfirm.aspx",

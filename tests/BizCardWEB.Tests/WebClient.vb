@@ -25,6 +25,11 @@ Public Class WebClient
         Return _client.PostAsync(BaseUrl & page, New FormUrlEncodedContent(form)).Result
     End Function
 
+    ''' <summary>Posts a body of its own, such as a file upload.</summary>
+    Public Function PostContent(page As String, content As HttpContent) As HttpResponseMessage
+        Return _client.PostAsync(BaseUrl & page, content).Result
+    End Function
+
     ''' <summary>Follows a redirect answer and returns the text of the page it leads to.</summary>
     Public Function Follow(response As HttpResponseMessage) As String
         Return _client.GetAsync(New Uri(New Uri(BaseUrl), response.Headers.Location)).Result.Content.ReadAsStringAsync().Result
@@ -32,6 +37,16 @@ Public Class WebClient
 
     Public Shared Function Text(response As HttpResponseMessage) As String
         Return response.Content.ReadAsStringAsync().Result
+    End Function
+
+    ''' <summary>Posts a form with one uploaded file (multipart/form-data), as a file input sends it.</summary>
+    Public Function PostFile(page As String, fileField As String, fileName As String, content As Byte(), ParamArray fields As String()) As HttpResponseMessage
+        Dim form As New MultipartFormDataContent()
+        For i As Integer = 0 To fields.Length - 1 Step 2
+            form.Add(New StringContent(fields(i + 1)), fields(i))
+        Next
+        form.Add(New ByteArrayContent(content), fileField, fileName)
+        Return _client.PostAsync(BaseUrl & page, form).Result
     End Function
 
     ''' <summary>Signs in through the sign-in form's target, as Login.html posts it.</summary>

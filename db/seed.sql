@@ -124,6 +124,15 @@ INSERT INTO `GNK` (`sOrgaID`, `sSyainNo`, `sMeishiNo`, `lPrintSide`, `lKigawari`
   `sNameSei`, `sNameMei`) VALUES
   ('gaikin', 'g001', '1', 0, 0, 1, '外勤デモ株式会社', '東京支社', '佐藤', '次郎'),
   ('gaikin', 'g002', '1', 0, 0, 1, '外勤デモ株式会社', '大阪支社', '鈴木', '三郎');
+-- gaikin's front pattern (layout src/cgi/patternstd/gaikin/std_omote.lof) and the input form rows of its edit page.
+INSERT INTO `PTM` (`sOrgaID`, `lID`, `iSide`, `lIDSeisaku`, `lSort`, `T`, `F`, `lPatternType`, `dUpdate`) VALUES
+  ('gaikin', 1, 0, 1, 1, '標準（おもて）', 'std_omote', 1, '2024-01-01 00:00:00');
+INSERT INTO `MakeInputForm` (`sOrgaID`, `lPrintSide`, `isHidden`, `lID`, `lSort`, `sColumn`, `ItemType`, `InputType`,
+  `sViewName`, `dispSize`, `minStrCount`, `iNeed`, `genkoType`) VALUES
+  ('gaikin', 0, 0, 1, 1, 'lPatternID', 5, 2, 'パターン', 0, 0, 0, 5),
+  ('gaikin', 0, 0, 2, 2, 'sKaisyaNm', 0, 2, '会社名', 40, 0, 0, 0),
+  ('gaikin', 0, 0, 3, 3, 'sBusyoNm1', 0, 2, '部署名', 40, 0, 0, 0),
+  ('gaikin', 0, 0, 4, 4, 'Name', 0, 2, '氏名', 20, 0, 1, 0);
 -- mgr01 has already edited g001's card in this round of continuous editing.
 INSERT INTO `tblEditChangeSyainList` (`sOrgaID`, `sSyainNo`, `lNo`, `sEdit_OrgaID`, `sEdit_SyainNo`, `sEdit_MeishiNo`) VALUES
   ('gaikin', 'mgr01', 1, 'gaikin', 'g001', '1');

@@ -91,7 +91,7 @@ Public Class ChooseCardTests
     End Sub
 
     <Fact>
-    Public Sub ContinuousEditJumpsToTheEditPageOfTheOneCardFound()
+    Public Sub ContinuousEditOpensTheOneCardFoundAndChangesToAnotherEmployee()
         Dim browser As New WebClient()
         browser.SignIn("gaikin", "demo", "mgr01", "Admin1234")
         Assert.Contains("action=""Edit_ChangeSyainSelect.aspx""", WebClient.Text(browser.GetPage("Edit_ChangeSyainStart.aspx")))
@@ -107,7 +107,20 @@ Public Class ChooseCardTests
         Assert.Single(Regex.Matches(jump, "name=""backPage"""))
         Assert.Single(Regex.Matches(jump, "name=""lOrderStatus"""))
         Assert.Equal("g002", Decrypt(Regex.Match(jump, "name=""sSyainNo"" value=""([^""]*)""").Groups(1).Value))
+
+        ' the edit page opens that card with the employee number field; changing it to g001 opens g001's card
+        Dim edit As String = WebClient.Text(browser.Post("Edit.aspx", JumpFields(jump)))
+        Assert.Contains("鈴木", edit)
+        Assert.Contains("<form name=""editChange"" action=""Edit_ChangeSyainSelect.aspx""", edit)
+        Dim other As String = WebClient.Text(browser.Post("Edit_ChangeSyainSelect.aspx", "sSyainNo", "g001"))
+        Assert.Contains("佐藤", WebClient.Text(browser.Post("Edit.aspx", JumpFields(other))))
     End Sub
+
+    ''' <summary>The fields of the page that jumps on to the edit page, as the browser posts them.</summary>
+    Private Shared Function JumpFields(jump As String) As String()
+        Return Regex.Matches(jump, "<input type=""hidden"" name=""([^""]*)"" value=""([^""]*)""", RegexOptions.IgnoreCase).Cast(Of Match)().
+            SelectMany(Function(m) {m.Groups(1).Value, m.Groups(2).Value}).ToArray()
+    End Function
 
     <Fact>
     Public Sub EditedCardsListShowsOnlyTheCardsOfThisRound()

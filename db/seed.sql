@@ -93,3 +93,10 @@ VALUES ('demo', 'T16X', '出力用T16', 0, 0, '東京都港区', 1);
 -- J18: an automatic input rule of its own for the export test.
 INSERT INTO `tblAutoInsert` (`sOrgaID`, `lNo`, `lMode`, `sDBName`, `sBeforeConvert`, `sUpdateDBName`, `sAfterConvert`)
 VALUES ('demo', 800, 1, 'sBusyoNm1', '出力T18', 'sYakuNm1', '出力担当T18');
+
+-- Database text: a user of demo whose texts hold characters whose UTF-16 low byte is 0xD8-0xDB (務 U+52D9,
+-- 勘 U+52D8), which the ODBC driver once read back short (see db/odbc-driver.sh); password T13pass01.
+INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
+  `sEMail`, `sKanriID`, `sHiKanriID`, `lastLoginDate`, `changePassDate`)
+VALUES ('demo', 'text01', 'd8c9a064f643bac33e3f630da349c32235948a47c96bf76f854b9271f6283b88', 'Tk3Lm9Qa', 0, '総務部', '勘定', '務',
+  'text01@localhost', 'K13', '0', '1990-01-01 00:00:00', NOW());

@@ -44,6 +44,8 @@ stop() {
 if [ "${1:-start}" = "stop" ]; then stop; exit 0; fi
 stop
 mkdir -p "$RUN"
+# The ODBC driver the DSN names (Debian's, with its UTF-16 length count mended).
+"$ROOT/db/odbc-driver.sh"
 
 cat > "$RUN/my.cnf" <<CNF
 [mysqld]

@@ -9,7 +9,7 @@ Public Class MenuTests
         browser.SignIn("demo", "demo", "admin", "Admin1234")
         Dim html As String = WebClient.Text(browser.GetPage("MenuOrderSystem.aspx"))
 
-        Assert.Contains("総務 管理 花子", html)
+        Assert.Contains("総務部 管理 花子", html)
         Assert.Contains("href=""Edit_SearchMSD.aspx""", html)
         Assert.Contains("href=""Order_SearchMSD.aspx""", html)
         Assert.Contains("href=""ADM_Search.aspx""", html)

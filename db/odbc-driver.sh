@@ -22,11 +22,11 @@ DEST_SHA=3177cac504f6de50f77f2c8e3b15b5c330eed15edda892322e14f2ac3f2b4320
 
 sha() { sha256sum "$1" 2>/dev/null | cut -d' ' -f1; }
 
-if [ "$(sha "$DEST")" != "$DEST_SHA" ]; then
-  if [ "$(sha "$SRC")" != "$SRC_SHA" ]; then
-    echo "$SRC is not the odbc-mariadb 3.1.15-3 amd64 build that $0 mends; see the comment there" >&2
-    exit 1
-  fi
+if [ "$(sha "$DEST")" != "$DEST_SHA" ] && [ "$(sha "$SRC")" != "$SRC_SHA" ]; then
+  # Another build (another architecture or version): the stock driver stands under the name.
+  echo "warning: $SRC is not the odbc-mariadb 3.1.15-3 amd64 build that $0 mends; using it as it is" >&2
+  DEST=$(odbcinst -q -d -n "MariaDB Unicode" | sed -n 's/^Driver=//p')
+elif [ "$(sha "$DEST")" != "$DEST_SHA" ]; then
   mkdir -p "$(dirname "$DEST")"
   tmp=$(mktemp "$DEST.XXXXXX")
   cp "$SRC" "$tmp"

@@ -32,6 +32,110 @@ VALUES
   ('demo', 'user01', 'c0a9694b5723891f128d3e7a0098065d7fe2279031d26017d9e0df87a1539061', 'W2nH8cJd', 0, '営業部', '社員', '太郎',
    'user01@localhost', '0', '0', 0, 0, 0, 0, '1990-01-01 00:00:00', '1990-01-01 00:00:00', NOW());
 
+-- J7: card patterns (front std/simple, back std) with their layout files under src/cgi/patternstd/demo/
+-- (std_omote carries a contact QR code),
+-- and the input form rows the edit page is built from (src/cgi/FGENTPL/Edit_Form_<side>.html).
+INSERT INTO `PTM` (`sOrgaID`, `lID`, `iSide`, `lIDSeisaku`, `lSort`, `T`, `F`, `lPatternType`, `dUpdate`, `sQR1`) VALUES
+  ('demo', 1, 0, 1, 1, '標準（おもて）', 'std_omote', 1, '2024-01-01 00:00:00', '連絡先'),
+  ('demo', 2, 0, 2, 2, 'シンプル（おもて）', 'simple_omote', 1, '2024-01-01 00:00:00', ''),
+  ('demo', 3, 1, 3, 3, '標準（うら）', 'std_ura', 1, '2024-01-01 00:00:00', '');
+
+INSERT INTO `MakeInputForm` (`sOrgaID`, `lPrintSide`, `isHidden`, `lID`, `lSort`, `sColumn`, `ItemType`, `InputType`,
+  `sViewName`, `dispSize`, `minStrCount`, `iNeed`, `genkoType`) VALUES
+  ('demo', 0, 0, 1, 10, 'lPatternID', 5, 2, 'パターン', 0, 0, 0, 5),
+  ('demo', 0, 0, 2, 20, 'sKaisyaNm', 0, 2, '会社名', 40, 0, 0, 0),
+  ('demo', 0, 0, 3, 30, 'sBusyoNm1', 0, 2, '部署名', 40, 0, 0, 0),
+  ('demo', 0, 0, 4, 40, 'sYakuNm1', 0, 2, '役職', 40, 0, 0, 0),
+  ('demo', 0, 0, 5, 50, 'Name', 0, 2, '氏名', 20, 0, 1, 0),
+  ('demo', 0, 0, 11, 55, 'sGaiji', 3, 2, '外字', 0, 0, 0, 3),
+  ('demo', 0, 0, 6, 60, 'Rubi', 2, 2, 'ふりがな', 20, 0, 0, 2),
+  ('demo', 0, 0, 7, 70, 'sYubin1', 0, 0, '郵便番号', 8, 0, 0, 0),
+  ('demo', 0, 0, 8, 80, 'sAddressA1', 0, 2, '住所', 60, 0, 0, 0),
+  ('demo', 0, 0, 9, 90, 'sTelA1', 0, 1, '電話番号', 20, 0, 0, 0),
+  ('demo', 0, 0, 10, 100, 'sEmail', 0, 0, 'E-mail', 60, 0, 0, 0),
+  ('demo', 1, 0, 1, 10, 'lPatternID', 5, 2, 'パターン', 0, 0, 0, 5),
+  ('demo', 1, 0, 2, 20, 'sFree1', 0, 2, 'メッセージ1', 60, 0, 0, 0),
+  ('demo', 1, 0, 3, 30, 'sFree2', 0, 2, 'メッセージ2', 60, 0, 0, 0);
+
+-- J7: an approver of demo for applications (demo / kacho01, password Shonin1234, iCompetence 1), and the
+-- order quantities (boxes) an order chooses from.
+INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
+  `sEMail`, `sKanriID`, `sHiKanriID`, `iRecvAplyMail`, `lApproval`, `changePass`, `notLogin`, `password_mistake`,
+  `accountLock_Time`, `lastLoginDate`, `changePassDate`)
+VALUES
+  ('demo', 'kacho01', 'fa51edac9a1116db547a20a3a8dcb67f9652899e596b4383b8a58291582dad92', 'S5pQ7rTz', 1, '営業部', '課長', '一郎',
+   'kacho01@localhost', '0', '0', 1, 1, 0, 0, 0, '1990-01-01 00:00:00', '1990-01-01 00:00:00', NOW());
+INSERT INTO `KGM` (`sOrgaID`, `lHakoNum`, `iSort`) VALUES ('demo', 1, 1), ('demo', 2, 2), ('demo', 3, 3);
+-- J8, J9: cards to find and edit, the external characters to put into them, and an organization
+-- (gaikin, password "demo") whose manager edits employees' cards one after another (continuous edit).
+-- Employees yamada01 and yamazaki01 sign in with User1234, gaikin's mgr01 with Admin1234 (same salts
+-- and hashes as user01 and admin). yamazaki01's card is the one the external-character test changes.
+INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
+  `sEMail`, `sKanriID`, `sHiKanriID`, `iRecvAplyMail`, `changePass`, `notLogin`, `password_mistake`,
+  `accountLock_Time`, `lastLoginDate`, `changePassDate`)
+VALUES
+  ('demo', 'yamada01', 'c0a9694b5723891f128d3e7a0098065d7fe2279031d26017d9e0df87a1539061', 'W2nH8cJd', 0, '総務部', '山田', '花子',
+   'yamada01@localhost', '0', '0', 0, 0, 0, 0, '1990-01-01 00:00:00', '1990-01-01 00:00:00', NOW()),
+  ('demo', 'yamazaki01', 'c0a9694b5723891f128d3e7a0098065d7fe2279031d26017d9e0df87a1539061', 'W2nH8cJd', 0, '開発部', '山崎', '一郎',
+   'yamazaki01@localhost', '0', '0', 0, 0, 0, 0, '1990-01-01 00:00:00', '1990-01-01 00:00:00', NOW());
+
+INSERT INTO `MSK` (`sOrgaID`, `sSyainNo`, `sMeishiNo`, `lKigawari`, `lOrderStatus`, `sBusho`, `dSCDAY`) VALUES
+  ('demo', 'user01', '1', 0, 0, '営業部', '2024-04-01 09:00:00'),
+  ('demo', 'yamada01', '1', 0, 0, '総務部', '2024-04-01 09:00:00'),
+  ('demo', 'yamazaki01', '1', 0, 0, '開発部', '2024-04-01 09:00:00');
+INSERT INTO `GNK` (`sOrgaID`, `sSyainNo`, `sMeishiNo`, `lPrintSide`, `lKigawari`, `lPatternID`, `sKaisyaNm`, `sBusyoNm1`,
+  `sYakuNm1`, `sNameSei`, `sNameMei`, `sRubiSei`, `sRubiMei`, `sEmail`, `sFree1`) VALUES
+  ('demo', 'user01', '1', 0, 0, 1, 'デモ株式会社', '営業部', '課長', '社員', '太郎', 'しゃいん', 'たろう', 'user01@localhost', ''),
+  ('demo', 'user01', '1', 1, 0, 3, '', '', '', '', '', '', '', '', 'いつもありがとうございます'),
+  ('demo', 'yamada01', '1', 0, 0, 1, 'デモ株式会社', '総務部', '主任', '山田', '花子', 'やまだ', 'はなこ', 'yamada01@localhost', ''),
+  ('demo', 'yamazaki01', '1', 0, 0, 1, 'デモ株式会社', '開発部', '', '山崎', '一郎', 'やまざき', 'いちろう', 'yamazaki01@localhost', '');
+INSERT INTO `ADR` (`sOrgaID`, `sSyainNo`, `sMeishiNo`, `lPrintSide`, `lKigawari`, `sYubin1`, `sAddressA1`, `sTelA1`) VALUES
+  ('demo', 'user01', '1', 0, 0, '100-0001', '東京都千代田区千代田1-1', '03-0000-0001'),
+  ('demo', 'yamada01', '1', 0, 0, '100-0001', '東京都千代田区千代田1-1', '03-0000-0002'),
+  ('demo', 'yamazaki01', '1', 0, 0, '100-0001', '東京都千代田区千代田1-1', '03-0000-0003');
+
+-- External characters of font type 0 (髙 﨑 德 邊 邉); their pictures are src/GaijiImg/0/F0/<code>.jpg.
+INSERT INTO `tblGaiji` (`sFontCode`, `sYomi`, `sOyamoji`, `lKakuNum`, `lGaijiType`, `sConvFontCode`) VALUES
+  ('F040', 'たか', '高', 10, 0, 'F040'),
+  ('F041', 'さき', '崎', 11, 0, 'F041'),
+  ('F042', 'とく', '徳', 15, 0, 'F042'),
+  ('F043', 'なべ', '辺', 19, 0, 'F043'),
+  ('F044', 'なべ', '辺', 17, 0, 'F044');
+
+INSERT INTO `OGM` (`sOrgaID`, `sPassword`, `salt`, `sName`, `sEMailForOrder`, `iModeOfRubi`,
+  `Password_Length_min`, `Password_Length_max`, `AccountLock_count`, `AccountLock_minutes`,
+  `sMenuStringA`, `sInfoStringA`, `lEditChangeSyain`, `iGaikinFlg`)
+VALUES ('gaikin', '96411bd1268ffe5223c70e593265714699fd0c9282d5d9de1efde8a892e8d1e1', 'k7Qm2xPa', '外勤デモ株式会社', 'order@localhost', 3,
+  8, 20, 5, 30, '名刺の作成・修正', '名刺データを作成・修正して申請します。', 1, 1);
+INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
+  `sEMail`, `sKanriID`, `sHiKanriID`, `iRecvAplyMail`, `changePass`, `notLogin`, `password_mistake`,
+  `accountLock_Time`, `lastLoginDate`, `changePassDate`)
+VALUES
+  ('gaikin', 'mgr01', 'e0bb819fa54aa660f2152ff1953d619339f73340dca9647e06a04397bd2b84cb', 'R4vT9sLe', 3, '管理部', '外勤', '管理',
+   'mgr01@localhost', '0', '0', 0, 0, 0, 0, '1990-01-01 00:00:00', '1990-01-01 00:00:00', NOW()),
+  ('gaikin', 'g001', 'c0a9694b5723891f128d3e7a0098065d7fe2279031d26017d9e0df87a1539061', 'W2nH8cJd', 0, '東京支社', '佐藤', '次郎',
+   'g001@localhost', '0', '0', 0, 0, 0, 0, '1990-01-01 00:00:00', '1990-01-01 00:00:00', NOW()),
+  ('gaikin', 'g002', 'c0a9694b5723891f128d3e7a0098065d7fe2279031d26017d9e0df87a1539061', 'W2nH8cJd', 0, '大阪支社', '鈴木', '三郎',
+   'g002@localhost', '0', '0', 0, 0, 0, 0, '1990-01-01 00:00:00', '1990-01-01 00:00:00', NOW());
+INSERT INTO `MSK` (`sOrgaID`, `sSyainNo`, `sMeishiNo`, `lKigawari`, `lOrderStatus`, `sBusho`, `dSCDAY`) VALUES
+  ('gaikin', 'g001', '1', 0, 0, '東京支社', '2024-04-01 09:00:00'),
+  ('gaikin', 'g002', '1', 0, 0, '大阪支社', '2024-04-01 09:00:00');
+INSERT INTO `GNK` (`sOrgaID`, `sSyainNo`, `sMeishiNo`, `lPrintSide`, `lKigawari`, `lPatternID`, `sKaisyaNm`, `sBusyoNm1`,
+  `sNameSei`, `sNameMei`) VALUES
+  ('gaikin', 'g001', '1', 0, 0, 1, '外勤デモ株式会社', '東京支社', '佐藤', '次郎'),
+  ('gaikin', 'g002', '1', 0, 0, 1, '外勤デモ株式会社', '大阪支社', '鈴木', '三郎');
+-- gaikin's front pattern (layout src/cgi/patternstd/gaikin/std_omote.lof) and the input form rows of its edit page.
+INSERT INTO `PTM` (`sOrgaID`, `lID`, `iSide`, `lIDSeisaku`, `lSort`, `T`, `F`, `lPatternType`, `dUpdate`) VALUES
+  ('gaikin', 1, 0, 1, 1, '標準（おもて）', 'std_omote', 1, '2024-01-01 00:00:00');
+INSERT INTO `MakeInputForm` (`sOrgaID`, `lPrintSide`, `isHidden`, `lID`, `lSort`, `sColumn`, `ItemType`, `InputType`,
+  `sViewName`, `dispSize`, `minStrCount`, `iNeed`, `genkoType`) VALUES
+  ('gaikin', 0, 0, 1, 1, 'lPatternID', 5, 2, 'パターン', 0, 0, 0, 5),
+  ('gaikin', 0, 0, 2, 2, 'sKaisyaNm', 0, 2, '会社名', 40, 0, 0, 0),
+  ('gaikin', 0, 0, 3, 3, 'sBusyoNm1', 0, 2, '部署名', 40, 0, 0, 0),
+  ('gaikin', 0, 0, 4, 4, 'Name', 0, 2, '氏名', 20, 0, 1, 0);
+-- mgr01 has already edited g001's card in this round of continuous editing.
+INSERT INTO `tblEditChangeSyainList` (`sOrgaID`, `sSyainNo`, `lNo`, `sEdit_OrgaID`, `sEdit_SyainNo`, `sEdit_MeishiNo`) VALUES
+  ('gaikin', 'mgr01', 1, 'gaikin', 'g001', '1');
 -- J6: the production side, organization "0" (organization password "Seisaku0"), whose administrator
 -- seisaku / Seisaku1234 (iCompetence 3) lands on the master menu (MenuMakeSide.html).
 INSERT INTO `OGM` (`sOrgaID`, `sPassword`, `salt`, `sName`, `Password_Length_min`, `Password_Length_max`)
@@ -65,6 +169,27 @@ INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `s
   `sEMail`, `sKanriID`, `sHiKanriID`, `lastLoginDate`, `changePassDate`)
 VALUES ('mente', 'm01', '91497b7594d8aa588257296fcf513aefe39d66964a2a09ccb8fadefdc713e13f', 'Fs4Jm7Ud', 0, '', 'メンテ', '太郎',
   'm01@localhost', '0', '0', '1990-01-01 00:00:00', NOW());
+-- J13: users of demo that the users-master tests edit, delete and delete-import (password T13pass01).
+INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
+  `sEMail`, `sKanriID`, `sHiKanriID`, `lastLoginDate`, `changePassDate`)
+VALUES
+  ('demo', 't13edit', 'd8c9a064f643bac33e3f630da349c32235948a47c96bf76f854b9271f6283b88', 'Tk3Lm9Qa', 0, '営業部', '編集', '前',
+   't13edit@localhost', 'K13', '0', '1990-01-01 00:00:00', NOW()),
+  ('demo', 't13del', 'd8c9a064f643bac33e3f630da349c32235948a47c96bf76f854b9271f6283b88', 'Tk3Lm9Qa', 0, '営業部', '削除', '予定',
+   't13del@localhost', 'K13', '0', '1990-01-01 00:00:00', NOW()),
+  ('demo', 't13delimp', 'd8c9a064f643bac33e3f630da349c32235948a47c96bf76f854b9271f6283b88', 'Tk3Lm9Qa', 0, '営業部', '一括', '削除',
+   't13delimp@localhost', 'K13', '0', '1990-01-01 00:00:00', NOW());
+
+-- J15: an organization of its own for the card data tests (w6msd, organization password W6msd123), its
+-- administrator w6admin / W6Admin12 (iCompetence 3) and a front pattern (layout src/cgi/patternstd/w6msd/w6_omote.lof).
+INSERT INTO `OGM` (`sOrgaID`, `sPassword`, `salt`, `sName`, `sEMailForOrder`, `Password_Length_min`, `Password_Length_max`)
+VALUES ('w6msd', '30f873b051b93d348643da14be0c6d6a53492aa5058aa028845a0cdd9946c456', 'Q7wE3rTy', 'カードデータ検証', 'order@localhost', 8, 20);
+INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
+  `sEMail`, `sKanriID`, `sHiKanriID`, `lastLoginDate`, `changePassDate`)
+VALUES ('w6msd', 'w6admin', 'ea4a73113ca99df381771c23d8ff4abf80a464227f322f337a9056419646abe8', 'Zx8Cv2Bn', 3, '管理部', '検証', '管理',
+  'w6admin@localhost', '0', '0', '1990-01-01 00:00:00', NOW());
+INSERT INTO `PTM` (`sOrgaID`, `lID`, `iSide`, `lIDSeisaku`, `lSort`, `T`, `F`, `lPatternType`, `dUpdate`)
+VALUES ('w6msd', 1, 0, 1, 1, '検証（おもて）', 'w6_omote', 1, '2024-01-01 00:00:00');
 -- J16: a visit destination of its own for the export test.
 INSERT INTO `tblAddMaster` (`sOrgaID`, `sOfficeID`, `sOfficeName`, `lPrintSide`, `lSort`, `sAddressNm1`, `lType`)
 VALUES ('demo', 'T16X', '出力用T16', 0, 0, '東京都港区', 1);
@@ -112,3 +237,16 @@ VALUES ('demo', 'T33管理', 'S33ADM', 'U33A', '利用T33'), ('demo', 'T33出力
 
 -- J34: a billing code of demo that the export finds.
 INSERT INTO `tblSeikyu` (`sOrgaID`, `sSeikyuCode`, `sSeikyuName`, `lSort`) VALUES ('demo', 'S34X', '出力T34', 9);
+-- J7: an employee of demo whose cards the edit tests make (demo / edit01, password User1234: user01's hash and salt).
+INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
+  `sEMail`, `sKanriID`, `sHiKanriID`, `iRecvAplyMail`, `changePass`, `notLogin`, `password_mistake`,
+  `accountLock_Time`, `lastLoginDate`, `changePassDate`)
+VALUES
+  ('demo', 'edit01', 'c0a9694b5723891f128d3e7a0098065d7fe2279031d26017d9e0df87a1539061', 'W2nH8cJd', 0, '企画部', '編集', '次郎',
+   'edit01@localhost', '0', '0', 0, 0, 0, 0, '1990-01-01 00:00:00', '1990-01-01 00:00:00', NOW());
+-- Database text: a user of demo whose texts hold characters whose UTF-16 low byte is 0xD8-0xDB (務 U+52D9,
+-- 勘 U+52D8), which the ODBC driver once read back short (see db/odbc-driver.sh); password T13pass01.
+INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
+  `sEMail`, `sKanriID`, `sHiKanriID`, `lastLoginDate`, `changePassDate`)
+VALUES ('demo', 'text01', 'd8c9a064f643bac33e3f630da349c32235948a47c96bf76f854b9271f6283b88', 'Tk3Lm9Qa', 0, '総務部', '勘定', '務',
+  'text01@localhost', 'K13', '0', '1990-01-01 00:00:00', NOW());

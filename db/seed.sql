@@ -39,3 +39,8 @@ VALUES ('demo', 'T16X', '出力用T16', 0, 0, '東京都港区', 1);
 -- J18: an automatic input rule of its own for the export test.
 INSERT INTO `tblAutoInsert` (`sOrgaID`, `lNo`, `lMode`, `sDBName`, `sBeforeConvert`, `sUpdateDBName`, `sAfterConvert`)
 VALUES ('demo', 800, 1, 'sBusyoNm1', '出力T18', 'sYakuNm1', '出力担当T18');
+
+-- J19: departments of its own for the export and the picker tests.
+INSERT INTO `tblBushoMaster` (`sOrgaID`, `sID`, `sOmoteData1`, `sOmoteData2`, `sUpSyainNo`)
+VALUES ('demo', '1909', '出力部T19', '千代田区9-9', 'admin'),
+  ('demo', '1908', '選択用T19', '横浜市西区5-5', 'admin');

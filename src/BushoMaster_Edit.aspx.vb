@@ -89,7 +89,7 @@ Public Class BushoMaster_Edit
         If Me.isMode_I Then
             '新規モードの場合
 
-            Text += "<input type=""text"" class=""ime_off form-control"" MAXLENGTH=""16"" SIZE=""12"" NAME=""sID"" VALUE="""">" & vbCrLf
+            Text += "<input type=""text"" class=""ime_off form-control"" MAXLENGTH=""16"" SIZE=""12"" NAME=""sID"" VALUE=""%sID_VALUE%"">" & vbCrLf
         Else
             Text += "%sID_VALUE%" & _
                 "<INPUT TYPE=""hidden"" NAME=""sID"" VALUE=""%sID_VALUE%"">" & vbCrLf

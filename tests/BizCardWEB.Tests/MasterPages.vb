@@ -49,13 +49,18 @@ Public Module MasterPages
         End Using
     End Function
 
-    ''' <summary>The repository's settings loaded and a connection to the running database open.</summary>
-    Public Function OpenDatabase() As clsDBConnection
+    ''' <summary>The repository's settings (src/Config/BCPConfig.xml) loaded for the program's classes.</summary>
+    Public Sub LoadSettings()
         Dim dir As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
         While dir IsNot Nothing AndAlso Not System.IO.File.Exists(Path.Combine(dir.FullName, "start.sh"))
             dir = dir.Parent
         End While
         clsSettingXML.ini(Path.Combine(dir.FullName, "src", "Config", "BCPConfig.xml"))
+    End Sub
+
+    ''' <summary>The settings loaded and a connection to the running database open.</summary>
+    Public Function OpenDatabase() As clsDBConnection
+        LoadSettings()
         Dim connection As New clsDBConnection()
         Assert.True(connection.DBConnect())
         Return connection

@@ -44,3 +44,7 @@ VALUES ('demo', 800, 1, 'sBusyoNm1', '出力T18', 'sYakuNm1', '出力担当T18')
 INSERT INTO `tblBushoMaster` (`sOrgaID`, `sID`, `sOmoteData1`, `sOmoteData2`, `sUpSyainNo`)
 VALUES ('demo', '1909', '出力部T19', '千代田区9-9', 'admin'),
   ('demo', '1908', '選択用T19', '横浜市西区5-5', 'admin');
+
+-- J17: an office-code address of its own for the export test.
+INSERT INTO `tblADMlinkADR` (`sOrgaID`, `sOfficeCode`, `sAddressNm1`, `sYubin1`, `sAddressA1`)
+VALUES ('demo', 'T17X', '出力T17', '105-0001', '東京都港区');

@@ -163,6 +163,8 @@ Partial Public Class ADMlinkADR_Export
         Select Case exportEx.ToLower()
             Case "xlsx"
                 Call DataTable2xlsx_End(db.TableValue, FilePath & FileName, dictEndColumnName, ExclusionList, dictRename)
+            Case Else
+                System.IO.File.AppendAllText(FilePath & FileName, DataTable2ExportCSV(db.TableValue, "", ExclusionList, dictRename), System.Text.Encoding.GetEncoding("utf-8"))
         End Select
 
         Dim downPath As String = Page.Request.Url.Scheme & "://" & Request.Url.Authority

@@ -85,3 +85,7 @@ VALUES ('mente', 'm01', '91497b7594d8aa588257296fcf513aefe39d66964a2a09ccb8fadef
 -- J21: an external character of its own for the export test.
 INSERT INTO `tblGaiji` (`lID`, `sFontCode`, `sYomi`, `sOyamoji`, `lKakuNum`, `lGaijiType`, `sConvFontCode`)
 VALUES (900, '', 'しゅつ', '出', 5, 1, 'E900');
+
+-- J22: a delivery address of demo of its own for the export test.
+INSERT INTO `tblHaiso` (`sOrgaID`, `sHaisoCode`, `sHaisoName`, `sAdd1`, `lSort`)
+VALUES ('demo', 'T22X', '出力倉庫T22', '港区9-9', 9);

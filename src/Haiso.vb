@@ -324,7 +324,7 @@ Public Class Haiso_Edit
             ' On insert the code is a free field of up to 20 characters. Otherwise it is shown as
             ' text plus a hidden input, so the key is still posted but cannot be changed, and the
             ' read-only class is set.
-            wkString &= "<input type=""text"" class=""ime_off form-control"" MAXLENGTH=""20"" SIZE=""20"" NAME=""sHaisoCode"" VALUE="""">" + vbNewLine
+            wkString &= "<input type=""text"" class=""ime_off form-control"" MAXLENGTH=""20"" SIZE=""20"" NAME=""sHaisoCode"" VALUE=""%HAISOCODEVALUE%"">" + vbNewLine
         Else
             wkString &= "%HAISOCODEVALUE%" +
                             "<INPUT TYPE=""hidden"" NAME=""sHaisoCode"" VALUE=""%HAISOCODEVALUE%"">" + vbNewLine

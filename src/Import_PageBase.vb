@@ -135,6 +135,7 @@ Public MustInherit Class Import_PageBase
 		End Try
 
 		setReplace_Value("%isEnd%", isEnd)
+		setReplace_Value("%TIME%", TIME)
 		setReplace_Value("%sFILENAME%", sFILENAME)
 		Dim S_progress As String = String.Empty
 

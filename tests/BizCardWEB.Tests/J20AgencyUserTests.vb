@@ -1,0 +1,75 @@
+''' <summary>J20: the agency users (tblDratatiaAgency) of the signed-in organization, kept by import and export.</summary>
+Public Class J20AgencyUserTests
+
+    Private Const Header As String = "sOrgaID,sShareCode,sCol1,sCol2,sCol3,sCol4,sCol5,sCol6"
+
+    <Fact>
+    Public Sub AgencyUsersAreImportedChangedByAnotherImportAndExported()
+        Dim browser As WebClient = SignedIn()
+        Dim search As String = WebClient.Text(browser.GetPage("DratatiaAgencyADM_Search.aspx"))
+        Assert.Contains("action=""DratatiaAgencyADM_Export.aspx""", search)
+        Assert.Contains("action=""DratatiaAgencyADM_Import.aspx""", search)
+
+        Assert.Contains("取込処理が完了しました。", ImportAndWait(browser, "DratatiaAgencyADM_Import.aspx", "agency.csv",
+            Header & vbCrLf & "demo,T20A,代理店A,東京,,,," & vbCrLf & "demo,T20B,代理店B,大阪,,,," & vbCrLf))
+        Assert.Contains("取込処理が完了しました。", ImportAndWait(browser, "DratatiaAgencyADM_Import.aspx", "agency.csv",
+            Header & vbCrLf & "demo,T20B,代理店B,名古屋,,,," & vbCrLf))
+
+        Dim csv As String = ExportedFile(WebClient.Text(browser.Post("DratatiaAgencyADM_Export.aspx", "Search", "DratatiaAgencyADM_Search.aspx")))
+        Assert.StartsWith(ChrW(&HFEFF) & Header & vbCrLf, csv)
+        Assert.Contains("""demo"",""T20A"",""代理店A"",""東京""", csv)
+        Assert.Contains("""demo"",""T20B"",""代理店B"",""名古屋""", csv)
+        Assert.DoesNotContain("大阪", csv)
+    End Sub
+
+    <Fact>
+    Public Sub FileWithoutEveryColumnIsRefused()
+        Dim page As String = ImportAndWait(SignedIn(), "DratatiaAgencyADM_Import.aspx", "agency.csv", "sOrgaID,sShareCode,sCol1" & vbCrLf & "demo,T20X,x" & vbCrLf)
+        Assert.Contains("選択されたファイルは取り込み形式が異なるため、実行できません。", page)
+    End Sub
+
+    <Fact>
+    Public Sub OnlyTheCompetenceThreeOpensTheMaster()
+        Assert.Contains("ErrPage.aspx", SignedIn(syainNo:="user01", password:="User1234").GetPage("DratatiaAgencyADM_Search.aspx").Headers.Location.OriginalString)
+    End Sub
+
+    Private Shared Function Checked(ByRef rows As List(Of Dictionary(Of String, String)), ByRef message As String) As Boolean
+        Dim connection As clsDBConnection = OpenDatabase()
+        Dim check As DataCheck_base = DataCheck_base.GetInstance(tblDratatiaAgency.tablename)
+        check.Proc_init(New Dictionary(Of String, String) From {{"sOrgaID", "demo"}}, New Dictionary(Of String, String) From {{"sOrgaID", "demo"}})
+        Dim passed As Boolean = check.registerDataChecklist(rows, message, connection, Nothing)
+        connection.DBClose()
+        Return passed
+    End Function
+
+    Private Shared Function Row(orgaID As String, shareCode As String, col1 As String) As Dictionary(Of String, String)
+        Return New Dictionary(Of String, String) From {{"sOrgaID", orgaID}, {"sShareCode", shareCode}, {"sCol1", col1}, {"sCol2", ""}, {"sCol3", ""}, {"sCol4", ""}, {"sCol5", ""}, {"sCol6", ""}}
+    End Function
+
+    <Fact>
+    Public Sub CheckKeepsTheLastRowOfAShareCode()
+        Dim rows As New List(Of Dictionary(Of String, String)) From {Row("demo", "A", "first"), Row("demo", "B", "b"), Row("demo", "A", "last")}
+        Dim message As String = ""
+        Assert.True(Checked(rows, message))
+        Assert.Equal(2, rows.Count)
+        Assert.Equal("last", rows.Single(Function(r) r("sShareCode") = "A")("sCol1"))
+    End Sub
+
+    <Theory>
+    <InlineData("other", "A", "%DataCheck_Msg_Err005%")>
+    <InlineData("demo", "A B", "%DataCheck_Msg_Err015%")>
+    <InlineData("demo", "A;B", "%DataCheck_Msg_Err004%")>
+    Public Sub CheckRefusesAWrongRow(orgaID As String, shareCode As String, expected As String)
+        Dim message As String = ""
+        Assert.False(Checked(New List(Of Dictionary(Of String, String)) From {Row(orgaID, shareCode, "x")}, message))
+        Assert.Contains(expected, message)
+    End Sub
+
+    <Fact>
+    Public Sub HeaderMustNameEveryColumn()
+        Dim check As DataCheck_base = DataCheck_base.GetInstance(tblDratatiaAgency.tablename)
+        Assert.True(check.headerCheck(Header.Split(","c).Concat({"extra"}).ToList()))
+        Assert.False(check.headerCheck(Header.Split(","c).Take(7).ToList()))
+        Assert.False(check.headerCheck(New List(Of String)))
+    End Sub
+End Class

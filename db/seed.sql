@@ -32,14 +32,6 @@ VALUES
   ('demo', 'user01', 'c0a9694b5723891f128d3e7a0098065d7fe2279031d26017d9e0df87a1539061', 'W2nH8cJd', 0, '営業部', '社員', '太郎',
    'user01@localhost', '0', '0', 0, 0, 0, 0, '1990-01-01 00:00:00', '1990-01-01 00:00:00', NOW());
 
--- J16: a visit destination of its own for the export test.
-INSERT INTO `tblAddMaster` (`sOrgaID`, `sOfficeID`, `sOfficeName`, `lPrintSide`, `lSort`, `sAddressNm1`, `lType`)
-VALUES ('demo', 'T16X', '出力用T16', 0, 0, '東京都港区', 1);
-
--- J18: an automatic input rule of its own for the export test.
-INSERT INTO `tblAutoInsert` (`sOrgaID`, `lNo`, `lMode`, `sDBName`, `sBeforeConvert`, `sUpdateDBName`, `sAfterConvert`)
-VALUES ('demo', 800, 1, 'sBusyoNm1', '出力T18', 'sYakuNm1', '出力担当T18');
-
 -- J19: departments of its own for the export and the picker tests.
 INSERT INTO `tblBushoMaster` (`sOrgaID`, `sID`, `sOmoteData1`, `sOmoteData2`, `sUpSyainNo`)
 VALUES ('demo', '1909', '出力部T19', '千代田区9-9', 'admin'),

@@ -221,3 +221,9 @@ INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `s
 VALUES
   ('demo', 'edit01', 'c0a9694b5723891f128d3e7a0098065d7fe2279031d26017d9e0df87a1539061', 'W2nH8cJd', 0, '企画部', '編集', '次郎',
    'edit01@localhost', '0', '0', 0, 0, 0, 0, '1990-01-01 00:00:00', '1990-01-01 00:00:00', NOW());
+-- Database text: a user of demo whose texts hold characters whose UTF-16 low byte is 0xD8-0xDB (務 U+52D9,
+-- 勘 U+52D8), which the ODBC driver once read back short (see db/odbc-driver.sh); password T13pass01.
+INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
+  `sEMail`, `sKanriID`, `sHiKanriID`, `lastLoginDate`, `changePassDate`)
+VALUES ('demo', 'text01', 'd8c9a064f643bac33e3f630da349c32235948a47c96bf76f854b9271f6283b88', 'Tk3Lm9Qa', 0, '総務部', '勘定', '務',
+  'text01@localhost', 'K13', '0', '1990-01-01 00:00:00', NOW());

@@ -32,6 +32,14 @@ VALUES
   ('demo', 'user01', 'c0a9694b5723891f128d3e7a0098065d7fe2279031d26017d9e0df87a1539061', 'W2nH8cJd', 0, '営業部', '社員', '太郎',
    'user01@localhost', '0', '0', 0, 0, 0, 0, '1990-01-01 00:00:00', '1990-01-01 00:00:00', NOW());
 
+-- J19: departments of its own for the export and the picker tests.
+INSERT INTO `tblBushoMaster` (`sOrgaID`, `sID`, `sOmoteData1`, `sOmoteData2`, `sUpSyainNo`)
+VALUES ('demo', '1909', '出力部T19', '千代田区9-9', 'admin'),
+  ('demo', '1908', '選択用T19', '横浜市西区5-5', 'admin');
+
+-- J17: an office-code address of its own for the export test.
+INSERT INTO `tblADMlinkADR` (`sOrgaID`, `sOfficeCode`, `sAddressNm1`, `sYubin1`, `sAddressA1`)
+VALUES ('demo', 'T17X', '出力T17', '105-0001', '東京都港区');
 -- J7: card patterns (front std/simple, back std) with their layout files under src/cgi/patternstd/demo/
 -- (std_omote carries a contact QR code),
 -- and the input form rows the edit page is built from (src/cgi/FGENTPL/Edit_Form_<side>.html).
@@ -169,6 +177,14 @@ INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `s
   `sEMail`, `sKanriID`, `sHiKanriID`, `lastLoginDate`, `changePassDate`)
 VALUES ('mente', 'm01', '91497b7594d8aa588257296fcf513aefe39d66964a2a09ccb8fadefdc713e13f', 'Fs4Jm7Ud', 0, '', 'メンテ', '太郎',
   'm01@localhost', '0', '0', '1990-01-01 00:00:00', NOW());
+
+-- J21: an external character of its own for the export test.
+INSERT INTO `tblGaiji` (`lID`, `sFontCode`, `sYomi`, `sOyamoji`, `lKakuNum`, `lGaijiType`, `sConvFontCode`)
+VALUES (900, '', 'しゅつ', '出', 5, 1, 'E900');
+
+-- J22: a delivery address of demo of its own for the export test.
+INSERT INTO `tblHaiso` (`sOrgaID`, `sHaisoCode`, `sHaisoName`, `sAdd1`, `lSort`)
+VALUES ('demo', 'T22X', '出力倉庫T22', '港区9-9', 9);
 -- J13: users of demo that the users-master tests edit, delete and delete-import (password T13pass01).
 INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
   `sEMail`, `sKanriID`, `sHiKanriID`, `lastLoginDate`, `changePassDate`)

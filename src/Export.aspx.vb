@@ -7,7 +7,9 @@ Public Class Export
     End Sub
 
     Public Overrides Sub result_initProc()
+        set_PageDataProc("RRK_Search.aspx", "", "%RRK_Master_Title%")
         SetPage_Data("RRK_Search.aspx", "MenuOrderSystem.aspx")
+        setTitle("%RRK_Export_Title%")
     End Sub
 
     Public Overrides Sub setTableName()

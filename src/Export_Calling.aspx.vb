@@ -8,6 +8,7 @@ Public Class Export_Calling
 
     Public Overrides Sub result_initProc()
         set_PageDataProc("RRK_Search.aspx", "RRK_List.aspx", "%RRK_Master_Title%")
+        setTitle("%RRK_Export_Title%")
     End Sub
 
     Public Overrides Sub setTableName()

@@ -7,6 +7,8 @@ Public Class Export_Kanri
 
     Public Overrides Sub result_initProc()
         SetPage_Data("RRK_Search.aspx", "RRK_List.aspx", "%RRK_Master_Title%")
+        setOrgaID(getSesseionValue("sOrgaID"))
+        setTitle("%RRK_Export_Title%")
     End Sub
 
     Public Overrides Sub setTableName()

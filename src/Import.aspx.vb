@@ -28,7 +28,7 @@ Public Class Import
 	Protected Overrides Function checkFile() As Boolean
 		'ファイルが存在するかチェックする
 		Dim mydb As DataCheck_base = DataCheck_base.GetInstance(tableName)
-		If Not mydb.CheckFileExist(appName) Then
+		If Not mydb.CheckFileExist(Server.MapPath("../") & "importDos.exe") Then
 			Return False
 		End If
 

@@ -250,7 +250,7 @@ Public Class Order_InfomationConfirm
         dcViewItem.Add(MSD.sMeishiNo, "%Order_str_MeishiNo%")
 
         If clsSettingXML._dcXMLValue(ConfigKeys.DratatiaAgency).Equals("ON") Then
-            If Me._browserData(OGM.iGaikinFlg) = "3" Then
+            If _dc_loginOGM(OGM.iGaikinFlg) = "3" Then
                 dcViewItem.Add(MSD.sFree4, "募集人コード")
             End If
         End If
@@ -259,7 +259,7 @@ Public Class Order_InfomationConfirm
         dcViewItem.Add(MSD.lMoskmNum, "%Order_str_MoskmNum%")
         dcViewItem.Add(MSD.sBikoHacchu, "%Order_str_BikoHacchu%")
 
-        If Me._browserData(OGM.iHaiso).Equals("1") Then '配送使用の場合
+        If _dc_loginOGM(OGM.iHaiso).Equals("1") Then '配送使用の場合
 
             If clsSettingXML._dcXMLValue(ConfigKeys.NorrarixHaisoSelect).Equals("ON") Then
                 dcViewItem.Add(MSD.lDeliveryType, "%Haiso_Norrarix_DeliveryType%")
@@ -318,7 +318,7 @@ Public Class Order_InfomationConfirm
             End If
 
         End If
-        If Me._browserData(OGM.iSeikyu).Equals("1") Then '請求先使用の場合
+        If _dc_loginOGM(OGM.iSeikyu).Equals("1") Then '請求先使用の場合
             dcViewItem.Add(MSD.sSeikyuCode, "%Order_str_SeikyuCode%")
 
             If clsSettingXML._dcXMLValue(ConfigKeys.brimelixEditInput) = Me._dc_loginOGM(OGM.sOrgaID) Then
@@ -326,7 +326,7 @@ Public Class Order_InfomationConfirm
                 dcViewItem.Add(MSD.sSeikyuName, "%Order_str_SeikyuName%")
             End If
         End If
-        If Me._browserData(OGM.lHaisoType).Equals("1") Then	  '配送種類有効の場合
+        If _dc_loginOGM(OGM.lHaisoType).Equals("1") Then	  '配送種類有効の場合
             If clsSettingXML._dcXMLValue(ConfigKeys.HaisoDDLHidden).Equals("ON") Then
 
             Else
@@ -358,7 +358,7 @@ Public Class Order_InfomationConfirm
         'オンライン利用時変数
         If clsSettingXML._dcXMLValue(ConfigKeys.Online).Equals("ON") And clsSettingXML._dcXMLValue(ConfigKeys.Online_OnlineMode).Equals("1") Then
             If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
-                If Me._browserData(OGM.iGaikinFlg) = 4 Then '外禁19文字対応
+                If _dc_loginOGM(OGM.iGaikinFlg) = 4 Then '外禁19文字対応
                 Else
                     dcViewItem.Add(MSK.lOnlineMode, "%OnlineMode_Title%")
                 End If
@@ -370,7 +370,7 @@ Public Class Order_InfomationConfirm
 
         '他社業務委託用
         If clsSettingXML._dcXMLValue(ConfigKeys.MelrevanHiyoCode).Equals("ON") Then
-            If Me._browserData(OGM.iHiyoCode).Equals("1") Then
+            If _dc_loginOGM(OGM.iHiyoCode).Equals("1") Then
                 dcViewItem.Add("sBumonCode", "部門コード")
                 dcViewItem.Add("sTantouNo", "担当者No")
                 dcViewItem.Add("sKanriCode", "管理コード")
@@ -756,7 +756,7 @@ Public Class Order_InfomationConfirm
         Else
             Dim directFlg As Boolean = False
 
-            If clsCommon.EnableApplyFlow(Me._browserData(OGM.iDirectOrder), Me._browserData(OGM.lMultiApproval)) Then
+            If clsCommon.EnableApplyFlow(_dc_loginOGM(OGM.iDirectOrder), _dc_loginOGM(OGM.lMultiApproval)) Then
                 Dim compe As String = Me._dc_loginADM(ADM.iCompetence)
                 If compe = CStr(0) Then   '新規管理者
                     '事前承認フロー有効で新規管理者なら
@@ -769,7 +769,7 @@ Public Class Order_InfomationConfirm
 
                 End If
             Else
-                If Me._browserData("iDirectOrder").Equals("2") Then
+                If _dc_loginOGM(OGM.iDirectOrder).Equals("2") Then
                     directFlg = True
                 End If
             End If
@@ -1135,7 +1135,7 @@ Public Class Order_InfomationConfirm
                 strHtml = strHtml & gTab(2) & "</div>" & vbNewLine
 
                 If clsSettingXML._dcXMLValue(ConfigKeys.MelrevanHiyoCode).Equals("ON") Then
-                    If Me._browserData(OGM.iHiyoCode).Equals("1") Then
+                    If _dc_loginOGM(OGM.iHiyoCode).Equals("1") Then
                         If keyName.Equals("sBumonCode") Then
                             strHtml = strHtml & gTab(2) & "<div class=""form-group"">" & vbNewLine
                             strHtml = strHtml & gTab(3) & "<label class=""col-md-3 control-label"">勘定科目コード</label>" & vbNewLine

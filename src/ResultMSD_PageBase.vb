@@ -178,7 +178,7 @@ Public MustInherit Class ResultMSD_PageBase
 
                 ' MSK is updated even when MSD_Proc failed. A failed update marks the whole
                 ' request failed.
-                If Not dbMSK.DBUpdate Then
+                If Not dbMSK.DBUpdate("", True) Then
                     errMSG.AppendLine("%ResultMSD_PageBase_Msg_Error002%")
                     msdResult = False
                 End If

@@ -160,23 +160,6 @@ INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `s
   `sEMail`, `sKanriID`, `sHiKanriID`, `lastLoginDate`, `changePassDate`)
 VALUES ('mente', 'm01', '91497b7594d8aa588257296fcf513aefe39d66964a2a09ccb8fadefdc713e13f', 'Fs4Jm7Ud', 0, '', 'メンテ', '太郎',
   'm01@localhost', '0', '0', '1990-01-01 00:00:00', NOW());
-
--- J10, J11, J12: an organization of its own, hanbai (organization password "demo": demo's hash and salt),
--- whose approvers approve, reject and cancel pending orders and whose order history is searched and
--- exported. Approvers boss01 (group K1) and boss02 (group K2, the tests' group) and the administrator
--- hadmin sign in with Admin1234, employees with User1234 (admin's and user01's hashes and salts); the
--- production side's seisaku05 (organization "0", organization password Seisaku0) with Seisaku1234
--- (seisaku's hash and salt). Pending cards are MSK rows with
--- lOrderStatus 1 and an applicant (sShinseiSyainNo); lOrderStatus 0 is a draft. Order history rows
--- (RRK_EX) carry lState 0 (not yet printed), 3 (ordered) or 6 (delivered).
-INSERT INTO `OGM` (`sOrgaID`, `sPassword`, `salt`, `sName`, `sEMailForOrder`, `iModeOfRubi`,
-  `Password_Length_min`, `Password_Length_max`, `AccountLock_count`, `AccountLock_minutes`,
-  `sMenuStringA`, `sInfoStringA`, `sMenuStringB`, `sInfoStringB`, `sMenuStringC`, `sInfoStringC`)
-VALUES ('hanbai', '96411bd1268ffe5223c70e593265714699fd0c9282d5d9de1efde8a892e8d1e1', 'k7Qm2xPa', '販売株式会社', 'order-hanbai@localhost', 3,
-  8, 20, 5, 30,
-  '名刺の作成・修正', '名刺データを作成・修正して申請します。', '名刺の注文・承認', '申請された名刺を承認・注文します。',
-  '注文履歴', '注文した名刺の履歴を確認します。');
-
 -- J13: users of demo that the users-master tests edit, delete and delete-import (password T13pass01).
 INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
   `sEMail`, `sKanriID`, `sHiKanriID`, `lastLoginDate`, `changePassDate`)
@@ -207,6 +190,29 @@ INSERT INTO `tblAutoInsert` (`sOrgaID`, `lNo`, `lMode`, `sDBName`, `sBeforeConve
 VALUES ('demo', 800, 1, 'sBusyoNm1', '出力T18', 'sYakuNm1', '出力担当T18');
 
 -- J7: an employee of demo whose cards the edit tests make (demo / edit01, password User1234: user01's hash and salt).
+INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
+  `sEMail`, `sKanriID`, `sHiKanriID`, `iRecvAplyMail`, `changePass`, `notLogin`, `password_mistake`,
+  `accountLock_Time`, `lastLoginDate`, `changePassDate`)
+VALUES
+  ('demo', 'edit01', 'c0a9694b5723891f128d3e7a0098065d7fe2279031d26017d9e0df87a1539061', 'W2nH8cJd', 0, '企画部', '編集', '次郎',
+   'edit01@localhost', '0', '0', 0, 0, 0, 0, '1990-01-01 00:00:00', '1990-01-01 00:00:00', NOW());
+
+-- J10, J11, J12: an organization of its own, hanbai (organization password "demo": demo's hash and salt),
+-- whose approvers approve, reject and cancel pending orders and whose order history is searched and
+-- exported. Approvers boss01 (group K1) and boss02 (group K2, the tests' group) and the administrator
+-- hadmin sign in with Admin1234, employees with User1234 (admin's and user01's hashes and salts); the
+-- production side's seisaku05 (organization "0", organization password Seisaku0) with Seisaku1234
+-- (seisaku's hash and salt). Pending cards are MSK rows with
+-- lOrderStatus 1 and an applicant (sShinseiSyainNo); lOrderStatus 0 is a draft. Order history rows
+-- (RRK_EX) carry lState 0 (not yet printed), 3 (ordered) or 6 (delivered).
+INSERT INTO `OGM` (`sOrgaID`, `sPassword`, `salt`, `sName`, `sEMailForOrder`, `iModeOfRubi`,
+  `Password_Length_min`, `Password_Length_max`, `AccountLock_count`, `AccountLock_minutes`,
+  `sMenuStringA`, `sInfoStringA`, `sMenuStringB`, `sInfoStringB`, `sMenuStringC`, `sInfoStringC`)
+VALUES ('hanbai', '96411bd1268ffe5223c70e593265714699fd0c9282d5d9de1efde8a892e8d1e1', 'k7Qm2xPa', '販売株式会社', 'order-hanbai@localhost', 3,
+  8, 20, 5, 30,
+  '名刺の作成・修正', '名刺データを作成・修正して申請します。', '名刺の注文・承認', '申請された名刺を承認・注文します。',
+  '注文履歴', '注文した名刺の履歴を確認します。');
+
 INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
   `sEMail`, `sKanriID`, `sHiKanriID`, `iRecvAplyMail`, `changePass`, `notLogin`, `password_mistake`,
   `accountLock_Time`, `lastLoginDate`, `changePassDate`)
@@ -289,5 +295,3 @@ INSERT INTO `RRK_EX` (`nRowNo`, `sOrderNo`, `sOrgaID`, `sSyainNo`, `sMeishiNo`, 
    'boss02@localhost', 0, '営業二課', '伊藤', '三郎', 'ito01@localhost', 'K2', '2024-04-02 10:00:00', 100, 0, '営業二課',
    '2024-03-31 09:00:00', 1, '販売標準（おもて）', 'hanbai_omote', '販売株式会社', '営業二課', '', '伊藤', '三郎', 'いとう', 'さぶろう',
    'ito01@localhost', '530-0001', '大阪府大阪市北区梅田1-1', '06-0000-0004', 'ito01', 6, '');
-  ('demo', 'edit01', 'c0a9694b5723891f128d3e7a0098065d7fe2279031d26017d9e0df87a1539061', 'W2nH8cJd', 0, '企画部', '編集', '次郎',
-   'edit01@localhost', '0', '0', 0, 0, 0, 0, '1990-01-01 00:00:00', '1990-01-01 00:00:00', NOW());

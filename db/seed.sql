@@ -295,3 +295,18 @@ INSERT INTO `RRK_EX` (`nRowNo`, `sOrderNo`, `sOrgaID`, `sSyainNo`, `sMeishiNo`, 
    'boss02@localhost', 0, '営業二課', '伊藤', '三郎', 'ito01@localhost', 'K2', '2024-04-02 10:00:00', 100, 0, '営業二課',
    '2024-03-31 09:00:00', 1, '販売標準（おもて）', 'hanbai_omote', '販売株式会社', '営業二課', '', '伊藤', '三郎', 'いとう', 'さぶろう',
    'ito01@localhost', '530-0001', '大阪府大阪市北区梅田1-1', '06-0000-0004', 'ito01', 6, '');
+-- The order history rows the J11 and J12 tests change: copies of tanaka01's order 9003 under their own
+-- numbers (9011 registered, 9012 cancelled, 9013 deleted, 9021 downloaded, 9022 exported, 9023 delivered).
+INSERT INTO `RRK_EX` (`nRowNo`, `sOrderNo`, `sOrgaID`, `sSyainNo`, `sMeishiNo`, `sOrgaName`, `sApp_OrgaID`, `sApp_SyainNo`,
+  `iApp_Competence`, `sApp_Busho`, `sApp_NameSei`, `sApp_NameMei`, `sApp_EMail`, `iOwn_Competence`, `sOwn_Busho`,
+  `sOwn_NameSei`, `sOwn_NameMei`, `sOwn_EMail`, `sOwn_HiKanriID`, `dMoskmDate`, `lMoskmNum`, `lPAPR_MODE`, `sBusho`, `dSCDAY`,
+  `lPatternID`, `sPatternName`, `sPatternFile`, `sKaisyaNm`, `sBusyoNm1`, `sNameSei`, `sNameMei`, `sRubiSei`, `sRubiMei`,
+  `sEmail`, `sShinseiSyainNo`, `lState`)
+SELECT n.`nRowNo`, CONCAT('hanbai_202405011000t', n.`nRowNo`, '_', n.`nRowNo`), r.`sOrgaID`, r.`sSyainNo`, r.`sMeishiNo`,
+  r.`sOrgaName`, r.`sApp_OrgaID`, r.`sApp_SyainNo`, r.`iApp_Competence`, r.`sApp_Busho`, r.`sApp_NameSei`, r.`sApp_NameMei`,
+  r.`sApp_EMail`, r.`iOwn_Competence`, r.`sOwn_Busho`, r.`sOwn_NameSei`, r.`sOwn_NameMei`, r.`sOwn_EMail`, r.`sOwn_HiKanriID`,
+  '2024-05-01 10:00:00', r.`lMoskmNum`, r.`lPAPR_MODE`, r.`sBusho`, r.`dSCDAY`, r.`lPatternID`, r.`sPatternName`, r.`sPatternFile`,
+  r.`sKaisyaNm`, r.`sBusyoNm1`, r.`sNameSei`, r.`sNameMei`, r.`sRubiSei`, r.`sRubiMei`, r.`sEmail`, r.`sShinseiSyainNo`, 0
+FROM `RRK_EX` r
+  JOIN (SELECT 9011 AS `nRowNo` UNION SELECT 9012 UNION SELECT 9013 UNION SELECT 9021 UNION SELECT 9022 UNION SELECT 9023) n
+WHERE r.`nRowNo` = 9003;

@@ -124,6 +124,15 @@ INSERT INTO `GNK` (`sOrgaID`, `sSyainNo`, `sMeishiNo`, `lPrintSide`, `lKigawari`
   `sNameSei`, `sNameMei`) VALUES
   ('gaikin', 'g001', '1', 0, 0, 1, '外勤デモ株式会社', '東京支社', '佐藤', '次郎'),
   ('gaikin', 'g002', '1', 0, 0, 1, '外勤デモ株式会社', '大阪支社', '鈴木', '三郎');
+-- gaikin's front pattern (layout src/cgi/patternstd/gaikin/std_omote.lof) and the input form rows of its edit page.
+INSERT INTO `PTM` (`sOrgaID`, `lID`, `iSide`, `lIDSeisaku`, `lSort`, `T`, `F`, `lPatternType`, `dUpdate`) VALUES
+  ('gaikin', 1, 0, 1, 1, '標準（おもて）', 'std_omote', 1, '2024-01-01 00:00:00');
+INSERT INTO `MakeInputForm` (`sOrgaID`, `lPrintSide`, `isHidden`, `lID`, `lSort`, `sColumn`, `ItemType`, `InputType`,
+  `sViewName`, `dispSize`, `minStrCount`, `iNeed`, `genkoType`) VALUES
+  ('gaikin', 0, 0, 1, 1, 'lPatternID', 5, 2, 'パターン', 0, 0, 0, 5),
+  ('gaikin', 0, 0, 2, 2, 'sKaisyaNm', 0, 2, '会社名', 40, 0, 0, 0),
+  ('gaikin', 0, 0, 3, 3, 'sBusyoNm1', 0, 2, '部署名', 40, 0, 0, 0),
+  ('gaikin', 0, 0, 4, 4, 'Name', 0, 2, '氏名', 20, 0, 1, 0);
 -- mgr01 has already edited g001's card in this round of continuous editing.
 INSERT INTO `tblEditChangeSyainList` (`sOrgaID`, `sSyainNo`, `lNo`, `sEdit_OrgaID`, `sEdit_SyainNo`, `sEdit_MeishiNo`) VALUES
   ('gaikin', 'mgr01', 1, 'gaikin', 'g001', '1');
@@ -310,3 +319,9 @@ SELECT n.`nRowNo`, CONCAT('hanbai_202405011000t', n.`nRowNo`, '_', n.`nRowNo`), 
 FROM `RRK_EX` r
   JOIN (SELECT 9011 AS `nRowNo` UNION SELECT 9012 UNION SELECT 9013 UNION SELECT 9021 UNION SELECT 9022 UNION SELECT 9023) n
 WHERE r.`nRowNo` = 9003;
+-- Database text: a user of demo whose texts hold characters whose UTF-16 low byte is 0xD8-0xDB (務 U+52D9,
+-- 勘 U+52D8), which the ODBC driver once read back short (see db/odbc-driver.sh); password T13pass01.
+INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
+  `sEMail`, `sKanriID`, `sHiKanriID`, `lastLoginDate`, `changePassDate`)
+VALUES ('demo', 'text01', 'd8c9a064f643bac33e3f630da349c32235948a47c96bf76f854b9271f6283b88', 'Tk3Lm9Qa', 0, '総務部', '勘定', '務',
+  'text01@localhost', 'K13', '0', '1990-01-01 00:00:00', NOW());

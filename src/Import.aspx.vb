@@ -19,6 +19,7 @@ Public Class Import
 	''' <returns></returns>
 	Public Overrides Sub result_initProc()
 		set_PageDataProc(Me("backPage"), "", "")
+		setTitle("%Common_Button_Import%")
 	End Sub
 
 	Public Overrides Sub setTableName()

@@ -9,6 +9,7 @@ Public Class Import_ErrorData
 
 	Public Overrides Sub result_initProc()
 		set_PageDataProc(Me("backPage"), "", "")
+		setTitle("%Common_Button_Import%")
 	End Sub
 
 	Public Overrides Sub setTableName()

@@ -29,10 +29,12 @@ Public Class J10OrderApprovalTests
         Dim list As String = PendingList(browser)
         Assert.Contains(">tanaka01<", list)
         Assert.DoesNotContain(">sato01<", list)
+        Assert.DoesNotMatch(Unreplaced, Shown(list))
 
         ' approve tanaka01's card 1: the order goes into the history and the owner is told
         Dim page As String = Confirm(browser, list, "approval", "tanaka01", "1")
         Assert.Contains("ApplyProc('approval')", page)
+        Assert.DoesNotMatch(Unreplaced, Shown(page))
         page = WebClient.Text(browser.Post("Order_ApprovalMSD.aspx", FormFields(page, "frm", "mode", "approval")))
         Assert.Contains("承認しました。", page)
         Assert.Equal("0", DbValue("select lOrderStatus from MSK where sOrgaID='hanbai' and sSyainNo='tanaka01' and sMeishiNo='1'"))

@@ -23,10 +23,12 @@ Public Class J11OrderHistoryTests
         Assert.Contains("hanbai_202405011000t9011_9011", list)
         Assert.DoesNotContain("hanbai_202404021000a7b8_9004", list)
         Assert.Contains("RRK_View.aspx?nRowNo=9011", list)
+        Assert.DoesNotMatch(Unreplaced, Shown(list))
 
         Dim view As String = WebClient.Text(browser.GetPage("RRK_View.aspx?nRowNo=9011&windowStatus=1"))
         Assert.Contains("<td>hanbai_202405011000t9011_9011</td>", view)
         Assert.Contains("<td>田中 次郎</td>", view)
+        Assert.DoesNotMatch(Unreplaced, Shown(view))
 
         ' the list's buttons: the make date (state 5), cancel (state 1) and delete
         Dim register As String = WebClient.Text(browser.Post("RRK_Register.aspx", "backPage", "RRK_List.aspx", "hdnMode", "", "nRowNo", "9011", "dLastPrintDate", "2026/01/15"))

@@ -18,6 +18,7 @@ Public Class J12OrderExportImportTests
         Dim browser As WebClient = ProductionSide()
         Dim search As String = WebClient.Text(browser.GetPage("RRK_Search.aspx"))
         Assert.Contains("<OPTION VALUE=""hanbai"">販売株式会社</OPTION>", search)
+        Assert.DoesNotMatch(Unreplaced, Shown(search))
         Dim list As String = WebClient.Text(browser.Post("RRK_List.aspx", FormFields(search, "frm", "lState", "-1", "sOrgaID", "hanbai", "sSyainNo", "tanaka01")))
         Assert.Contains("hanbai_202405011000t9021_9021", list)
         Assert.Contains("<input type=""checkbox"" name=""chkSentaku""", list)
@@ -34,6 +35,7 @@ Public Class J12OrderExportImportTests
         For Each page As String In {"Export.aspx", "Export_Kanri.aspx", "Export_Calling.aspx", "Export_GaikinHattyu.aspx"}
             Dim export As String = WebClient.Text(browser.Post(page, FormFields(search, "frm", "lState", "-1", "sOrgaID", "hanbai", "sOrderNo", "t9022")))
             Assert.Contains("<h2>発注履歴出力</h2>", export)
+            Assert.DoesNotMatch(Unreplaced, Shown(export))
             Assert.Contains("件数: 1", export)
             Assert.Contains("hanbai_202405011000t9022_9022", ExportedFile(export))
         Next

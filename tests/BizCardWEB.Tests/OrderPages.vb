@@ -46,6 +46,14 @@ Public Module OrderPages
         Return fields.ToArray()
     End Function
 
+    ''' <summary>The page's text as a browser shows it, scripts and comments left out, with the values of its fields.</summary>
+    Public Function Shown(html As String) As String
+        Return Regex.Replace(html, "<script.*?</script>|<!--.*?-->|<[^>]*?value=""([^""]*)""[^>]*>|<[^>]*>", "$1", RegexOptions.Singleline)
+    End Function
+
+    ''' <summary>A %Key% the page left unreplaced.</summary>
+    Public Const Unreplaced As String = "%[A-Za-z][A-Za-z0-9_]*%"
+
     ''' <summary>The hidden fields (name, value) of the list row that shows both texts, as the list's script reads them.</summary>
     Public Function RowFields(list As String, ParamArray texts As String()) As Dictionary(Of String, String)
         For Each row As Match In Regex.Matches(list, "<tr>.*?</tr>", RegexOptions.Singleline)

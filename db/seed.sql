@@ -205,3 +205,22 @@ INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `s
 VALUES
   ('demo', 'edit01', 'c0a9694b5723891f128d3e7a0098065d7fe2279031d26017d9e0df87a1539061', 'W2nH8cJd', 0, '企画部', '編集', '次郎',
    'edit01@localhost', '0', '0', 0, 0, 0, 0, '1990-01-01 00:00:00', '1990-01-01 00:00:00', NOW());
+
+-- J7: an employee of demo with two cards, the second of which the reference test takes over into the first
+-- (demo / ref01, password User1234: user01's hash and salt).
+INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
+  `sEMail`, `sKanriID`, `sHiKanriID`, `iRecvAplyMail`, `changePass`, `notLogin`, `password_mistake`,
+  `accountLock_Time`, `lastLoginDate`, `changePassDate`)
+VALUES
+  ('demo', 'ref01', 'c0a9694b5723891f128d3e7a0098065d7fe2279031d26017d9e0df87a1539061', 'W2nH8cJd', 0, '企画部', '参照', '三郎',
+   'ref01@localhost', '0', '0', 0, 0, 0, 0, '1990-01-01 00:00:00', '1990-01-01 00:00:00', NOW());
+INSERT INTO `MSK` (`sOrgaID`, `sSyainNo`, `sMeishiNo`, `lKigawari`, `lOrderStatus`, `sBusho`, `dSCDAY`) VALUES
+  ('demo', 'ref01', '1', 0, 0, '企画部', '2024-04-01 09:00:00'),
+  ('demo', 'ref01', '2', 0, 0, '海外事業部', '2024-04-01 09:00:00');
+INSERT INTO `GNK` (`sOrgaID`, `sSyainNo`, `sMeishiNo`, `lPrintSide`, `lKigawari`, `lPatternID`, `sKaisyaNm`, `sBusyoNm1`,
+  `sYakuNm1`, `sNameSei`, `sNameMei`, `sRubiSei`, `sRubiMei`, `sEmail`, `sFree1`) VALUES
+  ('demo', 'ref01', '1', 0, 0, 1, 'デモ株式会社', '企画部', '主任', '参照', '三郎', 'さんしょう', 'さぶろう', 'ref01@localhost', ''),
+  ('demo', 'ref01', '2', 0, 0, 2, 'デモ株式会社', '海外事業部', '部長', '参照', '三郎', 'さんしょう', 'さぶろう', 'ref01@localhost', '');
+INSERT INTO `ADR` (`sOrgaID`, `sSyainNo`, `sMeishiNo`, `lPrintSide`, `lKigawari`, `sYubin1`, `sAddressA1`, `sTelA1`) VALUES
+  ('demo', 'ref01', '1', 0, 0, '100-0001', '東京都千代田区千代田1-1', '03-0000-0101'),
+  ('demo', 'ref01', '2', 0, 0, '530-0001', '大阪府大阪市北区梅田1-1', '06-0000-0102');

@@ -619,7 +619,7 @@ Public Partial Class Edit
 
                 '参照元名刺の取得
                 Dim dcMSD_key As New Dictionary(Of String, String)
-                dcMSD_key.Add(MSD.sOrgaID, Me(MSD.sOrgaID))
+                dcMSD_key.Add(MSD.sOrgaID, cKey.DecryptString(Me(MSD.sOrgaID), ""))
                 dcMSD_key.Add(MSD.lPrintSide, newRow(MSD.lPrintSide))
                 dcMSD_key.Add(MSD.sSyainNo, cKey.DecryptString(Me(MSD.sSyainNo), ""))
                 dcMSD_key.Add(MSD.sMeishiNo, cKey.DecryptString(Me(MSD.sMeishiNo), ""))

@@ -32,9 +32,10 @@ Partial Public Class Edit
 
         'キー項目設定
         ' 新規登録のため「基本情報」の「部署ID」,「個人ID」,「個人名漢字（姓、名）」は未入力であることが判断
-        If Me.item("Edit_Mode").Equals("0") Or Me.item("Edit_Mode").Equals("14") Then
-            ' Modes 0 and 14 take encrypted keys from the request. Other modes take plain keys
-            ' saved in the session under "edit_" names.
+        If Me.item("Edit_Mode").Equals("0") Then
+            ' Mode 0 takes encrypted keys from the request. Other modes, 14 among them (whose
+            ' request keys name the reference card), take the plain keys saved in the session
+            ' under "edit_" names.
             For Each sKey As String In dbMSD.GetTableKey
                 If Me.item(sKey).Equals("") Then
                     If Not sError.Equals("") Then sError &= ","

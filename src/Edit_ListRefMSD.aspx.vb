@@ -99,10 +99,12 @@ Public Class Edit_ListRefMSD
         Make_ListHTML(tableNameList.MSD, listheadALL, Nothing, 1, 0)
 
         setReplace_Value("%hiddenApplyFlg%", Me("hiddenApplyFlg"))
-        setReplace_Value("%backPage_Edit%", Me("backPage_Edit"))
+        setReplace_Value("%backPage_Edit%", Me("backPage_search"))
         setReplace_Value("%BACK_URL%", Me("backPage_search"))
 
         setReplace_Value("%lPrintSide%", Me("lPrintSide"))
+        '編集画面が発行したトークンを参照後編集(Edit_Mode=14)へ渡す
+        setReplace_Value("%TOKEN%", System.Web.HttpUtility.HtmlEncode(If(DBsessionData.ContainsKey("Token"), DBsessionData("Token"), "")))
     End Sub
 
 #End Region

@@ -160,6 +160,47 @@ Public Class ChooseCardTests
         Assert.Equal("yamada01", Decrypt(RowKeys(refs, "sSyainNo")(0)))
     End Sub
 
+    <Fact>
+    Public Sub ReferenceCardsContentsComeIntoTheCardBeingEdited()
+        ' ref01 edits card 1, presses reference, picks card 2 and saves: card 1 keeps its keys and gets card 2's department
+        Dim browser As New WebClient()
+        browser.SignIn("demo", "demo", "ref01", "User1234")
+        Dim list As String = ListCards(browser, "")
+        Dim openCard1 As String() = EditFields(list, RowKeys(list, "sMeishiNo").FindIndex(Function(v) Decrypt(v) = "1"), "Edit_Mode", "0", "backPage", "Edit_ListMSD.aspx")
+        Dim edit As String = WebClient.Text(browser.Post("Edit.aspx", openCard1))
+        Assert.Contains("var default_sBusyoNm1 = ""企画部"";", edit)
+
+        Dim search As String = browser.Follow(browser.Post("Edit.aspx", FormFields(edit, "frm", "Edit_Mode", "7", "lPAPR_MODE", "0")))
+        Dim refs As String = WebClient.Text(browser.Post("Edit_ListRefMSD.aspx", FormFields(search, "frm")))
+        Dim card2 As Integer = RowKeys(refs, "sMeishiNo").FindIndex(Function(v) Decrypt(v) = "2")
+        Dim chosen As New List(Of String)
+        For Each key As String In {"sOrgaID", "sSyainNo", "sMeishiNo", "lPrintSide", "lKigawari"}
+            chosen.AddRange({key, RowKeys(refs, key)(card2)})
+        Next
+        Dim referenced As String = WebClient.Text(browser.Post("Edit.aspx", FormFields(refs, "frmRef", chosen.ToArray())))
+        Assert.Contains("var default_sBusyoNm1 = ""海外事業部"";", referenced)
+        Assert.Contains("名刺No.: 1<", referenced)
+
+        browser.Post("Edit.aspx", FormFields(referenced, "frm", "Edit_Mode", "2", "lPAPR_MODE", "0"))
+        Assert.Contains("var default_sBusyoNm1 = ""海外事業部"";", WebClient.Text(browser.Post("Edit.aspx", openCard1)))
+    End Sub
+
+    ''' <summary>The hidden and text fields of a page's form, and the card values its script puts into the inputs, with changes.</summary>
+    Private Shared Function FormFields(html As String, formName As String, ParamArray changes As String()) As String()
+        Dim form As String = Regex.Match(html, "<form name=""" & formName & """.*?</form>", RegexOptions.Singleline Or RegexOptions.IgnoreCase).Value
+        Dim fields As New Dictionary(Of String, String)
+        For Each m As Match In Regex.Matches(form, "<input type=""(?:hidden|text)"" name=""([^""]*)"" value=""([^""]*)""", RegexOptions.IgnoreCase)
+            fields(m.Groups(1).Value) = WebUtility.HtmlDecode(m.Groups(2).Value)
+        Next
+        For Each m As Match In Regex.Matches(html, "var default_(\w+) = ""([^""]*)"";")
+            fields(m.Groups(1).Value) = m.Groups(2).Value
+        Next
+        For i As Integer = 0 To changes.Length - 1 Step 2
+            fields(changes(i)) = changes(i + 1)
+        Next
+        Return fields.SelectMany(Function(f) {f.Key, f.Value}).ToArray()
+    End Function
+
     ''' <summary>The program's settings file, src/Config/BCPConfig.xml, found upwards from the test's folder.</summary>
     Private Shared Function ConfigPath() As String
         Dim folder As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)

@@ -277,8 +277,6 @@ VALUES ('hanbai', '96411bd1268ffe5223c70e593265714699fd0c9282d5d9de1efde8a892e8d
   '名刺の作成・修正', '名刺データを作成・修正して申請します。', '名刺の注文・承認', '申請された名刺を承認・注文します。',
   '注文履歴', '注文した名刺の履歴を確認します。');
 
--- J7: an employee of demo with two cards, the second of which the reference test takes over into the first
--- (demo / ref01, password User1234: user01's hash and salt).
 INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
   `sEMail`, `sKanriID`, `sHiKanriID`, `iRecvAplyMail`, `changePass`, `notLogin`, `password_mistake`,
   `accountLock_Time`, `lastLoginDate`, `changePassDate`)
@@ -382,6 +380,12 @@ INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `s
   `sEMail`, `sKanriID`, `sHiKanriID`, `lastLoginDate`, `changePassDate`)
 VALUES ('demo', 'text01', 'd8c9a064f643bac33e3f630da349c32235948a47c96bf76f854b9271f6283b88', 'Tk3Lm9Qa', 0, '総務部', '勘定', '務',
   'text01@localhost', 'K13', '0', '1990-01-01 00:00:00', NOW());
+-- J7: an employee of demo with two cards, the second of which the reference test takes over into the first
+-- (demo / ref01, password User1234: user01's hash and salt).
+INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
+  `sEMail`, `sKanriID`, `sHiKanriID`, `iRecvAplyMail`, `changePass`, `notLogin`, `password_mistake`,
+  `accountLock_Time`, `lastLoginDate`, `changePassDate`)
+VALUES
   ('demo', 'ref01', 'c0a9694b5723891f128d3e7a0098065d7fe2279031d26017d9e0df87a1539061', 'W2nH8cJd', 0, '企画部', '参照', '三郎',
    'ref01@localhost', '0', '0', 0, 0, 0, 0, '1990-01-01 00:00:00', '1990-01-01 00:00:00', NOW());
 INSERT INTO `MSK` (`sOrgaID`, `sSyainNo`, `sMeishiNo`, `lKigawari`, `lOrderStatus`, `sBusho`, `dSCDAY`) VALUES

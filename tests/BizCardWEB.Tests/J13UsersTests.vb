@@ -33,7 +33,7 @@ Public Class J13UsersTests
         Assert.Contains(">編集後<", List(browser, "sSyainNo", "t13edit"))
 
         Assert.Contains("このデータは正常に削除されました。", WebClient.Text(browser.Post("ADM_Delete.aspx", "sOrgaID", "demo", "sSyainNo", "t13del", "backPage", "ADM_List.aspx")))
-        Assert.Contains("該当するデータがありません。", List(browser, "sSyainNo", "t13del"))
+        Assert.DoesNotContain(">t13del<", List(browser, "sSyainNo", "t13del"))
     End Sub
 
     <Fact>

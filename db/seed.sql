@@ -31,3 +31,17 @@ VALUES
    'admin@localhost', '0', '0', 1, 0, 0, 0, '1990-01-01 00:00:00', '1990-01-01 00:00:00', NOW()),
   ('demo', 'user01', 'c0a9694b5723891f128d3e7a0098065d7fe2279031d26017d9e0df87a1539061', 'W2nH8cJd', 0, '営業部', '社員', '太郎',
    'user01@localhost', '0', '0', 0, 0, 0, 0, '1990-01-01 00:00:00', '1990-01-01 00:00:00', NOW());
+
+-- J24-J31: a manager of demo (iCompetence 2), whom the payment master admits alongside the administrator:
+-- kanri01 / Kanri1234 (sPassword made with clsCipher_Decording.HashPassword and the row's salt).
+INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
+  `sEMail`, `sKanriID`, `sHiKanriID`, `iRecvAplyMail`, `changePass`, `notLogin`, `password_mistake`,
+  `accountLock_Time`, `lastLoginDate`, `changePassDate`)
+VALUES
+  ('demo', 'kanri01', '67ed5692be58249864dc6cff512080e088e3724785c5474dc84e0d2ab32fba10', 'K8mP3qZw', 2, '総務部', '管理', '次郎',
+   'kanri01@localhost', '0', '0', 0, 0, 0, 0, '1990-01-01 00:00:00', '1990-01-01 00:00:00', NOW());
+
+-- J29: payment numbers of demo.
+INSERT INTO `tblPaymentMaster` (`sOrgaID`, `sID`, `sPaymentNumber`) VALUES
+  ('demo', 'P001', 'PAY-1001'),
+  ('demo', 'P002', 'PAY-1002');

@@ -1,0 +1,35 @@
+Imports System.IO
+Imports System.Text.RegularExpressions
+
+''' <summary>
+''' Shared steps of the master tests (J24-J31): the program's settings and database for the data check
+''' classes called directly, and the edit-then-register step of the master pages.
+''' </summary>
+Public Module MasterCheckSupport
+
+    ''' <summary>Loads src/Config/BCPConfig.xml (the running program's settings, database included).</summary>
+    Public Sub LoadSettings()
+        Dim dir As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
+        While Not File.Exists(Path.Combine(dir.FullName, "src", "Config", "BCPConfig.xml"))
+            dir = dir.Parent
+        End While
+        BizCardWEB.clsSettingXML.ini(Path.Combine(dir.FullName, "src", "Config", "BCPConfig.xml"))
+    End Sub
+
+    ''' <summary>A data check of the table, initialised with the signed-in user row sOrgaID/sSyainNo.</summary>
+    Public Function Check(tableName As String, orgaID As String, Optional syainNo As String = "admin", Optional competence As String = "3") As BizCardWEB.DataCheck_base
+        LoadSettings()
+        Dim dc As BizCardWEB.DataCheck_base = BizCardWEB.DataCheck_base.GetInstance(tableName)
+        Dim adm As New Dictionary(Of String, String) From {{"sOrgaID", orgaID}, {"sSyainNo", syainNo}, {"iCompetence", competence}}
+        Dim ogm As New Dictionary(Of String, String) From {{"sOrgaID", orgaID}}
+        dc.Proc_init(adm, ogm, New Dictionary(Of String, String))
+        Return dc
+    End Function
+
+    ''' <summary>Opens the edit page with its fields, then posts the register page with the page's token.</summary>
+    Public Function EditAndRegister(browser As WebClient, editPage As String, editFields As String(), registerPage As String, ParamArray fields As String()) As String
+        Dim edit As String = WebClient.Text(browser.Post(editPage, editFields))
+        Dim token As String = Regex.Match(edit, "name=""Token"" value=""([^""]*)""").Groups(1).Value
+        Return WebClient.Text(browser.Post(registerPage, {"Token", token}.Concat(fields).ToArray()))
+    End Function
+End Module

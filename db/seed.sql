@@ -59,3 +59,31 @@ INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `s
   `sEMail`, `sKanriID`, `sHiKanriID`, `lastLoginDate`, `changePassDate`)
 VALUES ('demo', 'pwuser', 'ee5ded87834bec97e413c272388a7cb1d876a4221daa3495f639c2eee16b519e', 'Tg2Yn5Ex', 0, '営業部', '変更', '次郎',
   'pwuser@localhost', '0', '0', '1990-01-01 00:00:00', NOW());
+
+-- J24-J31: organization mst (organization password Mst12345), whose masters these jobs keep apart from demo's
+-- (its card input forms are rebuilt when its sites change), with the site, product, item change and period
+-- change flags on; its administrator mstadmin / Mstadmin1 (iCompetence 3) and manager mstkanri / Mstkanri1 (2).
+INSERT INTO `OGM` (`sOrgaID`, `sPassword`, `salt`, `sName`, `sEMailForOrder`, `iModeOfRubi`,
+  `Password_Length_min`, `Password_Length_max`, `AccountLock_count`, `AccountLock_minutes`,
+  `iKyotenMasterFlg`, `iProductMasterFlg`, `iItemChangeFlg`, `iKigawariFlg`, `iPatternFlg`,
+  `sMenuStringA`, `sMenuStringB`, `sMenuStringC`, `sMenuStringD`, `sMenuStringE`, `sMenuStringF`, `sMenuStringG`,
+  `sMenuStringH`, `sMenuStringI`, `sMenuStringJ`, `sMenuStringK`, `sMenuStringL`, `sMenuStringM`, `sMenuStringN`, `sMenuStringO`)
+VALUES ('mst', 'fa58c86803349b6a4015e910d0aebb5fd1b8bedef6f707b78b7863d44a879d8f', 'Vq7Bn3Ks', 'マスタ検証株式会社', 'order@localhost', 3,
+  8, 20, 5, 30,
+  1, 1, 1, 1, 1,
+  '名刺の作成・修正', '名刺の注文・承認', '注文履歴', '名刺データの削除', '社員マスタ', 'パターンマスタ', '商品マスタ',
+  '住所マスタ', '商品変更', '期替わり', 'パスワード変更', '引用マスタ', '自動入力マスタ', '拠点マスタ', 'オフィスコードマスタ');
+INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
+  `sEMail`, `sKanriID`, `sHiKanriID`, `lastLoginDate`, `changePassDate`)
+VALUES
+  ('mst', 'mstadmin', 'a418b2c45846318b60e01149886a476617f4eb962f54c2594a13fca025e2a030', 'Hd4Wz8Rf', 3, '総務部', '検証', '一子',
+   'mstadmin@localhost', '0', '0', '1990-01-01 00:00:00', NOW()),
+  ('mst', 'mstkanri', 'c7653b421838fbde07db19a84adc5c6edf345cbfbeab4a432304013ff8b7e0e1', 'Jc6Tp2Lm', 2, '総務部', '検証', '二郎',
+   'mstkanri@localhost', '0', '0', '1990-01-01 00:00:00', NOW());
+
+-- J26: sites of mst: a department with a section under it (front side), and one on the back side.
+INSERT INTO `KyotenMaster` (`sOrgaID`, `sID`, `iSide`, `lSort`, `sParentID`, `lLevel`, `sType`, `sDisplay`, `sText`,
+  `sAddressNm1`, `sYubin1`, `sAddressA1`, `sTelA1`) VALUES
+  ('mst', 'K01', 0, 1, '', 1, 'sBusyoNm1', '営業本部', '営業本部', '本社', '100-0001', '東京都千代田区1-1', '03-0000-0001'),
+  ('mst', 'K02', 0, 2, 'K01', 2, 'sBusyoNm1', '第一営業部', '第一営業部', '', '', '', ''),
+  ('mst', 'K03', 1, 1, '', 1, 'sBusyoNm2', '大阪支店', '大阪支店', '大阪', '530-0001', '大阪府大阪市北区1-1', '06-0000-0001');

@@ -87,3 +87,8 @@ INSERT INTO `KyotenMaster` (`sOrgaID`, `sID`, `iSide`, `lSort`, `sParentID`, `lL
   ('mst', 'K01', 0, 1, '', 1, 'sBusyoNm1', '営業本部', '営業本部', '本社', '100-0001', '東京都千代田区1-1', '03-0000-0001'),
   ('mst', 'K02', 0, 2, 'K01', 2, 'sBusyoNm1', '第一営業部', '第一営業部', '', '', '', ''),
   ('mst', 'K03', 1, 1, '', 1, 'sBusyoNm2', '大阪支店', '大阪支店', '大阪', '530-0001', '大阪府大阪市北区1-1', '06-0000-0001');
+
+-- J27: site codes of mst.
+INSERT INTO `tblKyoten` (`sOrgaID`, `sKyotenCode`, `sKyotenName`) VALUES
+  ('mst', 'T100', '東京本社'),
+  ('mst', 'O200', '大阪支店');

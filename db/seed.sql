@@ -92,3 +92,14 @@ INSERT INTO `KyotenMaster` (`sOrgaID`, `sID`, `iSide`, `lSort`, `sParentID`, `lL
 INSERT INTO `tblKyoten` (`sOrgaID`, `sKyotenCode`, `sKyotenName`) VALUES
   ('mst', 'T100', '東京本社'),
   ('mst', 'O200', '大阪支店');
+
+-- J30: patterns, box quantities and a product of mst: product MP01 (both sides) offers front pattern 101
+-- only and every back pattern, at 1000 yen for 100 cards and 1800 yen for 200.
+INSERT INTO `PTM` (`sOrgaID`, `lID`, `iSide`, `lIDSeisaku`, `lSort`, `T`, `F`, `lPatternType`, `dUpdate`) VALUES
+  ('mst', 101, 0, 101, 1, '標準A（表）', 'mst_a_omote', 1, '2024-01-01 00:00:00'),
+  ('mst', 102, 0, 102, 2, '標準B（表）', 'mst_b_omote', 1, '2024-01-01 00:00:00'),
+  ('mst', 201, 1, 201, 3, '標準（裏）', 'mst_ura', 1, '2024-01-01 00:00:00');
+INSERT INTO `KGM` (`sOrgaID`, `lHakoNum`, `iSort`) VALUES ('mst', 100, 1), ('mst', 200, 2);
+INSERT INTO `tblProduct` (`sOrgaID`, `sProductCode`, `sName`, `lPrintSide`) VALUES ('mst', 'MP01', '名刺両面', 1);
+INSERT INTO `tblProductPTM` (`sOrgaID`, `sProductCode`, `lPrintSide`, `lID`) VALUES ('mst', 'MP01', 0, 101);
+INSERT INTO `tblPriceTable` (`sOrgaID`, `sProductCode`, `lHakoNum`, `lPrice`) VALUES ('mst', 'MP01', 100, 1000), ('mst', 'MP01', 200, 1800);

@@ -348,7 +348,7 @@ Public Class Product_Edit
         clsLog.Debug("PTMテーブル読み込み start")
 
         ' Whereの作成(PTMテーブル用)
-        htKeys.Add(BizCardDB.PTM.sOrgaID, Me(BizCardDB.OGM.sOrgaID))
+        htKeys.Add(BizCardDB.PTM.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
         htKeys.Add(BizCardDB.PTM.iSide, CStr(lPrintSide))
 
         sWhere = dtPTM.createWhere(htKeys, False, True, True, False)
@@ -521,7 +521,7 @@ Public Class Product_Edit
         clsLog.Debug("KGMテーブル読み込み start")
 
         ' Whereの作成(KGMテーブル用)
-        htKeys.Add(BizCardDB.KGM.sOrgaID, Me(BizCardDB.OGM.sOrgaID))
+        htKeys.Add(BizCardDB.KGM.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
 
         sWhere = dtKGM.createWhere(htKeys, False, True, True, False)
 

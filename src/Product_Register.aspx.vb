@@ -134,10 +134,10 @@ Public Class Product_Register
             If Not clsSettingXML._dcXMLValue(ConfigKeys.FennevanProduct).Equals("ON") Then
                 ' カスタム設定を使用しない場合、全てのカラムを登録する
                 DicCol.Add(tblProduct.lTanka, Me(tblProduct.lTanka))
-                DicCol.Add(tblProduct.lOColor, Me(tblProduct.lOColor))
-                DicCol.Add(tblProduct.lUColor, Me(tblProduct.lUColor))
-                DicCol.Add(tblProduct.lOLanguage, Me(tblProduct.lOLanguage))
-                DicCol.Add(tblProduct.lULanguage, Me(tblProduct.lULanguage))
+                DicCol.Add(tblProduct.lOColor, CStr(Val(Me(tblProduct.lOColor))))
+                DicCol.Add(tblProduct.lUColor, CStr(Val(Me(tblProduct.lUColor))))
+                DicCol.Add(tblProduct.lOLanguage, CStr(Val(Me(tblProduct.lOLanguage))))
+                DicCol.Add(tblProduct.lULanguage, CStr(Val(Me(tblProduct.lULanguage))))
             End If
 
             '配送タイプを使用する場合

@@ -1,13 +1,13 @@
 ''' <summary>
-''' Row table bound to tblProductPTM; saving and deleting also touch the product table and, when the
-''' setting is not ON, the price table as well.
+''' Row table bound to tblProduct, which the product delete page reads the chosen products from;
+''' deleting also clears their pattern and price rows when the setting is not ON.
 ''' </summary>
 Public Class clsProductPTMTable
     Inherits clsDataTable
 
 
     Public Sub New(Optional bydbcon As clsDBConnection = Nothing)
-        MyBase.New("tblProductPTM", bydbcon)
+        MyBase.New("tblProduct", bydbcon)
     End Sub
 
     ''' <summary>

@@ -263,3 +263,30 @@ INSERT INTO `KGM` (`sOrgaID`, `lHakoNum`, `iSort`) VALUES ('mst', 100, 1), ('mst
 INSERT INTO `tblProduct` (`sOrgaID`, `sProductCode`, `sName`, `lPrintSide`) VALUES ('mst', 'MP01', '名刺両面', 1);
 INSERT INTO `tblProductPTM` (`sOrgaID`, `sProductCode`, `lPrintSide`, `lID`) VALUES ('mst', 'MP01', 0, 101);
 INSERT INTO `tblPriceTable` (`sOrgaID`, `sProductCode`, `lHakoNum`, `lPrice`) VALUES ('mst', 'MP01', 100, 1000), ('mst', 'MP01', 200, 1800);
+
+-- J24: the input form rows of mst's card edit page (front: pattern, company, department, title, name;
+-- back: pattern, message), and cards of two mst employees for the item change (mst01 has both sides).
+INSERT INTO `MakeInputForm` (`sOrgaID`, `lPrintSide`, `isHidden`, `lID`, `lSort`, `sColumn`, `ItemType`, `InputType`,
+  `sViewName`, `dispSize`, `minStrCount`, `iNeed`, `genkoType`) VALUES
+  ('mst', 0, 0, 1, 10, 'lPatternID', 5, 2, 'パターン', 0, 0, 0, 5),
+  ('mst', 0, 0, 2, 20, 'sKaisyaNm', 0, 2, '会社名', 40, 0, 0, 0),
+  ('mst', 0, 0, 3, 30, 'sBusyoNm1', 0, 2, '部署名', 40, 0, 0, 0),
+  ('mst', 0, 0, 4, 40, 'sYakuNm1', 0, 2, '役職', 40, 0, 0, 0),
+  ('mst', 0, 0, 5, 50, 'Name', 0, 2, '氏名', 20, 0, 1, 0),
+  ('mst', 1, 0, 1, 10, 'lPatternID', 5, 2, 'パターン', 0, 0, 0, 5),
+  ('mst', 1, 0, 2, 20, 'sFree1', 0, 2, 'メッセージ', 60, 0, 0, 0);
+INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
+  `sEMail`, `sKanriID`, `sHiKanriID`, `lastLoginDate`, `changePassDate`)
+VALUES
+  ('mst', 'mst01', 'c7653b421838fbde07db19a84adc5c6edf345cbfbeab4a432304013ff8b7e0e1', 'Jc6Tp2Lm', 0, '営業部', '青木', '一郎',
+   'mst01@localhost', '0', '0', '1990-01-01 00:00:00', NOW()),
+  ('mst', 'mst02', 'c7653b421838fbde07db19a84adc5c6edf345cbfbeab4a432304013ff8b7e0e1', 'Jc6Tp2Lm', 0, '営業部', '石井', '二郎',
+   'mst02@localhost', '0', '0', '1990-01-01 00:00:00', NOW());
+INSERT INTO `MSK` (`sOrgaID`, `sSyainNo`, `sMeishiNo`, `lKigawari`, `lOrderStatus`, `sBusho`, `dSCDAY`) VALUES
+  ('mst', 'mst01', '1', 0, 0, '営業部', '2024-04-01 09:00:00'),
+  ('mst', 'mst02', '1', 0, 0, '営業部', '2024-04-01 09:00:00');
+INSERT INTO `GNK` (`sOrgaID`, `sSyainNo`, `sMeishiNo`, `lPrintSide`, `lKigawari`, `lPatternID`, `sKaisyaNm`, `sBusyoNm1`,
+  `sYakuNm1`, `sNameSei`, `sNameMei`, `sFree1`) VALUES
+  ('mst', 'mst01', '1', 0, 0, 101, 'マスタ検証株式会社', '営業部', '主任', '青木', '一郎', ''),
+  ('mst', 'mst01', '1', 1, 0, 201, '', '', '', '', '', 'よろしくお願いします'),
+  ('mst', 'mst02', '1', 0, 0, 101, 'マスタ検証株式会社', '営業部', '', '石井', '二郎', '');

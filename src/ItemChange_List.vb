@@ -75,7 +75,7 @@ Public Class ItemChange_List
         Dim OmoteViewName As New Dictionary(Of String, String)
         Dim OmoteGroupName As New Dictionary(Of String, String)
 
-        Dim OmoteInputFormItems As List(Of Dictionary(Of String, String)) = clsCommon.GetInputFormItems(Me("sOrgaID"), 0, 0, DBConnection)
+        Dim OmoteInputFormItems As List(Of Dictionary(Of String, String)) = clsCommon.GetInputFormItems(_dc_loginOGM(OGM.sOrgaID), 0, 0, DBConnection)
         For Each InputFormItem As Dictionary(Of String, String) In OmoteInputFormItems
             ' Dictionary.Add throws if the input form returns the same sColumn twice.
             OmoteViewName.Add(InputFormItem("sColumn"), InputFormItem("sViewName"))
@@ -85,7 +85,7 @@ Public Class ItemChange_List
         Dim UraViewName As New Dictionary(Of String, String)
         Dim UraGroupName As New Dictionary(Of String, String)
 
-        Dim UraInputFormItems As List(Of Dictionary(Of String, String)) = clsCommon.GetInputFormItems(Me("sOrgaID"), 1, 0, DBConnection)
+        Dim UraInputFormItems As List(Of Dictionary(Of String, String)) = clsCommon.GetInputFormItems(_dc_loginOGM(OGM.sOrgaID), 1, 0, DBConnection)
         For Each InputFormItem As Dictionary(Of String, String) In UraInputFormItems
             UraViewName.Add(InputFormItem("sColumn"), InputFormItem("sViewName"))
             UraGroupName.Add(InputFormItem("sColumn"), InputFormItem("sGroupName"))
@@ -470,7 +470,7 @@ Public Class ItemChange_List
             ' addresses inputForm fields by the same prefixed names.
             Dim HiddenString As Object = IIf(iCnt = 0, "o_", "u_")
 
-            Dim InputFormItems As List(Of Dictionary(Of String, String)) = clsCommon.GetInputFormItems(Me("sOrgaID"), iCnt, 0, DBConnection)
+            Dim InputFormItems As List(Of Dictionary(Of String, String)) = clsCommon.GetInputFormItems(_dc_loginOGM(OGM.sOrgaID), iCnt, 0, DBConnection)
 
             Dim GroupCount As Integer = 0
             For iLoop As Integer = 0 To InputFormItems.Count - 1

@@ -92,7 +92,7 @@ Public Class ItemChange_Search
     ''' </summary>
     Protected Sub set_kigawariOption()
 
-        clsLog.Debug("set_kigawariOption start iKigawariFlg=" & Me.Item("iKigawariFlg"), Nothing)
+        clsLog.Debug("set_kigawariOption start iKigawariFlg=" & _dc_loginOGM(OGM.iKigawariFlg), Nothing)
 
         Dim kigawari As String = String.Empty
         Dim lKigawariVal As String = Me.Item("lKigawari")
@@ -101,7 +101,7 @@ Public Class ItemChange_Search
             lKigawariVal = "-1"
         End If
 
-        If Me.Item("iKigawariFlg") = 1 Then
+        If _dc_loginOGM(OGM.iKigawariFlg) = 1 Then
             '【期替わり対応】 期替わり対応有の場合
             If Not IsKigawariDataLimit() Then
                 kigawari &= "<div class=""form-group"">"
@@ -128,7 +128,7 @@ Public Class ItemChange_Search
     ''' </summary>
     Public Function IsKigawariDataLimit() As Boolean
         clsLog.Debug("IsKigawariDataLimit start", Nothing)
-        clsLog.Debug("iCompetence = " & _dc_loginADM("iCompetence") & " iKigawariFlg=" & Me.Item("iKigawariFlg"), Nothing)
+        clsLog.Debug("iCompetence = " & _dc_loginADM("iCompetence") & " iKigawariFlg=" & _dc_loginOGM(OGM.iKigawariFlg), Nothing)
 
         Dim retBool As Boolean = False
         ' Only competence 3, or competence 2 with iKigawariFlg = 1, is free of the limit. Every
@@ -136,7 +136,7 @@ Public Class ItemChange_Search
         If _dc_loginADM("iCompetence") = 3 Then
             'システム管理者
             clsLog.Debug("IsKigawariDataLimit end 【期替わり対応】「システム管理者」又は「制作サイド」名刺番号制限なし", Nothing)
-        ElseIf _dc_loginADM("iCompetence") = 2 And Me.Item("iKigawariFlg") = 1 Then
+        ElseIf _dc_loginADM("iCompetence") = 2 And _dc_loginOGM(OGM.iKigawariFlg) = 1 Then
             '管理者で組織マスターフラグの期替わり対応がONの場合
             clsLog.Debug("IsKigawariDataLimit end 【期替わり対応】「管理者で組織マスターフラグがON」名刺番号制限なし", Nothing)
         Else

@@ -58,6 +58,9 @@ dotnet build "$SRC/BizCardWEB.vbproj" -nologo -v q >"$RUN/build.log" 2>&1 \
 # The import program the Import pages start (importDos.exe, delimportDos.exe), copied to src/.
 dotnet build "$ROOT/importDos/importDos.vbproj" -nologo -v q >>"$RUN/build.log" 2>&1 \
   || { grep -E "error " "$RUN/build.log" | sort -u | head -50 >&2; echo "build failed: $RUN/build.log" >&2; exit 1; }
+# The period change program the Kigawari_Launch page starts (stand-in stubs/Kigawari), copied to src/.
+dotnet build "$ROOT/stubs/Kigawari/Kigawari.vbproj" -nologo -v q >>"$RUN/build.log" 2>&1 \
+  || { grep -E "error " "$RUN/build.log" | sort -u | head -50 >&2; echo "build failed: $RUN/build.log" >&2; exit 1; }
 
 # The renderer stand-in (stubs/renderer) for the native DLLs the preview imports: built with gcc
 # and mapped in for each DLL name through the assembly's .config, where Mono reads <dllmap>.

@@ -81,6 +81,8 @@ Public Class Kigawari_Launch
         setReplace_Value("%TIME%", "")
         setReplace_Value("%callImport%", "Kigawari_Launch.aspx")
         setReplace_Value("%backPage_search%", "Kigawari_Menu.aspx")
+        setReplace_Value("%back_URL_List%", "")
+        setReplace_Value("%hiddenValue%", "")
         setReplace_Value("%progress%", "")
 
         clsLog.Debug("mainProc end")

@@ -50,13 +50,7 @@ Public Class J30ProductTests
 
     <Fact>
     Public Sub AnImportFileOfNoProductTableIsRefused()
-        Dim browser = SignedInManager()
-        Dim content As New System.Net.Http.MultipartFormDataContent()
-        content.Add(New System.Net.Http.ByteArrayContent(System.Text.Encoding.UTF8.GetBytes("foo,bar" & vbCrLf & "1,2" & vbCrLf)), "userfile", "bad.csv")
-        Dim client As New System.Net.Http.HttpClient(New System.Net.Http.HttpClientHandler With {.CookieContainer = New System.Net.CookieContainer()})
-        client.PostAsync(WebClient.BaseUrl & "autho.aspx", New System.Net.Http.FormUrlEncodedContent(New Dictionary(Of String, String) From {
-            {"sOrgaID", "mst"}, {"sOrgaPassword", "Mst12345"}, {"sSyainNo", "mstkanri"}, {"sSyainPassword", "Mstkanri1"}})).Wait()
-        Dim page = client.PostAsync(WebClient.BaseUrl & "Product_Import.aspx", content).Result.Content.ReadAsStringAsync().Result
+        Dim page = PostFile(SignedInClient("mst", "Mst12345", "mstkanri", "Mstkanri1"), "Product_Import.aspx", "foo,bar" & vbCrLf & "1,2" & vbCrLf)
         Assert.Contains("取り込み形式が異なる", page)
     End Sub
 

@@ -32,4 +32,19 @@ Public Module MasterCheckSupport
         Dim token As String = Regex.Match(edit, "name=""Token"" value=""([^""]*)""").Groups(1).Value
         Return WebClient.Text(browser.Post(registerPage, {"Token", token}.Concat(fields).ToArray()))
     End Function
+
+    ''' <summary>A client signed in through the sign-in form's target, for the pages that take an uploaded file.</summary>
+    Public Function SignedInClient(orgaID As String, orgaPassword As String, syainNo As String, password As String) As Net.Http.HttpClient
+        Dim client As New Net.Http.HttpClient(New Net.Http.HttpClientHandler With {.CookieContainer = New Net.CookieContainer(), .AllowAutoRedirect = False})
+        client.PostAsync(WebClient.BaseUrl & "autho.aspx", New Net.Http.FormUrlEncodedContent(New Dictionary(Of String, String) From {
+            {"sOrgaID", orgaID}, {"sOrgaPassword", orgaPassword}, {"sSyainNo", syainNo}, {"sSyainPassword", password}})).Wait()
+        Return client
+    End Function
+
+    ''' <summary>Posts the text as the file field userfile (UTF-8 with a byte order mark, as the exports write it).</summary>
+    Public Function PostFile(client As Net.Http.HttpClient, page As String, csv As String) As String
+        Dim content As New Net.Http.MultipartFormDataContent()
+        content.Add(New Net.Http.ByteArrayContent(New Text.UTF8Encoding(True).GetPreamble().Concat(Text.Encoding.UTF8.GetBytes(csv)).ToArray()), "userfile", "upload.csv")
+        Return client.PostAsync(WebClient.BaseUrl & page, content).Result.Content.ReadAsStringAsync().Result
+    End Function
 End Module

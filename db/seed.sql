@@ -290,3 +290,22 @@ INSERT INTO `GNK` (`sOrgaID`, `sSyainNo`, `sMeishiNo`, `lPrintSide`, `lKigawari`
   ('mst', 'mst01', '1', 0, 0, 101, 'マスタ検証株式会社', '営業部', '主任', '青木', '一郎', ''),
   ('mst', 'mst01', '1', 1, 0, 201, '', '', '', '', '', 'よろしくお願いします'),
   ('mst', 'mst02', '1', 0, 0, 101, 'マスタ検証株式会社', '営業部', '', '石井', '二郎', '');
+
+-- J28: the common input form rows (organization "0"), whose labels the input form editor shows as
+-- the standard label of each organization's field; one for each field the organizations above use.
+INSERT INTO `MakeInputForm` (`sOrgaID`, `lPrintSide`, `isHidden`, `lID`, `lSort`, `sColumn`, `ItemType`, `InputType`,
+  `sViewName`, `dispSize`, `minStrCount`, `iNeed`, `genkoType`) VALUES
+  ('0', 0, 0, 1, 10, 'lPatternID', 5, 2, 'パターン', 0, 0, 0, 5),
+  ('0', 0, 0, 2, 20, 'sKaisyaNm', 0, 2, '会社名', 40, 0, 0, 0),
+  ('0', 0, 0, 3, 30, 'sBusyoNm1', 0, 2, '部署名１', 40, 0, 0, 0),
+  ('0', 0, 0, 4, 40, 'sYakuNm1', 0, 2, '役職名１', 40, 0, 0, 0),
+  ('0', 0, 0, 5, 50, 'Name', 0, 2, '氏名', 20, 0, 1, 0),
+  ('0', 0, 0, 6, 55, 'sGaiji', 3, 2, '外字', 0, 0, 0, 3),
+  ('0', 0, 0, 7, 60, 'Rubi', 2, 2, 'ふりがな', 20, 0, 0, 2),
+  ('0', 0, 0, 8, 70, 'sYubin1', 0, 0, '郵便番号', 8, 0, 0, 0),
+  ('0', 0, 0, 9, 80, 'sAddressA1', 0, 2, '住所', 60, 0, 0, 0),
+  ('0', 0, 0, 10, 90, 'sTelA1', 0, 1, '電話番号', 20, 0, 0, 0),
+  ('0', 0, 0, 11, 100, 'sEmail', 0, 0, 'E-mail', 60, 0, 0, 0),
+  ('0', 1, 0, 1, 10, 'lPatternID', 5, 2, 'パターン', 0, 0, 0, 5),
+  ('0', 1, 0, 2, 20, 'sFree1', 0, 2, '自由項目１', 60, 0, 0, 0),
+  ('0', 1, 0, 3, 30, 'sFree2', 0, 2, '自由項目２', 60, 0, 0, 0);

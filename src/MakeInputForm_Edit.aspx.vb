@@ -239,9 +239,10 @@ Public Class MakeInputForm_Edit
     Public Overrides Function Make_LINE(ByVal dbList As clsDataTable, ByVal ViewColumnList As List(Of List(Of String)), Optional ViewInnerColumnDictionary As Dictionary(Of String, String) = Nothing, Optional boxState As Integer = 1) As String
         Dim Tag As New StringBuilder
         Dim keyColumns As List(Of String) = dbList.GetTableKey
-        ' InputType and ItemType are added so they are posted with each row's keys.
+        ' InputType, ItemType and sColumn are added so they are posted with each row's keys.
         keyColumns.Add("InputType") '判定フラグを追加
         keyColumns.Add("ItemType") '判定フラグを追加
+        keyColumns.Add("sColumn") '登録で項目名の既定値を引く項目
 
         Dim dcRow As Integer = 1
         ' The base rows for organisation "0" on the same print side give the standard label shown

@@ -75,7 +75,7 @@ gcc -shared -fPIC -O -o "$SRC/bin/librenderer.so" "$ROOT/stubs/renderer/renderer
 
 # Folders the code writes to under its base directory (src/).
 mkdir -p "$SRC/Log" "$SRC/Import" "$SRC/work/order" "$SRC/export" \
-  "$SRC/upload/PersonnelData" "$SRC/upload/TempFile"
+  "$SRC/upload/PersonnelData" "$SRC/upload/TempFile" "$SRC/cgi/html/back"
 # The code writes exports to "Export\" and "\export\": one folder under both names.
 [ -e "$SRC/Export" ] || ln -s export "$SRC/Export"
 

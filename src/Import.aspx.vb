@@ -19,6 +19,7 @@ Public Class Import
 	''' <returns></returns>
 	Public Overrides Sub result_initProc()
 		set_PageDataProc(Me("backPage"), "", "")
+		setTitle("%Common_Button_Import%")
 	End Sub
 
 	Public Overrides Sub setTableName()
@@ -28,7 +29,7 @@ Public Class Import
 	Protected Overrides Function checkFile() As Boolean
 		'ファイルが存在するかチェックする
 		Dim mydb As DataCheck_base = DataCheck_base.GetInstance(tableName)
-		If Not mydb.CheckFileExist(appName) Then
+		If Not mydb.CheckFileExist(Server.MapPath("../") & "importDos.exe") Then
 			Return False
 		End If
 

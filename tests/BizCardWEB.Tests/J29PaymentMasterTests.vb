@@ -34,6 +34,16 @@ Public Class J29PaymentMasterTests
     End Sub
 
     <Fact>
+    Public Sub ManagerImportsPaymentNumbersFromACsvFile()
+        Dim browser = SignedInManager()
+        ImportAndWait(browser, "PaymentMaster_Import.aspx", "payment.csv",
+                      "sOrgaID,sID,sPaymentNumber" & vbCrLf & """demo"",""T29I"",""PAY-T29I""" & vbCrLf & """demo"",""T29J"",""PAY-T29J""" & vbCrLf)
+        Dim list = WebClient.Text(browser.Post("PaymentMaster_List.aspx", "Search", "PaymentMaster_Search.aspx", "sID", "T29"))
+        Assert.Contains(">PAY-T29I</td>", list)
+        Assert.Contains(">PAY-T29J</td>", list)
+    End Sub
+
+    <Fact>
     Public Sub AnExistingIdIsNotRegisteredTwice()
         Dim browser = SignedInManager()
         Dim page = EditAndRegister(browser, "PaymentMaster_Edit.aspx", {"Edit_Mode", "I"},

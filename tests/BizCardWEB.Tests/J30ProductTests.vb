@@ -50,7 +50,7 @@ Public Class J30ProductTests
 
     <Fact>
     Public Sub AnImportFileOfNoProductTableIsRefused()
-        Dim page = PostFile(SignedInClient("mst", "Mst12345", "mstkanri", "Mstkanri1"), "Product_Import.aspx", "foo,bar" & vbCrLf & "1,2" & vbCrLf)
+        Dim page = WebClient.Text(SignedInManager().PostFile("Product_Import.aspx", "userfile", "bad.csv", Text.Encoding.UTF8.GetBytes("foo,bar" & vbCrLf & "1,2" & vbCrLf)))
         Assert.Contains("取り込み形式が異なる", page)
     End Sub
 

@@ -141,6 +141,8 @@ http {
     listen 127.0.0.1:$HTTP_PORT;
     root $SRC;
     location ~* ^/(Config|Log|Import)/ { return 403; }
+    # the rows of a refused import (importDos, for Import_ErrorData) are no download
+    location ~* ^/work/[^/]*_error_b\. { return 403; }
     # jQuery, which the scripts the pages emit use, from Debian's libjs-jquery.
     location /javascript/ { alias /usr/share/javascript/; }
     location / {

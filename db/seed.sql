@@ -398,3 +398,7 @@ INSERT INTO `GNK` (`sOrgaID`, `sSyainNo`, `sMeishiNo`, `lPrintSide`, `lKigawari`
 INSERT INTO `ADR` (`sOrgaID`, `sSyainNo`, `sMeishiNo`, `lPrintSide`, `lKigawari`, `sYubin1`, `sAddressA1`, `sTelA1`) VALUES
   ('demo', 'ref01', '1', 0, 0, '100-0001', '東京都千代田区千代田1-1', '03-0000-0101'),
   ('demo', 'ref01', '2', 0, 0, '530-0001', '大阪府大阪市北区梅田1-1', '06-0000-0102');
+-- J12: the order the error data test delivers through Import_ErrorData after its refused import (a copy of 9003).
+INSERT INTO `RRK_EX` (`nRowNo`, `sOrderNo`, `sOrgaID`, `sSyainNo`, `sMeishiNo`, `sOrgaName`, `dMoskmDate`, `lPatternID`, `lState`)
+SELECT 9031, 'hanbai_202405011000t9031_9031', `sOrgaID`, `sSyainNo`, `sMeishiNo`, `sOrgaName`, '2024-05-01 10:00:00', `lPatternID`, 0
+FROM `RRK_EX` WHERE `nRowNo` = 9003;

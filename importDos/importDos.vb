@@ -5,13 +5,16 @@ Imports System.IO
 ''' Import\FILE, the CSV file the page saved as TABLE_SessionID_GUID_import.csv, in TABLE, once the
 ''' table's DataCheck class has passed them for the user signed in under that session.
 ''' Started as delimportDos.exe with TABLE_sOrgaID_sSyainNo_GUID_delimport.csv it deletes the rows
-''' instead, and writes the rows the check refused to work\FILEerr.csv.
+''' instead, and writes the rows the check refused to work\FILEerr.csv; the rows of a refused
+''' register to work\F_error_b.csv (F the resource filedata), where Import_ErrorData looks for them.
 ''' Progress and the result go through clsImportLog to work\FILE.log, where the pages read the last
 ''' line: state 0 running, 1 done, 2 stopped with an error.
 ''' </summary>
 Module importDos
 
     Sub Main(args As String())
+        'The web application's culture (web.config globalization): dates become SQL text in it
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("ja-JP")
         clsSettingXML.ini()
         clsLog.init("importDos")
         Dim fileName As String = Path.GetFileName(args(0))
@@ -57,6 +60,8 @@ Module importDos
                 Case Else
                     table = New clsDataTable(tableName, conn)
             End Select
+            'The delivered data (DataCheck_RRK) names the order by sOrderNo: it updates that order
+            If tableName = RRK_EX.tableName Then table.TableValue.PrimaryKey = {table.TableValue.Columns(RRK_EX.sOrderNo)}
 
             Dim errMSG As String = ""
             Dim done As Boolean
@@ -86,6 +91,8 @@ Module importDos
                         done = table.DBUpsert()
                     End If
                 End If
+                'The refused rows, for Import_ErrorData
+                If Not done Then File.Copy(importDir & fileName, clsCommon.getBaseDirectory() & "work\" & importLog.getResorceMessage("filedata") & "_error_b.csv", True)
             End If
 
             If done Then

@@ -49,7 +49,10 @@ Public Class J12OrderExportImportTests
                             "hanbai_202405011000t9023_9023,PT-T12,1,100,12.5,1250" & vbCrLf
         Dim page As String = ImportAndWait(browser, "Delivered_Import.aspx", "delivered.csv", csv)
         Assert.Contains("取込処理が完了しました。", page)
-        Assert.Equal("1", DbValue("select iDelivered from RRK_EX where sOrderNo='hanbai_202405011000t9023_9023' and sPTorderNo='PT-T12'"))
+        ' the order itself is marked delivered, not a new history row added under its number
+        Assert.Equal("1", DbValue("select count(*) from RRK_EX where sOrderNo='hanbai_202405011000t9023_9023'"))
+        Assert.Equal("1", DbValue("select iDelivered from RRK_EX where nRowNo=9023 and sPTorderNo='PT-T12'"))
+        Assert.Equal("hanbai", DbValue("select sOrgaID from RRK_EX where nRowNo=9023"))
     End Sub
 
     <Fact>
@@ -58,6 +61,25 @@ Public Class J12OrderExportImportTests
         Dim page As String = ImportAndWait(ProductionSide(), "Delivered_Import.aspx", "delivered.csv", csv)
         Assert.DoesNotContain("取込処理が完了しました。", page)
         Assert.Equal("0", DbValue("select count(*) from RRK_EX where sPTorderNo='PT-T12X'"))
+    End Sub
+
+    <Fact>
+    Public Sub ErrorDataImportTakesTheCorrectedRowsOfARefusedImport()
+        Dim browser As WebClient = ProductionSide()
+        Const header As String = "sOrderNo,sPTorderNo,sPTorderSEQ,iPTOrderNum,dPTOrderTanka,iPTOrderPrice"
+        Dim page As String = ImportAndWait(browser, "Delivered_Import.aspx", "delivered.csv",
+                                           header & vbCrLf & ",PT-T12E,1,100,12.5,1250" & vbCrLf & "hanbai_202405011000t9031_9031,PT-T12E,1,100,12.5,1250" & vbCrLf)
+        Assert.Contains("エラー終了", page)
+        Assert.Equal("0", DbValue("select iDelivered from RRK_EX where nRowNo=9031"))
+        ' the refused rows are kept for the error data import, but are no download
+        Using client As New Net.Http.HttpClient()
+            Assert.Equal(Net.HttpStatusCode.Forbidden, client.GetAsync(New Uri(New Uri(WebClient.BaseUrl), "/work/filedata_error_b.csv")).Result.StatusCode)
+        End Using
+
+        Dim corrected As String = ImportAndWait(browser, "Import_ErrorData.aspx?tableName=RRK_EX&backPage=Delivered_Search.aspx", "delivered.csv",
+                                                header & vbCrLf & "hanbai_202405011000t9031_9031,PT-T12E,1,100,12.5,1250" & vbCrLf)
+        Assert.Contains("取込処理が完了しました。", corrected)
+        Assert.Equal("1", DbValue("select iDelivered from RRK_EX where nRowNo=9031 and sPTorderNo='PT-T12E'"))
     End Sub
 
     <Fact>

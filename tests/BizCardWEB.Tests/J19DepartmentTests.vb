@@ -63,6 +63,8 @@ Public Class J19DepartmentTests
         Dim listed As String = List(browser, "sID", "191")
         Assert.Contains("経理部T19", listed)
         Assert.Contains("法人部T19", listed)
+        ' the import program stamps the time of the import, as the register page does
+        Assert.Equal("2", DbValue("select count(*) from tblBushoMaster where sOrgaID='demo' and sID in ('1911','1912') and dUpdate > now() - interval 1 hour"))
     End Sub
 
     <Fact>

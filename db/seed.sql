@@ -502,3 +502,7 @@ INSERT INTO `MakeInputForm` (`sOrgaID`, `lPrintSide`, `isHidden`, `lID`, `lSort`
   ('0', 1, 0, 1, 10, 'lPatternID', 5, 2, 'パターン', 0, 0, 0, 5),
   ('0', 1, 0, 2, 20, 'sFree1', 0, 2, '自由項目１', 60, 0, 0, 0),
   ('0', 1, 0, 3, 30, 'sFree2', 0, 2, '自由項目２', 60, 0, 0, 0);
+-- J12: the order the error data test delivers through Import_ErrorData after its refused import (a copy of 9003).
+INSERT INTO `RRK_EX` (`nRowNo`, `sOrderNo`, `sOrgaID`, `sSyainNo`, `sMeishiNo`, `sOrgaName`, `dMoskmDate`, `lPatternID`, `lState`)
+SELECT 9031, 'hanbai_202405011000t9031_9031', `sOrgaID`, `sSyainNo`, `sMeishiNo`, `sOrgaName`, '2024-05-01 10:00:00', `lPatternID`, 0
+FROM `RRK_EX` WHERE `nRowNo` = 9003;

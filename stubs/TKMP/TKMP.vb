@@ -176,7 +176,7 @@ Namespace TKMP.Writer
         End Sub
         Public Sub AddTo(message As System.Net.Mail.MailMessage) Implements IPart.AddTo
             message.Body = Text
-            message.BodyEncoding = If(Charset = Charsets.utf8, System.Text.Encoding.UTF8, System.Text.Encoding.GetEncoding(If(Charset = Charsets.shiftjis, "shift_jis", "iso-2022-jp")))
+            message.BodyEncoding = If(Charset = Charsets.utf8, New System.Text.UTF8Encoding(False), System.Text.Encoding.GetEncoding(If(Charset = Charsets.shiftjis, "shift_jis", "iso-2022-jp")))
         End Sub
     End Class
 

@@ -1,7 +1,8 @@
 #!/usr/bin/env bash
 # Starts BizCardWEB on 127.0.0.1, in order: the database (MariaDB and the SQL Server stand-in, by
-# db/start-db.sh), the SMTP sink, fastcgi-mono-server4 with the application "/" on src/, and nginx
-# on port 8080 in front of it; then waits for the sign-in page and prints its address.
+# db/start-db.sh), the SMTP sink, the SAML identity provider stand-in, fastcgi-mono-server4 with
+# the application "/" on src/, and nginx on port 8080 in front of it; then waits for the sign-in
+# page and prints its address.
 # Usage: ./start.sh [start|stop]    Run files and logs go to .run/.
 set -euo pipefail
 ROOT=$(cd "$(dirname "$0")" && pwd)
@@ -10,6 +11,7 @@ RUN=$ROOT/.run
 HTTP_PORT=8080
 FCGI_PORT=9000
 SMTP_PORT=2525
+SAML_IDP_PORT=8090
 URL=http://127.0.0.1:$HTTP_PORT/cgi/Login.aspx
 
 # Ends the process named in a pid file, waits until it is gone and removes the file.
@@ -39,6 +41,7 @@ stop() {
   stop_pid "$RUN/nginx.pid"
   stop_pid "$RUN/fastcgi.pid"
   stop_pid "$RUN/smtp.pid"
+  stop_pid "$RUN/samlidp.pid"
   if [ -x "$ROOT/db/start-db.sh" ]; then "$ROOT/db/start-db.sh" stop; fi
 }
 
@@ -66,6 +69,13 @@ if [ -x "$ROOT/db/start-db.sh" ]; then "$ROOT/db/start-db.sh"; fi
 PYTHONUNBUFFERED=1 nohup /usr/bin/python3 -m aiosmtpd -n -l 127.0.0.1:$SMTP_PORT >"$RUN/smtp.log" 2>&1 &
 echo $! >"$RUN/smtp.pid"
 wait_port $SMTP_PORT
+
+# 2b. The SAML identity provider stand-in (stubs/SamlIdP), where the SAML settings point.
+dotnet build "$ROOT/stubs/SamlIdP/SamlIdP.vbproj" -nologo -v q -c Release -o "$RUN/samlidp" >"$RUN/samlidp-build.log" 2>&1 \
+  || { cat "$RUN/samlidp-build.log" >&2; exit 1; }
+nohup mono "$RUN/samlidp/SamlIdP.exe" $SAML_IDP_PORT "http://127.0.0.1:$HTTP_PORT/cgi/" "$ROOT/stubs/SamlIdP/idp-test.pfx" >"$RUN/samlidp.log" 2>&1 &
+echo $! >"$RUN/samlidp.pid"
+wait_port $SAML_IDP_PORT
 
 # 3. The ASP.NET host. MONO_IOMAP=all lets the code's backslash paths stand.
 MONO_IOMAP=all nohup fastcgi-mono-server4 --applications=/:"$SRC" --socket=tcp:127.0.0.1:$FCGI_PORT \

@@ -90,6 +90,8 @@ Public Class Saml_Connect
         End If
 
         'バリューセット
+        ' autho.aspx signs in the employee this verified NameID names without the passwords.
+        Session("SamlNameID") = ltSAMLData.sSubject_NameID
         sErr = "SAML認証[" & sErr & "]"
         clsLog.Debug(sErr)
         Dim sJumpURL As String = "autho.aspx"

@@ -72,7 +72,7 @@ Public Class Saml_LogoutRequest
         Catch ex As Exception
             '読み込みできなかった時の内部固定情報
             samlRequestStr = "<samlp:LogoutRequest xmlns:samlp=""urn:oasis:names:tc:SAML:2.0:protocol"""
-            samlRequestStr = samlRequestStr + "xmlns:	  saml = ""urn:oasis:names:tc:SAML:2.0:assertion"""
+            samlRequestStr = samlRequestStr + " xmlns:saml=""urn:oasis:names:tc:SAML:2.0:assertion"""
             samlRequestStr = samlRequestStr + "			ID = ""%ID%"""
             samlRequestStr = samlRequestStr + "			Version = ""2.0"""
             samlRequestStr = samlRequestStr + "			IssueInstant = ""%IssueInstant%"""

@@ -21,6 +21,7 @@ Public Class Saml_LogutReturn
     End Function
 
     Public Overrides Sub mainProc()
+        HTMLFileName = "Saml_LogutReturn.html"
     End Sub
 
 #End Region

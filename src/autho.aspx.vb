@@ -7,6 +7,9 @@
 Public Class autho
     Inherits PageBase
 
+    ''' <summary>The NameID of the SAML response Saml_Connect verified in this session ("" when none).</summary>
+    Private samlNameID As String = ""
+
     Public Overrides Sub mainProc()
         Dim sOrgaID As String = Me("sOrgaID")
         If sOrgaID.Equals("") Then
@@ -22,7 +25,10 @@ Public Class autho
             Response.Redirect(clsWebCommon.SendErrPage("%Autho_Err_Msg01%", "Login.aspx"))
         End If
         Dim dcOGM As Dictionary(Of String, String) = dbOGM.getRow2dc()
-        If Not dcOGM(OGM.sPassword).Equals(cKey.HashPassword(Me("sOrgaPassword"), dcOGM(OGM.salt))) Then
+        ' SAML: the NameID is the employee's sWindowsID or sEMail in those modes (then in any of the
+        ' employee's organizations, as Saml_OrgaSelect offers them), else the employee number.
+        Dim samlColumn As String = If(clsSettingXML._dcXMLValue(ConfigKeys.Saml_WindowsIDMode).Equals("1"), ADM.sWindowsID, If(clsSettingXML._dcXMLValue(ConfigKeys.Saml_EmailMode).Equals("1"), ADM.sEMail, ADM.sSyainNo))
+        If Not (samlNameID <> "" AndAlso samlColumn <> ADM.sSyainNo) AndAlso Not dcOGM(OGM.sPassword).Equals(cKey.HashPassword(Me("sOrgaPassword"), dcOGM(OGM.salt))) Then
             Response.Redirect(clsWebCommon.SendErrPage("%Autho_Msg_Error002%", "Login.aspx"))
         End If
 
@@ -34,9 +40,16 @@ Public Class autho
             Response.Redirect(clsWebCommon.SendErrPage("%Autho_Err_Msg01%", "Login.aspx"))
         End If
         Dim dcADM As Dictionary(Of String, String) = dbADM.getRow2dc()
-        If Not dcADM(ADM.sPassword).Equals(cKey.HashPassword(Me("sSyainPassword"), dcADM(ADM.salt))) Then
+        If samlNameID <> "" Then
+            If Not dcADM(samlColumn).Equals(samlNameID) Then
+                Response.Redirect(clsWebCommon.SendErrPage("%Autho_Msg_Error002%", "Login.aspx"))
+            End If
+        ElseIf Not dcADM(ADM.sPassword).Equals(cKey.HashPassword(Me("sSyainPassword"), dcADM(ADM.salt))) Then
             Response.Redirect(clsWebCommon.SendErrPage("%Autho_Msg_Error002%", "Login.aspx"))
         End If
+        ' Saml_LogoutRequest reads these two (empty for a sign-in without SAML).
+        dcWhere.Add("sWindowsID", Me("sWindowsID"))
+        dcWhere.Add("sSessionIndex", Me("sSessinIndex"))
 
         'セッションテーブルに登録
         Dim dbSession As New clsDataTable(tblSession.tableName, DBConnection)
@@ -59,6 +72,7 @@ Public Class autho
     End Sub
 
     Protected Overrides Sub startProc()
+        samlNameID = CStr(If(Session("SamlNameID"), ""))
         Session.RemoveAll()
     End Sub
 

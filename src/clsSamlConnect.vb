@@ -472,12 +472,12 @@ endline:
                 GoTo endline
             End If
 
-            Dim stNotBefore As DateTime = CDate(ltSaml.sConditions_NotBefore)
-            Dim duration As Long = dNow.CompareTo(stNotBefore)
+            Dim stNotOnOrAfter As DateTime = CDate(ltSaml.sConditions_NotOnOrAfter)
+            Dim duration As Long = dNow.CompareTo(stNotOnOrAfter)
 
-            If duration = 1 Then
+            If duration >= 0 Then
                 sMsg = "有効期限が切れています。"
-                sMsg = sMsg & "[有効期限=" & Format(stNotBefore, "yyyy/M/dd H:mm:ss") & "]"
+                sMsg = sMsg & "[有効期限=" & Format(stNotOnOrAfter, "yyyy/M/dd H:mm:ss") & "]"
                 sMsg = sMsg & "[現在日=" & Format(dNow, "yyyy/M/dd H:mm:ss") & "]"
                 VerifySAML = False
                 GoTo endline

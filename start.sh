@@ -1,8 +1,8 @@
 #!/usr/bin/env bash
 # Starts BizCardWEB on 127.0.0.1, in order: the database (MariaDB and the SQL Server stand-in, by
-# db/start-db.sh), the SMTP sink, the SAML identity provider stand-in, fastcgi-mono-server4 with
-# the application "/" on src/, and nginx on port 8080 in front of it; then waits for the sign-in
-# page and prints its address.
+# db/start-db.sh), the SMTP sink, the directory server (slapd), the SAML identity provider
+# stand-in, fastcgi-mono-server4 with the application "/" on src/, and nginx on port 8080 in front
+# of it; then waits for the sign-in page and prints its address.
 # Usage: ./start.sh [start|stop]    Run files and logs go to .run/.
 set -euo pipefail
 ROOT=$(cd "$(dirname "$0")" && pwd)
@@ -40,6 +40,7 @@ wait_port() {
 stop() {
   stop_pid "$RUN/nginx.pid"
   stop_pid "$RUN/fastcgi.pid"
+  stop_pid "$RUN/slapd.pid"
   stop_pid "$RUN/smtp.pid"
   stop_pid "$RUN/samlidp.pid"
   if [ -x "$ROOT/db/start-db.sh" ]; then "$ROOT/db/start-db.sh" stop; fi
@@ -70,7 +71,29 @@ PYTHONUNBUFFERED=1 nohup /usr/bin/python3 -m aiosmtpd -n -l 127.0.0.1:$SMTP_PORT
 echo $! >"$RUN/smtp.pid"
 wait_port $SMTP_PORT
 
-# 2b. The SAML identity provider stand-in (stubs/SamlIdP), where the SAML settings point.
+# 2b. The directory server that Authentication.aspx signs users in against (web.config LDServerString):
+#     Debian's slapd with a fresh database of db/directory.ldif, administrator cn=admin (LDConnectionUserPwd).
+if [ -x /usr/sbin/slapd ]; then
+  rm -rf "$RUN/ldap" && mkdir -p "$RUN/ldap"
+  cat >"$RUN/slapd.conf" <<CONF
+include /etc/ldap/schema/core.schema
+include /etc/ldap/schema/cosine.schema
+include /etc/ldap/schema/inetorgperson.schema
+pidfile $RUN/slapd.pid
+modulepath /usr/lib/ldap
+moduleload back_mdb
+database mdb
+suffix "dc=bizcard,dc=local"
+rootdn "cn=admin,dc=bizcard,dc=local"
+rootpw ldapadmin
+directory $RUN/ldap
+CONF
+  /usr/sbin/slapadd -f "$RUN/slapd.conf" -l "$ROOT/db/directory.ldif" >"$RUN/slapd.log" 2>&1
+  /usr/sbin/slapd -f "$RUN/slapd.conf" -h ldap://127.0.0.1:389/ >>"$RUN/slapd.log" 2>&1
+  wait_port 389
+fi
+
+# 2c. The SAML identity provider stand-in (stubs/SamlIdP), where the SAML settings point.
 dotnet build "$ROOT/stubs/SamlIdP/SamlIdP.vbproj" -nologo -v q -c Release -o "$RUN/samlidp" >"$RUN/samlidp-build.log" 2>&1 \
   || { cat "$RUN/samlidp-build.log" >&2; exit 1; }
 nohup mono "$RUN/samlidp/SamlIdP.exe" $SAML_IDP_PORT "http://127.0.0.1:$HTTP_PORT/cgi/" "$ROOT/stubs/SamlIdP/idp-test.pfx" >"$RUN/samlidp.log" 2>&1 &

@@ -44,12 +44,15 @@ Public Class J5SamlTests
         Assert.Equal("autho.aspx", Action(handover, "frm"))
         Dim signIn = browser.Post("autho.aspx", Hidden(handover))
         Assert.Equal("/cgi/MenuOrderSystem.aspx", signIn.Headers.Location.OriginalString)
+        Assert.Contains("<a href=""Saml_LogoutRequest.aspx"">", browser.Follow(signIn))
 
         Dim logout As String = WebClient.Text(browser.GetPage("Saml_LogoutRequest.aspx"))
         Dim request As String = Field(Hidden(logout), "SAMLRequest")
         Dim back = IdP.GetAsync(Action(logout, "frm") & "?SAMLRequest=" & Uri.EscapeDataString(request)).Result
         Assert.StartsWith(WebClient.BaseUrl & "Saml_LogutReturn.aspx?SAMLResponse=", back.Headers.Location.OriginalString)
         Assert.Contains("<h1>ログアウト</h1>", WebClient.Text(browser.GetPage(back.Headers.Location.PathAndQuery.Substring("/cgi/".Length))))
+        browser.GetPage("Login.aspx")
+        Assert.Contains("ErrPage.aspx", browser.GetPage("MenuOrderSystem.aspx").Headers.Location.OriginalString)
     End Sub
 
     <Fact>

@@ -91,3 +91,24 @@ INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `s
   `sEMail`, `sKanriID`, `sHiKanriID`, `lastLoginDate`, `changePassDate`)
 VALUES ('mente', 'm01', '91497b7594d8aa588257296fcf513aefe39d66964a2a09ccb8fadefdc713e13f', 'Fs4Jm7Ud', 0, '', 'メンテ', '太郎',
   'm01@localhost', '0', '0', '1990-01-01 00:00:00', NOW());
+
+-- J4: approvers the approver search (ApplyADM_Search / ApplyADM_List) offers to the applicant
+-- apply01 (sHiKanriID K1): shonin01 (approver of K1) and shonin02 (iCompetence 2); shonin03
+-- approves K2 only. Passwords are User1234.
+INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
+  `sEMail`, `sKanriID`, `sHiKanriID`, `iRecvAplyMail`, `changePass`, `notLogin`, `password_mistake`,
+  `accountLock_Time`, `lastLoginDate`, `changePassDate`)
+VALUES
+  ('demo', 'apply01', 'c0a9694b5723891f128d3e7a0098065d7fe2279031d26017d9e0df87a1539061', 'W2nH8cJd', 0, '営業部', '申請', '一郎',
+   'apply01@localhost', 'K1', 'K1', 0, 0, 0, 0, '1990-01-01 00:00:00', '1990-01-01 00:00:00', NOW()),
+  ('demo', 'shonin01', 'c0a9694b5723891f128d3e7a0098065d7fe2279031d26017d9e0df87a1539061', 'W2nH8cJd', 1, '営業部', '承認', '一郎',
+   'shonin01@localhost', 'K1', 'K1', 1, 0, 0, 0, '1990-01-01 00:00:00', '1990-01-01 00:00:00', NOW()),
+  ('demo', 'shonin02', 'c0a9694b5723891f128d3e7a0098065d7fe2279031d26017d9e0df87a1539061', 'W2nH8cJd', 2, '本社', '承認', '二郎',
+   'shonin02@localhost', 'K9', 'K9', 1, 0, 0, 0, '1990-01-01 00:00:00', '1990-01-01 00:00:00', NOW()),
+  ('demo', 'shonin03', 'c0a9694b5723891f128d3e7a0098065d7fe2279031d26017d9e0df87a1539061', 'W2nH8cJd', 1, '企画部', '承認', '三郎',
+   'shonin03@localhost', 'K2', 'K2', 1, 0, 0, 0, '1990-01-01 00:00:00', '1990-01-01 00:00:00', NOW());
+-- J4: a sign-up whose confirmation link (id expired0000000000000000000000001) is past Option.ExpirationDate.
+INSERT INTO `tblADMTmpRegist` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
+  `sEMail`, `sKanriID`, `sHiKanriID`, `registDate`, `sGUID`)
+VALUES ('demo', 'expired01', 'c0a9694b5723891f128d3e7a0098065d7fe2279031d26017d9e0df87a1539061', 'W2nH8cJd', 0, '営業部', '期限', '切れ',
+  'expired01@example.com', '0', '0', '2020-01-01 00:00:00', 'expired0000000000000000000000001');

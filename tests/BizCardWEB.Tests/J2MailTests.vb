@@ -21,7 +21,7 @@ Public Class J2MailTests
     End Function
 
     ''' <summary>The last message the sink received for the address (waits a little for it).</summary>
-    Private Shared Function LastMessageTo(address As String) As String
+    Friend Shared Function LastMessageTo(address As String) As String
         For i As Integer = 1 To 50
             Dim log As String
             Using reader As New StreamReader(New FileStream(SmtpLogPath(), FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
@@ -33,6 +33,11 @@ Public Class J2MailTests
             Threading.Thread.Sleep(100)
         Next
         Return ""
+    End Function
+
+    ''' <summary>The text of a single-part message (base64 in the sink's log).</summary>
+    Friend Shared Function Body(message As String) As String
+        Return Encoding.UTF8.GetString(Convert.FromBase64String(message.Split({vbLf & vbLf}, 2, StringSplitOptions.None)(1).Split({"------------ END MESSAGE"}, StringSplitOptions.None)(0)))
     End Function
 
     Private Shared Function Header(message As String, name As String) As String
@@ -54,8 +59,7 @@ Public Class J2MailTests
         Dim subject As Match = Regex.Match(Header(message, "Subject"), "^=\?utf-8\?Q\?(.*)\?=$")
         Assert.True(subject.Success)
         Assert.Contains("パスワード再発行", Encoding.UTF8.GetString(Enumerable.ToArray(QDecode(subject.Groups(1).Value))))
-        Dim body As String = Encoding.UTF8.GetString(Convert.FromBase64String(message.Split({vbLf & vbLf}, 2, StringSplitOptions.None)(1).Split({"------------ END MESSAGE"}, StringSplitOptions.None)(0)))
-        Dim password As String = Regex.Match(body, "新しいパスワード: (\S+)").Groups(1).Value
+        Dim password As String = Regex.Match(Body(message), "新しいパスワード: (\S+)").Groups(1).Value
         Assert.NotEqual("", password)
 
         Dim signIn = New WebClient().SignIn("demo", "demo", "pwmail01", password)

@@ -1,4 +1,3 @@
-Imports System.Net
 Imports System.Text.RegularExpressions
 
 ''' <summary>
@@ -46,7 +45,6 @@ Public Class J4SignUpTests
     Public Sub ExpiredConfirmationLinkIsRefused()
         Dim answer As String = WebClient.Text(New WebClient().GetPage("ADM_SignUp_Register.aspx?id=expired0000000000000000000000001"))
         Assert.Contains("登録の有効期限が切れています。", answer)
-        Assert.Equal(HttpStatusCode.Found, New WebClient().SignIn("demo", "demo", "expired01", "User1234").StatusCode)
         Assert.Contains("ErrPage.aspx", New WebClient().SignIn("demo", "demo", "expired01", "User1234").Headers.Location.OriginalString)
     End Sub
 

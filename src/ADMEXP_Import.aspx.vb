@@ -38,6 +38,7 @@ Public Class ADMExp_Import
 
                 'Sessionにstart時に設定した値をセットする
                 TIME = Me("StartTime")
+                setReplace_Value("%TIME%", TIME)
                 sFILENAME = Me("fileName")
 
                 'データ取込終了チェック
@@ -256,6 +257,7 @@ Public Class ADMExp_Import
         sWorkFileName = sDirectory & "\tmp_" & sFileName
         clsLog.Debug("sWorkFileName=" & sWorkFileName, Nothing)
         Dim sWork As System.IO.StreamWriter = New System.IO.StreamWriter(sWorkFileName, False)
+        sWork.NewLine = vbCrLf
         Dim sWriteString As String
         sWriteString = "sOrgaID,sSyainNo,sPassword,iCompetence,sBusho,sNameSei,sNameMei,sEMail,sKanriID,iRecvAplyMail,lApproval,sFirstName,sLastName,sJigyosho,sBiko,sSoshiki2,sSoshiki4,sYakushoku,sKeitai,sTel,sFax,sDialIn,sYubin,sAddress1,sAddress2,sJyochoSyainNo"
 

@@ -47,6 +47,7 @@ Public MustInherit Class Import_PageBase
 
 				'クエリーセット
 				TIME = Me("StartTime")
+				setReplace_Value("%TIME%", TIME)
 				clsLog.Debug("取込開始時間:" & TIME)
 				sFILENAME = Me("fileName")
 				clsLog.Debug("取込ファイル名：" & sFILENAME)
@@ -134,6 +135,7 @@ Public MustInherit Class Import_PageBase
 		End Try
 
 		setReplace_Value("%isEnd%", isEnd)
+		setReplace_Value("%TIME%", TIME)
 		setReplace_Value("%sFILENAME%", sFILENAME)
 		Dim S_progress As String = String.Empty
 

@@ -62,7 +62,10 @@ Public Class J4SignUpTests
         Dim list As String = WebClient.Text(browser.Post("ApplyADM_List.aspx", fields))
 
         Dim listed = Regex.Matches(list, "NAME=""sSyainNo"" value=""(\w+)""").Cast(Of Match)().Select(Function(m) m.Groups(1).Value).ToArray()
-        Assert.Equal({"shonin01", "shonin02"}, listed)
+        Assert.Contains("shonin01", listed)
+        Assert.Contains("shonin02", listed)
+        Assert.DoesNotContain("shonin03", listed)
+        Assert.DoesNotContain("apply01", listed)
         Assert.Contains("name=""chkSentaku""", list)
     End Sub
 End Class

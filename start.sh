@@ -1,8 +1,8 @@
 #!/usr/bin/env bash
 # Starts BizCardWEB on 127.0.0.1, in order: the database (MariaDB and the SQL Server stand-in, by
-# db/start-db.sh), the SMTP sink, the directory server (slapd), fastcgi-mono-server4 with the
-# application "/" on src/, and nginx on port 8080 in front of it; then waits for the sign-in page
-# and prints its address.
+# db/start-db.sh), the SMTP sink, the directory server (slapd), the SAML identity provider
+# stand-in, fastcgi-mono-server4 with the application "/" on src/, and nginx on port 8080 in front
+# of it; then waits for the sign-in page and prints its address.
 # Usage: ./start.sh [start|stop]    Run files and logs go to .run/.
 set -euo pipefail
 ROOT=$(cd "$(dirname "$0")" && pwd)
@@ -11,6 +11,7 @@ RUN=$ROOT/.run
 HTTP_PORT=8080
 FCGI_PORT=9000
 SMTP_PORT=2525
+SAML_IDP_PORT=8090
 URL=http://127.0.0.1:$HTTP_PORT/cgi/Login.aspx
 
 # Ends the process named in a pid file, waits until it is gone and removes the file.
@@ -41,6 +42,7 @@ stop() {
   stop_pid "$RUN/fastcgi.pid"
   stop_pid "$RUN/slapd.pid"
   stop_pid "$RUN/smtp.pid"
+  stop_pid "$RUN/samlidp.pid"
   if [ -x "$ROOT/db/start-db.sh" ]; then "$ROOT/db/start-db.sh" stop; fi
 }
 
@@ -109,6 +111,13 @@ CONF
   /usr/sbin/slapd -f "$RUN/slapd.conf" -h ldap://127.0.0.1:389/ >>"$RUN/slapd.log" 2>&1
   wait_port 389
 fi
+
+# 2c. The SAML identity provider stand-in (stubs/SamlIdP), where the SAML settings point.
+dotnet build "$ROOT/stubs/SamlIdP/SamlIdP.vbproj" -nologo -v q -c Release -o "$RUN/samlidp" >"$RUN/samlidp-build.log" 2>&1 \
+  || { cat "$RUN/samlidp-build.log" >&2; exit 1; }
+nohup mono "$RUN/samlidp/SamlIdP.exe" $SAML_IDP_PORT "http://127.0.0.1:$HTTP_PORT/cgi/" "$ROOT/stubs/SamlIdP/idp-test.pfx" >"$RUN/samlidp.log" 2>&1 &
+echo $! >"$RUN/samlidp.pid"
+wait_port $SAML_IDP_PORT
 
 # 3. The ASP.NET host. MONO_IOMAP=all lets the code's backslash paths stand.
 MONO_IOMAP=all nohup fastcgi-mono-server4 --applications=/:"$SRC" --socket=tcp:127.0.0.1:$FCGI_PORT \

@@ -1136,7 +1136,7 @@ Public Class ADM_Edit
     End Sub
 
     ''' <summary>
-    ''' Apply-flow radios, shown when EnableApplyFlow allows it for the request's OGM values.
+    ''' Apply-flow radios, shown when EnableApplyFlow allows it for the login organization's values.
     ''' Multiple approval is checked by default.
     ''' </summary>
     Private Sub ApplyFlow_set(ByRef dcEditADM As Dictionary(Of String, String))

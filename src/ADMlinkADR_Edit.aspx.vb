@@ -100,8 +100,7 @@ Public Class ADMlinkADR_Edit
             Else
                 '更新処理
                 Dim dicWhere As New Generic.Dictionary(Of String, String)
-                ' The row is looked up by the posted organisation ID. %sOrgaID% below comes from
-                ' the login user instead.
+                ' The row is looked up by the login organisation's ID and the posted office code.
                 dicWhere.Add(tblADMlinkADR.sOrgaID, _dc_loginOGM(OGM.sOrgaID))
                 dicWhere.Add(tblADMlinkADR.sOfficeCode, Me.Item(tblADMlinkADR.sOfficeCode))
                 cls.DBSelect(cls.createWhere(dicWhere))

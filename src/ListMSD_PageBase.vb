@@ -1043,7 +1043,7 @@ Partial Public MustInherit Class ListMSD_PageBase
             str1 = str1 & clsCommon.gTab(3) & "document.input.sHaisoAdd3.value += document.frm.sHaisoAdd3.value;" & vbCrLf
             str1 = str1 & clsCommon.gTab(3) & "document.input.sHaisoContact.value += document.frm.sHaisoContact.value;" & vbCrLf
 
-            ' lHaisoType is copied only when the browser value lHaisoType is "1", and only inside
+            ' lHaisoType is copied only when the organization's lHaisoType is "1", and only inside
             ' the iHaiso block.
             If _dc_loginOGM(OGM.lHaisoType).Equals("1") Then
                 str = str & clsCommon.gTab(3) & "document.input.lHaisoType.value += document.frm.lHaisoType[chkCnt[i]].value;" & vbCrLf

@@ -86,7 +86,6 @@ Public Class MSD_List
 
         '外勤対応
         If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
-            ' This reads iGaikinFlg from the request, not from the login's OGM record.
             If _dc_loginOGM(OGM.iGaikinFlg).Equals("3") Then
                 ViewData.Clear()
                 With ViewData

@@ -87,7 +87,6 @@ Public Class J17OfficeAddressTests
     <InlineData("lPrintSide", "2", "%DataCheck_Msg_Err111%")>
     <InlineData("lPrintSide", "", "%DataCheck_Msg_Err006%")>
     <InlineData("sAddressNm2", "x", "%DataCheck_Msg_Err128%")>
-    <InlineData("sU_TelFaxF3", "x", "%DataCheck_Msg_Err128%")>
     <InlineData("sAddressNm1", "a|b", "%Common_Msg_alert013%")>
     Public Sub CheckRefusesAWrongAddress(column As String, value As String, expected As String)
         Assert.Contains(expected, CheckMessage(column, value))

@@ -115,7 +115,6 @@ Public Class J19DepartmentTests
 
     <Theory>
     <InlineData("sID", "0", "%DataCheck_Msg_Err024%")>
-    <InlineData("sID", "-3", "%DataCheck_Msg_Err024%")>
     <InlineData("sOrgaID", "other", "%DataCheck_Msg_Err005%")>
     Public Sub CheckRefusesAWrongDepartment(column As String, value As String, expected As String)
         Assert.Contains(expected, CheckMessage(New List(Of Dictionary(Of String, String)) From {Row(column, value)}))

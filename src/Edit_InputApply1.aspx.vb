@@ -76,7 +76,7 @@ Partial Public Class Edit_InputApply : Inherits Edit_PageBase
 
             ' The timestamp query string changes on every render, so the browser fetches the
             ' organisation's delivery script fresh instead of reusing a cached copy.
-            setReplace_Value("%HaisoJS%", "<script src=""../js/" & _dc_loginOGM(OGM.sOrgaID) & "/" & Me("sOrgaID") & "_Haiso.js?" & Format(Now, "yyyyMMddHHmmssfffff") & """></script>")
+            setReplace_Value("%HaisoJS%", "<script src=""../js/" & _dc_loginOGM(OGM.sOrgaID) & "/" & _dc_loginOGM(OGM.sOrgaID) & "_Haiso.js?" & Format(Now, "yyyyMMddHHmmssfffff") & """></script>")
 
             ''ヒアリング（配送機能有、発注時選択がなしの場合選択肢を表示しない）
             If clsSettingXML._dcXMLValue(ConfigKeys.brimelixEditInput) = _dc_loginOGM(OGM.sOrgaID) Then

@@ -13,10 +13,6 @@ Public Class Import
 		MyBase.setSession2BrowserData(False)
 	End Sub
 
-	''' <summary>
-	''' ファイルが存在するかチェック
-	''' </summary>
-	''' <returns></returns>
 	Public Overrides Sub result_initProc()
 		set_PageDataProc(Me("backPage"), "", "")
 		setTitle("%Common_Button_Import%")
@@ -26,6 +22,10 @@ Public Class Import
 		tableName = Me("tableName")
 	End Sub
 
+	''' <summary>
+	''' ファイルが存在するかチェック
+	''' </summary>
+	''' <returns></returns>
 	Protected Overrides Function checkFile() As Boolean
 		'ファイルが存在するかチェックする
 		Dim mydb As DataCheck_base = DataCheck_base.GetInstance(tableName)

@@ -47,7 +47,6 @@ Public MustInherit Class Import_PageBase
 
 				'クエリーセット
 				TIME = Me("StartTime")
-				setReplace_Value("%TIME%", TIME)
 				clsLog.Debug("取込開始時間:" & TIME)
 				sFILENAME = Me("fileName")
 				clsLog.Debug("取込ファイル名：" & sFILENAME)

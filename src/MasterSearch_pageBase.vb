@@ -122,7 +122,7 @@ Public MustInherit Class MasterSearch_pageBase
 
 
         '管理者または統括本部
-        If clsWebCommon.isKanri(Integer.Parse(Me._dc_loginADM("iCompetence"))) And (Me("iKigawariFlg").Equals("1") Or Me("sOrgaID").Equals("0")) Then
+        If clsWebCommon.isKanri(Integer.Parse(Me._dc_loginADM("iCompetence"))) And (_dc_loginOGM(OGM.iKigawariFlg).Equals("1") Or _dc_loginOGM(OGM.sOrgaID).Equals("0")) Then
             searchInputKigawari.Append(gTab(6) & "<div class=""form-group"">" & vbNewLine)
             searchInputKigawari.Append(gTab(7) & "<label class=""col-md-3 control-label"">%MasterSearch_pageBase_str_KigawariMeishi%</label>" & vbNewLine)
             searchInputKigawari.Append(gTab(7) & "<div class=""col-md-9"">" & vbNewLine)

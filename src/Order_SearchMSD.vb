@@ -178,7 +178,7 @@ Public Class Order_SearchMSD : Inherits MasterSearch_pageBase
                 Dim setOrgaIDs As String() = orderstatusSetting(1).Split(",")
                 Dim approval As Boolean = False
                 For Each setOrgaID As String In setOrgaIDs
-                    If (setOrgaID.ToLower() = Me("sOrgaID").ToLower()) Then
+                    If (setOrgaID.ToLower() = _dc_loginOGM(OGM.sOrgaID).ToLower()) Then
                         approval = True
                         Exit For
                     End If

@@ -160,6 +160,8 @@ Partial Public Class Edit
             ' The script file depends on the print side, e.g. lPrintSide 1 loads
             ' _KyotenMaster1.js.
             KyotenMasterjs = "<script src=""../js/%sOrgaID%/%sOrgaID%_KyotenMaster" & rowMSD(MSD.lPrintSide) & ".js?%JSrandom%""></script>"
+            ' The site pages write the script when the sites change; an organization whose sites were never changed has none yet.
+            If Not System.IO.File.Exists(clsCommon.getBaseDirectory() & "js\" & rowMSD(MSD.sOrgaID) & "\" & rowMSD(MSD.sOrgaID) & "_KyotenMaster" & rowMSD(MSD.lPrintSide) & ".js") Then clsCommon.lf_MakeKyotenMasterJS(rowMSD(MSD.sOrgaID), DBConnection)
         End If
         Call setReplace_Value("%KYOTENMASTERJS%", KyotenMasterjs)
 

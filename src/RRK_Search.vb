@@ -406,7 +406,7 @@ Public Class RRK_Search
 
     Protected Sub set_backurl()
         Dim sScript As String = "<ul><li><a href=""MenuOrderSystem.aspx"">戻る</a></li><li><a href=""MenuOrderSystem.aspx"">%Common_Button_Back%</a></li><li></li></ul>"
-        sScript = "<div id=""backBtnBox""><a href=""MenuOrderSystem.aspx"" id=""rollover01"" class=""png_bg"">%Common_str_Menu%</a></div>"""
+        sScript = "<div id=""backBtnBox""><a href=""MenuOrderSystem.aspx"" id=""rollover01"" class=""png_bg"">%Common_str_Menu%</a></div>"
         Me.setReplace_Value("%MODORU%", sScript)
 
     End Sub

@@ -13,6 +13,7 @@ Public Class J11OrderHistoryTests
     Private Shared Function Searched(browser As WebClient, page As String, ParamArray changes As String()) As String
         Dim search As String = WebClient.Text(browser.GetPage("RRK_Search.aspx"))
         Assert.Contains("<form name=""frm"" action=""RRK_List.aspx""", search)
+        Assert.DoesNotContain("</div>""", search)
         Return WebClient.Text(browser.Post(page, FormFields(search, "frm", {"lState", "-1"}.Concat(changes).ToArray())))
     End Function
 
@@ -29,6 +30,9 @@ Public Class J11OrderHistoryTests
         Assert.Contains("<td>hanbai_202405011000t9011_9011</td>", view)
         Assert.Contains("<td>田中 次郎</td>", view)
         Assert.DoesNotMatch(Unreplaced, Shown(view))
+        ' the applicant's rows sit in a table of their own, and no comment marker shows
+        Assert.DoesNotMatch("</table>\s*<tr>", view)
+        Assert.DoesNotContain("-->", Shown(view))
 
         ' the list's buttons: the make date (state 5), cancel (state 1) and delete
         Dim register As String = WebClient.Text(browser.Post("RRK_Register.aspx", "backPage", "RRK_List.aspx", "hdnMode", "", "nRowNo", "9011", "dLastPrintDate", "2026/01/15"))

@@ -658,7 +658,7 @@ Public Class OGM_Edit
         Dim orderOnChange As String = ""
         If Not Me.isMode_I Then
             '' 編集Mode
-            orderOnChange = "編集画面モードなので注文に変更があればアラートを表示する。" + vbCrLf '#9224
+            orderOnChange = "//編集画面モードなので注文に変更があればアラートを表示する。" + vbCrLf '#9224
             orderOnChange += "alert(""%OGM_OrderOnChangeAlert%"");"
         End If
 

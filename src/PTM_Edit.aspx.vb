@@ -139,6 +139,11 @@ Public Class PTM_Edit
             For Each sColumn As String In tb.GetColumns
                 dc_EditPTM.Add(sColumn, Me.Item(sColumn))
             Next
+            If clsSettingXML._dcXMLValue(ConfigKeys.MakeSidePTMMente).Equals("ON") And dc_loginADM.Item(ADM.sOrgaID).Equals("0") Then
+                ORGAID = "<input type=""text"" class=""ime_off form-control"" MAXLENGTH=""16"" SIZE=""12"" NAME=""sOrgaID"" VALUE=""" & HttpUtility.HtmlEncode(Me.Item("sOrgaID")) & """>" & vbNewLine
+            Else
+                ORGAID = dc_loginADM.Item("sOrgaID")
+            End If
         Else
             ' Every key added here is read later, and the checkbox and radio values are passed to
             ' Integer.Parse. Each optional key is added under the same config flag that guards its

@@ -54,6 +54,16 @@ Public Class J26KyotenMasterTests
     End Sub
 
     <Fact>
+    Public Sub AFailedRegisterOfTheEditPagesFormComesBackForEditing()
+        Dim browser = SignedInManager()
+        Dim edit = WebClient.Text(browser.Post("KyotenMaster_Edit.aspx", NewSite))
+        Dim hidden = Text.RegularExpressions.Regex.Matches(edit, "<input type=""hidden"" name=""([^""]+)"" value=""([^""]*)"">", Text.RegularExpressions.RegexOptions.IgnoreCase).Cast(Of Text.RegularExpressions.Match)
+        Dim fields = hidden.SelectMany(Function(m) {m.Groups(1).Value, m.Groups(2).Value}).Concat({"sID", "", "iSide", "0", "lSort", "1", "sType", "sBusyoNm1", "sDisplay", "T26again", "sText", "x"}).ToArray()
+        Assert.Contains("登録に失敗しました", WebClient.Text(browser.Post("KyotenMaster_Register.aspx", fields)))
+        Assert.Contains("value=""T26again""", WebClient.Text(browser.Post("KyotenMaster_Edit.aspx", "sOrgaID", "mst")))
+    End Sub
+
+    <Fact>
     Public Sub AnEmployeeIsSentAwayFromTheSiteMaster()
         Dim browser As New WebClient()
         browser.SignIn("demo", "demo", "user01", "User1234")

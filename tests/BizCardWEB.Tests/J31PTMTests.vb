@@ -44,6 +44,16 @@ Public Class J31PTMTests
     End Sub
 
     <Fact>
+    Public Sub AFailedRegisterComesBackForEditingInTheSignedInOrganization()
+        Dim browser = SignedInAdministrator()
+        Dim noFile = Pattern("I", "932", "T31again").Select(Function(v) If(v = "t31_ura", "", v)).ToArray()
+        Assert.Contains("登録に失敗しました", EditAndRegister(browser, "PTM_Edit.aspx", {"Edit_Mode", "I"}, "PTM_Register.aspx", noFile))
+        Dim again = WebClient.Text(browser.Post("PTM_Edit.aspx", "sOrgaID", "mst"))
+        Assert.Contains("value=""T31again""", again)
+        Assert.Contains("name=""sOrgaID"" value=""mst""", again)
+    End Sub
+
+    <Fact>
     Public Sub AnEmployeeIsSentAwayFromThePatternMaster()
         Dim browser As New WebClient()
         browser.SignIn("demo", "demo", "user01", "User1234")

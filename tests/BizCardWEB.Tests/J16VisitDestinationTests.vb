@@ -70,20 +70,8 @@ Public Class J16VisitDestinationTests
     End Sub
 
     Private Shared Function CheckMessage(ParamArray values As String()) As String
-        Dim connection As clsDBConnection = OpenDatabase()
-        Dim table As New clsDataTable(tblAddMaster.tableName, connection)
-        Dim rows As New List(Of Dictionary(Of String, String)) From {
-            RowOf(table, {"sOrgaID", "demo", "sOfficeID", "C16", "sOfficeName", "名", "lPrintSide", "0", "lType", "1", "lSort", "0"})}
-        For i As Integer = 0 To values.Length - 1 Step 2
-            rows(0)(values(i)) = values(i + 1)
-        Next
-        Dim check As DataCheck_base = DataCheck_base.GetInstance(tblAddMaster.tableName)
-        check.Proc_init(New Dictionary(Of String, String) From {{"sOrgaID", "demo"}}, New Dictionary(Of String, String) From {{"sOrgaID", "demo"}})
-        Dim message As String = ""
-        Dim passed As Boolean = check.registerDataChecklist(rows, message, connection, Nothing)
-        connection.DBClose()
-        Assert.Equal(message = "", passed)
-        Return message
+        Return RegisterCheckMessage(tblAddMaster.tableName, "demo",
+            {"sOrgaID", "demo", "sOfficeID", "C16", "sOfficeName", "名", "lPrintSide", "0", "lType", "1", "lSort", "0"}, values)
     End Function
 
     <Fact>

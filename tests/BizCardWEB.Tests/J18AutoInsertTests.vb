@@ -62,20 +62,8 @@ Public Class J18AutoInsertTests
     End Sub
 
     Private Shared Function CheckMessage(ParamArray values As String()) As String
-        Dim connection As clsDBConnection = OpenDatabase()
-        Dim table As New clsDataTable(AutoInsert.tableName, connection)
-        Dim rows As New List(Of Dictionary(Of String, String)) From {
-            RowOf(table, {"sOrgaID", "demo", "lNo", "5", "lMode", "2", "sDBName", "sBusyoNm1", "sBeforeConvert", "a", "sUpdateDBName", "sYakuNm1", "sAfterConvert", "b"})}
-        For i As Integer = 0 To values.Length - 1 Step 2
-            rows(0)(values(i)) = values(i + 1)
-        Next
-        Dim check As DataCheck_base = DataCheck_base.GetInstance(AutoInsert.tableName)
-        check.Proc_init(New Dictionary(Of String, String) From {{"sOrgaID", "demo"}}, New Dictionary(Of String, String) From {{"sOrgaID", "demo"}})
-        Dim message As String = ""
-        Dim passed As Boolean = check.registerDataChecklist(rows, message, connection, Nothing)
-        connection.DBClose()
-        Assert.Equal(message = "", passed)
-        Return message
+        Return RegisterCheckMessage(AutoInsert.tableName, "demo",
+            {"sOrgaID", "demo", "lNo", "5", "lMode", "2", "sDBName", "sBusyoNm1", "sBeforeConvert", "a", "sUpdateDBName", "sYakuNm1", "sAfterConvert", "b"}, values)
     End Function
 
     <Fact>

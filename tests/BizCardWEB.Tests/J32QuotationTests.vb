@@ -91,20 +91,8 @@ Public Class J32QuotationTests
     End Sub
 
     Private Shared Function CheckMessage(ParamArray values As String()) As String
-        Dim connection As clsDBConnection = OpenDatabase()
-        Dim table As New clsDataTable(QuotationTable.tableName, connection)
-        Dim rows As New List(Of Dictionary(Of String, String)) From {
-            RowOf(table, {"sOrgaID", "q32", "lID", "7", "iSide", "0", "lSort", "1", "lParentID", "0", "lLevel", "1", "sType", "sYakuNm1", "sDisplay", "名", "sText", "名"})}
-        For i As Integer = 0 To values.Length - 1 Step 2
-            rows(0)(values(i)) = values(i + 1)
-        Next
-        Dim check As DataCheck_base = DataCheck_base.GetInstance(QuotationTable.tableName)
-        check.Proc_init(New Dictionary(Of String, String) From {{"sOrgaID", "q32"}}, New Dictionary(Of String, String) From {{"sOrgaID", "q32"}})
-        Dim message As String = ""
-        Dim passed As Boolean = check.registerDataChecklist(rows, message, connection, Nothing)
-        connection.DBClose()
-        Assert.Equal(message = "", passed)
-        Return message
+        Return RegisterCheckMessage(QuotationTable.tableName, "q32",
+            {"sOrgaID", "q32", "lID", "7", "iSide", "0", "lSort", "1", "lParentID", "0", "lLevel", "1", "sType", "sYakuNm1", "sDisplay", "名", "sText", "名"}, values)
     End Function
 
     <Fact>

@@ -96,20 +96,8 @@ Public Class J34BillingTests
     End Sub
 
     Private Shared Function CheckMessage(ParamArray values As String()) As String
-        Dim connection As clsDBConnection = OpenDatabase()
-        Dim table As New clsDataTable(tblSeikyu.tableName, connection)
-        Dim rows As New List(Of Dictionary(Of String, String)) From {
-            RowOf(table, {"sOrgaID", "demo", "sSeikyuCode", "C34", "sSeikyuName", "名", "lSort", "0"})}
-        For i As Integer = 0 To values.Length - 1 Step 2
-            rows(0)(values(i)) = values(i + 1)
-        Next
-        Dim check As DataCheck_base = DataCheck_base.GetInstance(tblSeikyu.tableName)
-        check.Proc_init(New Dictionary(Of String, String) From {{"sOrgaID", "0"}}, New Dictionary(Of String, String) From {{"sOrgaID", "0"}})
-        Dim message As String = ""
-        Dim passed As Boolean = check.registerDataChecklist(rows, message, connection, Nothing)
-        connection.DBClose()
-        Assert.Equal(message = "", passed)
-        Return message
+        Return RegisterCheckMessage(tblSeikyu.tableName, "0",
+            {"sOrgaID", "demo", "sSeikyuCode", "C34", "sSeikyuName", "名", "lSort", "0"}, values)
     End Function
 
     <Fact>

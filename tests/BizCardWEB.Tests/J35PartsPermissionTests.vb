@@ -79,20 +79,8 @@ Public Class J35PartsPermissionTests
     End Sub
 
     Private Shared Function CheckMessage(ParamArray values As String()) As String
-        Dim connection As clsDBConnection = OpenDatabase()
-        Dim table As New clsDataTable(tblSelPrtPermission.tablename, connection)
-        Dim rows As New List(Of Dictionary(Of String, String)) From {
-            RowOf(table, {"sOrgaID", "demo", "sPartsID", "C35", "sKyotenCode", "K35", "sFile", "c.png"})}
-        For i As Integer = 0 To values.Length - 1 Step 2
-            rows(0)(values(i)) = values(i + 1)
-        Next
-        Dim check As DataCheck_base = DataCheck_base.GetInstance(tblSelPrtPermission.tablename)
-        check.Proc_init(New Dictionary(Of String, String) From {{"sOrgaID", "demo"}}, New Dictionary(Of String, String) From {{"sOrgaID", "demo"}})
-        Dim message As String = ""
-        Dim passed As Boolean = check.registerDataChecklist(rows, message, connection, Nothing)
-        connection.DBClose()
-        Assert.Equal(message = "", passed)
-        Return message
+        Return RegisterCheckMessage(tblSelPrtPermission.tablename, "demo",
+            {"sOrgaID", "demo", "sPartsID", "C35", "sKyotenCode", "K35", "sFile", "c.png"}, values)
     End Function
 
     <Fact>

@@ -77,4 +77,23 @@ Public Module MasterPages
         Next
         Return row
     End Function
+
+    ''' <summary>
+    ''' The table's register check on one row (the base row with the given columns changed), for a user of
+    ''' the organization; the message it gives, which is empty exactly when the check passes.
+    ''' </summary>
+    Public Function RegisterCheckMessage(tableName As String, orgaID As String, baseRow As String(), ParamArray values As String()) As String
+        Dim connection As clsDBConnection = OpenDatabase()
+        Dim rows As New List(Of Dictionary(Of String, String)) From {RowOf(New clsDataTable(tableName, connection), baseRow)}
+        For i As Integer = 0 To values.Length - 1 Step 2
+            rows(0)(values(i)) = values(i + 1)
+        Next
+        Dim check As DataCheck_base = DataCheck_base.GetInstance(tableName)
+        check.Proc_init(New Dictionary(Of String, String) From {{"sOrgaID", orgaID}}, New Dictionary(Of String, String) From {{"sOrgaID", orgaID}})
+        Dim message As String = ""
+        Dim passed As Boolean = check.registerDataChecklist(rows, message, connection, Nothing)
+        connection.DBClose()
+        Assert.Equal(message = "", passed)
+        Return message
+    End Function
 End Module

@@ -1,6 +1,6 @@
 Imports System.Net
 
-''' <summary>J1: signing out, the maintenance notice, the production side's sign-in, the organization choice and the directory sign-in form.</summary>
+''' <summary>J1: signing out, the maintenance notice, the production side's sign-in, the organization choice and the directory sign-in.</summary>
 Public Class SignInPagesTests
 
     <Fact>
@@ -70,5 +70,25 @@ Public Class SignInPagesTests
         Assert.Contains("name=""txtID""", html)
         Assert.Contains("name=""txtPassword""", html)
         Assert.DoesNotMatch("%[A-Za-z][A-Za-z0-9_]*%", html)
+    End Sub
+
+    <Fact>
+    Public Sub DirectoryUserSignsInAsThatEmployee()
+        Dim browser As New WebClient()
+        browser.Follow(browser.Post("Authentication.aspx", "txtID", "ldapuser", "txtPassword", "Dir12345"))
+        Dim html As String = WebClient.Text(browser.GetPage("MenuOrderSystem.aspx"))
+
+        Assert.Contains("ディレクトリ 利用者", html)
+    End Sub
+
+    <Theory>
+    <InlineData("ldapuser", "Wrong9999")>
+    <InlineData("nobody", "Dir12345")>
+    Public Sub DirectoryRefusesAWrongPasswordAndAnUnknownID(id As String, password As String)
+        Dim browser As New WebClient()
+        Dim response = browser.Post("Authentication.aspx", "txtID", id, "txtPassword", password)
+
+        Assert.Contains("name=""txtPassword""", WebClient.Text(response))
+        Assert.Contains("ログインしていません", browser.Follow(browser.GetPage("MenuOrderSystem.aspx")))
     End Sub
 End Class

@@ -291,6 +291,7 @@ Public MustInherit Class Import_PageBase
 
 	Protected Sub setImportFileName()
 		setReplace_Value("%callImport%", appName)
+		setReplace_Value("%tableName%", tableName)
 	End Sub
 
 	''' <summary>

@@ -358,7 +358,7 @@ Partial Public Class Edit_InputApply
         If _dc_loginOGM(OGM.iHaiso).Equals("1") Then
             ' The timestamp query string differs on every render, so the browser fetches the
             ' script again each time.
-            setReplace_Value("%HaisoJS%", "<script src=""../js/" & _dc_loginOGM(OGM.sOrgaID) & "/" & Me("sOrgaID") & "_Haiso.js?" & Format(Now, "yyyyMMddHHmmssfffff") & """></script>")
+            setReplace_Value("%HaisoJS%", "<script src=""../js/" & _dc_loginOGM(OGM.sOrgaID) & "/" & _dc_loginOGM(OGM.sOrgaID) & "_Haiso.js?" & Format(Now, "yyyyMMddHHmmssfffff") & """></script>")
         End If
 
         result &= clsCommon.gTab(2) & "<div class=""form-group haisoname"">" & vbCrLf

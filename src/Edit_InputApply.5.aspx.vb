@@ -190,7 +190,7 @@ Partial Public Class Edit_InputApply
         Dim dataCopyScript As String = ""
 
         ' 複数申請の場合だけデータコピーを行う。
-        If _dc_loginOGM(OGM.sOrgaID).Contains(",") Then
+        If Me(OGM.sOrgaID).Contains(",") Then
             ' The loop starts at 1 and copies each field from the first application, element 0,
             ' into every other one.
             dataCopyScript &= gTab(2) & "for (i = 1; i < document.frm.sOrgaID.length; i++) {" & vbCrLf

@@ -13,7 +13,7 @@ Public MustInherit Class Edit_PageBase
             refreshFlg = False
             ' An empty organization ID marks the redisplay as a refresh rather than a session
             ' restore.
-            If _dc_loginOGM(OGM.sOrgaID).Equals("") Then
+            If Me(OGM.sOrgaID).Equals("") Then
                 refreshFlg = True
                 sessionFlg = False
             End If

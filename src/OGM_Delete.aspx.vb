@@ -156,7 +156,7 @@ Public Class OGM_Delete
     Public Overrides Function CheckWhereValue() As Boolean
         clsLog.Debug("START", Nothing)
         CheckWhereValue = False
-        Dim sOrgaID As String = _dc_loginOGM(OGM.sOrgaID)
+        Dim sOrgaID As String = Me(OGM.sOrgaID)
         clsLog.Debug(OGM.sOrgaID & "=" & sOrgaID, Nothing)
         Dim arrOrgaID() As String
         Dim cnt As Long = 0

@@ -48,7 +48,7 @@ Public Class OGM_Register
         sethiddenValue(hiddenValue)
 
 
-        setOrgaID(_dc_loginOGM(OGM.sOrgaID))
+        setOrgaID(Me(OGM.sOrgaID))
 
         Dim CS As String = ""
         Dim CE As String = ""
@@ -841,7 +841,7 @@ ExitFunction:
 
             ' 外勤追加機能ON
             If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
-                If _dc_loginOGM(OGM.iGaikinFlg).Equals("1") Or _dc_loginOGM(OGM.iGaikinFlg).Equals("1") Then
+                If Me(OGM.iGaikinFlg).Equals("1") Or Me(OGM.iGaikinFlg).Equals("1") Then
                     set_OGMProc = set_OGMProc_Dratatia()
                 End If
             End If
@@ -869,11 +869,11 @@ ExitFunction:
 
             ' sOrgaIDが外勤MDRTの場合switch企業IDにIDをセット。
             Dim switchOrgaID As String = ""
-            If _dc_loginOGM(OGM.iGaikinFlg) = "2" Then
+            If Me(OGM.iGaikinFlg) = "2" Then
                 ' sOrgaIDが外勤MDRTの場合switch企業IDに通常の企業ID
-                switchOrgaID = _dc_loginOGM(OGM.sOrgaID).Substring(0, _dc_loginOGM(OGM.sOrgaID).Length - 5)
+                switchOrgaID = Me(OGM.sOrgaID).Substring(0, Me(OGM.sOrgaID).Length - 5)
             Else
-                switchOrgaID = _dc_loginOGM(OGM.sOrgaID) & "_mdrt"
+                switchOrgaID = Me(OGM.sOrgaID) & "_mdrt"
             End If
 
 

@@ -10,8 +10,8 @@ Public Class OGM_Search
         Me.HTMLFileName = "OGM_Search.html"
 
         ' Values are HTML-encoded because they are inserted straight into the HTML template.
-        OGMID = System.Web.HttpUtility.HtmlEncode(_dc_loginOGM(OGM.sOrgaID))
-        OGMName = System.Web.HttpUtility.HtmlEncode(_dc_loginOGM(OGM.sName))
+        OGMID = System.Web.HttpUtility.HtmlEncode(Me.Item(OGM.sOrgaID))
+        OGMName = System.Web.HttpUtility.HtmlEncode(Me.Item(OGM.sName))
 
         Me.setReplace_Value("%COMPANYIDVALUE%", OGMID)
         Me.setReplace_Value("%COMPANYNAMEVALUE%", OGMName)

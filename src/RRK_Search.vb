@@ -488,7 +488,7 @@ Public Class RRK_Search
     Protected Sub set_backValue()
 
         ' An organisation ID of "0" is shown as an empty box rather than as "0".
-        Me.setReplace_Value("%ORGAIDVALUE%", IIf(_dc_loginOGM(OGM.sOrgaID).Equals("0"), "", System.Web.HttpUtility.HtmlEncode(_dc_loginOGM(OGM.sOrgaID))))
+        Me.setReplace_Value("%ORGAIDVALUE%", IIf(Me.Item(OGM.sOrgaID).Equals("0"), "", System.Web.HttpUtility.HtmlEncode(Me.Item(OGM.sOrgaID))))
         Me.setReplace_Value("%ORDERNOVALUE%", System.Web.HttpUtility.HtmlEncode(Me.Item(RRK_EX.sOrderNo)))
 
         Me.setReplace_Value("%BUSHOCODEVALUE%", System.Web.HttpUtility.HtmlEncode(Me.Item("sBushoCode")))

@@ -56,6 +56,14 @@ Public Class J11OrderHistoryTests
     End Sub
 
     <Fact>
+    Public Sub ProductionSidesResearchFromTheListKeepsTheOrganizationSearched()
+        Dim browser As WebClient = SignedIn("0", "Seisaku0", "seisaku05", "Seisaku1234")
+        Dim list As String = Searched(browser, "RRK_List.aspx", "sOrgaID", "hanbai")
+        Assert.Contains("hanbai_202403011000a1b2_9001", list)
+        Assert.Contains("name=""sOrgaID"" value=""hanbai""", WebClient.Text(browser.Post("RRK_Search.aspx", FormFields(list, "research"))))
+    End Sub
+
+    <Fact>
     Public Sub EmployeeSeesOnlyTheirOwnOrdersAndCannotChangeThem()
         Dim browser As WebClient = SignedIn("hanbai", "demo", "ito01", "User1234")
         Dim list As String = Searched(browser, "RRK_List.aspx")

@@ -41,6 +41,23 @@ Public Class J14OrganizationsTests
     End Sub
 
     <Fact>
+    Public Sub RegisterResultSearchesTheNewOrganizationAndTheListDeletesTwoCheckedOnes()
+        Dim browser As WebClient = ProductionSide()
+        For Each orgaID As String In {"t14c", "t14d"}
+            Dim result As String = Register(browser, "I", orgaID, "sName", "検証" & orgaID, "sPassword", "T14orga1",
+                "adm_syainInputFlg", "1", "adm_sSyainNo", "t14admin", "adm_sPassword", "T14Admin1", "adm_NameSei", "管理", "adm_NameMei", "者", "adm_sEMail", "t14@example.com")
+            Assert.Contains("企業ID: " & orgaID & " ", WebClient.Text(browser.Post("OGM_Search.aspx", FormFields(result, "frmBack", "Edit_Mode", ""))))
+        Next
+
+        ' the delete button sends the checked rows' IDs joined with commas
+        Dim listed As String = List(browser, "t14")
+        Dim checkedIDs As String = RowFields(listed, "t14c")("sOrgaID") & "," & RowFields(listed, "t14d")("sOrgaID")
+        Assert.Contains("このデータは正常に削除されました。", WebClient.Text(browser.Post("OGM_Delete.aspx", FormFields(listed, "frmAction", "Edit_Mode", "D", "sOrgaID", checkedIDs))))
+        Assert.Contains("該当するデータがありません。", List(browser, "t14c"))
+        Assert.Contains("該当するデータがありません。", List(browser, "t14d"))
+    End Sub
+
+    <Fact>
     Public Sub RegisteringAnExistingOrganizationIDIsRefused()
         Dim result As String = Register(ProductionSide(), "I", "demo", "sName", "重複", "sPassword", "T14dup01",
             "adm_syainInputFlg", "1", "adm_sSyainNo", "t14dup", "adm_sPassword", "T14Dup001", "adm_NameSei", "重", "adm_NameMei", "複", "adm_sEMail", "dup@example.com")

@@ -40,8 +40,10 @@ Public Class J16VisitDestinationTests
         Assert.Contains("value=""再編集"" onclick=""ButtonProc(1);""", result)
         Assert.Contains("action=""ADD_Edit.aspx""", result)
 
-        Dim again As String = WebClient.Text(browser.Post("ADD_Edit.aspx"))
+        ' the re-edit button sends the organization back and the input comes again; opened afresh, the page is empty
+        Dim again As String = WebClient.Text(browser.Post("ADD_Edit.aspx", FormFields(result, "frmBack", "Edit_Mode", "")))
         Assert.Contains("NAME=""sOfficeID"" VALUE=""T16E""", again)
+        Assert.DoesNotContain("T16E", WebClient.Text(browser.Post("ADD_Edit.aspx")))
         Assert.Contains("このデータは削除できません。", WebClient.Text(browser.Post("ADD_Delete.aspx", "sOrgaID", "demo", "sOfficeID", "")))
     End Sub
 

@@ -155,6 +155,21 @@ Public Class J7EditTests
     End Sub
 
     <Fact>
+    Public Sub ApplyingForTwoCardsOffersToCopyTheFirstOrdersValues()
+        Dim browser As New WebClient()
+        browser.SignIn("demo", "demo", "admin", "Admin1234")
+        Dim list As String = WebClient.Text(browser.Post("Edit_ListMSD.aspx", FormFields(WebClient.Text(browser.GetPage("Edit_SearchMSD.aspx")), "frm")))
+        ' the apply button sends the first two checked rows' keys joined with commas
+        Dim rows As String = Regex.Match(list, "<form name=""frm"".*?</form>", RegexOptions.Singleline).Value
+        Dim keys As New List(Of String)
+        For Each key As String In {"sOrgaID", "sSyainNo", "sMeishiNo", "lPrintSide", "lKigawari", "lOrderStatus"}
+            keys.AddRange({key, String.Join(",", Regex.Matches(rows, "NAME=""" & key & """ value=""([^""]*)""", RegexOptions.IgnoreCase).Cast(Of Match)().Take(2).Select(Function(m) m.Groups(1).Value))})
+        Next
+        Dim order As String = WebClient.Text(browser.Post("Edit_InputApply.aspx", FormFields(list, "input", keys.ToArray())))
+        Assert.Contains("for (i = 1; i < document.frm.sOrgaID.length; i++) {", order)
+    End Sub
+
+    <Fact>
     Public Sub EditRefusesWhatItsCodeChecks()
         Dim browser As New WebClient()
         Dim page As String = OpenNewCard(browser)

@@ -554,3 +554,28 @@ INSERT INTO `tblADMTmpRegist` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCom
   `sEMail`, `sKanriID`, `sHiKanriID`, `registDate`, `sGUID`)
 VALUES ('demo', 'expired01', 'c0a9694b5723891f128d3e7a0098065d7fe2279031d26017d9e0df87a1539061', 'W2nH8cJd', 0, '営業部', '期限', '切れ',
   'expired01@example.com', '0', '0', '2020-01-01 00:00:00', 'expired0000000000000000000000001');
+-- gaikin's other menu texts (as demo's), an approver (gaikin / kacho01, Admin1234) and box quantities for its applications;
+-- hanbai's input form rows, from which its committed edit pages (src/cgi/html/hanbai/) were made.
+UPDATE `OGM` SET `sMenuStringB` = '名刺の注文・承認', `sInfoStringB` = '申請された名刺を承認・注文します。',
+  `sMenuStringC` = '注文履歴', `sInfoStringC` = '注文した名刺の履歴を確認します。', `sMenuStringD` = '名刺データの削除',
+  `sInfoStringD` = '不要になった名刺データを削除します。', `sMenuStringE` = '社員マスタ', `sInfoStringE` = 'ログインする社員を管理します。',
+  `sMenuStringF` = 'パターンマスタ', `sInfoStringF` = '名刺のパターンを管理します。', `sMenuStringG` = '商品マスタ',
+  `sInfoStringG` = '商品と価格を管理します。', `sMenuStringH` = '住所マスタ', `sInfoStringH` = '訪問先・住所を管理します。',
+  `sMenuStringI` = '商品変更', `sInfoStringI` = '名刺の商品を一括で変更します。', `sMenuStringJ` = '期替わり',
+  `sInfoStringJ` = '期替わりの名刺データを管理します。', `sMenuStringK` = 'パスワード変更', `sInfoStringK` = 'ログインパスワードを変更します。',
+  `sMenuStringL` = '引用マスタ', `sInfoStringL` = '見積・引用項目を管理します。', `sMenuStringM` = '自動入力マスタ',
+  `sInfoStringM` = '注文時の自動入力を管理します。', `sMenuStringN` = '拠点マスタ', `sInfoStringN` = '拠点を管理します。',
+  `sMenuStringO` = 'オフィスコードマスタ', `sInfoStringO` = 'オフィスコードと住所の紐付けを管理します。' WHERE `sOrgaID` = 'gaikin';
+INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
+  `sEMail`, `sKanriID`, `sHiKanriID`, `iRecvAplyMail`, `lApproval`, `lastLoginDate`, `changePassDate`)
+VALUES ('gaikin', 'kacho01', 'e0bb819fa54aa660f2152ff1953d619339f73340dca9647e06a04397bd2b84cb', 'R4vT9sLe', 1, '管理部', '外勤', '課長',
+  'kacho01-gaikin@localhost', '0', '0', 1, 1, '1990-01-01 00:00:00', NOW());
+INSERT INTO `KGM` (`sOrgaID`, `lHakoNum`, `iSort`) VALUES ('gaikin', 1, 1), ('gaikin', 2, 2);
+INSERT INTO `MakeInputForm` (`sOrgaID`, `lPrintSide`, `isHidden`, `lID`, `lSort`, `sColumn`, `ItemType`, `InputType`,
+  `sViewName`, `dispSize`, `minStrCount`, `iNeed`, `genkoType`) VALUES
+  ('hanbai', 0, 0, 1, 10, 'lPatternID', 5, 2, 'パターン', 0, 0, 0, 5), ('hanbai', 0, 0, 2, 20, 'sKaisyaNm', 0, 2, '会社名', 40, 0, 0, 0),
+  ('hanbai', 0, 0, 3, 30, 'sBusyoNm1', 0, 2, '部署名', 40, 0, 0, 0), ('hanbai', 0, 0, 4, 40, 'sYakuNm1', 0, 2, '役職', 40, 0, 0, 0),
+  ('hanbai', 0, 0, 5, 50, 'Name', 0, 2, '氏名', 20, 0, 1, 0), ('hanbai', 0, 0, 6, 60, 'Rubi', 2, 2, 'ふりがな', 20, 0, 0, 2),
+  ('hanbai', 0, 0, 7, 70, 'sYubin1', 0, 0, '郵便番号', 8, 0, 0, 0), ('hanbai', 0, 0, 8, 80, 'sAddressA1', 0, 2, '住所', 60, 0, 0, 0),
+  ('hanbai', 0, 0, 9, 90, 'sTelA1', 0, 1, '電話番号', 20, 0, 0, 0), ('hanbai', 0, 0, 10, 100, 'sEmail', 0, 0, 'E-mail', 60, 0, 0, 0),
+  ('hanbai', 1, 0, 1, 10, 'lPatternID', 5, 2, 'パターン', 0, 0, 0, 5), ('hanbai', 1, 0, 2, 20, 'sFree1', 0, 2, 'メッセージ', 60, 0, 0, 0);

@@ -93,7 +93,7 @@ Public Class Edit_GaijiRegister
             If hdnGaiji.Contains("'") Or hdnGaiji.Length > 6 Then
                 clsLog.Debug("不正な文字の為、処理を行わない")
                 Response.Redirect(clsWebCommon.SendErrPage(getMessage("MSG022"),
-                                                           "Edit_SerachMSD.aspx"))
+                                                           "Edit_SearchMSD.aspx"))
             End If
 
             Dim wGaijiinfo As String = String.Empty        '外字情報

@@ -61,7 +61,7 @@ Public Class Haiso_Search
     End Sub
 
     Protected Sub setBackURLPage()
-        Dim value As String = "SelectOrga.aspx?MD=3"
+        Dim value As String = "SelectOrga.aspx?md=3"
         setReplace_Value("%BACK_URL%", value)
     End Sub
     ''' <summary>

@@ -313,7 +313,7 @@ Public Class ItemChange_List
             'データ編集時
             sHTML.Append("<button id=""btnEdit"" class=""edit btn btn-primary btn-sm""  type=""button"" name=""btnEdit"" ")
             sHTML.Append("onclick=""JavaScript:editMSD('")
-            sHTML.Append(sOrgaID & "','" & sSyainNo & "','" & sMeishiNo & "','" & lNewOrOld & "','" & lKigawari)
+            sHTML.Append(sOrgaID & "','" & sSyainNo & "','" & sMeishiNo & "','" & lNewOrOld & "','" & lKigawari & "','" & Uri.EscapeUriString(cKey.EncryptString(CStr(rowOmote("lPrintSide")), "")))
             sHTML.Append("');"" /><span class=""icon-pencil""></span></button>" & vbCrLf)
 
             sHTML.Append("</td>" & vbCrLf)

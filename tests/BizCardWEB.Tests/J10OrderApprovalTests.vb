@@ -53,6 +53,7 @@ Public Class J10OrderApprovalTests
         Dim mail As String = LastMailTo("tanaka01@localhost")
         Assert.Contains("名刺の申請が却下されました", mail)
         Assert.Contains("却下の理由: 役職を直してください", mail)
+        Assert.Contains("処理者: 大野 部長 (boss02)", mail)
     End Sub
 
     <Fact>

@@ -72,6 +72,7 @@ Public Class J13UsersTests
         Dim good As String = WebClient.Text(browser.PostFile("ADM_UploadCSV.aspx", "userfile", "users.csv", Text.Encoding.UTF8.GetBytes(
             "sOrgaID,sSyainNo,sPassword,iCompetence,sBusho,sNameSei,sNameMei,sEMail,sKanriID,iRecvAplyMail" & vbCrLf & "demo,t13up,T13Up0001,0,営業部,上野,郎,up@example.com,K13,0" & vbCrLf)))
         Assert.Contains("正常にアップロードが完了しました。", good)
+        Assert.Contains("function ButtonProc() { location.href = ""ADM_Upload.aspx""; }", good)
         Assert.Contains("(あり)", WebClient.Text(browser.GetPage("ADM_Upload.aspx")))
 
         Assert.Contains("アップロードされているファイルを削除しました。", WebClient.Text(browser.Post("ADM_UploadCSV.aspx", "Mode", "D")))

@@ -8,6 +8,7 @@ Public Class J22DeliveryAddressTests
         Dim search As String = WebClient.Text(browser.Post("Haiso_search.aspx", "sOrgaID", "demo"))
         Assert.Contains("action=""Haiso_List.aspx""", search)
         Assert.Contains("name=""sOrgaID"" value=""demo""", search)
+        Assert.Contains("location.href = ""SelectOrga.aspx?md=3""", search)
         Return browser
     End Function
 

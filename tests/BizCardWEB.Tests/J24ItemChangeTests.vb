@@ -32,6 +32,18 @@ Public Class J24ItemChangeTests
     End Sub
 
     <Fact>
+    Public Sub EditButtonOpensTheCardInTheEditPage()
+        Dim browser = SignedInAdministrator()
+        Dim list = WebClient.Text(browser.Post("ItemChange_List.aspx", "Search", "ItemChange_Search.aspx", "sSyainNo", "mst01", "lKigawari", "-1"))
+        ' the values the row's pencil button hands to editMSD, which puts them into the form frmEdit
+        Dim args = System.Text.RegularExpressions.Regex.Match(list, "editMSD\('([^']*)','([^']*)','([^']*)','([^']*)','([^']*)','([^']*)'\)").Groups
+        Dim edit = WebClient.Text(browser.Post("Edit.aspx", FormFields(list, "frmEdit", "sOrgaID", args(1).Value, "sSyainNo", args(2).Value,
+                                              "sMeishiNo", args(3).Value, "lNewOrOld", args(4).Value, "lKigawari", args(5).Value, "lPrintSide", args(6).Value)))
+        Assert.Contains("var default_sNameSei = ""青木"";", edit)
+        Assert.Contains("<form name=""frmBack"" action=""ItemChange_List.aspx""", edit)
+    End Sub
+
+    <Fact>
     Public Sub ACardThatIsNotThereIsNotChanged()
         Dim result = WebClient.Text(SignedInAdministrator().Post("ItemChange_Register.aspx", "sOrgaIDList", "mst", "sSyainNoList", "nosuch", "sMeishiNoList", "1",
                                                                   "lPrintSideList", "0", "lKigawariList", "0", "space", "false", "NC_PROCFLG", "0", "o_sYakuNm1", "x"))

@@ -43,6 +43,17 @@ Public Class MenuTests
     End Sub
 
     <Fact>
+    Public Sub MasterSearchPagesGoBackToTheMenu()
+        Dim admin As New WebClient()
+        admin.SignIn("demo", "demo", "admin", "Admin1234")
+        Dim production As New WebClient()
+        production.SignIn("0", "Seisaku0", "seisaku", "Seisaku1234")
+        For Each search In {(admin, "ADM_Search.aspx"), (admin, "MSD_Search.aspx"), (production, "OGM_Search.aspx"), (production, "Gaiji_Search.aspx")}
+            Assert.Contains("function BackProc() { location.href = ""MenuOrderSystem.aspx""; }", WebClient.Text(search.Item1.GetPage(search.Item2)))
+        Next
+    End Sub
+
+    <Fact>
     Public Sub MenuWithoutSigningInSendsToTheErrorPage()
         Dim browser As New WebClient()
         Dim response = browser.GetPage("MenuOrderSystem.aspx")

@@ -119,6 +119,8 @@ Public Class J7EditTests
         Dim order As String = WebClient.Text(browser.Post("Edit_InputApply.aspx", FormFields(page, "frmApply")))
         Assert.Contains("試験 一郎", order)
         Assert.Contains("<OPTION VALUE=""3""", order)
+        Assert.Contains("<img src=""../images/logo.png""", order)
+        Assert.Equal("image/png", browser.GetPage("../images/logo.png").Content.Headers.ContentType.MediaType)
         Assert.DoesNotMatch("%[A-Za-z][A-Za-z0-9_]*%", Shown(order))
 
         ' the confirmation, then the application
@@ -133,6 +135,15 @@ Public Class J7EditTests
         Assert.Contains("編集 次郎 (edit01) さんから次の名刺の申請がありました。", mail)
         Assert.Contains("組織ID: demo / 社員番号: edit01", mail)
         Assert.Contains("発注数: 2 / 備考: 試験の申請", mail)
+    End Sub
+
+    <Fact>
+    Public Sub EmployeeOfHanbaiStartsANewCardFromTheSearchPage()
+        Dim browser As New WebClient()
+        browser.SignIn("hanbai", "demo", "sato01", "User1234")
+        Dim page As String = WebClient.Text(browser.Post("Edit.aspx", FormFields(WebClient.Text(browser.GetPage("Edit_SearchMSD.aspx")), "frmNew")))
+        Assert.Contains("<form name=""frm"" action=""Edit.aspx""", page)
+        Assert.Contains("var default_sNameSei = ""佐藤"";", page)
     End Sub
 
     <Fact>

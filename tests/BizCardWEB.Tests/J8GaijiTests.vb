@@ -42,6 +42,9 @@ Public Class GaijiTests
         Assert.Contains("SetGaijiProc('1','F041','../GaijiImg/0/F0/F041.jpg')", candidates)
         Assert.Equal("image/jpeg", browser.GetPage("../GaijiImg/0/F0/F041.jpg").Content.Headers.ContentType.MediaType)
 
+        ' a code with a quote is refused, and the error page leads back to the card search
+        Dim refused = browser.Post("Edit_GaijiRegister.aspx", form.Concat({"selGaiji1", "sNameSei", "txtIndex1", "2", "hdnGaijiCode1", "F04'"}).ToArray())
+        Assert.Contains("action=""Edit_SearchMSD.aspx""", browser.Follow(refused))
         form.AddRange({"selGaiji1", "sNameSei", "txtIndex1", "2", "hdnGaijiCode1", "F041"})
         Dim register = browser.Post("Edit_GaijiRegister.aspx", form.ToArray())
         Assert.StartsWith("/cgi/Edit.aspx?Edit_Mode=4", register.Headers.Location.OriginalString)

@@ -126,11 +126,18 @@ Public Class ChooseCardTests
     Public Sub EditedCardsListShowsOnlyTheCardsOfThisRound()
         Dim browser As New WebClient()
         browser.SignIn("gaikin", "demo", "mgr01", "Admin1234")
+        Assert.DoesNotContain("<h4 class=""""></h4>", WebClient.Text(browser.GetPage("MenuOrderSystem.aspx")))
         Dim html As String = WebClient.Text(browser.GetPage("Edit_ChangeSyainList.aspx?EditChange=1"))
 
         Assert.Contains("佐藤 次郎", html)
         Assert.DoesNotContain("鈴木 三郎", html)
         Assert.Contains("EditProcMulti('A')", html)
+
+        ' the application of the round's card, as the list's apply button starts it (gaikin has an approver)
+        Dim order As String = WebClient.Text(browser.Post("Edit_InputApply.aspx", FormFields(html, "input", RowFields(html, "g001").SelectMany(Function(kv) {kv.Key, kv.Value}).ToArray())))
+        Dim confirm As String = WebClient.Text(browser.Post("Order_InfomationConfirm.aspx", FormFields(order, "frm", "lMoskmNum", "2")))
+        Assert.Contains("処理が完了しました。", WebClient.Text(browser.Post("Edit_ResultApply.aspx", FormFields(confirm, "frm", "mode", "apply"))))
+        Assert.Equal("1", DbValue("select lOrderStatus from MSK where sOrgaID='gaikin' and sSyainNo='g001' and sMeishiNo='1'"))
     End Sub
 
     <Fact>

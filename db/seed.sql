@@ -159,6 +159,20 @@ INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `s
 VALUES ('demo', 'pwuser', 'ee5ded87834bec97e413c272388a7cb1d876a4221daa3495f639c2eee16b519e', 'Tg2Yn5Ex', 0, '営業部', '変更', '次郎',
   'pwuser@localhost', '0', '0', '1990-01-01 00:00:00', NOW());
 
+-- J1, J3: an organization with the account lock on (3 wrong passwords lock an employee for 30 minutes)
+-- and a password limit of 90 days (organization password "demo"): lock01 / User1234 for the lock, and
+-- old01 / User1234, whose password was last changed in 2020.
+INSERT INTO `OGM` (`sOrgaID`, `sPassword`, `salt`, `sName`, `Password_Length_min`, `Password_Length_max`,
+  `Password_Limit_Date`, `AccountLock`, `AccountLock_count`, `AccountLock_minutes`)
+VALUES ('acclock', '96411bd1268ffe5223c70e593265714699fd0c9282d5d9de1efde8a892e8d1e1', 'k7Qm2xPa', 'ロック株式会社', 8, 20, 90, 1, 3, 30);
+INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
+  `sEMail`, `sKanriID`, `sHiKanriID`, `changePassDate`)
+VALUES
+  ('acclock', 'lock01', 'c0a9694b5723891f128d3e7a0098065d7fe2279031d26017d9e0df87a1539061', 'W2nH8cJd', 0, '営業部', '施錠', '一郎',
+   'lock01@localhost', '0', '0', NOW()),
+  ('acclock', 'old01', 'c0a9694b5723891f128d3e7a0098065d7fe2279031d26017d9e0df87a1539061', 'W2nH8cJd', 0, '営業部', '期限', '二郎',
+   'old01@localhost', '0', '0', '2020-01-01 00:00:00');
+
 -- J1: the organization that Authentication.aspx signs directory users into (web.config OrgaID / OrgaPass
 -- "LdapOrga1"), and its employee ldapuser (web.config SyainPass "LdapSyain1"), who is uid=ldapuser in the
 -- test directory (db/directory.ldif).

@@ -1,8 +1,8 @@
 ''' <summary>
 ''' ログイン認証
 ''' Login.aspx, Authentication.aspx and Saml_Connect.aspx send the organization and employee here.
-''' The passwords are checked against OGM and ADM, the session table gets the login, and the
-''' order menu opens.
+''' The passwords are checked against OGM and ADM (with the organization's account lock), the
+''' session table gets the login, and the order menu opens, or the password change where it is due.
 ''' </summary>
 Public Class autho
     Inherits PageBase
@@ -40,13 +40,31 @@ Public Class autho
             Response.Redirect(clsWebCommon.SendErrPage("%Autho_Err_Msg01%", "Login.aspx"))
         End If
         Dim dcADM As Dictionary(Of String, String) = dbADM.getRow2dc()
+        Dim rowADM As DataRow = dbADM.TableValue.Rows(0)
+        'アカウントロック: AccountLock_count 回の誤りで AccountLock_minutes 分ロックする
+        Dim lockOn As Boolean = dcOGM(OGM.AccountLock).Equals("1") AndAlso Val(dcOGM(OGM.AccountLock_count)) > 0
+        Dim lockCase As Boolean = lockOn AndAlso Val(dcADM(ADM.password_mistake)) >= Val(dcOGM(OGM.AccountLock_count))
+        If lockCase AndAlso CDate(rowADM(ADM.accountLock_Time)).AddMinutes(Val(dcOGM(OGM.AccountLock_minutes))) > Date.Now Then
+            Response.Redirect(clsWebCommon.SendErrPage("%ChangePassword_str_Help04%", "Login.aspx"))
+        End If
         If samlNameID <> "" Then
             If Not dcADM(samlColumn).Equals(samlNameID) Then
                 Response.Redirect(clsWebCommon.SendErrPage("%Autho_Msg_Error002%", "Login.aspx"))
             End If
         ElseIf Not dcADM(ADM.sPassword).Equals(cKey.HashPassword(Me("sSyainPassword"), dcADM(ADM.salt))) Then
+            If lockOn Then
+                rowADM(ADM.password_mistake) = Val(dcADM(ADM.password_mistake)) + 1
+                If rowADM(ADM.password_mistake) >= Val(dcOGM(OGM.AccountLock_count)) Then rowADM(ADM.accountLock_Time) = Date.Now
+                dbADM.DBUpdate()
+            End If
             Response.Redirect(clsWebCommon.SendErrPage("%Autho_Msg_Error002%", "Login.aspx"))
         End If
+        rowADM(ADM.password_mistake) = 0
+        rowADM(ADM.lastLoginDate) = Date.Now
+        dbADM.DBUpdate()
+        'パスワード変更が必要な場合の ChangePassword_Edit の Edit_Mode (0:仮登録中 1:有効期限切れ 2:ADM.Const_Login_Lock_Case.Pass_Rock)
+        Dim limitDays As Integer = Val(dcOGM(OGM.Password_Limit_Date))
+        Dim editMode As String = If(dcADM(ADM.changePass).Equals("1"), "0", If(lockCase, "2", If(limitDays > 0 AndAlso CDate(rowADM(ADM.changePassDate)).AddDays(limitDays) < Date.Now, "1", "")))
         ' Saml_LogoutRequest reads these two (empty for a sign-in without SAML).
         dcWhere.Add("sWindowsID", Me("sWindowsID"))
         dcWhere.Add("sSessionIndex", Me("sSessinIndex"))
@@ -68,6 +86,9 @@ Public Class autho
         End If
         dbSession.DBCommit()
 
+        If editMode <> "" Then
+            Response.Redirect(clsWebCommon.SendErrPage("%Autho_Msg_Error003%", "ChangePassword_Edit.aspx", New Dictionary(Of String, String) From {{"Edit_Mode", editMode}}))
+        End If
         Response.Redirect("MenuOrderSystem.aspx")
     End Sub
 

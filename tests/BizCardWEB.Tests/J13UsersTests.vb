@@ -80,6 +80,7 @@ Public Class J13UsersTests
 
     Private Shared Function CheckMessage(ParamArray values As String()) As String
         Dim connection As clsDBConnection = OpenDatabase()
+        clsLog.init("ADM_Register.aspx") ' the page that calls the check; its name tells the check (NotLoginRestriction) no import runs
         Dim table As New clsDataTable(ADM.tableName, connection)
         Dim row As New Dictionary(Of String, String) From {
             {"sOrgaID", "demo"}, {"sSyainNo", "c13"}, {"sPassword", "C13pass01"}, {"iCompetence", "0"}, {"sBusho", "部"}, {"sNameSei", "姓"},

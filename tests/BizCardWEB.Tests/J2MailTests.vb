@@ -45,7 +45,7 @@ Public Class J2MailTests
     End Function
 
     <Fact>
-    Public Sub ForgottenPasswordIsMailedAndSignsIn()
+    Public Sub ForgottenPasswordIsMailedSignsInAndMustBeChanged()
         Dim browser As New WebClient()
         Dim form As String = WebClient.Text(browser.GetPage("forget_Password.aspx?sOrgaID=demo"))
         Assert.Contains("action=""SendPass.aspx""", form)
@@ -62,7 +62,11 @@ Public Class J2MailTests
         Dim password As String = Regex.Match(Body(message), "新しいパスワード: (\S+)").Groups(1).Value
         Assert.NotEqual("", password)
 
-        Dim signIn = New WebClient().SignIn("demo", "demo", "pwmail01", password)
+        Dim change As String = ChangePasswordTests.SignInToTheChangePage(browser, "demo", "pwmail01", password, "0")
+        Assert.Contains("仮登録中です。パスワードを変更してください。", change)
+        Assert.Contains("データを正常に登録しました", WebClient.Text(browser.Post("ChangePassword_Register.aspx", "Token", TokenOf(change),
+            "Edit_Mode", "0", "pswOld", password, "pswNew1", "Mailed123", "pswNew2", "Mailed123")))
+        Dim signIn = New WebClient().SignIn("demo", "demo", "pwmail01", "Mailed123")
         Assert.Equal("/cgi/MenuOrderSystem.aspx", signIn.Headers.Location.OriginalString)
     End Sub
 

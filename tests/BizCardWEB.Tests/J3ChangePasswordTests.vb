@@ -55,6 +55,23 @@ Public Class ChangePasswordTests
         Assert.Contains("パスワードの変更に失敗しました", browser.Follow(ChangePassword(browser, "Pwchange1", "Pwchange1")))
     End Sub
 
+    ''' <summary>Signs in a user whose password change is due and follows the notice's form to the change page.</summary>
+    Friend Shared Function SignInToTheChangePage(browser As WebClient, orgaID As String, syainNo As String, password As String, editMode As String) As String
+        Dim notice As String = browser.Follow(browser.SignIn(orgaID, "demo", syainNo, password))
+        Assert.Contains("パスワードの変更が必要です", notice)
+        Assert.Contains("action=""ChangePassword_Edit.aspx""", notice)
+        Assert.Contains("NAME=""Edit_Mode"" VALUE=""" & editMode & """", notice)
+        Return WebClient.Text(browser.Post("ChangePassword_Edit.aspx", "Edit_Mode", editMode))
+    End Function
+
+    <Fact>
+    Public Sub PasswordOlderThanTheOrganizationsLimitMustBeChanged()
+        Dim form As String = SignInToTheChangePage(New WebClient(), "acclock", "old01", "User1234", "1")
+
+        Assert.Contains("パスワードの有効期限（90日）が過ぎています。", form)
+        Assert.Contains("location.href = ""Login.aspx""", form)
+    End Sub
+
     <Theory>
     <InlineData("pwuser", "%Password_Strength_Msg_Err001%")>
     <InlineData("pwmail99", "%Password_Strength_Msg_Err001%")>

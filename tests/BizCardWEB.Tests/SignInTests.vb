@@ -39,4 +39,43 @@ Public Class SignInTests
 
         Assert.Contains("加入/登録が確認できません", browser.Follow(response))
     End Sub
+
+    ''' <summary>Signs acclock / lock01 in (AccountLock: 3 wrong passwords lock it for 30 minutes) and reads the answer.</summary>
+    Private Shared Function SignInLock01(browser As WebClient, password As String) As String
+        Return browser.Follow(browser.SignIn("acclock", "demo", "lock01", password))
+    End Function
+
+    <Fact>
+    Public Sub WrongPasswordsUpToTheCountLockTheAccountUntilTheMinutesHavePassed()
+        Dim browser As New WebClient()
+        For Each password As String In {"Wrong0001", "Wrong0002", "Wrong0003"}
+            Assert.Contains("パスワードが間違っています", SignInLock01(browser, password))
+        Next
+        Assert.Contains("パスワードがロックされています", SignInLock01(browser, "User1234"))
+
+        ' The lock time set back half an hour, written as the program writes dates (web.config culture ja-JP).
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("ja-JP")
+        Dim connection As clsDBConnection = OpenDatabase()
+        Dim table As New clsDataTable(ADM.tableName, connection)
+        table.DBSelect(table.createWhere(New Dictionary(Of String, String) From {{"sOrgaID", "acclock"}, {"sSyainNo", "lock01"}}))
+        table.TableValue.Rows(0)(ADM.accountLock_Time) = Date.Now.AddMinutes(-31)
+        table.DBUpdate()
+        connection.DBClose()
+        Threading.Thread.CurrentThread.CurrentCulture = culture
+        Dim form As String = ChangePasswordTests.SignInToTheChangePage(browser, "acclock", "lock01", "User1234", "2")
+        Assert.Contains("パスワードがロックされています。パスワードを変更してください。", form)
+    End Sub
+
+    <Fact>
+    Public Sub GoodSignInClearsTheCountAndTheUserListShowsItsDate()
+        For Each round As Integer In {1, 2}
+            Assert.Contains("パスワードが間違っています", SignInLock01(New WebClient(), "Wrong0001"))
+            Assert.Contains("パスワードが間違っています", SignInLock01(New WebClient(), "Wrong0002"))
+            Assert.Equal("/cgi/MenuOrderSystem.aspx", New WebClient().SignIn("acclock", "demo", "lock01", "User1234").Headers.Location.OriginalString)
+        Next
+
+        Dim list As String = WebClient.Text(SignedIn().Post("ADM_List.aspx", "Search", "ADM_Search.aspx", "iRecvAplyMail", "", "sSyainNo", "admin"))
+        Assert.Contains("data-label=""最終ログイン日時"">" & Date.Today.ToString("yyyy/MM/dd"), list)
+    End Sub
 End Class

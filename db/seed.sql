@@ -37,9 +37,9 @@ INSERT INTO `tblBushoMaster` (`sOrgaID`, `sID`, `sOmoteData1`, `sOmoteData2`, `s
 VALUES ('demo', '1909', '出力部T19', '千代田区9-9', 'admin'),
   ('demo', '1908', '選択用T19', '横浜市西区5-5', 'admin');
 
--- J17: an office-code address of its own for the export test.
+-- J17: an office-code address of its own for the export test (office's employees below link to it).
 INSERT INTO `tblADMlinkADR` (`sOrgaID`, `sOfficeCode`, `sAddressNm1`, `sYubin1`, `sAddressA1`)
-VALUES ('demo', 'T17X', '出力T17', '105-0001', '東京都港区');
+VALUES ('office', 'T17X', '出力T17', '105-0001', '東京都港区');
 -- J7: card patterns (front std/simple, back std) with their layout files under src/cgi/patternstd/demo/
 -- (std_omote carries a contact QR code),
 -- and the input form rows the edit page is built from (src/cgi/FGENTPL/Edit_Form_<side>.html).
@@ -244,12 +244,11 @@ VALUES ('q32', 'q32admin', '0d60530b6a682558f59ec5082fca43eee7b3022f78cdfe41717d
 INSERT INTO `QuotationTable` (`sOrgaID`, `lID`, `iSide`, `lSort`, `lParentID`, `lLevel`, `sType`, `sDisplay`, `sText`)
 VALUES ('q32x', 500, 1, 9, 0, 1, 'sSikakuNm2', '出力T32', '出力用T32');
 
--- J33: billing codes of demo that the SAP users' corporate codes name (T33法人A for registering, T33管理 for
--- the billing user search), a SAP user under T33管理, and one that the export finds.
-INSERT INTO `tblSeikyu` (`sOrgaID`, `sSeikyuCode`, `sSeikyuName`, `lSort`)
-VALUES ('demo', 'S33', 'T33法人A', 0), ('demo', 'S33ADM', 'T33管理', 0);
+-- J33: the billing code of demo that the SAP users' corporate code T33法人A names, and a SAP user that the
+-- export finds.
+INSERT INTO `tblSeikyu` (`sOrgaID`, `sSeikyuCode`, `sSeikyuName`, `lSort`) VALUES ('demo', 'S33', 'T33法人A', 0);
 INSERT INTO `tblSAPUser` (`sOrgaID`, `sCorporateCode`, `sSeikyuCode`, `sSyainNo`, `sName`)
-VALUES ('demo', 'T33管理', 'S33ADM', 'U33A', '利用T33'), ('demo', 'T33出力', '', 'U33X', '出力T33');
+VALUES ('demo', 'T33出力', '', 'U33X', '出力T33');
 
 -- J34: a billing code of demo that the export finds.
 INSERT INTO `tblSeikyu` (`sOrgaID`, `sSeikyuCode`, `sSeikyuName`, `lSort`) VALUES ('demo', 'S34X', '出力T34', 9);
@@ -554,3 +553,35 @@ INSERT INTO `tblADMTmpRegist` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCom
   `sEMail`, `sKanriID`, `sHiKanriID`, `registDate`, `sGUID`)
 VALUES ('demo', 'expired01', 'c0a9694b5723891f128d3e7a0098065d7fe2279031d26017d9e0df87a1539061', 'W2nH8cJd', 0, '営業部', '期限', '切れ',
   'expired01@example.com', '0', '0', '2020-01-01 00:00:00', 'expired0000000000000000000000001');
+
+-- J17, J33: organization office (organization password "demo"), whose administrator ofcadmin (Admin1234) keeps
+-- the office-code addresses (lADMNewADDLink 1) and applies for cards with a billing code and its SAP user
+-- (iSeikyu 1): the cards of ofc01 (the approver) and ofc02 (User1234), on the front pattern whose layout is
+-- src/cgi/patternstd/office/office_omote.lof. The SAP user ofc01 is an employee, sap99 is none.
+INSERT INTO `OGM` (`sOrgaID`, `sPassword`, `salt`, `sName`, `sEMailForOrder`, `iModeOfRubi`, `Password_Length_min`,
+  `Password_Length_max`, `lADMNewADDLink`, `iSeikyu`, `sMenuStringA`, `sInfoStringA`, `sMenuStringO`, `sInfoStringO`,
+  `sMenuStringB`, `sMenuStringC`, `sMenuStringD`, `sMenuStringE`, `sMenuStringF`, `sMenuStringH`, `sMenuStringI`,
+  `sMenuStringJ`, `sMenuStringK`, `sMenuStringL`, `sMenuStringN`)
+VALUES ('office', '96411bd1268ffe5223c70e593265714699fd0c9282d5d9de1efde8a892e8d1e1', 'k7Qm2xPa', 'オフィス株式会社', 'order@localhost', 3,
+  8, 20, 1, 1, '名刺の作成・修正', '名刺データを作成・修正して申請します。', 'オフィスコードマスタ', 'オフィスコードと住所の紐付けを管理します。',
+  '名刺の注文・承認', '注文履歴', '名刺データの削除', '社員マスタ', 'パターンマスタ', '住所マスタ', '商品変更',
+  '期替わり', 'パスワード変更', '引用マスタ', '拠点マスタ');
+INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
+  `sEMail`, `sKanriID`, `sHiKanriID`, `sOfficeCode`, `lastLoginDate`, `changePassDate`)
+VALUES
+  ('office', 'ofcadmin', 'e0bb819fa54aa660f2152ff1953d619339f73340dca9647e06a04397bd2b84cb', 'R4vT9sLe', 3, '総務部', 'オフィス', '管理',
+   'ofcadmin@localhost', '0', '0', 'T17X', '1990-01-01 00:00:00', NOW()),
+  ('office', 'ofc01', 'c0a9694b5723891f128d3e7a0098065d7fe2279031d26017d9e0df87a1539061', 'W2nH8cJd', 1, '経理部', '青山', '一郎',
+   'ofc01@localhost', '0', '0', 'T17X', '1990-01-01 00:00:00', NOW()),
+  ('office', 'ofc02', 'c0a9694b5723891f128d3e7a0098065d7fe2279031d26017d9e0df87a1539061', 'W2nH8cJd', 0, '営業部', '赤坂', '二郎',
+   'ofc02@localhost', '0', '0', 'T17X', '1990-01-01 00:00:00', NOW());
+INSERT INTO `MSK` (`sOrgaID`, `sSyainNo`, `sMeishiNo`, `lKigawari`, `lOrderStatus`, `sBusho`, `dSCDAY`) VALUES
+  ('office', 'ofc01', '1', 0, 0, '経理部', '2024-04-01 09:00:00'), ('office', 'ofc02', '1', 0, 0, '営業部', '2024-04-01 09:00:00');
+INSERT INTO `GNK` (`sOrgaID`, `sSyainNo`, `sMeishiNo`, `lPrintSide`, `lKigawari`, `lPatternID`, `sKaisyaNm`, `sNameSei`, `sNameMei`) VALUES
+  ('office', 'ofc01', '1', 0, 0, 1, 'オフィス株式会社', '青山', '一郎'), ('office', 'ofc02', '1', 0, 0, 1, 'オフィス株式会社', '赤坂', '二郎');
+INSERT INTO `KGM` (`sOrgaID`, `lHakoNum`, `iSort`) VALUES ('office', 1, 1), ('office', 2, 2);
+INSERT INTO `PTM` (`sOrgaID`, `lID`, `iSide`, `lIDSeisaku`, `lSort`, `T`, `F`, `lPatternType`, `dUpdate`)
+VALUES ('office', 1, 0, 1, 1, '標準（おもて）', 'office_omote', 1, '2024-01-01 00:00:00');
+INSERT INTO `tblSeikyu` (`sOrgaID`, `sSeikyuCode`, `sSeikyuName`, `lSort`) VALUES ('office', 'S33O', '本社経理', 0);
+INSERT INTO `tblSAPUser` (`sOrgaID`, `sCorporateCode`, `sSeikyuCode`, `sSyainNo`, `sName`)
+VALUES ('office', '本社経理', 'S33O', 'ofc01', '青山一郎'), ('office', '本社経理', 'S33O', 'sap99', '外部九郎');

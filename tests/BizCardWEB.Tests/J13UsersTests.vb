@@ -1,3 +1,5 @@
+Imports System.Text.RegularExpressions
+
 ''' <summary>J13: the users master (ADM) of the signed-in organization, and the production side's personnel file upload.</summary>
 Public Class J13UsersTests
 
@@ -34,6 +36,26 @@ Public Class J13UsersTests
 
         Assert.Contains("このデータは正常に削除されました。", WebClient.Text(browser.Post("ADM_Delete.aspx", "sOrgaID", "demo", "sSyainNo", "t13del", "backPage", "ADM_List.aspx")))
         Assert.DoesNotContain(">t13del<", List(browser, "sSyainNo", "t13del"))
+    End Sub
+
+    <Fact>
+    Public Sub AdministratorImportsTheExpansionFileOfTheSearchPage()
+        Dim browser As WebClient = SignedIn()
+        Dim link As String = Regex.Match(WebClient.Text(browser.GetPage("MenuOrderSystem.aspx")), "href=""(ADM_Search[^""]*)""").Groups(1).Value
+        Dim action As String = Regex.Match(WebClient.Text(browser.GetPage(link)), "<form name=""frmExpImport"" action=""([^""]+)""").Groups(1).Value
+        Assert.Equal("ADMEXP_Import.aspx", action)
+        ' number, "surname name", 6 extended items, department, title, mail, 8 more: the settings give the rest
+        Dim page As String = ImportAndWait(browser, action, "exp.csv",
+            "t13x1,取込 一郎,,,本社,,,,営業部,主任,t13x1@example.com,,,,,,,," & vbCrLf & "t13x2,取込 二子,,,大阪,,,,,,t13x2@example.com,,,,,,,," & vbCrLf)
+        Assert.Contains("取込処理が完了しました。", page)
+        Dim listed As String = List(browser, "sNameSei", "取込")
+        Assert.Contains(">取込一郎<", listed)
+        Assert.Contains(">取込二子<", listed)
+        Assert.Equal("/cgi/MenuOrderSystem.aspx", New WebClient().SignIn("demo", "demo", "t13x2", "Import1234").Headers.Location.OriginalString)
+
+        page = ImportAndWait(browser, action, "exp.csv", "t13x3,取込,,,本社,,,,営業部,,t13x3@example.com,,,,,,,," & vbCrLf)
+        Assert.Contains("必須項目が入力されていません。", page)
+        Assert.Contains("sNameMei", page)
     End Sub
 
     <Fact>

@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 
 ''' <summary>J33: the SAP users (tblSAPUser) that the production side keeps for an organization, and the
-''' search of an organization's SAP users under one of its billing codes.</summary>
+''' choice of each card's SAP user under its billing code on the apply page (organization office).</summary>
 Public Class J33SAPUserTests
 
     Private Shared Function Seisaku() As WebClient
@@ -89,26 +89,56 @@ Public Class J33SAPUserTests
         Assert.DoesNotContain("他社T33", List(browser, "T33I3"))
     End Sub
 
+    ''' <summary>The order form's fields with the named field of each row (card) set in turn; the last value serves the rows after.</summary>
+    Private Shared Function EachRow(fields As String(), name As String, ParamArray values As String()) As String()
+        Dim row As Integer = 0
+        For i As Integer = 0 To fields.Length - 1 Step 2
+            If fields(i) = name Then fields(i + 1) = values(Math.Min(row, values.Length - 1)) : row += 1
+        Next
+        Return fields
+    End Function
+
     <Fact>
-    Public Sub BillingUserSearchListsTheSAPUsersOfTheBillingCode()
-        Dim browser As WebClient = SignedIn()
-        Dim token As String = TokenOf(WebClient.Text(browser.Post("ADD_Edit.aspx", "Edit_Mode", "I", "sOrgaID", "demo")))
+    Public Sub ApplicationTakesTheSAPUserChosenInTheBillingUserSearchOfEachCard()
+        ' office's administrator applies for the cards of ofc01 and ofc02 from the card list the menu offers
+        Dim browser As WebClient = SignedIn("office", "demo", "ofcadmin", "Admin1234")
+        Dim link As String = Regex.Match(WebClient.Text(browser.GetPage("MenuOrderSystem.aspx")), "href=""(Edit_SearchMSD[^""]*)""").Groups(1).Value
+        Dim list As String = WebClient.Text(browser.Post("Edit_ListMSD.aspx", FormFields(WebClient.Text(browser.GetPage(link)), "frm")))
+        Dim rows As String = Regex.Match(list, "<form name=""frm"".*?</form>", RegexOptions.Singleline).Value
+        Dim keys As New List(Of String) From {"mode", "apply"}
+        For Each key As String In {"sOrgaID", "sSyainNo", "sMeishiNo", "lPrintSide", "lKigawari", "lOrderStatus"}
+            keys.AddRange({key, String.Join(",", Regex.Matches(rows, "NAME=""" & key & """ value=""([^""]*)""", RegexOptions.IgnoreCase).Cast(Of Match).Select(Function(m) m.Groups(1).Value))})
+        Next
+        Dim order As String = WebClient.Text(browser.Post("Edit_InputApply.aspx", FormFields(list, "input", keys.ToArray())))
+        Assert.Contains("onclick=""JavaScript:clickSelectSeikyu(1);""", order)
+        Dim script As String = Regex.Match(order, "<script src=""\.\./js/(lorsara_seikyu\.js)").Groups(1).Value
+        Assert.Contains("function SeikyuChange(", WebClient.Text(browser.GetPage("../js/" & script)))
 
-        Dim search As String = WebClient.Text(browser.GetPage("SAPUserADM_Search.aspx?Token=" & token & "&sSeikyuCode=S33ADM&i=2&sSyainNologin=admin"))
-        Assert.Contains("name=""sSeikyuName"" value=""T33管理""", search)
-        Assert.Contains("name=""&#84;oken"" value=""" & token & """", search)
-        Assert.Contains("name=""&#73;ndex"" value=""2""", search)
+        ' the second card's search button opens the billing user search of its billing code, whose list hands the user back
+        Dim open As Match = Regex.Match(order, "window\.open\('\./([^']*)' \+ val \+ '([^']*)' \+ \$\([^)]*\)\.val\(\) \+ '([^']*)'\+document\.frm\.Token\.value")
+        Dim search As String = WebClient.Text(browser.GetPage(open.Groups(1).Value & "1" & open.Groups(2).Value & "S33O" & open.Groups(3).Value & TokenOf(order)))
+        Assert.Contains("name=""sSeikyuName"" value=""本社経理""", search)
+        Dim listed As String = WebClient.Text(browser.Post("SAPUserADM_List.aspx", FormFields(search, "frm")))
+        Assert.Contains("<input type=""hidden"" name=""i"" value=""1"">", listed)
+        Assert.Contains("d.getElementById(""sSelectSeikyu"" + row).value = syain[n].value + "" "" + name[n].value;", listed)
+        Dim chosen As Dictionary(Of String, String) = RowFields(listed, "青山一郎")
+        Dim outsider As Dictionary(Of String, String) = RowFields(listed, "外部九郎")
 
-        Dim listed As String = WebClient.Text(browser.Post("SAPUserADM_List.aspx", "Search", "SAPUserADM_Search.aspx", "Token", token, "Index", "2",
-            "sOrgaID", "demo", "sSeikyuCode", "S33ADM", "sSeikyuName", "T33管理", "sSyainNo", "", "sNameSei", "", "sNameMei", ""))
-        Assert.Contains(">利用T33<input type=""hidden"" name=""Name"" value=""利用T33"" />", listed)
-        Assert.Contains("NAME=""sSyainNo"" value=""U33A""", listed)
-        Assert.DoesNotContain("出力T33", listed)
+        ' a SAP user who is no employee of the organization is refused; the employee ofc01 is taken for both cards
+        Dim fields As String() = EachRow(EachRow(EachRow(FormFields(order, "frm", "mode", "apply"), "sSeikyuCode", "S33O"), "sGenkaCode", "12345"), "lMoskmNum", "1")
+        Dim refused = browser.Post("Order_InfomationConfirm.aspx", EachRow(EachRow(fields, "sSeikyuSyainNo", chosen("sSyainNo"), outsider("sSyainNo")),
+                                                                           "sSelectSeikyu", chosen("sSyainNo") & " " & chosen("Name"), outsider("sSyainNo") & " " & outsider("Name")))
+        Assert.Contains("Order_InfomationConfirm_Msg_Err003", refused.Headers.Location.ToString())
+        Dim confirm As String = WebClient.Text(browser.Post("Order_InfomationConfirm.aspx", EachRow(EachRow(fields, "sSeikyuSyainNo", chosen("sSyainNo")),
+                                                                                                    "sSelectSeikyu", chosen("sSyainNo") & " " & chosen("Name"))))
+        Assert.Equal(2, Regex.Matches(confirm, "read-only"">\s*ofc01 青山一郎\s*</div>").Count)
+        Assert.Contains("処理が完了しました。", WebClient.Text(browser.Post("Edit_ResultApply.aspx", FormFields(confirm, "frm", "mode", "apply"))))
+        Assert.Equal("2", DbValue("select count(*) from MSK where sOrgaID = 'office' and lOrderStatus = 1 and sSeikyuSyainNo = 'ofc01' and sGenkaCode = '12345'"))
     End Sub
 
     <Fact>
     Public Sub BillingUserSearchWithoutTheEditTokenGoesToTheErrorPage()
-        Dim response = SignedIn().GetPage("SAPUserADM_Search.aspx?Token=none&sSeikyuCode=S33ADM&i=1")
+        Dim response = SignedIn().GetPage("SAPUserADM_Search.aspx?Token=none&sSeikyuCode=S33&i=1")
         Assert.Equal(Net.HttpStatusCode.Found, response.StatusCode)
         Assert.Contains("Common_Msg_Err003", response.Headers.Location.ToString())
     End Sub

@@ -23,7 +23,7 @@ Public Module OrderPages
             Dim name As Match = Regex.Match(tag.Value, "name=""([^""]*)""", RegexOptions.IgnoreCase)
             If Not name.Success Then Continue For
             Dim value As Match = Regex.Match(tag.Value, "value\s*=\s*""([^""]*)""", RegexOptions.IgnoreCase)
-            fields.Add(name.Groups(1).Value)
+            fields.Add(WebUtility.HtmlDecode(name.Groups(1).Value))
             fields.Add(If(value.Success, WebUtility.HtmlDecode(value.Groups(1).Value), ""))
         Next
         Return Changed(fields, changes)

@@ -554,3 +554,13 @@ INSERT INTO `tblADMTmpRegist` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCom
   `sEMail`, `sKanriID`, `sHiKanriID`, `registDate`, `sGUID`)
 VALUES ('demo', 'expired01', 'c0a9694b5723891f128d3e7a0098065d7fe2279031d26017d9e0df87a1539061', 'W2nH8cJd', 0, '営業部', '期限', '切れ',
   'expired01@example.com', '0', '0', '2020-01-01 00:00:00', 'expired0000000000000000000000001');
+
+-- J18, J19, J20: demo keeps automatic input rules, departments (the apply page's department choice) and
+-- agency users (iGaikinFlg 4, one of the two flags the agency menu admits).
+UPDATE `OGM` SET `iAutoInsertFlg` = 1, `iBushoMaster` = 1, `iHaiso` = 1, `iGaikinFlg` = 4 WHERE `sOrgaID` = 'demo';
+-- J19: an employee of demo who chooses the department on the apply page (busho01 / User1234, user01's hash
+-- and salt), with the site code the apply page offers first.
+INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
+  `sEMail`, `sKanriID`, `sHiKanriID`, `sKyotenCode`, `lastLoginDate`, `changePassDate`)
+VALUES ('demo', 'busho01', 'c0a9694b5723891f128d3e7a0098065d7fe2279031d26017d9e0df87a1539061', 'W2nH8cJd', 0, '営業部', '部署', '選子',
+  'busho01@localhost', '0', '0', 'T1901', '1990-01-01 00:00:00', NOW());

@@ -98,6 +98,7 @@ Public Class DratatiaAgencyADM_Import
                 Return
             End If
             sCreateJS = sJSStr
+            Directory.CreateDirectory(clsCommon.getBaseDirectory.ToString & "js\" & sOrgaID & "\")
             cWriter = New StreamWriter(sCreateFilePath, False, sEncode)
             cWriter.Write(sCreateJS)
 

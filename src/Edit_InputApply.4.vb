@@ -358,7 +358,10 @@ Partial Public Class Edit_InputApply
         If _dc_loginOGM(OGM.iHaiso).Equals("1") Then
             ' The timestamp query string differs on every render, so the browser fetches the
             ' script again each time.
-            setReplace_Value("%HaisoJS%", "<script src=""../js/" & _dc_loginOGM(OGM.sOrgaID) & "/" & Me("sOrgaID") & "_Haiso.js?" & Format(Now, "yyyyMMddHHmmssfffff") & """></script>")
+            setReplace_Value("%HaisoJS%", "<script src=""../js/" & _dc_loginOGM(OGM.sOrgaID) & "/" & _dc_loginOGM(OGM.sOrgaID) & "_Haiso.js?" & Format(Now, "yyyyMMddHHmmssfffff") & """></script>")
+            ' The delivery pages write the script when the addresses change; an organization whose
+            ' addresses were never changed has none yet.
+            If Not System.IO.File.Exists(clsCommon.getBaseDirectory() & "js\" & _dc_loginOGM(OGM.sOrgaID) & "\" & _dc_loginOGM(OGM.sOrgaID) & "_Haiso.js") Then clsWebCommon.create_js_Haiso(_dc_loginOGM(OGM.sOrgaID))
         End If
 
         result &= clsCommon.gTab(2) & "<div class=""form-group haisoname"">" & vbCrLf
@@ -451,6 +454,7 @@ Partial Public Class Edit_InputApply
         result &= clsCommon.gTab(2) & "</div>" & vbCrLf
 
         setReplace_Value("%HAISO_VALUE_INPUT%", "")
+        setReplace_Value("%YubinBangoJS%", clsSettingXML._dcXMLValue(ConfigKeys.HaisoYubinBangoJS))
 
         Return result
 

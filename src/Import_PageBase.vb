@@ -68,7 +68,7 @@ Public MustInherit Class Import_PageBase
 						'"%HelpMessage%"を作成
 						setReplace_Value("%HelpMessage%", "%Import_PageBase_Msg_Info004%")
 
-						isImportDRATATIA_CCoop = clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON")
+						isImportDRATATIA_CCoop = clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Or clsSettingXML._dcXMLValue(ConfigKeys.DratatiaAgency).Equals("ON")
 					Case 2 'エラー
 						isEnd = "True"
 						'"%HelpMessage%"を作成

@@ -4,7 +4,7 @@ Public Class J13UsersTests
     Private Shared Function Register(browser As WebClient, mode As String, syainNo As String, ParamArray fields As String()) As String
         Dim edit As String = WebClient.Text(browser.Post("ADM_Edit.aspx", "Edit_Mode", mode, "sOrgaID", "demo", "sSyainNo", syainNo, "backPage", "ADM_List.aspx"))
         Return WebClient.Text(browser.Post("ADM_Register.aspx", {"Token", TokenOf(edit), "Edit_Mode", mode, "backPage", "ADM_List.aspx", "sOrgaID", "demo",
-            "sSyainNo", syainNo, "changePass", "0", "iCompetence", "0", "sBusho", "営業部", "sHiKanriID", "0", "sKanriID", "K13", "iRecvAplyMail", "0", "lApproval", "0"}.Concat(fields).ToArray()))
+            "sSyainNo", syainNo, "changePass", "0", "iCompetence", "0", "sBusho", "営業部", "sHiKanriID", "0", "sKanriID", "K13", "iRecvAplyMail", "0", "lApproval", "0", "sKyotenCode", "T1301"}.Concat(fields).ToArray()))
     End Function
 
     Private Shared Function List(browser As WebClient, ParamArray fields As String()) As String
@@ -29,6 +29,7 @@ Public Class J13UsersTests
         Dim listed As String = List(browser, "sNameSei", "登録")
         Assert.Contains(">登録一子<", listed)
         Assert.Contains(">登録二子<", listed)
+        Assert.Contains(">T1301<", listed)
         Assert.DoesNotContain(">管理花子<", listed)
         Assert.Contains(">編集後<", List(browser, "sSyainNo", "t13edit"))
 

@@ -16,7 +16,7 @@ Public Class J18AutoInsertTests
     <Fact>
     Public Sub AdministratorRegistersEditsAndDeletesRules()
         Dim browser As WebClient = SignedIn()
-        Assert.Contains("action=""AutoInsert_List.aspx""", WebClient.Text(browser.GetPage("AutoInsert_Search.aspx")))
+        Assert.Contains("action=""AutoInsert_List.aspx""", FollowMenuLink(browser, "AutoInsert_Search.aspx"))
         Assert.Contains("データを正常に登録しました。", Register(browser, "I", "", "sDBName", "sBusyoNm1", "sBeforeConvert", "営業R18", "sUpdateDBName", "sYakuNm1", "sAfterConvert", "営業担当R18"))
         Assert.Contains("データを正常に登録しました。", Register(browser, "I", "", "sDBName", "sKaisyaNm", "sBeforeConvert", "総務R18", "sUpdateDBName", "sSosikiNm", "sAfterConvert", "総務部R18"))
 

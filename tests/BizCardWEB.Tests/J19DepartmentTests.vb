@@ -1,4 +1,6 @@
-''' <summary>J19: the departments master (tblBushoMaster) and the department picker of the order form.</summary>
+Imports System.Text.RegularExpressions
+
+''' <summary>J19: the departments master (tblBushoMaster) and the department the employee chooses on the apply page.</summary>
 Public Class J19DepartmentTests
 
     Private Shared ReadOnly DataColumns As String() = {"sID", "sOmoteData1", "sOmoteData2", "sOmoteData3", "sOmoteData4", "sUraData1", "sUraData2", "sUraData3", "sUraData4"}
@@ -25,7 +27,7 @@ Public Class J19DepartmentTests
     <Fact>
     Public Sub AdministratorRegistersEditsAndDeletesDepartments()
         Dim browser As WebClient = SignedIn()
-        Assert.Contains("action=""BushoMaster_List.aspx""", WebClient.Text(browser.GetPage("BushoMaster_Search.aspx")))
+        Assert.Contains("action=""BushoMaster_List.aspx""", FollowMenuLink(browser, "BushoMaster_Search.aspx"))
         Assert.Contains("データを正常に登録しました。", Register(browser, "I", "sID", "1901", "sOmoteData1", "営業部T19", "sOmoteData2", "東京都港区1-1"))
         Assert.Contains("データを正常に登録しました。", Register(browser, "I", "sID", "1902", "sOmoteData1", "人事部T19", "sUraData1", "HR"))
 
@@ -68,18 +70,30 @@ Public Class J19DepartmentTests
     End Sub
 
     <Fact>
-    Public Sub PickerOpensOnlyWithTheEditTokenAndListsTheDepartmentsWithTheirData()
-        Dim browser As WebClient = SignedIn()
-        Dim refused = browser.GetPage("Busho_Search.aspx?Mode=S&Token=wrong")
-        Assert.Contains("ErrPage.aspx", refused.Headers.Location.OriginalString)
+    Public Sub EmployeeChoosesTheDeliveryDepartmentOnTheApplyPage()
+        Dim browser As WebClient = SignedIn(syainNo:="busho01", password:="User1234")
+        Dim page As String = WebClient.Text(browser.Post("Edit.aspx", FormFields(FollowMenuLink(browser, "Edit_SearchMSD.aspx"), "frmNew")))
+        page = WebClient.Text(browser.Post("Edit.aspx", FormFields(page, "frm", "Edit_Mode", "6", "lPatternID", "1", "lPAPR_MODE", "0", "sNameSei", "部署", "sNameMei", "選子")))
+        Dim apply As String = WebClient.Text(browser.Post("Edit_InputApply.aspx", FormFields(page, "frmApply")))
 
-        Dim token As String = TokenOf(WebClient.Text(browser.Post("BushoMaster_Edit.aspx", "Edit_Mode", "I")))
-        Dim search As String = WebClient.Text(browser.GetPage("Busho_Search.aspx?Mode=S&Token=" & token))
-        Assert.Contains("action=""Busho_List.aspx""", search)
+        ' the department search button opens the picker with the apply form's token; another token is refused
+        Dim picker As String = Regex.Match(apply, "window.open\('\./(Busho_Search\.aspx\?Mode=S&Token=)'\+document\.frm\.Token\.value\)").Groups(1).Value
+        Assert.NotEqual("", picker)
+        Assert.Contains("ErrPage.aspx", browser.GetPage(picker & "wrong").Headers.Location.OriginalString)
+        Dim token As String = TokenOf(apply)
+        Assert.Contains("action=""Busho_List.aspx""", WebClient.Text(browser.GetPage(picker & token)))
         Dim listed As String = WebClient.Text(browser.Post("Busho_List.aspx", {"Search", "Busho_Search.aspx", "Token", token, "Mode", "S"}.Concat(SearchFields("sOmoteData1", "選択用T19")).ToArray()))
-        Assert.Contains("name=""chkSentaku""", listed)
-        Assert.Contains("<input type=""hidden"" name=""sOmoteData2"" value=""横浜市西区5-5"">", listed)
         Assert.DoesNotContain("出力部T19", listed)
+        Dim chosen = RowFields(listed, "選択用T19")
+
+        ' the list's choice fills the apply form's department fields, as its script copies them
+        Dim confirm As String = WebClient.Text(browser.Post("Order_InfomationConfirm.aspx", FormFields(apply, "frm", "mode", "apply", "lMoskmNum", "1",
+            "sHaisoContact_text", chosen("sOmoteData1"), "sHaisoContact", chosen("sOmoteData1"), "sHaisoAdd1_text", chosen("sOmoteData2"), "sHaisoAdd1", chosen("sOmoteData2"),
+            "selHaiso", "T22X", "sHaisoCode", "T22X")))
+        Assert.Contains("横浜市西区5-5", Shown(confirm))
+        Assert.Contains("T1901", Shown(confirm))
+        Assert.Contains("処理が完了しました。", WebClient.Text(browser.Post("Edit_ResultApply.aspx", FormFields(confirm, "frm", "mode", "apply"))))
+        Assert.Equal("選択用T19", DbValue("select sHaisoName from MSK where sOrgaID='demo' and sSyainNo='busho01' and lOrderStatus=1"))
     End Sub
 
     Private Shared Function CheckMessage(rows As List(Of Dictionary(Of String, String))) As String

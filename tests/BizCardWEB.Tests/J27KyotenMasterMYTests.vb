@@ -5,7 +5,7 @@ Public Class J27KyotenMasterMYTests
     Public Sub ManagerRegistersEditsExportsAndDeletesASiteCode()
         Dim browser As New WebClient()
         browser.SignIn("mst", "Mst12345", "mstkanri", "Mstkanri1")
-        Assert.Contains("name=""sKyotenCode""", WebClient.Text(browser.GetPage("KyotenMasterMY_Search.aspx")))
+        Assert.Contains("name=""sKyotenCode""", FollowMenuLink(browser, "KyotenMasterMY_Search.aspx"))
 
         Dim registered = EditAndRegister(browser, "KyotenMasterMY_Edit.aspx", {"Edit_Mode", "I", "IsFirstTime", "1"}, "KyotenMasterMY_Register.aspx",
                                          "Edit_Mode", "I", "backPage", "KyotenMasterMY_Search.aspx", "sOrgaID", "mst", "sKyotenCode", "T27A", "sKyotenName", "T27name")

@@ -123,8 +123,10 @@ Public Class J7EditTests
 
         ' the confirmation, then the application
         Dim confirm As String = WebClient.Text(browser.Post("Order_InfomationConfirm.aspx",
-                                               FormFields(order, "frm", "mode", "apply", "lMoskmNum", "2", "sBikoHacchu", "試験の申請")))
+                                               FormFields(order, "frm", "mode", "apply", "lMoskmNum", "2", "sBikoHacchu", "試験の申請",
+                                                          "sHaisoCode", "T22X", "sKyotenCode", "T0701")))
         Assert.Contains("ApplyProc('apply')", confirm)
+        Assert.Contains("T0701", Shown(confirm))
         Dim result As String = WebClient.Text(browser.Post("Edit_ResultApply.aspx", FormFields(confirm, "frm", "mode", "apply")))
         Assert.Contains("処理が完了しました。", result)
         Assert.Contains("edit01", result)

@@ -19,6 +19,13 @@ Public Module MasterPages
         Return browser
     End Function
 
+    ''' <summary>The page the signed-in user's menu offers under the link to the page, reached through that link.</summary>
+    Public Function FollowMenuLink(browser As WebClient, page As String) As String
+        Dim link As Match = Regex.Match(WebClient.Text(browser.GetPage("MenuOrderSystem.aspx")), "href=""(" & Regex.Escape(page) & "[^""]*)""")
+        Assert.True(link.Success, "the menu offers no link to " & page)
+        Return WebClient.Text(browser.GetPage(link.Groups(1).Value))
+    End Function
+
     ''' <summary>The edit token the edit page hands to its register page.</summary>
     Public Function TokenOf(editPage As String) As String
         Dim token As Match = Regex.Match(editPage, "name=""Token"" value=""([^""]+)""", RegexOptions.IgnoreCase)

@@ -172,6 +172,11 @@ VALUES
    'lock01@localhost', '0', '0', NOW()),
   ('acclock', 'old01', 'c0a9694b5723891f128d3e7a0098065d7fe2279031d26017d9e0df87a1539061', 'W2nH8cJd', 0, '営業部', '期限', '二郎',
    'old01@localhost', '0', '0', '2020-01-01 00:00:00');
+-- J1: stop01 / User1234, whom the users master marks ログイン不可 (notLogin).
+INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sNameSei`, `sNameMei`, `sEMail`,
+  `sKanriID`, `sHiKanriID`, `changePassDate`, `notLogin`)
+VALUES ('acclock', 'stop01', 'c0a9694b5723891f128d3e7a0098065d7fe2279031d26017d9e0df87a1539061', 'W2nH8cJd', 0, '停止', '三郎',
+  'stop01@localhost', '0', '0', NOW(), 1);
 
 -- J1: the organization that Authentication.aspx signs directory users into (web.config OrgaID / OrgaPass
 -- "LdapOrga1"), and its employee ldapuser (web.config SyainPass "LdapSyain1"), who is uid=ldapuser in the

@@ -40,6 +40,10 @@ Public Class autho
             Response.Redirect(clsWebCommon.SendErrPage("%Autho_Err_Msg01%", "Login.aspx"))
         End If
         Dim dcADM As Dictionary(Of String, String) = dbADM.getRow2dc()
+        'ログイン制限(ADM_Edit のログイン不可)
+        If clsSettingXML._dcXMLValue(ConfigKeys.NotLoginRestriction).Equals("ON") AndAlso dcADM(ADM.notLogin).Equals("1") Then
+            Response.Redirect(clsWebCommon.SendErrPage("%Autho_Err_Msg01%", "Login.aspx"))
+        End If
         Dim rowADM As DataRow = dbADM.TableValue.Rows(0)
         'アカウントロック: AccountLock_count 回の誤りで AccountLock_minutes 分ロックする
         Dim lockOn As Boolean = dcOGM(OGM.AccountLock).Equals("1") AndAlso Val(dcOGM(OGM.AccountLock_count)) > 0

@@ -78,4 +78,10 @@ Public Class SignInTests
         Dim list As String = WebClient.Text(SignedIn().Post("ADM_List.aspx", "Search", "ADM_Search.aspx", "iRecvAplyMail", "", "sSyainNo", "admin"))
         Assert.Contains("data-label=""最終ログイン日時"">" & Date.Today.ToString("yyyy/MM/dd"), list)
     End Sub
+
+    <Fact>
+    Public Sub EmployeeMarkedNotToSignInIsRefused()
+        Dim browser As New WebClient()
+        Assert.Contains("加入/登録が確認できません", browser.Follow(browser.SignIn("acclock", "demo", "stop01", "User1234")))
+    End Sub
 End Class

@@ -42,7 +42,8 @@ INSERT INTO `tblADMlinkADR` (`sOrgaID`, `sOfficeCode`, `sAddressNm1`, `sYubin1`,
 VALUES ('office', 'T17X', '出力T17', '105-0001', '東京都港区');
 -- J7: card patterns (front std/simple, back std) with their layout files under src/cgi/patternstd/demo/
 -- (std_omote carries a contact QR code),
--- and the input form rows the edit page is built from (src/cgi/FGENTPL/Edit_Form_<side>.html).
+-- and the input form rows the edit page is built from (src/cgi/FGENTPL/Edit_Form_<side>.html;
+-- sFree4 is the agency share code, Dratatia.DratatiaAgency_ShareCode).
 INSERT INTO `PTM` (`sOrgaID`, `lID`, `iSide`, `lIDSeisaku`, `lSort`, `T`, `F`, `lPatternType`, `dUpdate`, `sQR1`) VALUES
   ('demo', 1, 0, 1, 1, '標準（おもて）', 'std_omote', 1, '2024-01-01 00:00:00', '連絡先'),
   ('demo', 2, 0, 2, 2, 'シンプル（おもて）', 'simple_omote', 1, '2024-01-01 00:00:00', ''),
@@ -61,6 +62,7 @@ INSERT INTO `MakeInputForm` (`sOrgaID`, `lPrintSide`, `isHidden`, `lID`, `lSort`
   ('demo', 0, 0, 8, 80, 'sAddressA1', 0, 2, '住所', 60, 0, 0, 0),
   ('demo', 0, 0, 9, 90, 'sTelA1', 0, 1, '電話番号', 20, 0, 0, 0),
   ('demo', 0, 0, 10, 100, 'sEmail', 0, 0, 'E-mail', 60, 0, 0, 0),
+  ('demo', 0, 0, 12, 110, 'sFree4', 0, 0, '募集人コード', 20, 0, 0, 0),
   ('demo', 1, 0, 1, 10, 'lPatternID', 5, 2, 'パターン', 0, 0, 0, 5),
   ('demo', 1, 0, 2, 20, 'sFree1', 0, 2, 'メッセージ1', 60, 0, 0, 0),
   ('demo', 1, 0, 3, 30, 'sFree2', 0, 2, 'メッセージ2', 60, 0, 0, 0);
@@ -512,6 +514,7 @@ INSERT INTO `MakeInputForm` (`sOrgaID`, `lPrintSide`, `isHidden`, `lID`, `lSort`
   ('0', 0, 0, 9, 80, 'sAddressA1', 0, 2, '住所', 60, 0, 0, 0),
   ('0', 0, 0, 10, 90, 'sTelA1', 0, 1, '電話番号', 20, 0, 0, 0),
   ('0', 0, 0, 11, 100, 'sEmail', 0, 0, 'E-mail', 60, 0, 0, 0),
+  ('0', 0, 0, 12, 110, 'sFree4', 0, 0, '自由項目４', 20, 0, 0, 0),
   ('0', 1, 0, 1, 10, 'lPatternID', 5, 2, 'パターン', 0, 0, 0, 5),
   ('0', 1, 0, 2, 20, 'sFree1', 0, 2, '自由項目１', 60, 0, 0, 0),
   ('0', 1, 0, 3, 30, 'sFree2', 0, 2, '自由項目２', 60, 0, 0, 0);

@@ -22,7 +22,8 @@ Public Class J13UsersTests
 
         Assert.Contains("データを正常に登録しました。", Register(browser, "I", "t13reg1", "sPassword", "T13Reg001", "sNameSei", "登録", "sNameMei", "一子", "sEMail", "t13reg1@example.com"))
         Assert.Contains("データを正常に登録しました。", Register(browser, "I", "t13reg2", "sPassword", "T13Reg002", "sNameSei", "登録", "sNameMei", "二子", "sEMail", "t13reg2@example.com"))
-        Assert.Equal("/cgi/MenuOrderSystem.aspx", New WebClient().SignIn("demo", "demo", "t13reg2", "T13Reg002").Headers.Location.OriginalString)
+        ' the agency mode of the settings has a registered user change the password at the first sign-in
+        ChangePasswordTests.SignInToTheChangePage(New WebClient(), "demo", "t13reg2", "T13Reg002", "0")
 
         Assert.Contains("value=""前""", WebClient.Text(browser.Post("ADM_Edit.aspx", "Edit_Mode", "U", "sOrgaID", "demo", "sSyainNo", "t13edit")))
         Assert.Contains("データを正常に登録しました。", Register(browser, "U", "t13edit", "sPassword", "", "sNameSei", "編集", "sNameMei", "後", "sEMail", "t13edit@localhost"))
@@ -52,7 +53,7 @@ Public Class J13UsersTests
         Dim listed As String = List(browser, "sNameSei", "取込")
         Assert.Contains(">取込一郎<", listed)
         Assert.Contains(">取込二子<", listed)
-        Assert.Equal("/cgi/MenuOrderSystem.aspx", New WebClient().SignIn("demo", "demo", "t13x2", "Import1234").Headers.Location.OriginalString)
+        ChangePasswordTests.SignInToTheChangePage(New WebClient(), "demo", "t13x2", "Import1234", "0")
 
         page = ImportAndWait(browser, action, "exp.csv", "t13x3,取込,,,本社,,,,営業部,,t13x3@example.com,,,,,,,," & vbCrLf)
         Assert.Contains("必須項目が入力されていません。", page)

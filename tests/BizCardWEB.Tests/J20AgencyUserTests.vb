@@ -1,17 +1,22 @@
-''' <summary>J20: the agency users (tblDratatiaAgency) of the signed-in organization, kept by import and export.</summary>
+Imports System.Text.RegularExpressions
+
+''' <summary>J20: the agency users (tblDratatiaAgency) of the signed-in organization, kept by import and export, whose
+''' script (written by the import) fills the card edit page from the share code.</summary>
 Public Class J20AgencyUserTests
 
     Private Const Header As String = "sOrgaID,sShareCode,sCol1,sCol2,sCol3,sCol4,sCol5,sCol6"
 
     <Fact>
-    Public Sub AgencyUsersAreImportedChangedByAnotherImportAndExported()
+    Public Sub AgencyUsersAreImportedChangedByAnotherImportExportedAndFilledInOnTheCardEditPage()
         Dim browser As WebClient = SignedIn()
-        Dim search As String = WebClient.Text(browser.GetPage("DratatiaAgencyADM_Search.aspx"))
+        Dim search As String = FollowMenuLink(browser, "DratatiaAgencyADM_Search.aspx")
         Assert.Contains("action=""DratatiaAgencyADM_Export.aspx""", search)
         Assert.Contains("action=""DratatiaAgencyADM_Import.aspx""", search)
 
         Assert.Contains("取込処理が完了しました。", ImportAndWait(browser, "DratatiaAgencyADM_Import.aspx", "agency.csv",
             Header & vbCrLf & "demo,T20A,代理店A,東京,,,," & vbCrLf & "demo,T20B,代理店B,大阪,,,," & vbCrLf))
+        Assert.Contains("選択されたファイルは取り込み形式が異なるため、実行できません。",
+            ImportAndWait(browser, "DratatiaAgencyADM_Import.aspx", "agency.csv", "sOrgaID,sShareCode,sCol1" & vbCrLf & "demo,T20X,x" & vbCrLf))
         Assert.Contains("取込処理が完了しました。", ImportAndWait(browser, "DratatiaAgencyADM_Import.aspx", "agency.csv",
             Header & vbCrLf & "demo,T20B,代理店B,名古屋,,,," & vbCrLf))
 
@@ -20,12 +25,18 @@ Public Class J20AgencyUserTests
         Assert.Contains("""demo"",""T20A"",""代理店A"",""東京""", csv)
         Assert.Contains("""demo"",""T20B"",""代理店B"",""名古屋""", csv)
         Assert.DoesNotContain("大阪", csv)
-    End Sub
+        Assert.DoesNotContain("T20X", csv)
 
-    <Fact>
-    Public Sub FileWithoutEveryColumnIsRefused()
-        Dim page As String = ImportAndWait(SignedIn(), "DratatiaAgencyADM_Import.aspx", "agency.csv", "sOrgaID,sShareCode,sCol1" & vbCrLf & "demo,T20X,x" & vbCrLf)
-        Assert.Contains("選択されたファイルは取り込み形式が異なるため、実行できません。", page)
+        ' an employee's card edit page runs the script the import wrote on the share code (sFree4)
+        Dim employee As WebClient = SignedIn(syainNo:="yamada01", password:="User1234")
+        Dim edit As String = WebClient.Text(employee.Post("Edit.aspx", FormFields(FollowMenuLink(employee, "Edit_SearchMSD.aspx"), "frmNew")))
+        Assert.Contains("id=""ID_sFree4"" name=""sFree4"" maxlength=""20"" OnKeyUp=""OnChangeShareCode();""", edit)
+        Dim script As Match = Regex.Match(edit, "<script src=""\.\./(js/demo/demo_DratatiaAgency0\.js)\?")
+        Assert.True(script.Success, "the edit page loads no agency script")
+        Dim js As String = WebClient.Text(employee.GetPage("../" & script.Groups(1).Value))
+        Assert.Matches("case ""T20A"":\s*sCol1='代理店A';\s*sCol2='東京';", js)
+        Assert.Matches("case ""T20B"":\s*sCol1='代理店B';\s*sCol2='名古屋';", js)
+        Assert.Contains("setAgencyField(""sKaisyaNm"", sCol1);", js)
     End Sub
 
     <Fact>

@@ -16,8 +16,9 @@ Public Class J39ImportProgramTests
             "demo,t39b,T39pass02,0,経理部,取込,二郎,t39b@example.com,K39,1" & vbCrLf)
 
         Assert.Contains("取込処理が完了しました。", page)
-        Assert.Equal("/cgi/MenuOrderSystem.aspx", New WebClient().SignIn("demo", "demo", "t39a", "T39pass01").Headers.Location.OriginalString)
-        Assert.Equal("/cgi/MenuOrderSystem.aspx", New WebClient().SignIn("demo", "demo", "t39b", "T39pass02").Headers.Location.OriginalString)
+        ' the agency mode of the settings has an imported user change the password at the first sign-in
+        ChangePasswordTests.SignInToTheChangePage(New WebClient(), "demo", "t39a", "T39pass01", "0")
+        ChangePasswordTests.SignInToTheChangePage(New WebClient(), "demo", "t39b", "T39pass02", "0")
     End Sub
 
     <Fact>

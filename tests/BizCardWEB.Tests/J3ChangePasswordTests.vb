@@ -79,17 +79,27 @@ Public Class ChangePasswordTests
     <InlineData("abcdefghij", "%Password_Strength_Msg_Err003_1%[%Password_Strength_str_Alphabetical%][%Password_Strength_str_Numeric%]%Password_Strength_Msg_Err003_2%")>
     <InlineData("Abcdefg12", "")>
     Public Sub PasswordFollowsTheOrganizationsRules(password As String, expected As String)
-        clsSettingXML.ini(ConfigPath())
         Dim organization As New Dictionary(Of String, String) From {
             {"Password_Length_min", "8"}, {"Password_Length_max", "20"},
             {"Password_inputType_EStr", "1"}, {"Password_inputType_Num", "1"}, {"Password_inputType_sym", "0"}}
         Dim user As New Dictionary(Of String, String) From {{"sSyainNo", "pwuser"}, {"sEMail", "pwmail99@localhost"}}
         Dim message As String = ""
 
-        Dim passed As Boolean = clsCommon.isPasswordStrength(password, organization, user, message)
+        ' the rules apply where the agency mode is off; the shipped settings run it, and there any password passes
+        Dim settings As String = Path.GetTempFileName()
+        File.WriteAllText(settings, File.ReadAllText(ConfigPath()).Replace("<DratatiaAgency>ON<", "<DratatiaAgency>OFF<"))
+        Dim passed As Boolean
+        Try
+            clsSettingXML.ini(settings)
+            passed = clsCommon.isPasswordStrength(password, organization, user, message)
+        Finally
+            clsSettingXML.ini(ConfigPath())
+            File.Delete(settings)
+        End Try
 
         Assert.Equal(expected, message)
         Assert.Equal(expected = "", passed)
+        Assert.True(clsCommon.isPasswordStrength(password, organization, user, ""))
     End Sub
 
     ''' <summary>The program's settings file, src/Config/BCPConfig.xml, found upwards from the test's folder.</summary>

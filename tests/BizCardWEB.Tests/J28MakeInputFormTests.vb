@@ -53,9 +53,17 @@ Public Class J28MakeInputFormTests
         Assert.Contains("name=""sViewName_text"" value=""T28一言,挨拶""", edit)
         Assert.Matches("name=""iNeed"" value=""1""[^>]*checked", edit)
 
-        Assert.Contains("入力フォームを作成しました", WebClient.Text(browser.Post("MakeInputForm_FormMake.aspx", "sOrgaID", "mst")))
-        Dim made = IO.File.ReadAllText(IO.Path.Combine(SrcDirectory(), "cgi", "html", "mst", "Edit_Form_1.html"))
-        Assert.Contains("T28一言,挨拶", made)
+        ' mst's card edit pages are committed: they are put back as they were after the check.
+        Dim folder As String = IO.Path.Combine(SrcDirectory(), "cgi", "html", "mst")
+        Dim committed = IO.Directory.GetFiles(folder, "Edit_Form_*").ToDictionary(Function(f) f, Function(f) IO.File.ReadAllBytes(f))
+        Try
+            Assert.Contains("入力フォームを作成しました", WebClient.Text(browser.Post("MakeInputForm_FormMake.aspx", "sOrgaID", "mst")))
+            Assert.Contains("T28一言,挨拶", IO.File.ReadAllText(IO.Path.Combine(folder, "Edit_Form_1.html")))
+        Finally
+            For Each page In committed
+                IO.File.WriteAllBytes(page.Key, page.Value)
+            Next
+        End Try
     End Sub
 
     <Fact>

@@ -75,6 +75,7 @@ Public Class J19DepartmentTests
         Dim page As String = WebClient.Text(browser.Post("Edit.aspx", FormFields(FollowMenuLink(browser, "Edit_SearchMSD.aspx"), "frmNew")))
         page = WebClient.Text(browser.Post("Edit.aspx", FormFields(page, "frm", "Edit_Mode", "6", "lPatternID", "1", "lPAPR_MODE", "0", "sNameSei", "部署", "sNameMei", "選子")))
         Dim apply As String = WebClient.Text(browser.Post("Edit_InputApply.aspx", FormFields(page, "frmApply")))
+        Assert.Contains("<script src=""../js/demo/demo_Haiso.js?", apply)
 
         ' the department search button opens the picker with the apply form's token; another token is refused
         Dim picker As String = Regex.Match(apply, "window.open\('\./(Busho_Search\.aspx\?Mode=S&Token=)'\+document\.frm\.Token\.value\)").Groups(1).Value

@@ -165,8 +165,9 @@ VALUES ('demo', 'pwuser', 'ee5ded87834bec97e413c272388a7cb1d876a4221daa3495f639c
 -- and a password limit of 90 days (organization password "demo"): lock01 / User1234 for the lock, and
 -- old01 / User1234, whose password was last changed in 2020.
 INSERT INTO `OGM` (`sOrgaID`, `sPassword`, `salt`, `sName`, `Password_Length_min`, `Password_Length_max`,
-  `Password_Limit_Date`, `AccountLock`, `AccountLock_count`, `AccountLock_minutes`)
-VALUES ('acclock', '96411bd1268ffe5223c70e593265714699fd0c9282d5d9de1efde8a892e8d1e1', 'k7Qm2xPa', 'ロック株式会社', 8, 20, 90, 1, 3, 30);
+  `Password_Limit_Date`, `AccountLock`, `AccountLock_count`, `AccountLock_minutes`, `sMenuStringA`, `sMenuStringC`, `sMenuStringK`)
+VALUES ('acclock', '96411bd1268ffe5223c70e593265714699fd0c9282d5d9de1efde8a892e8d1e1', 'k7Qm2xPa', 'ロック株式会社', 8, 20, 90, 1, 3, 30,
+  '名刺の作成・修正', '注文履歴', 'パスワード変更');
 INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
   `sEMail`, `sKanriID`, `sHiKanriID`, `changePassDate`)
 VALUES
@@ -183,8 +184,10 @@ VALUES ('acclock', 'stop01', 'c0a9694b5723891f128d3e7a0098065d7fe2279031d26017d9
 -- J1: the organization that Authentication.aspx signs directory users into (web.config OrgaID / OrgaPass
 -- "LdapOrga1"), and its employee ldapuser (web.config SyainPass "LdapSyain1"), who is uid=ldapuser in the
 -- test directory (db/directory.ldif).
-INSERT INTO `OGM` (`sOrgaID`, `sPassword`, `salt`, `sName`, `Password_Length_min`, `Password_Length_max`)
-VALUES ('ldap', '745676db3f7504c2324dc265b12890b39972451571b0267e9ff58ebc5e10041f', 'Qa7Zc4Vb', 'ディレクトリ株式会社', 8, 20);
+INSERT INTO `OGM` (`sOrgaID`, `sPassword`, `salt`, `sName`, `Password_Length_min`, `Password_Length_max`,
+  `sMenuStringA`, `sMenuStringC`, `sMenuStringK`)
+VALUES ('ldap', '745676db3f7504c2324dc265b12890b39972451571b0267e9ff58ebc5e10041f', 'Qa7Zc4Vb', 'ディレクトリ株式会社', 8, 20,
+  '名刺の作成・修正', '注文履歴', 'パスワード変更');
 INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
   `sEMail`, `sKanriID`, `sHiKanriID`, `lastLoginDate`, `changePassDate`)
 VALUES ('ldap', 'ldapuser', 'c4b7c4f29d1c3a004c4c2698a79c285fc7e80b22bc93d840969092aea5bc47a3', 'Hj6Kd9Ps', 0, '', 'ディレクトリ', '利用者',

@@ -592,6 +592,17 @@ INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `s
 VALUES ('gaikin', 'kacho01', 'e0bb819fa54aa660f2152ff1953d619339f73340dca9647e06a04397bd2b84cb', 'R4vT9sLe', 1, '管理部', '外勤', '課長',
   'kacho01-gaikin@localhost', '0', '0', 1, 1, '1990-01-01 00:00:00', NOW());
 INSERT INTO `KGM` (`sOrgaID`, `lHakoNum`, `iSort`) VALUES ('gaikin', 1, 1), ('gaikin', 2, 2);
+-- hanbai's other menu texts (as gaikin's) and the box quantities of its applications (those of its orders).
+UPDATE `OGM` h JOIN `OGM` g ON g.`sOrgaID` = 'gaikin' SET h.`sMenuStringD` = g.`sMenuStringD`,
+  h.`sInfoStringD` = g.`sInfoStringD`, h.`sMenuStringE` = g.`sMenuStringE`, h.`sInfoStringE` = g.`sInfoStringE`,
+  h.`sMenuStringF` = g.`sMenuStringF`, h.`sInfoStringF` = g.`sInfoStringF`, h.`sMenuStringG` = g.`sMenuStringG`,
+  h.`sInfoStringG` = g.`sInfoStringG`, h.`sMenuStringH` = g.`sMenuStringH`, h.`sInfoStringH` = g.`sInfoStringH`,
+  h.`sMenuStringI` = g.`sMenuStringI`, h.`sInfoStringI` = g.`sInfoStringI`, h.`sMenuStringJ` = g.`sMenuStringJ`,
+  h.`sInfoStringJ` = g.`sInfoStringJ`, h.`sMenuStringK` = g.`sMenuStringK`, h.`sInfoStringK` = g.`sInfoStringK`,
+  h.`sMenuStringL` = g.`sMenuStringL`, h.`sInfoStringL` = g.`sInfoStringL`, h.`sMenuStringM` = g.`sMenuStringM`,
+  h.`sInfoStringM` = g.`sInfoStringM`, h.`sMenuStringN` = g.`sMenuStringN`, h.`sInfoStringN` = g.`sInfoStringN`,
+  h.`sMenuStringO` = g.`sMenuStringO`, h.`sInfoStringO` = g.`sInfoStringO` WHERE h.`sOrgaID` = 'hanbai';
+INSERT INTO `KGM` (`sOrgaID`, `lHakoNum`, `iSort`) VALUES ('hanbai', 100, 1), ('hanbai', 200, 2);
 INSERT INTO `MakeInputForm` (`sOrgaID`, `lPrintSide`, `isHidden`, `lID`, `lSort`, `sColumn`, `ItemType`, `InputType`,
   `sViewName`, `dispSize`, `minStrCount`, `iNeed`, `genkoType`) VALUES
   ('hanbai', 0, 0, 1, 10, 'lPatternID', 5, 2, 'パターン', 0, 0, 0, 5), ('hanbai', 0, 0, 2, 20, 'sKaisyaNm', 0, 2, '会社名', 40, 0, 0, 0),

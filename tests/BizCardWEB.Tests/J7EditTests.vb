@@ -146,6 +146,10 @@ Public Class J7EditTests
         Dim page As String = WebClient.Text(browser.Post("Edit.aspx", FormFields(WebClient.Text(browser.GetPage("Edit_SearchMSD.aspx")), "frmNew")))
         Assert.Contains("<form name=""frm"" action=""Edit.aspx""", page)
         Assert.Contains("var default_sNameSei = ""佐藤"";", page)
+        Assert.DoesNotContain("<h4 class=""""></h4>", WebClient.Text(browser.GetPage("MenuOrderSystem.aspx")))
+        ' saved, the new card goes on to the order input, which offers hanbai's box quantities
+        page = PostEdit(browser, page, "6", "lPatternID", "1", "lPAPR_MODE", "0", "sNameSei", "佐藤", "sNameMei", "一郎")
+        Assert.Contains("<OPTION VALUE=""100""", WebClient.Text(browser.Post("Edit_InputApply.aspx", FormFields(page, "frmApply"))))
     End Sub
 
     <Fact>

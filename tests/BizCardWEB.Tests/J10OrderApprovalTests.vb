@@ -81,6 +81,16 @@ Public Class J10OrderApprovalTests
     End Sub
 
     <Fact>
+    Public Sub ListScriptChecksTheDeliveryCodeOfEachCheckedCardWithWhatItUses()
+        ' demo keeps delivery codes (iHaiso 1): the inserted check reads rowNum and adds to errMSG through check_Haiso
+        Dim list As String = PendingList(SignedIn("demo", "demo", "kacho01", "Shonin1234"))
+        Dim script As String = list.Substring(list.IndexOf("function EditProcMulti("))
+        Assert.InRange(script.IndexOf("var rowNum = chkCnt[r];"), script.IndexOf("var errMSG = "), script.IndexOf("[rowNum].value"))
+        Assert.Contains("errMSG += check_Haiso(", script)
+        Assert.Contains("function check_Haiso(haisoCode)", list)
+    End Sub
+
+    <Fact>
     Public Sub EmployeesCannotOpenTheApprovalPages()
         Dim browser As WebClient = SignedIn("hanbai", "demo", "tanaka01", "User1234")
         For Each page As String In {"Order_SearchMSD.aspx", "Order_ListMSD.aspx"}

@@ -105,6 +105,9 @@ Public Class J33SAPUserTests
         Dim link As String = Regex.Match(WebClient.Text(browser.GetPage("MenuOrderSystem.aspx")), "href=""(Edit_SearchMSD[^""]*)""").Groups(1).Value
         Dim list As String = WebClient.Text(browser.Post("Edit_ListMSD.aspx", FormFields(WebClient.Text(browser.GetPage(link)), "frm")))
         Dim rows As String = Regex.Match(list, "<form name=""frm"".*?</form>", RegexOptions.Singleline).Value
+        ' the list's rows hold no billing code, so its apply script copies none from them
+        Assert.DoesNotContain("name=""sSeikyuCode""", rows)
+        Assert.Contains("if (document.frm.sSeikyuCode == undefined && document.frm.sHaisoCode == undefined) {", list)
         Dim keys As New List(Of String) From {"mode", "apply"}
         For Each key As String In {"sOrgaID", "sSyainNo", "sMeishiNo", "lPrintSide", "lKigawari", "lOrderStatus"}
             keys.AddRange({key, String.Join(",", Regex.Matches(rows, "NAME=""" & key & """ value=""([^""]*)""", RegexOptions.IgnoreCase).Cast(Of Match).Select(Function(m) m.Groups(1).Value))})

@@ -646,6 +646,11 @@ VALUES ('office', 1, 0, 1, 1, '標準（おもて）', 'office_omote', 1, '2024-
 INSERT INTO `tblSeikyu` (`sOrgaID`, `sSeikyuCode`, `sSeikyuName`, `lSort`) VALUES ('office', 'S33O', '本社経理', 0);
 INSERT INTO `tblSAPUser` (`sOrgaID`, `sCorporateCode`, `sSeikyuCode`, `sSyainNo`, `sName`)
 VALUES ('office', '本社経理', 'S33O', 'ofc01', '青山一郎'), ('office', '本社経理', 'S33O', 'sap99', '外部九郎');
+-- office's card input form: hanbai's fields (src/cgi/html/office/Edit_Form_* are made from them by the form builder).
+INSERT INTO `MakeInputForm` (`sOrgaID`, `lPrintSide`, `isHidden`, `lID`, `lSort`, `sColumn`, `ItemType`, `InputType`,
+  `sViewName`, `dispSize`, `minStrCount`, `iNeed`, `genkoType`)
+SELECT 'office', `lPrintSide`, `isHidden`, `lID`, `lSort`, `sColumn`, `ItemType`, `InputType`, `sViewName`, `dispSize`,
+  `minStrCount`, `iNeed`, `genkoType` FROM `MakeInputForm` WHERE `sOrgaID` = 'hanbai';
 
 -- J18, J19, J20: demo keeps automatic input rules, departments (the apply page's department choice) and
 -- agency users (iGaikinFlg 4, one of the two flags the agency menu admits).

@@ -45,21 +45,23 @@ Public Class J28MakeInputFormTests
         Assert.Contains("name=""sViewName_text"" value=""メッセージ""", edit)
         Assert.Contains("<td id=""sFree1"" nowrap="""" align=""right"">自由項目１</td>", edit)
 
-        ' row 1 is sFree1: a label with a comma (sent as %c) and a required mark
-        Dim registered = browser.Post("MakeInputForm_Register.aspx", RegisterFields(edit, New Dictionary(Of String, String) From {
-            {"1:sViewName", "T28一言%c挨拶"}, {"1:iNeed", "1"}}))
-        Assert.Contains("MakeInputForm_Edit.aspx?sOrgaID=mst&lPrintSide=1", registered.Headers.Location.OriginalString)
-        edit = WebClient.Text(browser.GetPage("MakeInputForm_Edit.aspx?sOrgaID=mst&lPrintSide=1"))
-        Assert.Contains("name=""sViewName_text"" value=""T28一言,挨拶""", edit)
-        Assert.Matches("name=""iNeed"" value=""1""[^>]*checked", edit)
-
-        ' mst's card edit pages are committed: they are put back as they were after the check.
+        ' mst's fields and card edit pages are committed data: they are put back as they were after the check.
+        Dim original As String = edit
         Dim folder As String = IO.Path.Combine(SrcDirectory(), "cgi", "html", "mst")
         Dim committed = IO.Directory.GetFiles(folder, "Edit_Form_*").ToDictionary(Function(f) f, Function(f) IO.File.ReadAllBytes(f))
         Try
+            ' row 1 is sFree1: a label with a comma (sent as %c) and a required mark
+            Dim registered = browser.Post("MakeInputForm_Register.aspx", RegisterFields(edit, New Dictionary(Of String, String) From {
+                {"1:sViewName", "T28一言%c挨拶"}, {"1:iNeed", "1"}}))
+            Assert.Contains("MakeInputForm_Edit.aspx?sOrgaID=mst&lPrintSide=1", registered.Headers.Location.OriginalString)
+            edit = WebClient.Text(browser.GetPage("MakeInputForm_Edit.aspx?sOrgaID=mst&lPrintSide=1"))
+            Assert.Contains("name=""sViewName_text"" value=""T28一言,挨拶""", edit)
+            Assert.Matches("name=""iNeed"" value=""1""[^>]*checked", edit)
+
             Assert.Contains("入力フォームを作成しました", WebClient.Text(browser.Post("MakeInputForm_FormMake.aspx", "sOrgaID", "mst")))
             Assert.Contains("T28一言,挨拶", IO.File.ReadAllText(IO.Path.Combine(folder, "Edit_Form_1.html")))
         Finally
+            browser.Post("MakeInputForm_Register.aspx", RegisterFields(original, New Dictionary(Of String, String)))
             For Each page In committed
                 IO.File.WriteAllBytes(page.Key, page.Value)
             Next

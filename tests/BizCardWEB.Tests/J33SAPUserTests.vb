@@ -112,6 +112,9 @@ Public Class J33SAPUserTests
         For Each key As String In {"sOrgaID", "sSyainNo", "sMeishiNo", "lPrintSide", "lKigawari", "lOrderStatus"}
             keys.AddRange({key, String.Join(",", Regex.Matches(rows, "NAME=""" & key & """ value=""([^""]*)""", RegexOptions.IgnoreCase).Cast(Of Match).Select(Function(m) m.Groups(1).Value))})
         Next
+        ' a card of the list opens in office's own card edit page
+        Dim edit As String = WebClient.Text(browser.Post("Edit.aspx", FormFields(list, "frmEdit", keys.Skip(2).Take(10).Select(Function(v, i) If(i Mod 2 = 0, v, v.Split(","c)(0))).ToArray())))
+        Assert.Contains("name=""sKaisyaNm""", edit)
         Dim order As String = WebClient.Text(browser.Post("Edit_InputApply.aspx", FormFields(list, "input", keys.ToArray())))
         Assert.Contains("onclick=""JavaScript:clickSelectSeikyu(1);""", order)
         Dim script As String = Regex.Match(order, "<script src=""\.\./js/(lorsara_seikyu\.js)").Groups(1).Value

@@ -101,13 +101,4 @@ Public Class ChangePasswordTests
         Assert.Equal(expected = "", passed)
         Assert.True(clsCommon.isPasswordStrength(password, organization, user, ""))
     End Sub
-
-    ''' <summary>The program's settings file, src/Config/BCPConfig.xml, found upwards from the test's folder.</summary>
-    Private Shared Function ConfigPath() As String
-        Dim folder As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
-        Do Until File.Exists(Path.Combine(folder.FullName, "src", "Config", "BCPConfig.xml"))
-            folder = folder.Parent
-        Loop
-        Return Path.Combine(folder.FullName, "src", "Config", "BCPConfig.xml")
-    End Function
 End Class

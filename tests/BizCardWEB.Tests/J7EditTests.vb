@@ -11,23 +11,6 @@ Imports System.Text.RegularExpressions
 ''' </summary>
 Public Class J7EditTests
 
-    ''' <summary>The repository folder (the one holding start.sh).</summary>
-    Private Shared Function RepositoryPath() As String
-        Dim dir As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
-        While dir IsNot Nothing AndAlso Not File.Exists(Path.Combine(dir.FullName, "start.sh"))
-            dir = dir.Parent
-        End While
-        Return dir.FullName
-    End Function
-
-    ''' <summary>A card key value as the pages pass it: encrypted with the program's own key.</summary>
-    Private Shared Function Encrypt(value As String) As String
-        BizCardWEB.clsSettingXML.ini(Path.Combine(RepositoryPath(), "src", "Config", "BCPConfig.xml"))
-        Dim cipher As New BizCardWEB.clsCipher_Decording()
-        cipher.ini()
-        Return cipher.EncryptString(value, "")
-    End Function
-
     ''' <summary>The fields a browser sends with the named form: inputs and selects, buttons left out, with changes.</summary>
     Private Shared Function FormFields(html As String, formName As String, ParamArray changes As String()) As String()
         Dim form As String = Regex.Match(html, "<form name=""" & formName & """.*?</form>", RegexOptions.Singleline Or RegexOptions.IgnoreCase).Value

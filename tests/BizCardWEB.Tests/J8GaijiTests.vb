@@ -105,13 +105,4 @@ Public Class GaijiTests
         Assert.Equal("sOyamoji = 'A' OR sOyamoji = ''''", clsWebCommon.makeOyamojiWhere("A'"))
         Assert.Equal("", clsWebCommon.makeOyamojiWhere(""))
     End Sub
-
-    ''' <summary>The program's settings file, src/Config/BCPConfig.xml, found upwards from the test's folder.</summary>
-    Private Shared Function ConfigPath() As String
-        Dim folder As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
-        Do Until File.Exists(Path.Combine(folder.FullName, "src", "Config", "BCPConfig.xml"))
-            folder = folder.Parent
-        Loop
-        Return Path.Combine(folder.FullName, "src", "Config", "BCPConfig.xml")
-    End Function
 End Class

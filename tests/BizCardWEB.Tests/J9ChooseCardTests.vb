@@ -207,13 +207,4 @@ Public Class ChooseCardTests
         Next
         Return fields.SelectMany(Function(f) {f.Key, f.Value}).ToArray()
     End Function
-
-    ''' <summary>The program's settings file, src/Config/BCPConfig.xml, found upwards from the test's folder.</summary>
-    Private Shared Function ConfigPath() As String
-        Dim folder As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
-        Do Until File.Exists(Path.Combine(folder.FullName, "src", "Config", "BCPConfig.xml"))
-            folder = folder.Parent
-        Loop
-        Return Path.Combine(folder.FullName, "src", "Config", "BCPConfig.xml")
-    End Function
 End Class

@@ -16,6 +16,11 @@ Public Module MasterCheckSupport
         Return Path.Combine(dir.FullName, "src")
     End Function
 
+    ''' <summary>The program's settings file, src/Config/BCPConfig.xml.</summary>
+    Public Function ConfigPath() As String
+        Return Path.Combine(SrcDirectory(), "Config", "BCPConfig.xml")
+    End Function
+
     ''' <summary>A data check of the table, initialised with the signed-in user row sOrgaID/sSyainNo.</summary>
     Public Function Check(tableName As String, orgaID As String, Optional syainNo As String = "admin", Optional competence As String = "3") As BizCardWEB.DataCheck_base
         LoadSettings()

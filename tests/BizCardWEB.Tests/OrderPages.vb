@@ -68,7 +68,7 @@ Public Module OrderPages
         Return Nothing
     End Function
 
-    Private Function RepositoryPath() As String
+    Public Function RepositoryPath() As String
         Dim dir As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
         While dir IsNot Nothing AndAlso Not File.Exists(Path.Combine(dir.FullName, "start.sh"))
             dir = dir.Parent

@@ -118,6 +118,7 @@ Public Class BushoMaster_Edit
                 dc_EditBushoMaster.Add(sColName, Me(sColName))
 
             Next
+            ORGAID = dc_loginADM(ADM.sOrgaID)
 
         Else
 

@@ -56,6 +56,10 @@ Public Class BushoMaster_Register
 
     End Sub
 
+    Public Overrides Sub replaceNewEditPath()
+        Me.setReplace_Value("%newProc_URL%", "BushoMaster_Edit.aspx")
+    End Sub
+
     ''' <summary>
     ''' Every key column must be non-null in every row; a null key logs an error and returns False.
     ''' With more than one row, the same key name is added twice and Dictionary.Add throws.

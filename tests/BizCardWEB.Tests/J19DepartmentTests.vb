@@ -46,6 +46,23 @@ Public Class J19DepartmentTests
     End Sub
 
     <Fact>
+    Public Sub RefusedDepartmentComesBackOnReEditAndRegistersWhenCorrected()
+        Dim browser As WebClient = SignedIn()
+        Dim edit As String = WebClient.Text(browser.Post("BushoMaster_Edit.aspx", FormFields(FollowMenuLink(browser, "BushoMaster_Search.aspx"), "frmNew")))
+        Dim result As String = WebClient.Text(browser.Post("BushoMaster_Register.aspx", FormFields(edit, "frm", "sOmoteData1", "再編集部T19")))
+        Assert.Contains("必須項目が入力されていません。", result)
+
+        ' the re-edit button sends frmBack (its Edit_Mode disabled) to the edit page, which gives the input back
+        Assert.Contains("action=""BushoMaster_Edit.aspx""", result)
+        edit = WebClient.Text(browser.Post("BushoMaster_Edit.aspx", FormFields(result, "frmBack", "Edit_Mode", "")))
+        Assert.Contains("value=""再編集部T19""", edit)
+        result = WebClient.Text(browser.Post("BushoMaster_Register.aspx", FormFields(edit, "frm", "sID", "1913")))
+        Assert.Contains("データを正常に登録しました。", result)
+        ' the new button of the result page opens the department form
+        Assert.Contains("f.action = ""BushoMaster_Edit.aspx""; f.Edit_Mode.disabled = false;", result)
+    End Sub
+
+    <Fact>
     Public Sub ExportWritesTheSearchedDepartmentsWithoutTheBookkeepingColumns()
         Dim page As String = WebClient.Text(SignedIn().Post("BushoMaster_Export.aspx", {"Search", "BushoMaster_Search.aspx"}.Concat(SearchFields("sID", "1909")).ToArray()))
         Assert.Contains("件数: 1", page)

@@ -549,6 +549,8 @@ Partial Public MustInherit Class ListMSD_PageBase
                     Else
                         str = Web.HttpUtility.HtmlEncode(clsCommon.DBNull2String(row(MSD.sSeikyuSyainNo)))
                     End If
+                    str = str & "<input type=""hidden"" name=""sSelectSeikyu"" value=""" & IIf(TR_row.Count > 0, Web.HttpUtility.HtmlEncode(SeikyuSyainNo) & " ", "") & str & """>"
+                    str = str & "<input type=""hidden"" name=""" & ColumnName & """ value=""" & Web.HttpUtility.HtmlEncode(SeikyuSyainNo) & """>"
                 End If
 
             Case clsDefineDBTableName.MSD.sOfficeCode

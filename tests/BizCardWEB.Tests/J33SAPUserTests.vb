@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 
 ''' <summary>J33: the SAP users (tblSAPUser) that the production side keeps for an organization, and the
-''' choice of each card's SAP user under its billing code on the apply page (organization office).</summary>
+''' choice of each card's SAP user under its billing code on the apply page and its approval (organization office).</summary>
 Public Class J33SAPUserTests
 
     Private Shared Function Seisaku() As WebClient
@@ -140,6 +140,33 @@ Public Class J33SAPUserTests
         Assert.Equal(2, Regex.Matches(confirm, "read-only"">\s*ofc01 青山一郎\s*</div>").Count)
         Assert.Contains("処理が完了しました。", WebClient.Text(browser.Post("Edit_ResultApply.aspx", FormFields(confirm, "frm", "mode", "apply"))))
         Assert.Equal("2", DbValue("select count(*) from MSK where sOrgaID = 'office' and lOrderStatus = 1 and sSeikyuSyainNo = 'ofc01' and sGenkaCode = '12345'"))
+    End Sub
+
+    ''' <summary>The named fields of the rows of the list's form frm, each with the rows' values joined by commas as the list's script joins the checked rows'.</summary>
+    Private Shared Function Joined(list As String, ParamArray names As String()) As String()
+        Dim fields As String() = FormFields(list, "frm")
+        Return names.SelectMany(Function(n) {n, String.Join(",", Enumerable.Range(0, fields.Length \ 2).Where(Function(i) fields(2 * i) = n).Select(Function(i) fields(2 * i + 1)))}).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub ApproverApprovesTwoCardsKeepingEachCardsCostCodeAndSAPUser()
+        ' office's administrator applies for the cards of ofc01 and ofc02, each with a cost code of its own and the SAP user ofc01
+        Dim browser As WebClient = SignedIn("office", "demo", "ofcadmin", "Admin1234")
+        Dim list As String = WebClient.Text(browser.Post("Edit_ListMSD.aspx", FormFields(WebClient.Text(browser.GetPage("Edit_SearchMSD.aspx")), "frm")))
+        Dim order As String = WebClient.Text(browser.Post("Edit_InputApply.aspx", FormFields(list, "input", Joined(list, "sOrgaID", "sSyainNo", "sMeishiNo", "lPrintSide", "lKigawari", "lOrderStatus"))))
+        Dim fields As String() = EachRow(EachRow(FormFields(order, "frm", "mode", "apply"), "sSeikyuCode", "S33O"), "sGenkaCode", "12345", "67890")
+        fields = EachRow(EachRow(EachRow(fields, "lMoskmNum", "1"), "sSeikyuSyainNo", "ofc01"), "sSelectSeikyu", "ofc01 青山一郎")
+        Dim confirm As String = WebClient.Text(browser.Post("Order_InfomationConfirm.aspx", fields))
+        Assert.Contains("処理が完了しました。", WebClient.Text(browser.Post("Edit_ResultApply.aspx", FormFields(confirm, "frm", "mode", "apply"))))
+
+        ' the approval list sends the fields its script names of both cards: the confirmation shows each card's cost code and SAP user
+        list = WebClient.Text(browser.Post("Order_ListMSD.aspx", FormFields(WebClient.Text(browser.GetPage("Order_SearchMSD.aspx")), "frm", "lvCheck", "")))
+        Dim script As String = Regex.Replace(Regex.Match(list, "var keys = .*?for \(var k", RegexOptions.Singleline).Value, "//.*", "")
+        Dim keys As String() = Regex.Matches(script, """(\w+)""").Cast(Of Match).Select(Function(m) m.Groups(1).Value).ToArray()
+        confirm = WebClient.Text(browser.Post("Order_InfomationConfirm.aspx", {"mode", "approval", "Search_OrderStatus", "1"}.Concat(Joined(list, keys)).ToArray()))
+        Assert.Matches("原価コード\s+12345\s+SAPユーザー氏名コード\s+ofc01 青山一郎[\s\S]*原価コード\s+67890\s+SAPユーザー氏名コード\s+ofc01 青山一郎", Shown(confirm))
+        Assert.Contains("承認しました。", WebClient.Text(browser.Post("Order_ApprovalMSD.aspx", FormFields(confirm, "frm", "mode", "approval"))))
+        Assert.Equal("2", DbValue("select count(*) from MSK where sOrgaID = 'office' and lOrderStatus = 0 and sSeikyuSyainNo = 'ofc01' and sGenkaCode = case sSyainNo when 'ofc01' then '12345' else '67890' end"))
     End Sub
 
     <Fact>

@@ -1,8 +1,12 @@
 ' Stand-in for System.DirectoryServices, whose directory bind (DirectoryEntry.NativeObject) Mono does
 ' not implement. It holds only the members that Authentication.aspx calls and does the work against
-' the LDAP server through Mono's LDAP client, Novell.Directory.Ldap.
+' the LDAP server through Mono's LDAP client, Novell.Directory.Ldap. Each connection ends with an
+' unbind, which has the server close it: the client's reader thread then reads the end of the stream
+' and shuts the connection down itself (its Disconnect aborts that thread and closes the stream under
+' it, which can end the process).
 Imports System.Collections
 Imports System.Collections.Generic
+Imports System.Threading
 Imports Novell.Directory.Ldap
 
 Namespace System.DirectoryServices
@@ -40,7 +44,7 @@ Namespace System.DirectoryServices
         Public ReadOnly Property NativeObject As Object
             Get
                 Dim connection As LdapConnection = Bind()
-                connection.Disconnect()
+                Unbind(connection)
                 Return connection
             End Get
         End Property
@@ -61,7 +65,7 @@ Namespace System.DirectoryServices
             End Get
         End Property
 
-        ''' <summary>A connection to the server bound as Username; the caller disconnects it.</summary>
+        ''' <summary>A connection to the server bound as Username; the caller ends it with Unbind.</summary>
         Friend Function Bind() As LdapConnection
             Dim hostPort As String() = Server.Split(":"c)
             Dim connection As New LdapConnection()
@@ -69,11 +73,20 @@ Namespace System.DirectoryServices
             Try
                 connection.Bind(Username, Password)
             Catch
-                connection.Disconnect()
+                Unbind(connection)
                 Throw
             End Try
             Return connection
         End Function
+
+        ''' <summary>Asks the server to close the connection and waits until the client's reader thread has seen it closed.</summary>
+        Friend Shared Sub Unbind(connection As LdapConnection)
+            Try
+                connection.SendRequest(New LdapUnbindRequest(Nothing), Nothing)
+            Finally
+                SpinWait.SpinUntil(Function() Not connection.Connected)
+            End Try
+        End Sub
     End Class
 
     ''' <summary>Searches below an entry's DN with its account.</summary>
@@ -96,7 +109,7 @@ Namespace System.DirectoryServices
                 Dim found As LdapEntry = results.next()
                 Return New SearchResult("LDAP://" & _searchRoot.Server & "/" & found.DN, found.getAttributeSet())
             Finally
-                connection.Disconnect()
+                DirectoryEntry.Unbind(connection)
             End Try
         End Function
     End Class

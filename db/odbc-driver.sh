@@ -40,7 +40,10 @@ elif [ "$(sha "$DEST")" != "$DEST_SHA" ]; then
   mv -f "$tmp" "$DEST"
 fi
 
-if ! odbcinst -q -d -n "$NAME" 2>/dev/null | grep -q "^Driver=$DEST$"; then
-  printf '[%s]\nDescription=MariaDB Connector/ODBC(Unicode), UTF-16 lengths mended\nDriver=%s\nThreading=0\n' \
+# Threading=2: the driver manager lets one call at a time use a connection and its statements. The
+# driver does not guard them itself, and the runtime's finalizer frees a statement (COM_STMT_CLOSE)
+# while a page still works on its connection: the two packets were then written into each other.
+if ! odbcinst -q -d -n "$NAME" 2>/dev/null | tr '\n' ' ' | grep -q "Driver=$DEST Threading=2 "; then
+  printf '[%s]\nDescription=MariaDB Connector/ODBC(Unicode), UTF-16 lengths mended\nDriver=%s\nThreading=2\n' \
     "$NAME" "$DEST" | odbcinst -i -d -r >/dev/null
 fi

@@ -109,9 +109,7 @@ Public Class J33SAPUserTests
         Assert.DoesNotContain("name=""sSeikyuCode""", rows)
         Assert.Contains("if (document.frm.sSeikyuCode == undefined && document.frm.sHaisoCode == undefined) {", list)
         Dim keys As New List(Of String) From {"mode", "apply"}
-        For Each key As String In {"sOrgaID", "sSyainNo", "sMeishiNo", "lPrintSide", "lKigawari", "lOrderStatus"}
-            keys.AddRange({key, String.Join(",", Regex.Matches(rows, "NAME=""" & key & """ value=""([^""]*)""", RegexOptions.IgnoreCase).Cast(Of Match).Select(Function(m) m.Groups(1).Value))})
-        Next
+        keys.AddRange(Joined(list, "sOrgaID", "sSyainNo", "sMeishiNo", "lPrintSide", "lKigawari", "lOrderStatus"))
         ' a card of the list opens in office's own card edit page
         Dim edit As String = WebClient.Text(browser.Post("Edit.aspx", FormFields(list, "frmEdit", keys.Skip(2).Take(10).Select(Function(v, i) If(i Mod 2 = 0, v, v.Split(","c)(0))).ToArray())))
         Assert.Contains("name=""sKaisyaNm""", edit)

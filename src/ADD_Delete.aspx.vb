@@ -34,6 +34,7 @@ Public Class ADD_Delete
                     End If
             End Select
         Catch ex As Exception
+            bcheck = True
         End Try
         If bcheck = True Then
             notCompetenceError()
@@ -111,7 +112,9 @@ Public Class ADD_Delete
                 setMSG(errMSG)
             End If
         Catch ex As Exception
+            clsLog.Err("削除処理で例外が発生しました。", ex)
             dbValue.DBRollBack()
+            rtn = False
         End Try
         ' Scripts are rebuilt only after a committed delete. A company-wide user (login
         ' organisation "0") with MakeSideADDMente ON rebuilds for every organisation in the posted

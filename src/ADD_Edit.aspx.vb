@@ -42,6 +42,7 @@ Public Class ADD_Edit
                     End If
             End Select
         Catch ex As Exception
+            bcheck = True
         End Try
         If bcheck = True Then
             notCompetenceError()
@@ -174,9 +175,9 @@ Public Class ADD_Edit
         setReplace_Value("%typevalue_2%", type(2))
         setReplace_Value("%typevalue_3%", type(3))
 
-        setReplace_Value("%SORTVALUE%", dictionary(tblAddMaster.lSort))
+        setReplace_Value("%SORTVALUE%", System.Web.HttpUtility.HtmlEncode(dictionary(tblAddMaster.lSort)))
         setReplace_Value("%ADDNAMEVALUE%", System.Web.HttpUtility.HtmlEncode(dictionary(tblAddMaster.sAddressNm1)))
-        setReplace_Value("%YUBINVALUE%", dictionary(tblAddMaster.sYubin1))
+        setReplace_Value("%YUBINVALUE%", System.Web.HttpUtility.HtmlEncode(dictionary(tblAddMaster.sYubin1)))
         setReplace_Value("%ADD1VALUE%", System.Web.HttpUtility.HtmlEncode(dictionary(tblAddMaster.sAddressA1)))
         setReplace_Value("%ADD2VALUE%", System.Web.HttpUtility.HtmlEncode(dictionary(tblAddMaster.sAddressB1)))
         setReplace_Value("%ADD3VALUE%", System.Web.HttpUtility.HtmlEncode(dictionary(tblAddMaster.sAddressC1)))

@@ -98,7 +98,7 @@ Public Class ADMExp_Import
         End Try
 
         setReplace_Value("%isEnd%", isEnd)
-        setReplace_Value("%sFILENAME%", sFILENAME)
+        setReplace_Value("%sFILENAME%", System.Web.HttpUtility.HtmlEncode(sFILENAME))
 
         'プログレスバー仮実装
         Dim progress As String = String.Empty
@@ -186,7 +186,7 @@ Public Class ADMExp_Import
         filePath = baseDir & "importDos.exe"
 
         Try
-            Dim callexe As New System.Diagnostics.Process()
+            Using callexe As New System.Diagnostics.Process()
             callexe.StartInfo.ErrorDialog = True
             callexe.StartInfo.FileName = filePath
             callexe.StartInfo.CreateNoWindow = True
@@ -221,6 +221,7 @@ Public Class ADMExp_Import
             dtTime = System.DateTime.Now
             TIME = dtTime.ToString
 
+            End Using
         Catch exp As Exception
             clsLog.Err(exp.Message, exp)
             setMSG(exp.Message)
@@ -256,7 +257,7 @@ Public Class ADMExp_Import
         Dim sWorkFileName As String
         sWorkFileName = sDirectory & "\tmp_" & sFileName
         clsLog.Debug("sWorkFileName=" & sWorkFileName, Nothing)
-        Dim sWork As System.IO.StreamWriter = New System.IO.StreamWriter(sWorkFileName, False)
+        Using sWork As System.IO.StreamWriter = New System.IO.StreamWriter(sWorkFileName, False)
         sWork.NewLine = vbCrLf
         Dim sWriteString As String
         sWriteString = "sOrgaID,sSyainNo,sPassword,iCompetence,sBusho,sNameSei,sNameMei,sEMail,sKanriID,iRecvAplyMail,lApproval,sFirstName,sLastName,sJigyosho,sBiko,sSoshiki2,sSoshiki4,sYakushoku,sKeitai,sTel,sFax,sDialIn,sYubin,sAddress1,sAddress2,sJyochoSyainNo"
@@ -329,6 +330,7 @@ Public Class ADMExp_Import
             sWork.WriteLine(sWriteString)
         Next
         sWork.Close()
+        End Using
         System.IO.File.Delete(sADMEXPFile)
         System.IO.File.Copy(sWorkFileName, sADMEXPFile, True)
 

@@ -273,6 +273,44 @@ Public Class ADM_Edit
                     KeitaiValue = clsCommon.DBNull2String(Me.Item(strColumn))
                 Case ADM.sLineID
                     LineIDValue = clsCommon.DBNull2String(Me.Item(strColumn))
+                Case ADM.sYosanCode
+                    sYosanCodeValue = clsCommon.DBNull2String(Me.Item(strColumn))
+                Case ADM.sOfficeCode
+                    OFFICECODEVALUE = clsCommon.DBNull2String(Me.Item(strColumn))
+                Case ADM.sQRCode
+                    QRCODE_VALUE = clsCommon.DBNull2String(Me.Item(strColumn))
+                Case ADM.sFirstName
+                    sFirstName_Value = clsCommon.DBNull2String(Me.Item(strColumn))
+                Case ADM.sLastName
+                    sLastName_Value = clsCommon.DBNull2String(Me.Item(strColumn))
+                Case ADM.sJigyosho
+                    sJigyosho_Value = clsCommon.DBNull2String(Me.Item(strColumn))
+                Case ADM.sBiko
+                    sBiko_Value = clsCommon.DBNull2String(Me.Item(strColumn))
+                Case ADM.sSoshiki2
+                    sSoshiki2_Value = clsCommon.DBNull2String(Me.Item(strColumn))
+                Case ADM.sSoshiki4
+                    sSoshiki4_Value = clsCommon.DBNull2String(Me.Item(strColumn))
+                Case ADM.sYakushoku
+                    sYakushoku_Value = clsCommon.DBNull2String(Me.Item(strColumn))
+                Case ADM.sTel
+                    sTel_Value = clsCommon.DBNull2String(Me.Item(strColumn))
+                Case ADM.sFax
+                    sFax_Value = clsCommon.DBNull2String(Me.Item(strColumn))
+                Case ADM.sDialIn
+                    sDialIn_Value = clsCommon.DBNull2String(Me.Item(strColumn))
+                Case ADM.sYubin
+                    sYubin_Value = clsCommon.DBNull2String(Me.Item(strColumn))
+                Case ADM.sAddress1
+                    sAddress1_Value = clsCommon.DBNull2String(Me.Item(strColumn))
+                Case ADM.sAddress2
+                    sAddress2_Value = clsCommon.DBNull2String(Me.Item(strColumn))
+                Case ADM.sJyochoSyainNo
+                    sJyochoSyainNo_Value = clsCommon.DBNull2String(Me.Item(strColumn))
+                Case ADM.sUraSei
+                    sUraSei_Value = clsCommon.DBNull2String(Me.Item(strColumn))
+                Case ADM.sUraMei
+                    sUraMei_Value = clsCommon.DBNull2String(Me.Item(strColumn))
             End Select
         Next
     End Sub
@@ -643,8 +681,7 @@ Public Class ADM_Edit
                 KANRIID &= clsCommon.gTab(9) & "</div>" & vbCrLf
 
                 KANRIID_CHECK &= clsCommon.gTab(1) & "if(rtn){" & vbCrLf
-                ' Here the script checks use _iCheckSize. In the two-box layout below they use a
-                ' fixed 50 while MAXLENGTH still uses _iCheckSize.
+                ' Here the script checks use _iCheckSize, as do those in the two-box layout below.
                 KANRIID_CHECK &= clsCommon.gTab(2) & "rtn = InputCheck( document.frm.sKanriID, ""%ADM_str_ManageID%"", " & _iCheckSize & ");" & vbCrLf
                 KANRIID_CHECK &= clsCommon.gTab(1) & "}" & vbCrLf
                 '管理ID付加制限チェック　開発要望_No.436 対応-----------------------------
@@ -685,18 +722,18 @@ Public Class ADM_Edit
                 KANRIID &= clsCommon.gTab(9) & "</div>" & vbCrLf
 
                 KANRIID_CHECK &= clsCommon.gTab(1) & "if(rtn){" & vbCrLf
-                KANRIID_CHECK &= clsCommon.gTab(2) & "rtn = InputCheck( document.frm.sHiKanriID, ""%ADM_str_ManagedID%"", 50);" & vbCrLf
+                KANRIID_CHECK &= clsCommon.gTab(2) & "rtn = InputCheck( document.frm.sHiKanriID, ""%ADM_str_ManagedID%"", " & _iCheckSize & ");" & vbCrLf
                 KANRIID_CHECK &= clsCommon.gTab(1) & "}" & vbCrLf
                 KANRIID_CHECK &= clsCommon.gTab(1) & "if(rtn){" & vbCrLf
-                KANRIID_CHECK &= clsCommon.gTab(2) & "rtn = InputStrAlNumChk( document.frm.sHiKanriID, ""%ADM_str_ManagedID%"", 50);" & vbCrLf
+                KANRIID_CHECK &= clsCommon.gTab(2) & "rtn = InputStrAlNumChk( document.frm.sHiKanriID, ""%ADM_str_ManagedID%"", " & _iCheckSize & ");" & vbCrLf
                 KANRIID_CHECK &= clsCommon.gTab(1) & "}" & vbCrLf
 
 
                 KANRIID_CHECK &= clsCommon.gTab(1) & "if(rtn){" & vbCrLf
-                KANRIID_CHECK &= clsCommon.gTab(2) & "rtn = InputCheck( document.frm.sKanriID, ""%ADM_str_ManageID%"", 50);" & vbCrLf
+                KANRIID_CHECK &= clsCommon.gTab(2) & "rtn = InputCheck( document.frm.sKanriID, ""%ADM_str_ManageID%"", " & _iCheckSize & ");" & vbCrLf
                 KANRIID_CHECK &= clsCommon.gTab(1) & "}" & vbCrLf
                 KANRIID_CHECK &= clsCommon.gTab(1) & "if(rtn){" & vbCrLf
-                KANRIID_CHECK &= clsCommon.gTab(2) & "rtn = InputStrAlNumChk( document.frm.sKanriID, ""%ADM_str_ManageID%"", 50);" & vbCrLf
+                KANRIID_CHECK &= clsCommon.gTab(2) & "rtn = InputStrAlNumChk( document.frm.sKanriID, ""%ADM_str_ManageID%"", " & _iCheckSize & ");" & vbCrLf
                 KANRIID_CHECK &= clsCommon.gTab(1) & "}" & vbCrLf
 
                 clsLog.Debug("clsSettingXML._dcXMLValue(ConfigKeys.IppanDisableMultiKanriID)=" & clsSettingXML._dcXMLValue(ConfigKeys.IppanDisableMultiKanriID))
@@ -1175,9 +1212,9 @@ Public Class ADM_Edit
 
         Select Case Edit_Mode
             Case "I"
-                ' An empty backPage returns to ADM_Search.aspx. Any other value is used as given,
-                ' HTML-encoded when written out.
-                If Me.Item("backPage").Equals("") Then
+                ' An empty or non-local backPage returns to ADM_Search.aspx. Any other value is
+                ' used as given, HTML-encoded when written out.
+                If Me.Item("backPage").Equals("") OrElse Not IsLocalBackPage(Me.Item("backPage")) Then
                     BACK_URL = "ADM_Search.aspx"
                 Else
                     BACK_URL = Me.Item("backPage")
@@ -1185,7 +1222,7 @@ Public Class ADM_Edit
 
             Case "U"
 
-                If Me.Item("backPage").Equals("") Then
+                If Me.Item("backPage").Equals("") OrElse Not IsLocalBackPage(Me.Item("backPage")) Then
                     BACK_URL = "ADM_Search.aspx"
                 Else
                     BACK_URL = Me.Item("backPage")
@@ -1198,6 +1235,17 @@ Public Class ADM_Edit
         setReplace_Value("%BACK_URL%", Web.HttpUtility.HtmlEncode(BACK_URL))
 
     End Sub
+
+    Private Function IsLocalBackPage(ByVal sUrl As String) As Boolean
+        Dim s As String = sUrl.Trim()
+        For Each c As Char In s
+            If Char.IsControl(c) Then Return False
+        Next
+        If s.StartsWith("//") OrElse s.StartsWith("/\") OrElse s.StartsWith("\") Then Return False
+        Dim iEnd As Integer = s.IndexOfAny(New Char() {"/"c, "?"c, "#"c})
+        Dim sHead As String = If(iEnd >= 0, s.Substring(0, iEnd), s)
+        Return Not sHead.Contains(":")
+    End Function
 
     Private Sub iRecvAplyMail_set()
         SELECT_IRECVAPLYMAILVALUE.AddRange(New String() {"", ""})
@@ -1229,8 +1277,8 @@ Public Class ADM_Edit
         Dim buf_OfficeCode As String = String.Empty
         Dim buf_check As String = String.Empty
 
-        ' Must match the condition in Value_Set that loads OFFICECODEVALUE. That value is only
-        ' filled when a stored record is loaded.
+        ' Must match the condition in Value_Set that loads OFFICECODEVALUE from a stored record.
+        ' On a postback the value comes from the request.
         If (clsSettingXML._dcXMLValue(ConfigKeys.ADMNewAddLink).Equals("ON") AndAlso _dc_loginOGM(OGM.lADMNewADDLink).Equals("1")) Or (clsSettingXML._dcXMLValue(ConfigKeys.ApplyKanriID).Equals("ON") AndAlso _dc_loginOGM(OGM.lApplyKanriID).Equals("1")) Then
             buf_OfficeCode &= clsCommon.gTab(4) & "<div class=""form-group"">" & vbCrLf
             buf_OfficeCode &= clsCommon.gTab(4) & "<label class=""col-md-3 control-label"">オフィスコード</label>" & vbCrLf             'オフィスコード

@@ -102,7 +102,7 @@ Public Class ADM_SignUp_Register
         Dim sWhere As String
 
         For Each tableColumn As DataColumn In dbValue.TableValue.Columns
-            If Me(tableColumn.ColumnName).Equals("") Then
+            If Me(tableColumn.ColumnName).Equals("") OrElse tableColumn.ColumnName = tblADMTmpRegist.sGUID OrElse tableColumn.ColumnName = tblADMTmpRegist.registDate Then
 
                 Select Case tableColumn.ColumnName.ToString
                     Case tblADMTmpRegist.sGUID
@@ -194,7 +194,10 @@ Public Class ADM_SignUp_Register
         '#####################################################
         'メール送信処理(IDがない場合は、メールは送る必要がない)
         '#####################################################
-        sendProvRegistMail(dbValue)
+        If result Then
+            result = sendProvRegistMail(dbValue)
+        End If
+        If Not result Then setMSG("<h5 class=""text15"">%Register_Msg_SignUpFalse%</h5>")
 
 Exit_Fnc:
 

@@ -49,7 +49,7 @@ Public Class ADM_Upload
         If System.IO.File.Exists(sADMFileName) Then
             Dim Fi As New System.IO.FileInfo(sADMFileName)
 
-            Dim sTime = "　アップロード日：" + Format(Fi.LastAccessTime, "yyyy/MM/dd HH:mm:ss")
+            Dim sTime = "　アップロード日：" + Format(Fi.LastWriteTime, "yyyy/MM/dd HH:mm:ss")
 
             sRelativeADMFileName = "<a href=""" + sImportDir + "/" + _dc_loginADM("sOrgaID") + ".csv"">(あり)" + sTime + "</a>"
 

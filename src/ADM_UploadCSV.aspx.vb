@@ -138,6 +138,7 @@ Public Class ADM_UploadCSV
         ' empty from mainProc.
         If lLen <= 0 Then
             ' サイズ０
+            System.IO.File.Delete(sSavePath)
             setReplace_Value("%msgstr%", "アップロードに失敗しました。<BR><BR>アップロードされたファイルのサイズが０です。")
         Else
             clsLog.Debug("SaveUploadFile() lLen = " & lLen)
@@ -184,7 +185,7 @@ Public Class ADM_UploadCSV
                 ' competence "1" row becomes "Dummy" so that the required-value rule for
                 ' competence 1 to 5 passes for it. Competence 2 to 5 still need a real address.
                 For Each t As Dictionary(Of String, String) In listADM_check
-                    If t(ADM.iCompetence) = "1" And t(ADM.sEMail) = "" Then
+                    If t.ContainsKey(ADM.iCompetence) AndAlso t.ContainsKey(ADM.sEMail) AndAlso t(ADM.iCompetence) = "1" AndAlso t(ADM.sEMail) = "" Then
                         t(ADM.sEMail) = "Dummy"
                     End If
                 Next
@@ -398,7 +399,7 @@ Public Class ADM_UploadCSV
                                     lstint16.Add(column.ColumnName & "数値項目")
                                 Else
                                     'Int16の上限値＝32767
-                                    If Integer.Parse(columnDic(column.ColumnName)) < -32768 Or Integer.Parse(columnDic(column.ColumnName)) > 32767 Then
+                                    If CDbl(columnDic(column.ColumnName)) < -32768 Or CDbl(columnDic(column.ColumnName)) > 32767 Then
                                         lstint16.Add(column.ColumnName & "プラスマイナス32000以内の数値")
                                     End If
                                 End If
@@ -407,7 +408,7 @@ Public Class ADM_UploadCSV
                                     lstint16.Add(column.ColumnName & "数値項目")
                                 Else
                                     'Int32の上限値＝2147483647
-                                    If Int32.Parse(columnDic(column.ColumnName)) < -2147483648 Or Int32.Parse(columnDic(column.ColumnName)) > Int32.MaxValue Then
+                                    If CDbl(columnDic(column.ColumnName)) < -2147483648 Or CDbl(columnDic(column.ColumnName)) > Int32.MaxValue Then
                                         lstint16.Add(column.ColumnName & "プラスマイナス2147483647以内の数値")
                                     End If
                                 End If

@@ -166,7 +166,7 @@ Partial Public Class ADMlinkADR_List
             RtnValue = Web.HttpUtility.HtmlEncode(DBNull2String(row.Item(ColumnName)))
         End If
 
-        RtnValue.Trim()
+        RtnValue = RtnValue.Trim()
         valueConvertTableData = RtnValue
 
     End Function

@@ -29,6 +29,7 @@ Partial Public Class ADMlinkADR_Register
                         End If
                 End Select
             Catch ex As Exception
+                competence = True
             End Try
             If competence = True Then
                 Call notCompetenceError()

@@ -113,7 +113,7 @@ Public Class ApplyADM_List
             Value = HtmlEncode(DBNull2String(row(ColumnName)))
         End If
 
-        Value.Trim()
+        Value = Value.Trim()
 
         Result = Value
 

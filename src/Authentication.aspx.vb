@@ -70,7 +70,7 @@ Public Class Authentication
             Return True
         End If
 
-        Dim entry As DirectoryEntry
+        Dim entry As DirectoryEntry = Nothing
 
         Try
             Dim sValue As String = ""
@@ -83,7 +83,7 @@ Public Class Authentication
             clsLog.Debug("Path:" & path, Nothing)
             clsLog.Debug("username:" & username, Nothing)
 
-            Dim Searcher As DirectorySearcher = New DirectorySearcher(entry)
+            Using Searcher As DirectorySearcher = New DirectorySearcher(entry)
             Searcher.Filter = ("(&(ObjectClass=user)(sAMAccountName=" & EscapeLdapFilter(username) & "))")
             Dim userObject As SearchResult = Searcher.FindOne
 
@@ -91,12 +91,15 @@ Public Class Authentication
                 sValue &= sVal & ":" & userObject.Properties(sVal)(0).ToString()
                 sValue &= "<BR>" + vbCrLf
             Next
+            End Using
 
             clsLog.Debug(sValue, Nothing)
 
         Catch Ex As Exception
             clsLog.Debug(Ex.Message, Nothing)
             Return False
+        Finally
+            If entry IsNot Nothing Then entry.Dispose()
         End Try
         Return True
 
@@ -119,11 +122,12 @@ Public Class Authentication
             Dim oAUTH As Object
             ' 認証処理は実行せず、パスとユーザー名のみ設定
             de = New DirectoryEntry(path, conInfo, conInfoPwd, AuthenticationTypes.FastBind)
+            Using de
             ' 認証処理を行う
             oAUTH = de.NativeObject
             '''' 対象ユーザー検索
             ' DirectoryEntryからDirectorySearcherを生成する
-            Dim searcher As DirectorySearcher = New DirectorySearcher(de)
+            Using searcher As DirectorySearcher = New DirectorySearcher(de)
             ' 検索スコープを設定
             searcher.SearchScope = SearchScope.Subtree  'ルートを含み、下位コンテナを再帰的に検索する
             ' 検索フィルターを設定
@@ -163,6 +167,8 @@ Public Class Authentication
                 Return True
 
             End If
+            End Using
+            End Using
         Catch Ex As Exception
             clsLog.Debug("try1", Nothing)
             clsLog.Debug(Ex.Message, Nothing)

@@ -25,7 +25,10 @@ Namespace System.DirectoryServices
 
     ''' <summary>An entry of the directory at a path "LDAP://host[:port][/base DN]", with the account that binds to it.</summary>
     Public Class DirectoryEntry
+        Implements IDisposable
+
         Private ReadOnly _path As String
+        Private _connection As LdapConnection
 
         Public Property Username As String
         Public Property Password As String
@@ -69,6 +72,7 @@ Namespace System.DirectoryServices
         Friend Function Bind() As LdapConnection
             Dim hostPort As String() = Server.Split(":"c)
             Dim connection As New LdapConnection()
+            _connection = connection
             connection.Connect(hostPort(0), If(hostPort.Length > 1, CInt(hostPort(1)), LdapConnection.DEFAULT_PORT))
             Try
                 connection.Bind(Username, Password)
@@ -87,10 +91,18 @@ Namespace System.DirectoryServices
                 SpinWait.SpinUntil(Function() Not connection.Connected)
             End Try
         End Sub
+
+        ''' <summary>Ends with Unbind the entry's last connection if it is still open.</summary>
+        Public Sub Dispose() Implements IDisposable.Dispose
+            If _connection IsNot Nothing AndAlso _connection.Connected Then Unbind(_connection)
+            _connection = Nothing
+        End Sub
     End Class
 
     ''' <summary>Searches below an entry's DN with its account.</summary>
     Public Class DirectorySearcher
+        Implements IDisposable
+
         Private ReadOnly _searchRoot As DirectoryEntry
 
         Public Property Filter As String = "(objectClass=*)"
@@ -112,6 +124,10 @@ Namespace System.DirectoryServices
                 DirectoryEntry.Unbind(connection)
             End Try
         End Function
+
+        ''' <summary>FindOne ends its own connection, and the search root is the caller's to dispose.</summary>
+        Public Sub Dispose() Implements IDisposable.Dispose
+        End Sub
     End Class
 
     ''' <summary>An entry found: its LDAP path and its attributes.</summary>

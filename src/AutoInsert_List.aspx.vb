@@ -42,7 +42,7 @@ Public Class AutoInsert_List
         If flg Then '手動で処理しない場合
             value = HttpUtility.HtmlEncode(clsCommon.DBNull2String(row(ColumnName)))
         End If
-        value.Trim()
+        value = value.Trim()
         sTmp = value
 
         Return sTmp
@@ -50,10 +50,10 @@ Public Class AutoInsert_List
     End Function
     '前の画面への復元処理
     Protected Overrides Sub setBackValue()
-        setReplace_Value("%lMode%", Me.Item(AutoInsert.lMode))
-        setReplace_Value("%sDBName%", Me.Item(AutoInsert.sDBName))
+        setReplace_Value("%lMode%", HttpUtility.HtmlEncode(Me.Item(AutoInsert.lMode)))
+        setReplace_Value("%sDBName%", HttpUtility.HtmlEncode(Me.Item(AutoInsert.sDBName)))
         setReplace_Value("%sBeforeConvert%", HttpUtility.HtmlEncode(Me.Item(AutoInsert.sBeforeConvert)))
-        setReplace_Value("%sUpdateDBName%", Me.Item(AutoInsert.sUpdateDBName))
+        setReplace_Value("%sUpdateDBName%", HttpUtility.HtmlEncode(Me.Item(AutoInsert.sUpdateDBName)))
         setReplace_Value("%sAfterConvert%", HttpUtility.HtmlEncode(Me.Item(AutoInsert.sAfterConvert)))
 
     End Sub
@@ -84,6 +84,7 @@ Public Class AutoInsert_List
                         bError = True
                 End Select
             Catch ex As Exception
+                bError = True
             End Try
 
             If bError Then : notCompetenceError()

@@ -47,7 +47,7 @@ Public Class BushoMaster_Edit
             End Select
 
         Catch ex As Exception
-
+            bolCompetenceFlg = True
         End Try
 
         If bolCompetenceFlg Then
@@ -176,15 +176,15 @@ Public Class BushoMaster_Edit
         End If
 
         setReplace_Value("%sOrgaID%", ORGAID)
-        setReplace_Value("%sID_VALUE%", dc_EditBushoMaster(tblBushoMaster.sID))
-        setReplace_Value("%sOmoteData1_VALUE%", dc_EditBushoMaster(tblBushoMaster.sOmoteData1))
-        setReplace_Value("%sOmoteData2_VALUE%", dc_EditBushoMaster(tblBushoMaster.sOmoteData2))
-        setReplace_Value("%sOmoteData3_VALUE%", dc_EditBushoMaster(tblBushoMaster.sOmoteData3))
-        setReplace_Value("%sOmoteData4_VALUE%", dc_EditBushoMaster(tblBushoMaster.sOmoteData4))
-        setReplace_Value("%sUraData1_VALUE%", dc_EditBushoMaster(tblBushoMaster.sUraData1))
-        setReplace_Value("%sUraData2_VALUE%", dc_EditBushoMaster(tblBushoMaster.sUraData2))
-        setReplace_Value("%sUraData3_VALUE%", dc_EditBushoMaster(tblBushoMaster.sUraData3))
-        setReplace_Value("%sUraData4_VALUE%", dc_EditBushoMaster(tblBushoMaster.sUraData4))
+        setReplace_Value("%sID_VALUE%", Web.HttpUtility.HtmlEncode(dc_EditBushoMaster(tblBushoMaster.sID)))
+        setReplace_Value("%sOmoteData1_VALUE%", Web.HttpUtility.HtmlEncode(dc_EditBushoMaster(tblBushoMaster.sOmoteData1)))
+        setReplace_Value("%sOmoteData2_VALUE%", Web.HttpUtility.HtmlEncode(dc_EditBushoMaster(tblBushoMaster.sOmoteData2)))
+        setReplace_Value("%sOmoteData3_VALUE%", Web.HttpUtility.HtmlEncode(dc_EditBushoMaster(tblBushoMaster.sOmoteData3)))
+        setReplace_Value("%sOmoteData4_VALUE%", Web.HttpUtility.HtmlEncode(dc_EditBushoMaster(tblBushoMaster.sOmoteData4)))
+        setReplace_Value("%sUraData1_VALUE%", Web.HttpUtility.HtmlEncode(dc_EditBushoMaster(tblBushoMaster.sUraData1)))
+        setReplace_Value("%sUraData2_VALUE%", Web.HttpUtility.HtmlEncode(dc_EditBushoMaster(tblBushoMaster.sUraData2)))
+        setReplace_Value("%sUraData3_VALUE%", Web.HttpUtility.HtmlEncode(dc_EditBushoMaster(tblBushoMaster.sUraData3)))
+        setReplace_Value("%sUraData4_VALUE%", Web.HttpUtility.HtmlEncode(dc_EditBushoMaster(tblBushoMaster.sUraData4)))
 
 
 

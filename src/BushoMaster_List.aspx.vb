@@ -29,25 +29,25 @@ Public Class BushoMaster_List
             strValue = Web.HttpUtility.HtmlEncode(clsCommon.DBNull2String(row(ColumnName)))
         End If
 
-        strValue.Trim()
+        strValue = strValue.Trim()
         Return strValue
 
     End Function
 
     ''' <summary>
-    ''' Puts the search values back into the form so the criteria survive the round trip. Only
-    ''' SearchOrgaID is HTML-encoded here.
+    ''' Puts the search values back into the form so the criteria survive the round trip. Each
+    ''' value is HTML-encoded here.
     ''' </summary>
     Protected Overrides Sub setBackValue()
-        setReplace_Value("%sID_Value%", Me(tblBushoMaster.sID))
-        setReplace_Value("%sOmoteData1_Value%", Me(tblBushoMaster.sOmoteData1))
-        setReplace_Value("%sOmoteData2_Value%", Me(tblBushoMaster.sOmoteData2))
-        setReplace_Value("%sOmoteData3_Value%", Me(tblBushoMaster.sOmoteData3))
-        setReplace_Value("%sOmoteData4_Value%", Me(tblBushoMaster.sOmoteData4))
-        setReplace_Value("%sUraData1_Value%", Me(tblBushoMaster.sUraData1))
-        setReplace_Value("%sUraData2_Value%", Me(tblBushoMaster.sUraData2))
-        setReplace_Value("%sUraData3_Value%", Me(tblBushoMaster.sUraData3))
-        setReplace_Value("%sUraData4_Value%", Me(tblBushoMaster.sUraData4))
+        setReplace_Value("%sID_Value%", Web.HttpUtility.HtmlEncode(Me(tblBushoMaster.sID)))
+        setReplace_Value("%sOmoteData1_Value%", Web.HttpUtility.HtmlEncode(Me(tblBushoMaster.sOmoteData1)))
+        setReplace_Value("%sOmoteData2_Value%", Web.HttpUtility.HtmlEncode(Me(tblBushoMaster.sOmoteData2)))
+        setReplace_Value("%sOmoteData3_Value%", Web.HttpUtility.HtmlEncode(Me(tblBushoMaster.sOmoteData3)))
+        setReplace_Value("%sOmoteData4_Value%", Web.HttpUtility.HtmlEncode(Me(tblBushoMaster.sOmoteData4)))
+        setReplace_Value("%sUraData1_Value%", Web.HttpUtility.HtmlEncode(Me(tblBushoMaster.sUraData1)))
+        setReplace_Value("%sUraData2_Value%", Web.HttpUtility.HtmlEncode(Me(tblBushoMaster.sUraData2)))
+        setReplace_Value("%sUraData3_Value%", Web.HttpUtility.HtmlEncode(Me(tblBushoMaster.sUraData3)))
+        setReplace_Value("%sUraData4_Value%", Web.HttpUtility.HtmlEncode(Me(tblBushoMaster.sUraData4)))
 
         Dim sOrgaIDVal = Web.HttpUtility.HtmlEncode(Me("SearchOrgaID"))
         setReplace_Value("%SearchOrgaID_Value%", sOrgaIDVal)
@@ -73,7 +73,7 @@ Public Class BushoMaster_List
         Dim bolCompetenceFlg As Boolean = False
         Try
             ' Levels 0, 1 and 4 are refused, and 2 and 5 unless the pattern flag is "1". An
-            ' unparsable or unlisted level passes.
+            ' unparsable level is refused too; an unlisted level passes.
             Select Case Integer.Parse(Me.dc_loginADM(ADM.iCompetence))
                 Case 0
                     ' 表示
@@ -92,7 +92,7 @@ Public Class BushoMaster_List
             End Select
 
         Catch ex As Exception
-
+            bolCompetenceFlg = True
         End Try
 
         If bolCompetenceFlg Then

@@ -117,7 +117,7 @@ Public Class Busho_List
             str = (HttpUtility.HtmlEncode(clsCommon.DBNull2String(row.Item(ColumnName))))
         End If
 
-        str.Trim()
+        str = str.Trim()
 
         ret = str
 

@@ -45,10 +45,10 @@ Public Class DataCheck_ADD : Inherits DataCheck_base
         '「共通」のデータを出力するためのWhereを作る
         d.Clear()
         If clsSettingXML._dcXMLValue(ConfigKeys.MakeSideADDMente).Equals("ON") And dc_loginADM(ADM.sOrgaID).Equals("0") Then
-            If browserData("SearchOrgaID").Length > 0 Then
+            If Not IsNothing(browserData) AndAlso browserData.ContainsKey("SearchOrgaID") AndAlso browserData("SearchOrgaID").Length > 0 Then
                 d.Add(ADM.sOrgaID, browserData("SearchOrgaID"))
             End If
-            If Not defWhere.Equals("") Then
+            If Not defWhere.Equals("") AndAlso d.Count > 0 Then
                 defWhere = defWhere & " AND "
             End If
             createPageWhere = defWhere & dbList.createWhere(d)
@@ -94,6 +94,7 @@ Public Class DataCheck_ADD : Inherits DataCheck_base
             '件数チェック
             If dbList.Count < 1 Then
                 ErrMSG = "%DataCheck_Msg_Err001%"
+                ret = False
                 Exit Try
             End If
             Dim msg As String = ""
@@ -111,7 +112,9 @@ Public Class DataCheck_ADD : Inherits DataCheck_base
                 rowNo += 1
                 ErrMSG_work = ""
                 'キーにスペースがないかチェック
+                keyValues.Clear()
                 For Each f As String In dbTable.GetTableKey
+                    keyValues(f) = row(f)
                     Dim Str As String = StrConv(row(f), VbStrConv.Narrow)
                     If Not Str.Equals(row(f)) Then
                         ErrMSG_work = ErrMSG_work & "%DataCheck_Msg_Err002_0%" & f & "%DataCheck_Msg_Err002_1%"

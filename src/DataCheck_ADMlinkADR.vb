@@ -85,6 +85,7 @@ Partial Public Class DataCheck_ADMlinkADR
             ' An empty list is reported as an error and no row checks run.
             If dbList.Count < 1 Then
                 ErrMSG = "%DataCheck_Msg_Err001%"
+                deleteDataCheck = False
                 Exit Try
             End If
 
@@ -110,7 +111,9 @@ Partial Public Class DataCheck_ADMlinkADR
 
                 'データが存在するか？
 
+                _Where.Clear()
                 For Each setKye In _CommonTable.GetTableKey
+                    _Where.Item(setKye) = _workRow.Item(setKye)
                     ' StrConv with vbNarrow turns full-width characters into half-width ones, so a
                     ' key value that changes under it holds full-width characters. Every table key
                     ' must be present in the row, or Item throws and the catch below fails the

@@ -59,6 +59,7 @@ Public Class DataCheck_AutoInsert
 
             If dbList.Count < 1 Then
                 ErrMSG = "%DataCheck_Msg_Err001%"
+                ret = False
                 Exit Try
             End If
 
@@ -88,12 +89,14 @@ Public Class DataCheck_AutoInsert
                 rowMsg = ""
 
                 '対象テーブルの主キーで入力されたデータがない場合、unique制約によるエラーを事前に防止
+                hash.Clear()
                 For Each tableKey As String In dbTable.GetTableKey()
                     ' StrConv with Narrow turns full-width characters into half-width ones. A
                     ' changed result means the key value held full-width characters. If a key
                     ' column is missing from the row, a KeyNotFoundException is thrown and handled
                     ' in the Catch.
                     Dim str As String = StrConv(row(tableKey), VbStrConv.Narrow)
+                    hash(tableKey) = row(tableKey)
                     If Not str.Equals(row(tableKey)) Then
                         rowMsg = rowMsg & "%DataCheck_Msg_Err002_0%" & tableKey & "%DataCheck_Msg_Err002_1%"
                     End If
@@ -228,18 +231,20 @@ Public Class DataCheck_AutoInsert
 
                         Case AutoInsert.lNo
                             ' Empty and non-numeric values pass this case, and a numeric value
-                            ' below 1 gives Err024. Numeric text that is not a whole Int32, such
-                            ' as 1.5, makes Integer.Parse throw, and the whole check ends in the
-                            ' Catch.
+                            ' below 1 gives Err024. Numeric text is compared as a Double, so a
+                            ' value such as 1.5 or one beyond the Int32 range does not throw
+                            ' here.
                             If row(key).Equals("") Then
                             ElseIf Not IsNumeric(row(key)) Then
 
-                            ElseIf Integer.Parse(row(key)) < 1 Then
+                            ElseIf CDbl(row(key)) < 1 Then
                                 dataMsg = "%DataCheck_Msg_Err024%"
                             End If
 
                         Case AutoInsert.lMode
                             If row(key).Equals("") Then
+                            ElseIf Not IsNumeric(row(key)) Then
+                                dataMsg = "%DataCheck_Msg_Err112%"
                             Else
                                 ' Only modes 1, 2 and 3 are accepted, and an empty value passes.
                                 ' The Case values are numbers, so the value is compared as a

@@ -118,11 +118,10 @@ Public Class DataCheck_Busho
 
         clsLog.info("渡されたリスト内のデータのチェックを行います。")
         Try
-            ' An empty list returns True with only ErrMSG set, so callers must look at ErrMSG as
-            ' well as the result.
+            ' An empty list is reported as an error and no row checks run.
             If dbList.Count < 1 Then
                 ErrMSG = "%DataCheck_Msg_Err001%"
-                Return ret
+                Return False
             End If
 
             Dim strErrMSGTmp As String = ""     '１レコードづつのエラーメッセージ
@@ -159,6 +158,7 @@ Public Class DataCheck_Busho
                     ' the key held full-width text; for example, "１２" becomes "12". A row without
                     ' a key column throws here, and the whole check ends in the Catch.
                     Dim val As String = StrConv(deleteData.Item(keyName), VbStrConv.Narrow)
+                    DeleteKey(keyName) = deleteData.Item(keyName)
                     If val.Equals(deleteData.Item(keyName)) = False Then
                         strErrMSG1Row &= "%DataCheck_Msg_Err002_0%" & keyName & "%DataCheck_Msg_Err002_1%" 'Log.Err与える用
                     End If

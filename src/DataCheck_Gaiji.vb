@@ -79,8 +79,8 @@ Public Class DataCheck_Gaiji
 
         Try
 
-            ' An empty list only sets an error message and stops the checks.
-            If dbList.Count < 1 Then ErrMSG = "%DataCheck_Msg_Err001%" : Exit Try
+            ' An empty list is reported as an error and stops the checks.
+            If dbList.Count < 1 Then ErrMSG = "%DataCheck_Msg_Err001%" : deleteDataCheck = False : Exit Try
 
             Dim msgRow As String = ""   'ErrMSGに追加する行ごとのメッセージ
             Dim msg As String = ""      'msgRowに追加するメッセージ
@@ -107,6 +107,7 @@ Public Class DataCheck_Gaiji
                 ' A key value that changes under half-width (Narrow) conversion contains
                 ' full-width characters and is reported.
                 For Each key In dt.GetTableKey
+                    ht(key) = row(key)
                     Dim tmp As String = StrConv(row(key), VbStrConv.Narrow)
                     If Not tmp.Equals(row(key)) Then
                         msg &= "%DataCheck_Msg_Err002_0%" & key & "%DataCheck_Msg_Err002_1%"
@@ -272,10 +273,10 @@ Public Class DataCheck_Gaiji
                             ElseIf Not IsNumeric(row(key)) Then
                                 msg = "0～99%DataCheck_Msg_Err106%"
                             Else
-                                Dim kaku As Integer = Integer.Parse(row(key))
+                                Dim kaku As Integer
                                 ' The range is inclusive. Example: 0 and 99 pass, while -1 and 100
                                 ' fail.
-                                If kaku < 0 Or kaku > 99 Then msg = "0～99%DataCheck_Msg_Err106%"
+                                If Not Integer.TryParse(row(key), kaku) OrElse kaku < 0 Or kaku > 99 Then msg = "0～99%DataCheck_Msg_Err106%"
                             End If
 
                             '外字の種類
@@ -286,8 +287,8 @@ Public Class DataCheck_Gaiji
                             ElseIf Not IsNumeric(row(key)) Then
                                 msg = "0～99%DataCheck_Msg_Err106%"
                             Else
-                                Dim kaku As Integer = Integer.Parse(row(key))
-                                If kaku < 0 Or kaku > 99 Then msg = "0～99%DataCheck_Msg_Err106%"
+                                Dim kaku As Integer
+                                If Not Integer.TryParse(row(key), kaku) OrElse kaku < 0 Or kaku > 99 Then msg = "0～99%DataCheck_Msg_Err106%"
                             End If
 
                         Case Else

@@ -64,8 +64,8 @@ Public Class DataCheck_Haiso
 
         Try
 
-            ' An empty list only sets an error message and stops the checks.
-            If dbList.Count < 1 Then ErrMSG = "%DataCheck_Msg_Err001%" : Exit Try
+            ' An empty list is reported as an error and stops the checks.
+            If dbList.Count < 1 Then ErrMSG = "%DataCheck_Msg_Err001%" : deleteDataCheck = False : Exit Try
 
             Dim msgRow As String = ""   'ErrMSGに追加する行ごとのメッセージ
             Dim msg As String = ""      'msgRowに追加するメッセージ
@@ -91,7 +91,9 @@ Public Class DataCheck_Haiso
                 msg = ""
                 ' A key value that changes under half-width (Narrow) conversion contains
                 ' full-width characters and is reported.
+                ht.Clear()
                 For Each key In dt.GetTableKey
+                    ht(key) = row(key)
                     Dim tmp As String = StrConv(row(key), VbStrConv.Narrow)
                     If Not tmp.Equals(row(key)) Then
                         msg &= "%DataCheck_Msg_Err002_0%" & key & "%DataCheck_Msg_Err002_1%"
@@ -310,31 +312,31 @@ Public Class DataCheck_Haiso
         Dim HaisoInputMax As New List(Of String)
         HaisoInputMax.AddRange(Microsoft.VisualBasic.Split(clsSettingXML._dcXMLValue(ConfigKeys.HaisoInputMax), "|"))
         Dim count As Integer = 0
-        Dim cutCount As Integer = Integer.Parse(IIf(IsNumeric(HaisoInputMax(count)), Integer.Parse(HaisoInputMax(count)), 50))
+        Dim cutCount As Integer = Integer.Parse(If(IsNumeric(HaisoInputMax(count)), Integer.Parse(HaisoInputMax(count)), 50))
         HaisoMax.Add(tblHaiso.sHaisoName, cutCount)
         count += 1
 
-        cutCount = Integer.Parse(IIf(IsNumeric(HaisoInputMax(count)), Integer.Parse(HaisoInputMax(count)), 50))
+        cutCount = Integer.Parse(If(IsNumeric(HaisoInputMax(count)), Integer.Parse(HaisoInputMax(count)), 50))
         HaisoMax.Add(tblHaiso.sSendName, cutCount)
         count += 1
 
-        cutCount = Integer.Parse(IIf(IsNumeric(HaisoInputMax(count)), Integer.Parse(HaisoInputMax(count)), 8))
+        cutCount = Integer.Parse(If(IsNumeric(HaisoInputMax(count)), Integer.Parse(HaisoInputMax(count)), 8))
         HaisoMax.Add(tblHaiso.sYubin, cutCount)
         count += 1
 
-        cutCount = Integer.Parse(IIf(IsNumeric(HaisoInputMax(count)), Integer.Parse(HaisoInputMax(count)), 50))
+        cutCount = Integer.Parse(If(IsNumeric(HaisoInputMax(count)), Integer.Parse(HaisoInputMax(count)), 50))
         HaisoMax.Add(tblHaiso.sAdd1, cutCount)
         count += 1
 
-        cutCount = Integer.Parse(IIf(IsNumeric(HaisoInputMax(count)), Integer.Parse(HaisoInputMax(count)), 50))
+        cutCount = Integer.Parse(If(IsNumeric(HaisoInputMax(count)), Integer.Parse(HaisoInputMax(count)), 50))
         HaisoMax.Add(tblHaiso.sAdd2, cutCount)
         count += 1
 
-        cutCount = Integer.Parse(IIf(IsNumeric(HaisoInputMax(count)), Integer.Parse(HaisoInputMax(count)), 50))
+        cutCount = Integer.Parse(If(IsNumeric(HaisoInputMax(count)), Integer.Parse(HaisoInputMax(count)), 50))
         HaisoMax.Add(tblHaiso.sAdd3, cutCount)
         count += 1
 
-        cutCount = Integer.Parse(IIf(IsNumeric(HaisoInputMax(count)), Integer.Parse(HaisoInputMax(count)), 50))
+        cutCount = Integer.Parse(If(IsNumeric(HaisoInputMax(count)), Integer.Parse(HaisoInputMax(count)), 50))
         HaisoMax.Add(tblHaiso.sTel, cutCount)
 
         Set_HaisoMax = HaisoMax

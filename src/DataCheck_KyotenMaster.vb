@@ -270,6 +270,7 @@ Public Class DataCheck_KyotenMaster
             'チェック対象データがなければエラー終了
             If dbList.Count < 1 Then
                 ErrMSG = "%DataCheck_Msg_Err001%"
+                deleteDataCheck = False
                 Exit Function
             End If
 
@@ -338,7 +339,7 @@ Public Class DataCheck_KyotenMaster
                                 ErrSTR = ErrSTR & clsCommon.gTab(1) & "%DataCheck_Msg_Err006%" & vbCrLf
                             End If
 
-                            If clsCommon.getGenkoMasterDBItem(UserData(Key)) = "" Then
+                            If clsCommon.getKyotenMasterDBItem(UserData(Key)) = "" Then
                                 ErrSTR = ErrSTR & "%DataCheck_Msg_Err069%" & vbCrLf
                             End If
                     End Select

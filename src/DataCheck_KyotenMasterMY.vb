@@ -168,6 +168,7 @@ Public Class DataCheck_KyotenMasterMY
             ' An empty list sets Err001 and skips every check.
             If dbList.Count < 1 Then
                 ErrMSG = "%DataCheck_Msg_Err001%"
+                ret = False
                 Exit Try
             End If
 

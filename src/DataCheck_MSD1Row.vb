@@ -1471,9 +1471,9 @@ Public Class DataCheck_MSD1Row
                              ByVal row As Dictionary(Of String, String),
                              ByVal column As String)
         Try
-            If Not (Integer.Parse(dc_loginADM.Item(ADM.iCompetence).Equals(clsCommon.iCompetence.kanri)) Or
-                Integer.Parse(dc_loginADM.Item(ADM.iCompetence).Equals(clsCommon.iCompetence.seisaku)) Or
-                Integer.Parse(dc_loginADM.Item(ADM.iCompetence).Equals(clsCommon.iCompetence.dairiKanri))) Then
+            If Not (Integer.Parse(dc_loginADM.Item(ADM.iCompetence)).Equals(clsCommon.iCompetence.kanri) Or
+                Integer.Parse(dc_loginADM.Item(ADM.iCompetence)).Equals(clsCommon.iCompetence.seisaku) Or
+                Integer.Parse(dc_loginADM.Item(ADM.iCompetence)).Equals(clsCommon.iCompetence.dairiKanri)) Then
                 ' In this branch any value other than "0" or blank is rejected.
                 If Not row(column).Equals("0") And Not row(column).Equals("") Then
                     tempMSG = "%DataCheck_Msg_Err056%" '入力できません。

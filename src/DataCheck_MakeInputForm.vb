@@ -38,7 +38,7 @@ Public Class DataCheck_MakeInputForm : Inherits DataCheck_base
     ''' <param name="ErrMSG">エラーメッセージを設定标</param>
     ''' <param name="ErrCsv">エラー発生時、データをCSVにして返します</param>
     Public Overrides Function deleteDataCheck(ByRef dbList As List(Of Dictionary(Of String, String)), ByRef ErrMSG As String, ByRef ErrCsv As String, ByRef DBConnection As clsDBConnection) As Boolean
-        Return ""
+        Return True
     End Function
 #End Region
 #Region "一覧表の更新ボタン押下時チェック"
@@ -47,7 +47,7 @@ Public Class DataCheck_MakeInputForm : Inherits DataCheck_base
     ''' </summary>
     ''' <param name="dbList">チェック対象データリスト</param>
     Public Overrides Function registerDataChecklist(ByRef dbList As List(Of Dictionary(Of String, String)), ByRef ErrMSG As String, ByRef DBConnection As clsDBConnection, ByRef cKey As clsCipher_Decording) As Boolean
-        Return ""
+        Return True
     End Function
 #End Region
 

@@ -73,6 +73,7 @@ Public Class DataCheck_OGM
             '受け取ったリストのサイズをチェック
             If dbList.Count < 1 Then
                 ErrMSG = "%DataCheck_Msg_Err001%"
+                b_ret = False
                 Exit Try
             End If
 
@@ -113,6 +114,9 @@ Public Class DataCheck_OGM
                 Next
 
                 Dim strWhere As String
+                For Each keyName As String In dbOGM.GetTableKey
+                    dicFindInfo(keyName) = PGM(keyName)
+                Next
                 strWhere = dbOGM.createWhere(dicFindInfo, False, True, True, False)
 
                 '同じ企業IDのデータがあるかをチェック
@@ -146,7 +150,7 @@ Public Class DataCheck_OGM
                     End Select
 
                     If Not strColErrMSG.Equals("") Then
-                        strErrMSG &= vbCrLf & clsCommon.gTab(0) & "%DataCheck_str_Column%：" & KeyName & vbCrLf & strColErrMSG
+                        strErrMSG &= vbCrLf & clsCommon.gTab(0) & "%DataCheck_str_Column%：" & System.Web.HttpUtility.HtmlEncode(KeyName) & vbCrLf & strColErrMSG
                     End If
                 Next
 
@@ -306,7 +310,7 @@ Public Class DataCheck_OGM
                                 End If
                             Else
                                 Dim strSalt As String = ""
-                                If clsCommon.DBNull2String(PGM(OGM.salt)).Equals("") Then
+                                If Not PGM.ContainsKey(OGM.salt) OrElse clsCommon.DBNull2String(PGM(OGM.salt)).Equals("") Then
                                     ' Membership.GeneratePassword(8, 0) gives an 8-character salt
                                     ' with no minimum of non-alphanumeric characters, but
                                     ' punctuation can still appear. It is regenerated while it
@@ -356,7 +360,7 @@ Public Class DataCheck_OGM
 
 
                     If Not strColErrMSG.Equals("") Then
-                        strErrMSG &= vbCrLf & clsCommon.gTab(0) & "%DataCheck_str_Column%：" & KeyName & vbCrLf & strColErrMSG
+                        strErrMSG &= vbCrLf & clsCommon.gTab(0) & "%DataCheck_str_Column%：" & System.Web.HttpUtility.HtmlEncode(KeyName) & vbCrLf & strColErrMSG
                     End If
                 Next
 

@@ -73,11 +73,9 @@ Public Class DataCheck_PaymentMaster
 
         clsLog.info("渡されたリスト内のデータのチェックを行います。")
         Try
-            ' An empty list returns True with only ErrMSG set, so callers must look at ErrMSG as
-            ' well.
             If dbList.Count < 1 Then
                 ErrMSG = "%DataCheck_Msg_Err001%"
-                Return ret
+                Return False
             End If
 
             Dim strErrMSGTmp As String = ""     'エラーメッセージ
@@ -103,11 +101,13 @@ Public Class DataCheck_PaymentMaster
 
                 strErrMSG1Row = ""
                 Dim sWhere As String = ""
+                DeleteKey.Clear()
                 Dim tableKey As List(Of String) = paymentTbl.GetTableKey
                 For Each keyName As String In tableKey
                     ' Any change from Narrow means the key held full-width text. A row without a
                     ' key column throws here and ends in the Catch.
                     Dim val As String = StrConv(deleteData.Item(keyName), VbStrConv.Narrow)
+                    DeleteKey(keyName) = deleteData.Item(keyName)
                     If val.Equals(deleteData.Item(keyName)) = False Then
                         strErrMSG1Row &= "%DataCheck_Msg_Err002_0%" & keyName & "%DataCheck_Msg_Err002_1%" 'Log.Err与える用
                     End If
@@ -143,7 +143,7 @@ Public Class DataCheck_PaymentMaster
 
                     If strErrMSGTmp.Equals("") = False Then
                         strErrMSG1Row &= "" & vbCrLf
-                        strErrMSG1Row &= clsCommon.gTab(0) & "%DataCheck_str_Column%：" & sKey & vbCrLf
+                        strErrMSG1Row &= clsCommon.gTab(0) & "%DataCheck_str_Column%：" & System.Web.HttpUtility.HtmlEncode(sKey) & vbCrLf
                         strErrMSG1Row &= strErrMSGTmp
                     End If
                 Next
@@ -270,7 +270,7 @@ Public Class DataCheck_PaymentMaster
                         If strErrMSGTmp.Equals("") = False Then
                             strErrMSG1Row &= vbCrLf
                             strErrMSG1Row &= clsCommon.gTab(0) & clsCommon.convertCommaToHtmlString(strErrMSGTmp) & vbCrLf
-                            strErrMSG1Row &= clsCommon.gTab(0) & "%DataCheck_str_ColumnTitle%" & sKey & vbCrLf
+                            strErrMSG1Row &= clsCommon.gTab(0) & "%DataCheck_str_ColumnTitle%" & System.Web.HttpUtility.HtmlEncode(sKey) & vbCrLf
                             strErrMSG1Row &= clsCommon.gTab(0) & "%DataCheck_str_ColumnLogicalTitle%" & clsCommon.getLogicalName(tblPaymentMaster.tablename, sKey) & vbCrLf
                             strErrMSG1Row &= clsCommon.gTab(0) & "%DataCheck_str_ValueTitle%" & clsCommon.convertCommaToHtmlString(HttpUtility.HtmlEncode(csvData(sKey))) & vbCrLf
                         End If

@@ -133,15 +133,18 @@ Public Class DataCheck_PriceTable
                             If row(key).Equals("") Then
                                 Err_str = "%DataCheck_Msg_Err006%"
                             Else
-                                ' Long.Parse throws on blank-padded, non-numeric or
-                                ' out-of-range text, which fails the whole check through the
-                                ' Catch. Leading zeros are dropped before the length test, so
+                                ' Text that does not parse as Long is reported as a row
+                                ' error. Leading zeros are dropped before the length test, so
                                 ' "0000000001" passes. "1000000000" (10 digits) fails, and so
                                 ' does "-123456789", because the sign makes it 10 characters.
-                                Dim iPrice As Long = Long.Parse(row(tblPriceTable.lPrice))
-                                Dim sPrice As String = iPrice.ToString()
-                                If sPrice.Length > 9 Then
-                                    Err_str = "%DataCheck_Msg_Err126%"
+                                Dim iPrice As Long = 0
+                                If Not Long.TryParse(row(tblPriceTable.lPrice), iPrice) Then
+                                    Err_str = "%DataCheck_Msg_Err009%"
+                                Else
+                                    Dim sPrice As String = iPrice.ToString()
+                                    If sPrice.Length > 9 Then
+                                        Err_str = "%DataCheck_Msg_Err126%"
+                                    End If
                                 End If
                             End If
 
@@ -215,10 +218,11 @@ Public Class DataCheck_PriceTable
 
         clsLog.info("渡されたリスト内のデータのチェックを行います。")
         Try
-            ' For an empty list, Exit Try skips the final ErrMSG test, so the result stays
-            ' True with the message set.
+            ' For an empty list, Exit Try skips the final ErrMSG test, so the result is set
+            ' to False here with the message set.
             If dbList.Count < 1 Then
                 ErrMSG = "%DataCheck_Msg_Err001%"
+                rtn = False
                 Exit Try
             End If
 
@@ -277,20 +281,19 @@ Public Class DataCheck_PriceTable
                                 Err_str &= "%DataCheck_Msg_Err016%" & vbCrLf
                             End If
 
-                            ' These three checks write straight into ErrMSG, not into the row
-                            ' log. They make the result False and trigger removal of flagged
-                            ' rows, but this row is not added to the error list. For example,
-                            ' a 17-character code stays in dbList.
+                            ' These three checks write into the row log, so the row is added
+                            ' to the error list and removed from dbList. For example, a
+                            ' 17-character code is removed.
                             If clsCommon.isInStr_Semicolon(row(key)) Then
-                                ErrMSG &= "%DataCheck_Msg_Err004%" & vbCrLf
+                                Err_str &= clsCommon.gTab(1) & "%DataCheck_Msg_Err004%" & vbCrLf
                             End If
                             If clsCommon.isInStr_Space(row(key)) Then
-                                ErrMSG &= "%DataCheck_Msg_Err015%" & vbCrLf
+                                Err_str &= clsCommon.gTab(1) & "%DataCheck_Msg_Err015%" & vbCrLf
                                 rtn = False
                             End If
 
                             If row(key).Length > 16 Then
-                                ErrMSG &= "%DataCheck_Msg_Err017%" & vbCrLf
+                                Err_str &= clsCommon.gTab(1) & "%DataCheck_Msg_Err017%" & vbCrLf
                             End If
 
                         Case tblPriceTable.lHakoNum
@@ -307,7 +310,7 @@ Public Class DataCheck_PriceTable
 
                     If Not Err_str.Equals("") Then
                         StrOneRowErrLog &= vbCrLf
-                        StrOneRowErrLog &= clsCommon.gTab(0) & "%DataCheck_str_Column%：" & key & vbCrLf
+                        StrOneRowErrLog &= clsCommon.gTab(0) & "%DataCheck_str_Column%：" & System.Web.HttpUtility.HtmlEncode(key) & vbCrLf
                         StrOneRowErrLog &= Err_str
                     End If
                 Next

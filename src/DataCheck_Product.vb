@@ -274,20 +274,21 @@ Public Class DataCheck_Product
                 i_Cnt += 1
 
                 strMsgDetail = ""
+
+                'まず、全カラムでnullとブランクはNG
+                For Each col In dt.GetTableKey
+                    ' dic(col) throws KeyNotFoundException when a row lacks a key column. The
+                    ' Catch block then replaces all collected messages with the exception
+                    ' text.
+                    If IsNothing(dic(col)) OrElse dic(col).Equals("") Then
+                        ErrMSG &= "%DataCheck_Msg_Err002_0%" & col & "%DataCheck_Msg_Err002_1%"
+                        bIsNotError = False
+                        Exit For
+                    End If
+                Next
+
                 For Each itemName In dic.Keys
                     'それぞれのパラメータに対するすべてのチェック
-
-                    'まず、全カラムでnullとブランクはNG
-                    For Each col In dt.GetTableKey
-                        ' dic(col) throws KeyNotFoundException when a row lacks a key column. The
-                        ' Catch block then replaces all collected messages with the exception
-                        ' text.
-                        If IsNothing(dic(col)) OrElse dic(col).Equals("") Then
-                            ErrMSG &= "%DataCheck_Msg_Err002_0%" & col & "%DataCheck_Msg_Err002_1%"
-                            bIsNotError = False
-                            Exit For
-                        End If
-                    Next
 
                     strColumnList = ""
                     Select Case itemName
@@ -303,20 +304,17 @@ Public Class DataCheck_Product
                             If clsCommon.isString_Hankaku(dic(itemName)) = False Then
                                 strColumnList &= "%DataCheck_Msg_Err016%" & vbNewLine
                             End If
-                            ' Semicolon, space and length errors go straight into ErrMSG, not
-                            ' strColumnList, so they fail the check but do not put the row into
-                            ' errList or remove it from dbList.
                             If clsCommon.isInStr_Semicolon(dic(itemName)) Then
-                                ErrMSG &= "%DataCheck_Msg_Err004%" & vbNewLine
+                                strColumnList &= clsCommon.gTab(1) & "%DataCheck_Msg_Err004%" & vbNewLine
                             End If
                             If clsCommon.isInStr_Space(dic(itemName)) Then
                                 '3.2.19. 「ProductCode」内に、半角スペースが存在する場合、エラー 該当業務：C
-                                ErrMSG &= "%DataCheck_Msg_Err015%" & vbNewLine
+                                strColumnList &= clsCommon.gTab(1) & "%DataCheck_Msg_Err015%" & vbNewLine
                                 bIsNotError = False
                             End If
                             ' Product codes may be at most 16 characters.
                             If dic(itemName).Length > 16 Then
-                                ErrMSG &= "%DataCheck_Msg_Err017%" & vbNewLine
+                                strColumnList &= clsCommon.gTab(1) & "%DataCheck_Msg_Err017%" & vbNewLine
                             End If
                     End Select
 

@@ -172,7 +172,7 @@ NEXT_COLUMN:
                     If Not (colmnErrMsg.Equals("")) Then
                         rowErrMsg &= vbCrLf
                         rowErrMsg &= clsCommon.gTab(0) & clsCommon.convertCommaToHtmlString(colmnErrMsg) & vbCrLf
-                        rowErrMsg &= clsCommon.gTab(0) & "%DataCheck_str_ColumnTitle%" & Key & vbCrLf
+                        rowErrMsg &= clsCommon.gTab(0) & "%DataCheck_str_ColumnTitle%" & System.Web.HttpUtility.HtmlEncode(Key) & vbCrLf
                         rowErrMsg &= clsCommon.gTab(0) & "%DataCheck_str_ColumnLogicalTitle%" & clsCommon.getLogicalName(tblProductPTM.tableName, Key) & vbCrLf
                         ' The value is HTML-encoded because the message is shown as HTML.
                         rowErrMsg &= clsCommon.gTab(0) & "%DataCheck_str_ValueTitle%" & clsCommon.convertCommaToHtmlString(System.Web.HttpUtility.HtmlEncode(row(Key))) & vbCrLf
@@ -241,6 +241,7 @@ NEXT_COLUMN:
         Try
             If dbList.Count < 1 Then
                 ErrMSG = "%DataCheck_Msg_Err001%"
+                deleteDataCheck = False
                 Exit Try
             End If
 
@@ -327,7 +328,7 @@ NEXT_COLUMN:
 
                     If Not (colmnErrMsg.Equals("")) Then
                         rowErrMsg &= vbCrLf
-                        rowErrMsg &= clsCommon.gTab(0) & "%DataCheck_str_Column%：" & Key & vbCrLf
+                        rowErrMsg &= clsCommon.gTab(0) & "%DataCheck_str_Column%：" & System.Web.HttpUtility.HtmlEncode(Key) & vbCrLf
                         rowErrMsg &= colmnErrMsg
                     End If
 

@@ -171,7 +171,13 @@ Public Class DataCheck_Quotation
                                     ' An ID is reported only when the last row has been
                                     ' reached without a match. With rows lID 3 and 5, the
                                     ' input "3|7" reports 7. When no rows exist for this side,
-                                    ' nothing is reported.
+                                    ' every ID is reported.
+                                    If iMax = 0 Then
+                                        If sErr <> "" Then
+                                            sErr &= ","
+                                        End If
+                                        sErr &= HttpUtility.HtmlEncode(Val.ToString)
+                                    End If
                                     For Each dr As DataRow In dt.TableValue.Rows
                                         If Val = dr(PTM.lID).ToString Then
                                             Exit For
@@ -204,7 +210,7 @@ Public Class DataCheck_Quotation
                     If comment.Equals("") = False Then
                         commentALL &= vbCrLf
                         commentALL &= clsCommon.gTab(0) & clsCommon.convertCommaToHtmlString(comment) & vbCrLf
-                        commentALL &= clsCommon.gTab(0) & "%DataCheck_str_ColumnTitle%" & slogicalName & vbCrLf
+                        commentALL &= clsCommon.gTab(0) & "%DataCheck_str_ColumnTitle%" & System.Web.HttpUtility.HtmlEncode(slogicalName) & vbCrLf
                         commentALL &= clsCommon.gTab(0) & "%DataCheck_str_ColumnLogicalTitle%" & clsCommon.getLogicalName("QuotationTable", slogicalName) & vbCrLf
                         commentALL &= clsCommon.gTab(0) & "%DataCheck_str_ValueTitle%" & clsCommon.convertCommaToHtmlString(HttpUtility.HtmlEncode(tImportData(slogicalName))) & vbCrLf
                     End If
@@ -333,6 +339,7 @@ Public Class DataCheck_Quotation
             ' An empty list only sets Err001 and skips all checks.
             If dbList.Count < 1 Then
                 ErrMSG = "%DataCheck_Msg_Err001%"
+                deleteDataCheck = False
                 Exit Try
             End If
             'データチェック処理でエラーが見つかった場合等にコメントがセットされるString変数

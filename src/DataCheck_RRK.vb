@@ -110,7 +110,7 @@ Public Class DataCheck_RRK : Inherits DataCheck_base
                     Case "selOrderDateYearS"
                         If Me(columnSelectData).Count > 0 Then
                             If SelOrderDaySpan.Length > 0 Then SelOrderDaySpan &= " AND "
-                            SelOrderDaySpan = "dMoskmDate <= " & Val(Me("selOrderDateYearS")) & "-" & Val(Me("selOrderDateMonthS")) & "-" & Val(Me("selOrderDateDayS"))
+                            SelOrderDaySpan = SelOrderDaySpan & "dMoskmDate <= " & Val(Me("selOrderDateYearS")) & "-" & Val(Me("selOrderDateMonthS")) & "-" & Val(Me("selOrderDateDayS"))
                         End If
                     ' Month and day are read together with their year key, so their own keys must
                     ' add nothing.
@@ -621,7 +621,7 @@ Public Class DataCheck_RRK : Inherits DataCheck_base
                         Case Else
                     End Select
                     If Not sErrMsg.Equals("") Then
-                        wErrMsg &= vbCrLf & clsCommon.gTab(0) & "%DataCheck_str_Column%：" & key_Column & vbCrLf & sErrMsg
+                        wErrMsg &= vbCrLf & clsCommon.gTab(0) & "%DataCheck_str_Column%：" & System.Web.HttpUtility.HtmlEncode(key_Column) & vbCrLf & sErrMsg
                     End If
                 Next
                 If wErrMsg.Length > 0 Then
@@ -835,7 +835,7 @@ Public Class DataCheck_RRK : Inherits DataCheck_base
                             If Not wErrMsg.Equals("") Then
                                 sErrPartMsg &= vbCrLf
                                 sErrPartMsg &= clsCommon.gTab(0) & clsCommon.convertCommaToHtmlString(wErrMsg) & "<br/>" & vbCrLf
-                                sErrPartMsg &= clsCommon.gTab(0) & "%DataCheck_str_ColumnTitle%" & key_Column & "<br/>" & vbCrLf
+                                sErrPartMsg &= clsCommon.gTab(0) & "%DataCheck_str_ColumnTitle%" & System.Web.HttpUtility.HtmlEncode(key_Column) & "<br/>" & vbCrLf
                                 sErrPartMsg &= clsCommon.gTab(0) & "%DataCheck_str_ColumnLogicalTitle%" & clsCommon.getLogicalName("ADM", key_Column) & "<br/>" & vbCrLf
                                 ' The value is HTML-encoded because the message is built as HTML
                                 ' with <br/> breaks.

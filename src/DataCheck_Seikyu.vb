@@ -84,7 +84,7 @@ Partial Public Class DataCheck_Seikyu
             If dbList.Count < 1 Then
                 '       データ無し
                 ErrMSG = "%DataCheck_Msg_Err001%"
-                ' For an empty list the message is set, but the function still returns True.
+                ret = False
                 Exit Try
             End If
 
@@ -121,6 +121,7 @@ Partial Public Class DataCheck_Seikyu
                     ' Narrow turns full-width characters into half-width ones, so any difference
                     ' means the key holds full-width text. A missing key column throws, and the
                     ' catch handles it.
+                    whereList(keyColumn) = row(keyColumn)
                     Dim value_narrow As String = StrConv(row(keyColumn), VbStrConv.Narrow)
                     If Not (value_narrow.Equals(row(keyColumn))) Then
                         ErrRowMsg &= "%DataCheck_Msg_Err002_0%" & keyColumn & "%DataCheck_Msg_Err002_1%"
@@ -163,7 +164,7 @@ Partial Public Class DataCheck_Seikyu
 
                     If Not (ErrColumn.Equals("")) Then
                         ErrRowMsg &= vbNewLine &
-                                     clsCommon.gTab(0) & "%DataCheck_str_Column%：" & key & vbNewLine &
+                                     clsCommon.gTab(0) & "%DataCheck_str_Column%：" & System.Web.HttpUtility.HtmlEncode(key) & vbNewLine &
                                      ErrColumn
                     End If
                 Next

@@ -105,11 +105,13 @@ Partial Public Class DataCheck_SelectPartsPermission
                 rows += 1                          'エラーの行数としてカウント
 
                 errLine = ""
+                sqlWhere.Clear()
                 For Each tk As String In dbDT.GetTableKey        '検証要：テーブルキーのデータに半角文字以外のものが入っている
                     ' Narrowing a key and comparing it with the original detects full-width
                     ' characters. For example, "Ａ1" becomes "A1" and no longer matches.
                     Dim tmpKey As String = StrConv(line(tk), VbStrConv.Narrow)
                     If Not tmpKey.Equals(line(tk)) Then errLine &= "%DataCheck_Msg_Err002_0%" & tk & "%DataCheck_Msg_Err002_1%"
+                    sqlWhere(tk) = line(tk)
                 Next
 
                 Dim tmpSQL As String = dbDT.createWhere(sqlWhere, False, True, True, False)           'このDictionary(line)を使用して全てのテーブルキーを指定したWhere文を生成
@@ -138,7 +140,7 @@ Partial Public Class DataCheck_SelectPartsPermission
                     End Select
 
                     If Not checkStr.Equals("") Then
-                        errLine &= vbNewLine & clsCommon.gTab(0) & "%DataCheck_str_Column%：" & k & vbNewLine
+                        errLine &= vbNewLine & clsCommon.gTab(0) & "%DataCheck_str_Column%：" & System.Web.HttpUtility.HtmlEncode(k) & vbNewLine
                         errLine &= checkStr
                     End If
                 Next
@@ -286,7 +288,7 @@ Partial Public Class DataCheck_SelectPartsPermission
                         If Not checkStr.Equals("") Then
                             errLine &= vbNewLine
                             errLine &= clsCommon.gTab(0) & clsCommon.convertCommaToHtmlString(checkStr) & vbNewLine
-                            errLine &= clsCommon.gTab(0) & "%DataCheck_str_ColumnTitle%" & k & vbNewLine
+                            errLine &= clsCommon.gTab(0) & "%DataCheck_str_ColumnTitle%" & System.Web.HttpUtility.HtmlEncode(k) & vbNewLine
                             errLine &= clsCommon.gTab(0) & "%DataCheck_str_ColumnLogicalTitle%" & clsCommon.getLogicalName(tblSelPrtPermission.tablename, k) & vbNewLine
                             ' The imported value is HTML-encoded before it is added to the
                             ' message.

@@ -67,7 +67,7 @@ Partial Public Class DataCheck_SignUp : Inherits DataCheck_base
                 For Each ItemName In content.Keys
                     tempMSG = ""
                     ' This result is the default. Branches that assign tempMSG directly (e-mail
-                    ' and manager ids) drop it even when their own check passes. Helpers that take
+                    ' and manager ids) do so only while it is still empty. Helpers that take
                     ' tempMSG ByRef replace it only when they find a problem.
                     tempMSG = checkDataCommon(content.Item(ItemName), ItemName, dbADMTmp)
                     Select Case ItemName
@@ -87,7 +87,7 @@ Partial Public Class DataCheck_SignUp : Inherits DataCheck_base
                                 ' written for any non-blank password, and a rejection shows only
                                 ' through tempMSG.
                                 If checkPassword(content.Item(ItemName), OGMrow, content, tempMSG) Then
-                                    If clsCommon.DBNull2String(content.Item(tblADMTmpRegist.salt)).Equals("") Then
+                                    If clsCommon.DBNull2String(dbList(iRepeatNum - 1).Item(tblADMTmpRegist.salt)).Equals("") Then
                                         'saltをセット
                                         Dim sSalt As String = String.Empty
                                         ' Eight characters with no forced non-alphanumerics. It is
@@ -112,11 +112,11 @@ Partial Public Class DataCheck_SignUp : Inherits DataCheck_base
                         ' Only checkDataCommon applies to this column.
                         Case tblADMTmpRegist.sBusho
                         Case tblADMTmpRegist.sEMail
-                            tempMSG = check_Email(content.Item(ItemName))
+                            If tempMSG.Equals("") Then tempMSG = check_Email(content.Item(ItemName))
                         Case tblADMTmpRegist.sKanriID
-                            tempMSG = check_KanriID(content.Item(ItemName))
+                            If tempMSG.Equals("") Then tempMSG = check_KanriID(content.Item(ItemName))
                         Case tblADMTmpRegist.sHiKanriID
-                            tempMSG = check_KanriID(content.Item(ItemName))
+                            If tempMSG.Equals("") Then tempMSG = check_KanriID(content.Item(ItemName))
                         Case tblADMTmpRegist.accountLock_Time
                             If content.Item(ItemName).Equals("") Then
                                 ' A blank lock time becomes a fixed past date.

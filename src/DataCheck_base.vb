@@ -72,13 +72,13 @@ Public MustInherit Class DataCheck_base
                         sErr = "%ImportLog_msg002%"
                     Else
                         Try
-                            ' Int32.Parse only returns values inside this range. Overflowing input
-                            ' throws and ends in the Catch with msg003, not msg004.
-                            If Int32.Parse(data) < -2147483648 Or Int32.Parse(data) > 2147483647 Then
+                            ' Int64.Parse reads values beyond this range, so they get msg004. Input
+                            ' beyond the Int64 range throws and ends in the Catch, also with msg004.
+                            If Int64.Parse(data) < -2147483648L Or Int64.Parse(data) > 2147483647L Then
                                 sErr = "%ImportLog_msg004%"
                             End If
                         Catch ex As Exception
-                            sErr = "%ImportLog_msg003%"
+                            sErr = "%ImportLog_msg004%"
                         End Try
                     End If
                 Case "System.DateTime"

@@ -84,8 +84,8 @@ Public MustInherit Class DelImport_PageBase : Inherits Result_PageBase
                 If checkFile() Then
 
                     '一括削除処理の実行
-                    Call Start_Shell()
                     isEnd = "False"
+                    Call Start_Shell()
 
                 Else
                     setMSG("%DelImport_PageBase_Msg_Error004%")
@@ -124,7 +124,7 @@ Public MustInherit Class DelImport_PageBase : Inherits Result_PageBase
         Const exeName As String = "delimportDos.exe"
         Dim exeFilePath = path + exeName
         Try
-            Dim ps As New System.Diagnostics.Process
+            Using ps As New System.Diagnostics.Process
             ps.StartInfo.ErrorDialog = True
             ps.StartInfo.FileName = exeFilePath
             ps.StartInfo.CreateNoWindow = True
@@ -166,6 +166,7 @@ Public MustInherit Class DelImport_PageBase : Inherits Result_PageBase
             '実行開始時間は分かる
             Dim startTime As DateTime = DateTime.Now
             TIME = startTime.ToString()
+            End Using
         Catch ex As Exception
             clsLog.Err(ex.Message)
             setMSG(ex.Message)
@@ -190,13 +191,18 @@ Public MustInherit Class DelImport_PageBase : Inherits Result_PageBase
         Dim records As List(Of String)
         Dim e As System.Exception = Nothing
 
-        lines = clsCommon.OpenFile_getString(lfilename, sModeFlag, e)
+        Try
+            lines = clsCommon.OpenFile_getString(lfilename, sModeFlag, e)
+        Catch ex As Exception
+            clsLog.Err(ex.Message)
+            Exit Function
+        End Try
 
         rows = New List(Of String)
         rows.AddRange(Split(lines, vbCrLf))
         records = New List(Of String)
 
-        If Not rows.Count.Equals(0) Then
+        If rows.Count > 1 Then
 
             Dim lastLine As String = Replace(rows(rows.Count - 2), "%newline%", vbCrLf)
 

@@ -105,7 +105,9 @@ Public MustInherit Class Delete_PageBase : Inherits Result_PageBase
             End If
 
         Catch ex As Exception
+            clsLog.Err("削除処理で例外が発生しました。", ex)
             dbValue.DBRollBack()
+            result = False
         End Try
 
         Return result

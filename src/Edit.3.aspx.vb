@@ -55,10 +55,8 @@ Partial Public Class Edit
                 End If
             Next
         End If
-        If Me.item("Edit_Mode").Equals("0") And sError.Contains("sMeishiNo") Then
+        If Me.item("Edit_Mode").Equals("0") And sError.Contains("sMeishiNo") And dcMSDKey.ContainsKey(MSD.sOrgaID) And dcMSDKey.ContainsKey(MSD.sSyainNo) Then
             Dim wherePairs As New Dictionary(Of String, String)
-            ' Reading sOrgaID and sSyainNo here assumes both keys were decrypted into dcMSDKey
-            ' above.
             wherePairs.Add(MSD.sOrgaID, dcMSDKey.Item(MSD.sOrgaID))
             wherePairs.Add(MSD.sSyainNo, dcMSDKey.Item(MSD.sSyainNo))
             wherePairs.Add(MSD.lPrintSide, "0")
@@ -287,7 +285,7 @@ Partial Public Class Edit
                 Dim w_arrGaijiLine() As String = iArg.Split(",")
                 ' The first comma part of each special-character entry is the field id, so
                 ' "A,1|B,2" marks #ID_A and #ID_B.
-                sbGaiji_addClass.AppendLine("$('#ID_" & w_arrGaijiLine(0) & "').addClass('selectGaijiform');")
+                sbGaiji_addClass.AppendLine("$('#ID_" & HttpUtility.JavaScriptStringEncode(w_arrGaijiLine(0)) & "').addClass('selectGaijiform');")
             Next
         End If
         Call setReplace_Value("%GAIJI_ADDCLASS%", sbGaiji_addClass.ToString())

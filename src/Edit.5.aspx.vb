@@ -199,7 +199,7 @@ Partial Public Class Edit
                 Dim sShikaku As String() = sShikakuColm.Split("|")
                 For Each sRec As String In sShikaku
                     sShikakuRec = sRec.Split(",")
-                    If sShikakuRec(0) = rowMSD(MSD.sOrgaID) And sShikakuRec(1) = rowMSD(MSD.lPatternID) Then
+                    If sShikakuRec.Length > 1 AndAlso sShikakuRec(0) = rowMSD(MSD.sOrgaID) AndAlso sShikakuRec(1) = rowMSD(MSD.lPatternID) Then
                         lstShikakuColm.Clear()
                         For i As Integer = 2 To sShikakuRec.Count - 1
                             lstShikakuColm.Add(sShikakuRec(i))

@@ -381,10 +381,10 @@ Partial Public Class Edit_InputApply
 
                         If dbADM.TableValue.Rows.Count > 0 Then
                             If sKyotenCode = "" Then
-                                sKyotenCode = dbADM.TableValue.Rows(0)("sKyotenCode")
+                                sKyotenCode = HttpUtility.HtmlEncode(CStr(dbADM.TableValue.Rows(0)("sKyotenCode")))
                             End If
                             If sKyotenName = "" Then
-                                sKyotenName = dbADM.TableValue.Rows(0)("sBusho")
+                                sKyotenName = HttpUtility.HtmlEncode(CStr(dbADM.TableValue.Rows(0)("sBusho")))
                             End If
                         End If
 

@@ -259,7 +259,7 @@ Public Class Edit_ChangeSyainSelect
             End If
         End If
 
-        tdStr.Trim()
+        tdStr = tdStr.Trim()
         returnStr = tdStr
 
         Return returnStr
@@ -326,7 +326,7 @@ Public Class Edit_ChangeSyainSelect
 
 
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Sub
@@ -360,7 +360,9 @@ Public Class Edit_ChangeSyainSelect
             For Each data As Dictionary(Of String, String) In listValue
                 For Each col As DataColumn In changeRows.Columns
                     Dim changeType As Type = col.DataType
-                    If col.ColumnName.Equals("iPTOrderNum") Or col.ColumnName.Equals("dPTOrderTanka") Or col.ColumnName.Equals("iPTOrderPrice") Then
+                    If Not data.ContainsKey(col.ColumnName) Then
+                        changeRow(col) = Me.dbValue.TableValue.Rows(0)(col.ColumnName)
+                    ElseIf col.ColumnName.Equals("iPTOrderNum") Or col.ColumnName.Equals("dPTOrderTanka") Or col.ColumnName.Equals("iPTOrderPrice") Then
                         If IsNothing(data(col.ColumnName)) = True Or data(col.ColumnName).Equals("") Then
                             changeRow(col) = DBNull.Value
                         Else

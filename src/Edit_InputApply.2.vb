@@ -36,7 +36,7 @@ Partial Public Class Edit_InputApply
             '申請時に品種代理人を選択する設定は入っているか
             If Me.browserData("mode").Equals("approval") Then '代理者申請の場合
                 '多段承認は有効か
-                If Me._dc_loginOGM(OGM.lMultiApproval).Equals("1") And
+                If Me._dc_loginOGM(OGM.lMultiApproval).Equals("1") AndAlso
                     Integer.Parse(Me._dc_loginADM(ADM.lApproval)) < Integer.Parse(Me._dc_loginOGM(OGM.lMultiApprovalLvl)) Then
                     '最終承認IDがログインIDからひとつ上ならば
                     '　---> 誰も承認者の対象にならない
@@ -79,7 +79,7 @@ Partial Public Class Edit_InputApply
                     End Try
 
                     '自分自身は承認者候補にしない
-                    sql = sql & "And sSyainNo <> '" & Me._dc_loginADM(ADM.sSyainNo).Replace("'", "''") & "'"
+                    sql = sql & IIf(sql = "", "", " And ") & "sSyainNo <> '" & Me._dc_loginADM(ADM.sSyainNo).Replace("'", "''") & "'"
 
                     'ADM件数を取得
                     wclAdm = New Dictionary(Of String, String)
@@ -102,7 +102,7 @@ Partial Public Class Edit_InputApply
                         clsSettingXML._dcXMLValue(ConfigKeys.Solnero_ADMExpansion).Equals("1") Then
                         '多段承認構成が存在し、品種利用代理者選択機能が有効かつADM拡張機能が有効
                         'さらに最終承認者まで到達ならば代理者は出さない
-                        If (Integer.Parse(Me._dc_loginADM(ADM.lApproval)) + 1) >= CDbl(Me._dc_loginOGM(OGM.lMultiApproval)) Then
+                        If (Integer.Parse(Me._dc_loginADM(ADM.lApproval)) + 1) >= CDbl(Me._dc_loginOGM(OGM.lMultiApprovalLvl)) Then
                             isSelectShoninBox = False
                         End If
                     End If

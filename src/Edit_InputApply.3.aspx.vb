@@ -152,7 +152,7 @@ Partial Public Class Edit_InputApply
             line &= clsCommon.gTab(3) & "tel = document.frm.sHaisoContact_text.value;" & vbCrLf
 
             If clsSettingXML._dcXMLValue(ConfigKeys.NorrarixHaisoSelect).Equals("ON") Then
-                line &= clsCommon.gTab(4) & "sErrMsg = check_Haiso_K(haisoCode," & IIf(blnHaisoName, "haisoName,", "'',") & "sendName,yubin,address1,address2,address3,tel,'');" & vbCrLf
+                line &= clsCommon.gTab(4) & "sErrMsg += check_Haiso_K(haisoCode," & IIf(blnHaisoName, "haisoName,", "'',") & "sendName,yubin,address1,address2,address3,tel,'');" & vbCrLf
             Else
                 If blnHaisoName Then
                     line &= clsCommon.gTab(3) & "sErrMsg += check_Haiso(haisoCode,haisoName,sendName,yubin,address1,address2,address3,tel);" & vbCrLf
@@ -331,7 +331,7 @@ Partial Public Class Edit_InputApply
         ' With BushoMaster_BushoMaster = "1", a required name is not tested itself. Instead the
         ' contact and address 1-3 fields are joined, and the error is raised only when all four
         ' are empty. These fields are read without an index, as single elements.
-        If clsSettingXML._dcXMLValue(ConfigKeys.BushoMaster_BushoMaster).Equals("1") And sHaisoColumn = "haisoName" Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.BushoMaster_BushoMaster).Equals("1") And sHaisoColumn.StartsWith("haisoName") Then
             clsLog.Debug("clsSettingXML._dcXMLValue(ConfigKeys.BushoMaster_BushoMaster)=" & clsSettingXML._dcXMLValue(ConfigKeys.BushoMaster_BushoMaster), Nothing)
             haisoRequiredCheck.AppendLine("")
             haisoRequiredCheck.AppendLine("        var sHaisoText="""";")

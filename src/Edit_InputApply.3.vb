@@ -287,7 +287,7 @@ Partial Public Class Edit_InputApply
         sRtn &= clsCommon.gTab(2) & "<div class=""form-group"">" & vbCrLf
         sRtn &= clsCommon.gTab(3) & "<label class=""col-md-3 control-label"">請求に関する備考</label>" & vbCrLf
         sRtn &= clsCommon.gTab(3) & "<div class=""col-md-8"">" & vbCrLf
-        sRtn &= clsCommon.gTab(4) & "<input type=""text"" class=""form-control"" MAXLENGTH=""100"" SIZE=""40"" NAME=""txtYosanCode"" VALUE=""" & sYosanCodeBiko & """  placeholder=""プロジェクトの予算コード(例：XYZ_1234)、承認者名"">"
+        sRtn &= clsCommon.gTab(4) & "<input type=""text"" class=""form-control"" MAXLENGTH=""100"" SIZE=""40"" NAME=""txtYosanCode"" VALUE=""" & System.Web.HttpUtility.HtmlEncode(sYosanCodeBiko) & """  placeholder=""プロジェクトの予算コード(例：XYZ_1234)、承認者名"">"
         sRtn &= clsCommon.gTab(4) & "<br><font color=red style=""font-size:10px;"">請求先予算コードが「その他」の場合、プロジェクトの予算コード・承認者名」を入力してください。<br>※予算コードには必ず頭に会社名略称を記入ください。（例:XYZ_1234)<br>※予算コードは半角で入力してください。</font>"
         sRtn &= clsCommon.gTab(3) & "</div>" & vbCrLf
         sRtn &= clsCommon.gTab(2) & "</div>" & vbCrLf
@@ -351,7 +351,7 @@ Partial Public Class Edit_InputApply
         End If
 
         '暫定対応　自分は除く
-        If browserData.ContainsKey("sMeishiSyainNo") Then
+        If Not IsNothing(browserData) AndAlso browserData.ContainsKey("sMeishiSyainNo") Then
             Dim lstSyainNo As New List(Of String)
             Dim strauthor As String() = browserData.Item("sMeishiSyainNo").Split(","c)
             For Each Author As String In strauthor

@@ -109,9 +109,10 @@ Partial Public Class Edit_InputApply
                     dc.Add(tblPriceTable.sProductCode, hProductList(value_cnt).Item(tblProduct.sProductCode))
                     Dim cnt0 As Integer = -1
                     cnt0 = pb.DBSelectCount(pb.createWhere(dc))
-                    ' A product with no price rows ends the whole method here, so setReplace_Value
-                    ' at the end never runs for %SCRIPT_HASO_AND_PRICE%.
+                    ' A product with no price rows ends the whole method here, after
+                    ' %SCRIPT_HASO_AND_PRICE% is replaced with an empty script.
                     If cnt0 <= 0 Then
+                        setReplace_Value("%SCRIPT_HASO_AND_PRICE%", Script)
                         Exit Sub
                     End If
                     pb.DBSelect(pb.createWhere(dc))
@@ -164,9 +165,10 @@ Partial Public Class Edit_InputApply
                         End If
                 End Select
 
-                ' Leaving here also skips the final setReplace_Value, so no delivery or price
+                ' Leaving here replaces the marker with an empty script, so no delivery or price
                 ' script is emitted.
                 If chkHaisoflg = False Then
+                    setReplace_Value("%SCRIPT_HASO_AND_PRICE%", Script)
                     Exit Sub
                 End If
 

@@ -181,15 +181,15 @@ Partial Public Class Edit_InputApply
                 insertJS += gTab(4) & "}" & vbCrLf
                 insertJS += gTab(3) & "}" & vbCrLf
                 insertJS += gTab(3) & "if (arrFlg) {" & vbCrLf
-                ' The id suffix is the loop counter. So with n non-empty sOrgaID entries, forms 0
-                ' to n-1 are refreshed.
+                ' The id suffix is the collected index. So only the forms with a non-empty
+                ' sOrgaID are refreshed.
                 insertJS += gTab(3) & "for (i = 0; i < chkCnt.length; i++) {" & vbCrLf
-                insertJS += gTab(4) & "var objSeikyu = document.querySelector('[data-id=""sSeikyuCode' + i + '""]');" & vbCrLf
-                insertJS += gTab(4) & "var objGenkaCode = document.getElementById('txtGenkaCode_text' + i);" & vbCrLf
-                insertJS += gTab(4) & "var objSeikyuTantoCode = document.getElementById('sSeikyuSyainNo' + i);" & vbCrLf
-                insertJS += gTab(4) & "var objSeikyuTantoName = document.getElementById('sSelectSeikyu' + i);" & vbCrLf
-                insertJS += gTab(4) & "var objGenkaCodeMax = document.getElementById('txtGenkaCodeMax' + i);" & vbCrLf
-                insertJS += gTab(4) & "var objSAPButton = document.getElementById('sSelectSeikyuButton' + i);" & vbCrLf
+                insertJS += gTab(4) & "var objSeikyu = document.querySelector('[data-id=""sSeikyuCode' + chkCnt[i] + '""]');" & vbCrLf
+                insertJS += gTab(4) & "var objGenkaCode = document.getElementById('txtGenkaCode_text' + chkCnt[i]);" & vbCrLf
+                insertJS += gTab(4) & "var objSeikyuTantoCode = document.getElementById('sSeikyuSyainNo' + chkCnt[i]);" & vbCrLf
+                insertJS += gTab(4) & "var objSeikyuTantoName = document.getElementById('sSelectSeikyu' + chkCnt[i]);" & vbCrLf
+                insertJS += gTab(4) & "var objGenkaCodeMax = document.getElementById('txtGenkaCodeMax' + chkCnt[i]);" & vbCrLf
+                insertJS += gTab(4) & "var objSAPButton = document.getElementById('sSelectSeikyuButton' + chkCnt[i]);" & vbCrLf
                 insertJS += gTab(4) & "SeikyuChange(objSeikyu,objGenkaCode,objSeikyuTantoCode,objSeikyuTantoName,objGenkaCodeMax,objSAPButton);" & vbCrLf
                 insertJS += gTab(3) & "}" & vbCrLf
                 insertJS += gTab(3) & "} else {" & vbCrLf
@@ -214,7 +214,7 @@ Partial Public Class Edit_InputApply
 
                 ' The timestamp query string changes every second, so the browser fetches the
                 ' script again instead of using a cached copy.
-                seikyu_userSelect_mode += "<script src=""../js/lorsara_seikyu.js?" & Format(Now, "yyyymmddhhnnss") & """></script>"
+                seikyu_userSelect_mode += "<script src=""../js/lorsara_seikyu.js?" & Format(Now, "yyyyMMddHHmmss") & """></script>"
             End If
         End If
         ' All five placeholders are replaced on every call, with empty strings when the mode is

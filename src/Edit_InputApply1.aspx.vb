@@ -228,6 +228,7 @@ Partial Public Class Edit_InputApply : Inherits Edit_PageBase
                     If dcMSD.Keys.Contains(MSD.sHaisoAdd2) Then dcMSD(MSD.sHaisoAdd2) = ""
                     If dcMSD.Keys.Contains(MSD.sHaisoAdd3) Then dcMSD(MSD.sHaisoAdd3) = ""
                     If dcMSD.Keys.Contains(MSD.sHaisoContact) Then dcMSD(MSD.sHaisoContact) = ""
+                    sentakuHaiso_value = ""
                 End If
 
                 HtmlWK += gTab(4) & "</select>" & vbCrLf
@@ -507,7 +508,7 @@ Partial Public Class Edit_InputApply : Inherits Edit_PageBase
             End If
 
             '配送歯科医院選択
-            sJSHaisoClick += "if(document.frm.sHaisoAdd3_text.length > 1){" & vbCrLf
+            sJSHaisoClick += "if(!document.frm.sHaisoAdd3_text){" & vbCrLf & "}else if(document.frm.sHaisoAdd3_text.length > 1){" & vbCrLf
             ' When several sHaisoAdd3_text inputs exist, document.frm returns a collection and
             ' each is copied to the sHaisoAdd3 at the same position. A single input is copied
             ' directly.

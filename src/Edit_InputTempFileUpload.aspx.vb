@@ -41,6 +41,11 @@ Public Class Edit_InputTempFileUpload
             Return
         End If
 
+        If {".aspx", ".ashx", ".asmx", ".asax", ".ascx", ".axd", ".svc", ".config", ".cshtml", ".vbhtml"}.Contains(Path.GetExtension(postFile.FileName.TrimEnd("."c, " "c)).ToLower) Then
+            setReplace_Value("%msgstr%", "アップロードに失敗しました。<BR><BR>この種類のファイルはアップロードできません。")
+            Return
+        End If
+
         If False = SaveUploadFile(tmpFilePath, tmpUploadFileName) Then
             Return
         End If
@@ -115,6 +120,7 @@ Public Class Edit_InputTempFileUpload
 
         If 0 >= lLen Then
             setReplace_Value("%msgstr%", "アップロードに失敗しました。<BR><BR>アップロードされたファイルのサイズが０です。")
+            System.IO.File.Delete(tmpFilePath)
         Else
 
             clsLog.Debug("SaveUploadFile() lLen = " & CStr(lLen), Nothing)
@@ -159,6 +165,9 @@ Public Class Edit_InputTempFileUpload
 
 
             Dim dbl_list As New List(Of Dictionary(Of String, String))
+            For Each srcRow In dbList
+                dbl_list.Add(New Dictionary(Of String, String)(srcRow))
+            Next
             Dim dbl_count As Long = 0
             ' データ行ループ
             For Each Row In dbl_list
@@ -234,6 +243,7 @@ Public Class Edit_InputTempFileUpload
                     End If
                 Next
                 If MsgString.Length > 0 Then
+                    ErrMSG = MsgString
                     registFlg = False
                     Exit For
                 End If
@@ -283,6 +293,7 @@ Public Class Edit_InputTempFileUpload
         Next
 
         If tmpFlg = False Then
+            errMsg = "キー項目がありません。処理できません。"
             Return False
         End If
 

@@ -107,7 +107,7 @@ Public Class Edit_ListGaiji
 
                                 '該当ヒットレコードのレイアウト作成
                                 tmpString.AppendLine(clsCommon.gTab(5) & "<tr>")
-                                tmpString.AppendLine(clsCommon.gTab(6) & "<th class=""oyamoji"">" & sOneOyamoji & "</th>")
+                                tmpString.AppendLine(clsCommon.gTab(6) & "<th class=""oyamoji"">" & System.Web.HttpUtility.HtmlEncode(sOneOyamoji) & "</th>")
                                 iCount = 0
                                 For Each foundItem As DataRow In targetRows
                                     If iCount >= INTmax Then
@@ -161,11 +161,11 @@ Public Class Edit_ListGaiji
 
     Public Sub setBackValue()
         Dim sGaijiNo As String = System.Web.HttpUtility.HtmlEncode(Me("GaijiNo"))
-        Dim sWay As String = Me("way")
+        Dim sWay As String = System.Web.HttpUtility.HtmlEncode(Me("way"))
         Dim sYomi As String = System.Web.HttpUtility.HtmlEncode(Me("yomi"))
-        Dim sKakufrom As String = Me("kakufrom")
-        Dim sKakuto As String = Me("kakuto")
-        Dim sOyamoji As String = Me("oyamoji")
+        Dim sKakufrom As String = System.Web.HttpUtility.HtmlEncode(Me("kakufrom"))
+        Dim sKakuto As String = System.Web.HttpUtility.HtmlEncode(Me("kakuto"))
+        Dim sOyamoji As String = System.Web.HttpUtility.HtmlEncode(Me("oyamoji"))
 
         'valueにscriptが含まれていたら、削除
         Dim tmpList As New List(Of String)
@@ -246,7 +246,7 @@ Public Class Edit_ListGaiji
         makeWhereGaiji = tmpWhere
 
         setReplace_Value("%WAYSTR%", getMessage("Edit_ListGaiji_Msg_Info002", {sKeyName}))
-        setReplace_Value("%KEY%", sKeyValue)
+        setReplace_Value("%KEY%", System.Web.HttpUtility.HtmlEncode(sKeyValue))
     End Function
 
 #End Region

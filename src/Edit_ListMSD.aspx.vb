@@ -483,6 +483,7 @@ Public Class Edit_ListMSD
                 editMyDataOnlyScript1 += gTab(2) + "var selectors = $(""input[name='chkSentaku']:checked"");" + vbNewLine
                 editMyDataOnlyScript1 += gTab(2) + "if(selectors.length == 0){" + vbNewLine
                 editMyDataOnlyScript1 += gTab(3) + "$('#btnApply').prop('class','btn btn-main btn-sub disabled');" + vbNewLine
+                editMyDataOnlyScript1 += gTab(3) + "$('#btnRejectApply').prop('class','btn btn-main btn-sub disabled');" + vbNewLine
                 editMyDataOnlyScript1 += gTab(3) + "return;" + vbNewLine
                 editMyDataOnlyScript1 += gTab(2) + "}" + vbNewLine
                 editMyDataOnlyScript1 += gTab(2) + "" + vbNewLine

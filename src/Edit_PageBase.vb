@@ -75,12 +75,13 @@ Public MustInherit Class Edit_PageBase
             .Rows.Add(dr)
             clsDT.TableValue = dtSession
             clsDT.DBBeginTransaction()
-            ' Both rows are saved in one transaction, but the page still receives the token when
-            ' they were rolled back.
+            ' Both rows are saved in one transaction, and the page receives the token only when
+            ' they were committed.
             If clsDT.DBUpsert() Then
                 clsDT.DBCommit()
             Else
                 clsDT.DBRollBack()
+                Throw New ApplicationException("Session token could not be saved.")
             End If
             Dim toToken As String = "<INPUT TYPE=""hidden"" name=""Token"" value=""" & token & """>"
             setReplace_Value("%TOKEN%", toToken)

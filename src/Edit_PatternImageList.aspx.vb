@@ -20,7 +20,7 @@ Public Class Edit_PatternImageList
     Public Overrides Sub mainProc()
         HTMLFileName = "Edit_PatternImageList.html"
 
-        If (Me(MSD.sOrgaID).Equals("") And Me(MSD.lPrintSide).Equals("")) Then
+        If (Me(MSD.sOrgaID).Equals("") Or Me(MSD.lPrintSide).Equals("")) Then
             clsLog.Debug("PTM検索に必要な情報が取得できない")
             Response.Redirect(clsWebCommon.SendErrPage("%Common_Msg_Err003%", "MenuOrderSystem.aspx", Nothing))
         End If

@@ -31,14 +31,14 @@ Public Class Edit_SearchGaiji
                 tmpString(0) = "checked"
         End Select
         setReplace_Value("%way_yomi%", tmpString(0))
-        setReplace_Value("%YOMI%", Me("yomi"))
+        setReplace_Value("%YOMI%", System.Web.HttpUtility.HtmlEncode(Me("yomi")))
         setReplace_Value("%way_kaku%", tmpString(1))
-        setReplace_Value("%KAKUFROM%", Me("kakufrom"))
-        setReplace_Value("%KAKUTO%", Me("kakuto"))
+        setReplace_Value("%KAKUFROM%", System.Web.HttpUtility.HtmlEncode(Me("kakufrom")))
+        setReplace_Value("%KAKUTO%", System.Web.HttpUtility.HtmlEncode(Me("kakuto")))
         setReplace_Value("%way_oyamoji%", tmpString(2))
-        setReplace_Value("%OYAMOJI%", Me("oyamoji"))
+        setReplace_Value("%OYAMOJI%", System.Web.HttpUtility.HtmlEncode(Me("oyamoji")))
 
-        setReplace_Value("%GAIJINO%", Me("GaijiNo"))
+        setReplace_Value("%GAIJINO%", System.Web.HttpUtility.HtmlEncode(Me("GaijiNo")))
 
     End Sub
 

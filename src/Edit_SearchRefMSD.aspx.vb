@@ -26,8 +26,8 @@ Public Class Edit_SearchRefMSD
         '検索条件初期値　名刺番号
         set_sMeishiNo()
 
-        setReplace_Value("%hiddenApplyFlg%", Me("hiddenApplyFlg"))
-        setReplace_Value("%backPage_search%", Me("backPage_search"))
+        setReplace_Value("%hiddenApplyFlg%", System.Web.HttpUtility.HtmlEncode(Me("hiddenApplyFlg")))
+        setReplace_Value("%backPage_search%", System.Web.HttpUtility.HtmlEncode(Me("backPage_search")))
 
     End Sub
 

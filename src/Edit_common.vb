@@ -246,8 +246,8 @@ Partial Public Class Edit
 
         Dim ModeOfRubi As Integer = Integer.Parse(_dc_loginOGM(OGM.iModeOfRubi))
         If ModeOfRubi <> 1 Then
-            Dim setRubiSei As String = rowMSD.Item(MSD.sRubiSei)
-            Dim setRubiMei As String = rowMSD.Item(MSD.sRubiMei)
+            Dim setRubiSei As String = rowMSD.Item(MSD.sRubiSei).ToString
+            Dim setRubiMei As String = rowMSD.Item(MSD.sRubiMei).ToString
             clsCommon.unFormatRubi(False, setRubiSei, setRubiMei, dbMSD.getRow2dc(rowMSD))
             sbDefaultValue.AppendLine("var default_sRubiSei = """ & HttpUtility.HtmlEncode(setRubiSei) & """;")
             sbDefaultValue.AppendLine("var default_sRubiMei = """ & HttpUtility.HtmlEncode(setRubiMei) & """;")
@@ -359,12 +359,12 @@ Partial Public Class Edit
         '============
         dbSession.DBBeginTransaction()
 
-        ' The hidden field is written even when the save is rolled back, so a failed save shows up
-        ' later as a token mismatch in check_EditToken.
+        ' The hidden field is written only when the save is committed.
         If dbSession.DBUpsert(False, False, Nothing) Then
             dbSession.DBCommit()
         Else
             dbSession.DBRollBack()
+            Throw New ApplicationException("Session token could not be saved.")
         End If
 
         sToken = "<INPUT TYPE=""hidden"" name=""Token"" value=""" & sSessionToken & """>"

@@ -81,7 +81,7 @@ Public Class ErrPage
 
         setReplace_Value("%SINPUT%", SINPUT)
         setReplace_Value("%SMETHOD%", SMETHOD)
-        setReplace_Value("%BACKURL%", BACKURL)
+        setReplace_Value("%BACKURL%", HtmlEncode(BACKURL))
 
 
     End Sub
@@ -110,7 +110,7 @@ Public Class ErrPage
         Next
         'XSS対応 2015/10/15 End
 
-        Return "<INPUT TYPE=""" & "hidden" & """ NAME=""" & Name & """ VALUE=""" & Value & """>"
+        Return "<INPUT TYPE=""" & "hidden" & """ NAME=""" & HtmlEncode(Name) & """ VALUE=""" & HtmlEncode(Value) & """>"
     End Function
 
     ''' <summary>

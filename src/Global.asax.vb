@@ -8,9 +8,10 @@ Public Class Global_asax
     End Sub
 
     Sub Application_Error(ByVal sender As Object, ByVal e As EventArgs)
-        ' Only the inner exception is logged; when it is Nothing, logging is skipped but the
+        ' The inner exception is logged; when it is Nothing, the error itself is logged, and the
         ' redirect still runs.
         Dim objErr As Exception = Server.GetLastError().InnerException
+        If IsNothing(objErr) Then objErr = Server.GetLastError()
         If Not IsNothing(objErr) Then clsLog.Err(objErr.Message, objErr)
         Response.Redirect("~/cgi/" & clsWebCommon.SendErrPage("システムエラー", "", Nothing, Nothing, "", ""))
     End Sub

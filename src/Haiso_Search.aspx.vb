@@ -24,7 +24,7 @@ Public Class Haiso_Search
         sOrgaID = Me(tblHaiso.sOrgaID)
         clsLog.Debug("sOrgaID" & sOrgaID)
         '企業ID
-        setReplace_Value("%ORGAIDVALUE%", sOrgaID)
+        setReplace_Value("%ORGAIDVALUE%", Web.HttpUtility.HtmlEncode(sOrgaID))
     End Sub
     Protected Sub setValue()
         setReplace_Value("%HAISOCODEVALUE%", Web.HttpUtility.HtmlEncode(Me("sHaisoCode")))

@@ -101,7 +101,7 @@ Public Class Holiday_Edit
         Next
 
         ' 対象年
-        setReplace_Value("%TARGET_YEAR%", targetYear)
+        setReplace_Value("%TARGET_YEAR%", System.Web.HttpUtility.HtmlEncode(targetYear))
 
         clsLog.Debug("MakeHTML end")
     End Sub

@@ -135,7 +135,7 @@ Public MustInherit Class Import_PageBase
 
 		setReplace_Value("%isEnd%", isEnd)
 		setReplace_Value("%TIME%", TIME)
-		setReplace_Value("%sFILENAME%", sFILENAME)
+		setReplace_Value("%sFILENAME%", System.Web.HttpUtility.HtmlEncode(sFILENAME))
 		Dim S_progress As String = String.Empty
 
 		If (Not isEnd.Equals("True")) Then
@@ -176,7 +176,7 @@ Public MustInherit Class Import_PageBase
 
 
 		Try
-			Dim p As New Process()
+			Using p As New Process()
 			p.StartInfo.ErrorDialog = True
 			p.StartInfo.FileName = dosFile
 			p.StartInfo.CreateNoWindow = True
@@ -205,6 +205,7 @@ Public MustInherit Class Import_PageBase
 			clsLog.Debug("startProcess:" & boolStart.ToString)
 			Dim dtmIn As DateTime = DateTime.Now
 			TIME = dtmIn.ToString
+			End Using
 
 
 		Catch ex As Exception
@@ -251,7 +252,7 @@ Public MustInherit Class Import_PageBase
 		resultLineArray.AddRange(Split(logFileData, vbCrLf))
 		Dim importProgressInfo As New List(Of String)
 
-		If resultLineArray.Count <> 0 Then
+		If resultLineArray.Count > 1 Then
 			Dim resultLine As String = Replace(resultLineArray(resultLineArray.Count - 2), "%newline%", vbCrLf)
 			resultLine = clsCommon.convertStringToResources(resultLine, stringResources)
 				Dim str As String

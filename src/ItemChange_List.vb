@@ -34,8 +34,7 @@ Public Class ItemChange_List
         Try
             ' Only competence 3 passes unconditionally, and 2 or 5 pass only when the
             ' organisation's iItemChangeFlg is "1". Values not listed here also pass. A
-            ' non-integer iCompetence throws here, the Catch swallows it, and CompetenceError
-            ' stays False.
+            ' non-integer iCompetence throws here, and the Catch sets CompetenceError.
             Select Case Integer.Parse(dc_loginADM(ADM.iCompetence))
                 Case 0  '0:システム管理者
                     CompetenceError = True
@@ -49,7 +48,7 @@ Public Class ItemChange_List
                     CompetenceError = True
             End Select
         Catch ex As Exception
-
+            CompetenceError = True
         End Try
         If CompetenceError Then Call notCompetenceError()
 
@@ -235,7 +234,7 @@ Public Class ItemChange_List
         Else
             sHTML = Net.WebUtility.HtmlEncode(clsCommon.DBNull2String(row(ColumnName)))
         End If
-        sHTML.Trim()
+        sHTML = sHTML.Trim()
 
         Return sHTML
     End Function
@@ -409,7 +408,7 @@ Public Class ItemChange_List
             ' Writes one hidden input per key column per card so that returning to this page
             ' restores the same selection.
             For Each KeyName As String In KeyNames
-                sHTML.Append("<INPUT TYPE=""hidden"" NAME=""" & KeyName & """ VALUE=""" & rowOmote(KeyName).ToString & """>" & vbCrLf)
+                sHTML.Append("<INPUT TYPE=""hidden"" NAME=""" & KeyName & """ VALUE=""" & Web.HttpUtility.HtmlEncode(rowOmote(KeyName).ToString) & """>" & vbCrLf)
             Next
         Next
 

@@ -38,7 +38,7 @@ Public Class ItemChange_Register
                         errFlg = True
                 End Select
             Catch ex As Exception
-
+                errFlg = True
             End Try
 
             '   権限がない場合
@@ -56,6 +56,8 @@ Public Class ItemChange_Register
             If Me.CheckWhereValue = False Then
                 clsLog.Debug("input value err")
                 MSG = "%ItemChange_Register_Msg_Error001%"
+                setMSG(MSG)
+                setValue()
                 Exit Sub
             End If
 
@@ -231,6 +233,7 @@ Public Class ItemChange_Register
                     Next
                 Next
             Catch ex As Exception
+                UpdateFlg = False
                 MSG = "%ItemChange_Register_Msg_Error002%"
                 Throw ex
             Finally

@@ -50,6 +50,7 @@ Public Class Kigawari_Launch
                     bNoAccess = True
             End Select
         Catch ex As Exception
+            bNoAccess = True
         End Try
         If bNoAccess Then
             Me.notCompetenceError()
@@ -76,7 +77,7 @@ Public Class Kigawari_Launch
         setReplace_Value("%MENU_TITLE%", "%Kigawari_Launch_MenuTitle%")
 
         setReplace_Value("%refresh%", "10000")
-        setReplace_Value("%sFILENAME%", Me.processId)
+        setReplace_Value("%sFILENAME%", System.Web.HttpUtility.HtmlEncode(Me.processId))
         setReplace_Value("%sOrgaID%", "")
         setReplace_Value("%TIME%", "")
         setReplace_Value("%callImport%", "Kigawari_Launch.aspx")
@@ -109,7 +110,7 @@ Public Class Kigawari_Launch
             clsLog.Debug("Kigawari.exe 起動パス:" + app_KIGAWARI_DLL)
             Dim csvFile As String = DLLPath + "upload\" + _dc_loginADM("sOrgaID") + ".csv"
             ' プロセスオブジェクト生成
-            Dim proc As New Process
+            Using proc As New Process
 
             ' プロセス起動設定
             proc.StartInfo.ErrorDialog = True                        ' エラーダイアログ表示フラグ
@@ -126,6 +127,7 @@ Public Class Kigawari_Launch
 
             ' プロセスID取得
             StartKigawariApp = CStr(proc.Id)
+            End Using
         Catch ex As Exception
             clsLog.Debug(ex.Message, ex)
         Finally

@@ -40,7 +40,7 @@ Public Class Kigawari_Upload
                         notCompetence = True
                 End Select
             Catch ex As Exception
-
+                notCompetence = True
             End Try
 
             If notCompetence Then
@@ -69,6 +69,8 @@ Public Class Kigawari_Upload
                     IO.File.Move(uploadFilePath, filePath)
 
                     MakeHtml()
+                Else
+                    IO.File.Delete(uploadFilePath)
                 End If
             End If
 
@@ -117,6 +119,7 @@ Public Class Kigawari_Upload
         ' An empty file is rejected with Error001, and sSavedFilePath stays unchanged.
         If lLen <= 0 Then
             setReplace_Value("%msgstr%", "%Kigawari_Upload_Msg_Error001%")
+            IO.File.Delete(filePath)
             Return False
         End If
 
@@ -127,6 +130,7 @@ Public Class Kigawari_Upload
         ' The limit is 1024 * 1024 * 10 = 10,485,760 bytes. Larger files get Error002.
         If lLen > lMax Then
             setReplace_Value("%msgstr%", "%Kigawari_Upload_Msg_Error002%")
+            IO.File.Delete(filePath)
             Return False
         End If
 
@@ -271,11 +275,7 @@ Public Class Kigawari_Upload
                                 If Not IsNumeric(line.Item(col.ColumnName)) Or line.Item(col.ColumnName).Contains(".") Then
                                     lstDataChk.Add(col.ColumnName & "%Kigawari_Upload_Msg_Error006%")
                                 Else
-                                    ' Integer.Parse throws on text that IsNumeric accepts but it
-                                    ' cannot parse, such as exponent form, thousands separators or
-                                    ' values beyond Int32. The outer Catch then reports Error016
-                                    ' for the whole file.
-                                    If Integer.Parse(line.Item(col.ColumnName)) < -32768 Or Integer.Parse(line.Item(col.ColumnName)) > 32767 Then
+                                    If Double.Parse(line.Item(col.ColumnName)) < -32768 Or Double.Parse(line.Item(col.ColumnName)) > 32767 Then
                                         lstDataChk.Add(col.ColumnName & "%Kigawari_Upload_Msg_Error008%")
                                     End If
                                 End If
@@ -283,7 +283,7 @@ Public Class Kigawari_Upload
                                 If Not IsNumeric(line.Item(col.ColumnName)) Or line.Item(col.ColumnName).Contains(".") Then
                                     lstDataChk.Add(col.ColumnName & "%Kigawari_Upload_Msg_Error006%")
                                 Else
-                                    If Integer.Parse(line.Item(col.ColumnName)) < -2147483648 Or Integer.Parse(line.Item(col.ColumnName)) > 2147483647 Then
+                                    If Double.Parse(line.Item(col.ColumnName)) < -2147483648 Or Double.Parse(line.Item(col.ColumnName)) > 2147483647 Then
                                         lstDataChk.Add(col.ColumnName & "%Kigawari_Upload_Msg_Error009%")
                                     End If
                                 End If

@@ -45,7 +45,7 @@ Public Class KyotenMasterMY_Edit
                     chkComp = True
             End Select
         Catch ex As Exception
-
+            chkComp = True
         End Try
 
         '権限エラー処理チェック

@@ -16,8 +16,8 @@ Public Class KyotenMasterMY_Export
         makeReturnURL = ""
         Dim sTemp As New System.Text.StringBuilder
         sTemp.Append("KyotenMasterMY_Search.aspx")
-        sTemp.Append("?sKyotenCode=" & Me(KyotenMasterMYTable.sKyotenCode))
-        sTemp.Append("&sKyotenName=" & Me(KyotenMasterMYTable.sKyotenName))
+        sTemp.Append("?sKyotenCode=" & System.Web.HttpUtility.UrlEncode(Convert.ToString(Me(KyotenMasterMYTable.sKyotenCode))))
+        sTemp.Append("&sKyotenName=" & System.Web.HttpUtility.UrlEncode(Convert.ToString(Me(KyotenMasterMYTable.sKyotenName))))
         makeReturnURL = sTemp.ToString
         clsLog.Debug("makeReturnURL end")
     End Function

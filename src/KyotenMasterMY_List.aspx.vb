@@ -33,7 +33,7 @@ Public Class KyotenMasterMY_List
                     chkComp = True
             End Select
         Catch ex As Exception
-
+            chkComp = True
         End Try
 
         '権限エラー処理チェック

@@ -55,6 +55,7 @@ Public Class KyotenMaster_Delete : Inherits Delete_PageBase
             End Select
 
         Catch ex As Exception
+            bErr = True
         End Try
         If bErr Then
             notCompetenceError()
@@ -206,6 +207,10 @@ Public Class KyotenMaster_Delete : Inherits Delete_PageBase
         sWhere = dbPK2whereA(dbValue)
         Dim RecCnt As Integer = dbValue.DBSelectCount(sWhere, True)
         dbValue = Nothing
+        If RecCnt < cntLoop Then
+            clsLog.Debug("Record Not Found " & RecCnt & "/" & cntLoop)
+            Exit Function
+        End If
 
         funcRet = True
 

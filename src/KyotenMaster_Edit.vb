@@ -49,6 +49,7 @@ Public Class KyotenMaster_Edit
             End Select
 
         Catch ex As Exception
+            isCompeError = True
         End Try
         If (isCompeError = True) Then
             notCompetenceError()
@@ -136,6 +137,17 @@ Public Class KyotenMaster_Edit
             sText = System.Net.WebUtility.HtmlEncode(EditString.TableValue.Rows(0)(KyotenMasterTable.sText))
             iSide = EditString.TableValue.Rows(0)(KyotenMasterTable.iSide)
             lSort = EditString.TableValue.Rows(0)(KyotenMasterTable.lSort)
+            sArray(tblAddMaster.sAddressNm1) = clsCommon.DBNull2String(EditString.TableValue.Rows(0)(KyotenMasterTable.sAddressNm1))
+            sArray(tblAddMaster.sYubin1) = clsCommon.DBNull2String(EditString.TableValue.Rows(0)(KyotenMasterTable.sYubin1))
+            sArray(tblAddMaster.sAddressA1) = clsCommon.DBNull2String(EditString.TableValue.Rows(0)(KyotenMasterTable.sAddressA1))
+            sArray(tblAddMaster.sAddressB1) = clsCommon.DBNull2String(EditString.TableValue.Rows(0)(KyotenMasterTable.sAddressB1))
+            sArray(tblAddMaster.sAddressC1) = clsCommon.DBNull2String(EditString.TableValue.Rows(0)(KyotenMasterTable.sAddressC1))
+            sArray(tblAddMaster.sTelA1) = clsCommon.DBNull2String(EditString.TableValue.Rows(0)(KyotenMasterTable.sTelA1))
+            sArray(tblAddMaster.sTelB1) = clsCommon.DBNull2String(EditString.TableValue.Rows(0)(KyotenMasterTable.sTelB1))
+            sArray(tblAddMaster.sFax1) = clsCommon.DBNull2String(EditString.TableValue.Rows(0)(KyotenMasterTable.sFax1))
+            sArray(tblAddMaster.sTelFaxD1) = clsCommon.DBNull2String(EditString.TableValue.Rows(0)(KyotenMasterTable.sTelFaxD1))
+            sArray(tblAddMaster.sTelFaxE1) = clsCommon.DBNull2String(EditString.TableValue.Rows(0)(KyotenMasterTable.sTelFaxE1))
+            sArray(tblAddMaster.sTelFaxF1) = clsCommon.DBNull2String(EditString.TableValue.Rows(0)(KyotenMasterTable.sTelFaxF1))
 
         Else
 
@@ -380,13 +392,13 @@ Public Class KyotenMaster_Edit
             End If
 
             checkObject = IIf(row(KyotenMasterTable.sID) = EditParentID, "CHECKED", "")
+            Dim bChildList As Boolean = bParentList
             If (Not sOwnID = "") And (sOwnID = row(KyotenMasterTable.sID)) Then
-                bParentList = False
+                bChildList = False
             Else
-                If bParentList = True Then
+                If bChildList = True Then
                     ReturnVal.Append(clsCommon.gTab(tCount) & "<input class=""noaction"" type=""radio"" name=""sParentID" & iSide.ToString & """ value=""" & System.Net.WebUtility.HtmlEncode(row(KyotenMasterTable.sID)) & """ " & checkObject & ">")
                 End If
-                bParentList = checkObject.Equals("") And bParentList
 
             End If
             ReturnVal.AppendLine(parentName & "<br>")
@@ -401,7 +413,7 @@ Public Class KyotenMaster_Edit
                 Dim ParentIDList As New List(Of String)
                 ParentIDList.AddRange(listParentID.ToArray)
                 ParentIDList.Add(row.Item(KyotenMasterTable.sID))
-                ReturnVal.AppendLine(makeChildTree(ListString, EditParentID, ParentIDList, nestNo + 1, tCount, sOwnID, bParentList, iSide))
+                ReturnVal.AppendLine(makeChildTree(ListString, EditParentID, ParentIDList, nestNo + 1, tCount, sOwnID, bChildList, iSide))
             End If
             Cnt += 1
         End While

@@ -1,4 +1,5 @@
 Imports System.Text
+Imports System.Web
 Public Class KyotenMaster_Export
     Inherits Export_PageBase
 
@@ -13,10 +14,10 @@ Public Class KyotenMaster_Export
 
         Dim outBuff As StringBuilder = New StringBuilder
         outBuff.Append("KyotenMaster_Search.aspx")
-        outBuff.Append("?iSide=" & Me.Item(KyotenMasterTable.iSide))
-        outBuff.Append("&sType=" & Me.Item(KyotenMasterTable.sType))
-        outBuff.Append("&sText=" & Me.Item(KyotenMasterTable.sText))
-        outBuff.Append("&sDisplay=" & Me.Item(KyotenMasterTable.sDisplay))
+        outBuff.Append("?iSide=" & HttpUtility.UrlEncode(Convert.ToString(Me.Item(KyotenMasterTable.iSide))))
+        outBuff.Append("&sType=" & HttpUtility.UrlEncode(Convert.ToString(Me.Item(KyotenMasterTable.sType))))
+        outBuff.Append("&sText=" & HttpUtility.UrlEncode(Convert.ToString(Me.Item(KyotenMasterTable.sText))))
+        outBuff.Append("&sDisplay=" & HttpUtility.UrlEncode(Convert.ToString(Me.Item(KyotenMasterTable.sDisplay))))
 
         clsLog.Debug("makeReturnURL end", Nothing)
 
@@ -51,6 +52,7 @@ Public Class KyotenMaster_Export
 
 
         Catch ex As Exception
+            isCompeError = True
         End Try
         If (isCompeError = True) Then
             notCompetenceError()

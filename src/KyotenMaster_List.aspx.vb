@@ -30,7 +30,7 @@ Public Class KyotenMaster_List
                         bcError = True
                 End Select
             Catch ex As Exception
-
+                bcError = True
             End Try
 
             If bcError Then
@@ -229,7 +229,7 @@ Public Class KyotenMaster_List
             Next
 
             For Each Id As String In keyColumns
-                result.Append("<INPUT TYPE=""hidden"" NAME=""" & Id & """ VALUE=""" & row(Id).ToString() & """>" & vbCrLf)
+                result.Append("<INPUT TYPE=""hidden"" NAME=""" & Id & """ VALUE=""" & System.Net.WebUtility.HtmlEncode(row(Id).ToString()) & """>" & vbCrLf)
             Next
 
             '一覧表行エンドタグ出力
@@ -297,7 +297,7 @@ Public Class KyotenMaster_List
             Next
 
             For Each Id As String In keyColumns
-                result.Append("<INPUT TYPE=""hidden"" NAME=""" & Id & """ VALUE=""" & childRow(Id).ToString() & """>" & vbCrLf)
+                result.Append("<INPUT TYPE=""hidden"" NAME=""" & Id & """ VALUE=""" & System.Net.WebUtility.HtmlEncode(childRow(Id).ToString()) & """>" & vbCrLf)
             Next
 
             '一覧表行エンドタグ出力

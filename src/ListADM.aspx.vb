@@ -236,7 +236,7 @@ Public Class Edti_ListADM
 
         End Select
 
-        sData.Trim()
+        sData = sData.Trim()
         strReturn = sData
         Return strReturn
 
@@ -334,9 +334,9 @@ Public Class Edti_ListADM
             sboLine.Append(clsCommon.gTab(6) & "</tr>" & vbCrLf)
             sboLine.Append(clsCommon.gTab(6) & "<tr>" & vbCrLf)
             sboLine.Append(clsCommon.gTab(7) & "<td COLSPAN=""12"">" & vbCrLf)
-            sboLine.Append(clsCommon.gTab(8) & "<div class=""inner-data inner-browse"">" & vbCrLf)
-            sboLine.Append(clsCommon.gTab(8) & "</td>" & vbCrLf)
-            sboLine.Append(clsCommon.gTab(7) & "</tr>" & vbCrLf)
+            sboLine.Append(clsCommon.gTab(8) & "<div class=""inner-data inner-browse""></div>" & vbCrLf)
+            sboLine.Append(clsCommon.gTab(7) & "</td>" & vbCrLf)
+            sboLine.Append(clsCommon.gTab(6) & "</tr>" & vbCrLf)
 
 
         Next

@@ -767,7 +767,7 @@ Partial Public MustInherit Class ListMSD_PageBase
             End If
 
         End If
-        str.Trim()
+        str = str.Trim()
 
         Return str
 
@@ -1242,7 +1242,7 @@ Partial Public MustInherit Class ListMSD_PageBase
             ' W500check stays "0" only when both faces' patterns have lW500 = "1" and both faces
             ' have a non-blank value in the column named by the W500SentakuImage setting. Every
             ' other case gives "1".
-            If usePtmOmote(PTM.lW500) = "1" AndAlso row(strW500SentakuImage).Trim <> "" AndAlso usePtmUra(PTM.lW500) = "1" AndAlso tblGnk.TableValue.Rows(0)(strW500SentakuImage).Trim <> "" Then
+            If usePtmOmote(PTM.lW500) = "1" AndAlso clsCommon.DBNull2String(row(strW500SentakuImage)).Trim <> "" AndAlso usePtmUra(PTM.lW500) = "1" AndAlso clsCommon.DBNull2String(tblGnk.TableValue.Rows(0)(strW500SentakuImage)).Trim <> "" Then
                 ' おもて面・うら面ともに W500 かつ 選択イメージが設定されている
             Else
                 wk = "<input type=""hidden"" name=""W500check"" value=""1"">"

@@ -603,6 +603,7 @@ Public MustInherit Class List_PageBase
                     resultBuf.Append(gTab(9) & "</dl>" & vbCrLf)
                 Next
 
+                resultBuf.Append(gTab(8) & "</div>" & vbCrLf)
                 resultBuf.Append(gTab(8) & "</td>" & vbCrLf)
                 resultBuf.Append(gTab(7) & "</tr>" & vbCrLf)
             Else
@@ -611,11 +612,10 @@ Public MustInherit Class List_PageBase
                 resultBuf.Append(gTab(7) & "<td COLSPAN=""" & countIndex & """>" & vbCrLf)
                 resultBuf.Append(gTab(8) & "<div class=""inner-data inner-browse"">" & vbCrLf)
 
+                resultBuf.Append(gTab(8) & "</div>" & vbCrLf)
                 resultBuf.Append(gTab(8) & "</td>" & vbCrLf)
                 resultBuf.Append(gTab(7) & "</tr>" & vbCrLf)
             End If
-
-            resultBuf.Append(gTab(6) & "</tr>" & vbCrLf)
 
             n = n + 1
         Next

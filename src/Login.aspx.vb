@@ -92,7 +92,7 @@ Public Class Login
             If Not clsSettingXML._dcXMLValue(ConfigKeys.LOGININFO_HEIGHT).Equals("") Then
                 sizeHeight = clsSettingXML._dcXMLValue(ConfigKeys.LOGININFO_HEIGHT)
             End If
-            LOGIN_INFO &= vbNewLine & "<object type=""text/html"" data=""./html/Login_Info.htm?" & Format(Now, "yyyymmddhhnnss") & """ height=""" & sizeHeight & """  >" & vbNewLine & "</object>" & vbNewLine
+            LOGIN_INFO &= vbNewLine & "<object type=""text/html"" data=""./html/Login_Info.htm?" & Format(Now, "yyyyMMddHHmmss") & """ width=""" & sizeWidth & """ height=""" & sizeHeight & """  >" & vbNewLine & "</object>" & vbNewLine
         End If
         If clsSettingXML._dcXMLValue(ConfigKeys.Login_InfoTop).Equals("ON") Then
             LOGIN_INFO_TOP = LOGIN_INFO

@@ -25,8 +25,11 @@ Public Class LoginInfo_Edit
         Select Case Me("mode")
             Case "edit"
                 'レコード更新
-                Call registerOshirase()
-                setMSG("%LoginInfo_Edit_Msg_Success%")
+                If registerOshirase() Then
+                    setMSG("%LoginInfo_Edit_Msg_Success%")
+                Else
+                    setMSG("%LoginInfo_Edit_Msg_Error002%")
+                End If
 
 
         End Select

@@ -128,7 +128,7 @@ Public Class Login_Seisaku
             End If
             ' The time-based query string changes on each request, so the browser fetches the file
             ' again instead of using a cached copy.
-            LOGIN_INFO &= vbCrLf & "<object type=""text/html"" data=""./html/Login_Info.htm?" & Format(Now(), "yyyymmddhhnnss") & """ height=""" & str_LoginInfo_HEIGHT & """  >" & vbCrLf
+            LOGIN_INFO &= vbCrLf & "<object type=""text/html"" data=""./html/Login_Info.htm?" & Format(Now(), "yyyyMMddHHmmss") & """ width=""" & str_LoginInfo_WIDTH & """ height=""" & str_LoginInfo_HEIGHT & """  >" & vbCrLf
             LOGIN_INFO &= "</object>" & vbCrLf
         End If
 

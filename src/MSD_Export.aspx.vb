@@ -43,6 +43,7 @@ Public Class MSD_Export
             End Select
 
         Catch ex As Exception
+            isError = True
 
         End Try
 
@@ -114,7 +115,7 @@ Public Class MSD_Export
                     strDataSet = DataTable2ProImportCSV(db.TableValue, clsSettingXML._dcXMLValue(ConfigKeys.SEPARATE_STR))
                 Else
                     Dim exportdt As DataTable = clsAboutCSV.createDataTable_ExportMSD(db.TableValue, dc_loginOGM, dc_loginADM)
-                    strDataSet = clsAboutCSV.DataTable2ExportCSV(db.TableValue, clsSettingXML._dcXMLValue(ConfigKeys.SEPARATE_STR), Nothing, Nothing, True)
+                    strDataSet = clsAboutCSV.DataTable2ExportCSV(exportdt, clsSettingXML._dcXMLValue(ConfigKeys.SEPARATE_STR), Nothing, Nothing, True)
                 End If
                 ' The GUID makes the name new, so appending creates a fresh file.
                 File.AppendAllText(strFilePath & strFileName, strDataSet, System.Text.Encoding.GetEncoding("utf-8"))

@@ -38,6 +38,7 @@ Public Class MSD_List
             End Select
 
         Catch ex As Exception
+            isError = True
 
         End Try
 
@@ -231,7 +232,7 @@ Public Class MSD_List
 
             valuestr = HttpUtility.HtmlEncode(clsCommon.DBNull2String(row(ColumnName)))
         End If
-        valuestr.Trim()
+        valuestr = valuestr.Trim()
         value = valuestr
         Return value
     End Function
@@ -344,6 +345,7 @@ Public Class MSD_List
             strHTML.Append(clsCommon.gTab(7) & "<td COLSPAN=""12"">" & vbCrLf)
 
             strHTML.Append(clsCommon.gTab(8) & "<div class=""inner-data inner-browse"">" & vbCrLf)
+            strHTML.Append(clsCommon.gTab(8) & "</div>" & vbCrLf)
             strHTML.Append(clsCommon.gTab(8) & "</td>" & vbCrLf)
             strHTML.Append(clsCommon.gTab(7) & "</tr>" & vbCrLf)
 

@@ -30,6 +30,7 @@ Public Class MSD_Search
                         '含まれていないuseridはすべて無視.
                 End Select
             Catch ex As Exception
+                bError = True
 
             End Try
 
@@ -113,7 +114,7 @@ Public Class MSD_Search
     Protected Sub set_sSyainNo()
         Dim SyainNO_len As String = clsSettingXML._dcXMLValue(ConfigKeys.SYAINNO_LENGTH)
 
-        Dim SyainNoValue As String = Me("sSyainNo")
+        Dim SyainNoValue As String = System.Web.HttpUtility.HtmlEncode(Me("sSyainNo"))
         setReplace_Value("%SYAINNO_LENGTH%", SyainNO_len)
         setReplace_Value("%SYAINNOVALUE%", SyainNoValue)
 

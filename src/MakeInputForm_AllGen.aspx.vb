@@ -73,8 +73,8 @@ Public Class MakeInputForm_AllGen
             Next
 
             ' With 250 companies, lNum 99 and 199 post again and lNum 299 ends the run. With
-            ' exactly 100 companies a second request processes no rows and then reports success.
-            If lNum >= dtOGM.tableValue.Rows.Count Then
+            ' exactly 100 companies lNum 99 covers the last row and the run ends.
+            If lNum + 1 >= dtOGM.tableValue.Rows.Count Then
                 clsLog.Debug("全画面変更成功")
                 setMSG("%MakeInputForm_FormMake_Msg_Success%")
             Else

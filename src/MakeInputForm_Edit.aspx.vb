@@ -615,10 +615,10 @@ Public Class MakeInputForm_Edit
                     ' places must change together.
                     Tag.AppendLine(gTab(7) & "<th rowspan=""2"" nowrap=""nowrap"" class=""center"">" & viewColumn(1) & "<br><input name=""chkAll_" & columnName & """ onclick=""JavaScript:OnCheckAll(document.frm." & columnName & ",document.frm.chkAll_" & columnName & ");"" type=""checkbox""></th>")
                 Case "readOnlyType_action"
-                    ' The read-only header spans two columns and opens a second header row for the
-                    ' general and approver subheads. All other headers use rowspan 2 to reach
-                    ' across both rows.
-                    Tag.AppendLine(gTab(7) & "<th colspan=""2"" nowrap=""nowrap"">" & viewColumn(1) & "</th>" & vbCrLf)
+                    ' The read-only header spans one column per restricted group and opens a second
+                    ' header row for the general and approver subheads. All other headers use
+                    ' rowspan 2 to reach across both rows.
+                    Tag.AppendLine(gTab(7) & "<th colspan=""" & If(dcOGM("iInputRestrictIppan").Equals("1") AndAlso dcOGM("iInputRestrictShonin").Equals("1"), "2", "1") & """ nowrap=""nowrap"">" & viewColumn(1) & "</th>" & vbCrLf)
                     setLayout = True
                 Case Else
                     Tag.AppendLine(gTab(7) & "<th rowspan=""2"" nowrap=""nowrap"">" & viewColumn(1) & "</th>" & vbCrLf)

@@ -5,9 +5,9 @@ Public Class PreviewPage : Inherits Master_PageBase
         clsLog.Debug("拡大プレビューが開かれました")
 
         Dim zoom As String = "page-fit"
-        Dim output As String = "../pdf_js/web/viewer.html?file=../../work/" & Me("PreviewPath") & "#zoom=" & zoom
+        Dim output As String = "../pdf_js/web/viewer.html?file=../../work/" & System.Net.WebUtility.HtmlEncode(Me("PreviewPath")) & "#zoom=" & zoom
         If clsSettingXML._dcXMLValue(ConfigKeys.PreviewPDFHide).Equals("ON") Then
-            output = "../pdf_js/web/viewer.html?file=../../cgi/" & Me("PreviewPath") & "#zoom=" & zoom
+            output = "../pdf_js/web/viewer.html?file=../../cgi/" & System.Net.WebUtility.HtmlEncode(Me("PreviewPath")) & "#zoom=" & zoom
         End If
         output = output.Replace("%baseURL%", baseURL)
         setReplace_Value("%PreViewSouce%", output)

@@ -20,6 +20,8 @@ Partial Public MustInherit Class Master_PageBase
     Protected LOGIN_USER As String = String.Empty
     ''' <summary>前の画面のURL</summary>
     Protected BACKURL As String = String.Empty
+    ''' <summary>操作ログ書き込み時の排他用</summary>
+    Private Shared ReadOnly SeisakuLogLock As New Object
 
     ''' <summary>
     ''' ページ表示時に実行する関数
@@ -168,6 +170,7 @@ Partial Public MustInherit Class Master_PageBase
 
         strOutput = ""
 
+        SyncLock SeisakuLogLock
         'ファイルがなければ新規作成
         If File.Exists(filename) = False Then
             strOutput = ""
@@ -200,6 +203,7 @@ Partial Public MustInherit Class Master_PageBase
             ' 書き込む
             stw.Write(strOutput)
         End Using
+        End SyncLock
 
 
     End Sub
@@ -1014,37 +1018,37 @@ Partial Public MustInherit Class Master_PageBase
 
         '氏名上限
         Dim haisoNameMax As Integer
-        haisoNameMax = IIf(IsNumeric(haisoadr_part(Haisoadr_cnt)), Integer.Parse(haisoadr_part(Haisoadr_cnt)), 50)
+        haisoNameMax = If(Integer.TryParse(haisoadr_part(Haisoadr_cnt), haisoNameMax), haisoNameMax, 50)
         setReplace_Value("%HAISONAMEMAX%", haisoNameMax)
 
         Haisoadr_cnt = Haisoadr_cnt + 1
         '送付先上限
         Dim haisosendNameMax As Integer
-        haisosendNameMax = IIf(IsNumeric(haisoadr_part(Haisoadr_cnt)), Integer.Parse(haisoadr_part(Haisoadr_cnt)), 50)
+        haisosendNameMax = If(Integer.TryParse(haisoadr_part(Haisoadr_cnt), haisosendNameMax), haisosendNameMax, 50)
         setReplace_Value("%HAISOSENDNAMEMAX%", haisosendNameMax)
 
         '郵便番号上限
         Dim haisoYubinMax As Integer
         Haisoadr_cnt = Haisoadr_cnt + 1
-        haisoYubinMax = IIf(IsNumeric(haisoadr_part(Haisoadr_cnt)), Integer.Parse(haisoadr_part(Haisoadr_cnt)), 8)
+        haisoYubinMax = If(Integer.TryParse(haisoadr_part(Haisoadr_cnt), haisoYubinMax), haisoYubinMax, 8)
         setReplace_Value("%HAISOYUBINMAX%", haisoYubinMax)
 
         Dim HaisoAdd1Max As Integer
         Haisoadr_cnt = Haisoadr_cnt + 1
-        HaisoAdd1Max = IIf(IsNumeric(haisoadr_part(Haisoadr_cnt)), Integer.Parse(haisoadr_part(Haisoadr_cnt)), 50)
+        HaisoAdd1Max = If(Integer.TryParse(haisoadr_part(Haisoadr_cnt), HaisoAdd1Max), HaisoAdd1Max, 50)
         setReplace_Value("%HAISOADD1MAX%", HaisoAdd1Max)
         Dim HaisoAdd2Max As Integer
         Haisoadr_cnt = Haisoadr_cnt + 1
-        HaisoAdd2Max = IIf(IsNumeric(haisoadr_part(Haisoadr_cnt)), Integer.Parse(haisoadr_part(Haisoadr_cnt)), 50)
+        HaisoAdd2Max = If(Integer.TryParse(haisoadr_part(Haisoadr_cnt), HaisoAdd2Max), HaisoAdd2Max, 50)
         setReplace_Value("%HAISOADD2MAX%", HaisoAdd2Max)
         Dim HaisoAdd3Max As Integer
         Haisoadr_cnt = Haisoadr_cnt + 1
-        HaisoAdd3Max = IIf(IsNumeric(haisoadr_part(Haisoadr_cnt)), Integer.Parse(haisoadr_part(Haisoadr_cnt)), 50)
+        HaisoAdd3Max = If(Integer.TryParse(haisoadr_part(Haisoadr_cnt), HaisoAdd3Max), HaisoAdd3Max, 50)
         setReplace_Value("%HAISOADD3MAX%", HaisoAdd3Max)
 
         Dim HaisoTelMax As Integer
         Haisoadr_cnt = Haisoadr_cnt + 1
-        HaisoTelMax = IIf(IsNumeric(haisoadr_part(Haisoadr_cnt)), Integer.Parse(haisoadr_part(Haisoadr_cnt)), 50)
+        HaisoTelMax = If(Integer.TryParse(haisoadr_part(Haisoadr_cnt), HaisoTelMax), HaisoTelMax, 50)
         setReplace_Value("%HAISOTELMAX%", HaisoTelMax)
 
     End Sub

@@ -26,7 +26,7 @@ Public Class OGM_Delete
     Public Overrides Sub result_initProc()
         Dim InputHidden As String
         CheckProductionSide(Me._dc_loginADM("sOrgaID"), Response)
-        InputHidden = "<input type=""hidden"" name=""sName"" value=""" & Me("SearchName") & """ />"
+        InputHidden = "<input type=""hidden"" name=""sName"" value=""" & System.Web.HttpUtility.HtmlEncode(Me("SearchName")) & """ />"
         Me.set_PageDataProc("OGM_Search.aspx", IIf(Me("backPage").Equals(""), "OGM_List.aspx", Me("backPage")), "%OGM_Master_Title%", InputHidden)
     End Sub
 
@@ -65,6 +65,7 @@ Public Class OGM_Delete
                 End If
 
             Catch ex As Exception
+                clsLog.Err("削除処理で例外が発生しました。", ex)
                 Me.dbValue.DBRollBack()
                 delete_MainProc = False
                 setMSG(ex.Message)
@@ -95,40 +96,42 @@ Public Class OGM_Delete
                 Return False
             End If
 
+            For Each orgaID As String In Split(Me("sOrgaID"), ",")
             'Partsフォルダ内を検索し、企業IDと一致するフォルダを削除
-            DelFolder = Dir & "\cgi\Parts\" & Me("sOrgaID") & "\"
+            DelFolder = Dir & "\cgi\Parts\" & Trim(orgaID) & "\"
             clsLog.Debug("Partsフォルダ内フォルダ削除 : " & DelFolder, Nothing)
             If Not IsDirectChildFolder(Dir & "\cgi\Parts\", DelFolder) OrElse Not clsCommon.deleteFolder(DelFolder) Then
                 Return False
             End If
 
             'PatternSTDフォルダ内を検索し、企業IDと一致するフォルダを削除
-            DelFolder = Dir & "\cgi\PatternSTD\" & Me("sOrgaID") & "\"
+            DelFolder = Dir & "\cgi\PatternSTD\" & Trim(orgaID) & "\"
             clsLog.Debug("PatternSTDフォルダ内フォルダ削除 : " & DelFolder, Nothing)
             If Not IsDirectChildFolder(Dir & "\cgi\PatternSTD\", DelFolder) OrElse Not clsCommon.deleteFolder(DelFolder) Then
                 Return False
             End If
 
             'ruleフォルダ内を検索し、企業IDと一致するフォルダを削除
-            DelFolder = Dir & "\cgi\rule\" & Me("sOrgaID") & "\"
+            DelFolder = Dir & "\cgi\rule\" & Trim(orgaID) & "\"
             clsLog.Debug("ruleフォルダ内フォルダ削除 : " & DelFolder, Nothing)
             If Not IsDirectChildFolder(Dir & "\cgi\rule\", DelFolder) OrElse Not clsCommon.deleteFolder(DelFolder) Then
                 Return False
             End If
 
             'htmlフォルダ内を検索し、企業IDと一致するフォルダを削除
-            DelFolder = Dir & "\cgi\html\" & Me("sOrgaID") & "\"
+            DelFolder = Dir & "\cgi\html\" & Trim(orgaID) & "\"
             clsLog.Debug("htmlフォルダ内フォルダ削除 : " & DelFolder, Nothing)
             If Not IsDirectChildFolder(Dir & "\cgi\html\", DelFolder) OrElse Not clsCommon.deleteFolder(DelFolder) Then
                 Return False
             End If
 
             'jsフォルダ内を検索し、企業IDと一致するフォルダを削除
-            DelFolder = Dir & "\js\" & Me("sOrgaID") & "\"
+            DelFolder = Dir & "\js\" & Trim(orgaID) & "\"
             clsLog.Debug("jsフォルダ内フォルダ削除 : " & DelFolder, Nothing)
             If Not IsDirectChildFolder(Dir & "\js\", DelFolder) OrElse Not clsCommon.deleteFolder(DelFolder) Then
                 Return False
             End If
+            Next
 
         Catch ex As Exception
             clsLog.Err(ex.Message, ex)

@@ -146,9 +146,9 @@ Public Class OGM_List
 
             Case OGM.iMailFrom
                 Select Case clsCommon.DBNull2String(row(ColumnName))
-                    Case 0
+                    Case "0"
                         ret = "%OGM_List_str_User%"
-                    Case 1
+                    Case "1"
                         ret = "%OGM_List_str_System%"
                     Case Else
                         ret = ""
@@ -156,9 +156,9 @@ Public Class OGM_List
 
             Case OGM.iDispPreviewOnFirstTime
                 Select Case clsCommon.DBNull2String(row(ColumnName))
-                    Case 0
+                    Case "0"
                         ret = "%OGM_List_str_DoNot%"
-                    Case 1
+                    Case "1"
                         ret = "%OGM_List_str_Do%"
                     Case Else
                         ret = ""
@@ -166,11 +166,11 @@ Public Class OGM_List
 
             Case OGM.iDirectOrder
                 Select Case clsCommon.DBNull2String(row(ColumnName))
-                    Case 0
+                    Case "0"
                         ret = "%OGM_List_str_Invalid%"
-                    Case 1
+                    Case "1"
                         ret = "%OGM_List_str_IppanSyainNomi%"
-                    Case 2
+                    Case "2"
                         ret = "%OGM_List_str_AllSyain%"
                     Case Else
                         ret = ""
@@ -178,9 +178,9 @@ Public Class OGM_List
 
             Case OGM.iJidori
                 Select Case clsCommon.DBNull2String(row(ColumnName))
-                    Case 0
+                    Case "0"
                         ret = "%OGM_List_str_Impossible%"
-                    Case 1
+                    Case "1"
                         ret = "%OGM_List_str_Possible%"
                     Case Else
                         ret = ""
@@ -188,9 +188,9 @@ Public Class OGM_List
 
             Case OGM.iFontType
                 Select Case clsCommon.DBNull2String(row(ColumnName))
-                    Case 0
+                    Case "0"
                         ret = "%OGM_List_str_TT%"
-                    Case 1
+                    Case "1"
                         ret = "%OGM_List_str_PS%"
                     Case Else
                         ret = ""
@@ -198,17 +198,17 @@ Public Class OGM_List
 
             Case OGM.iModeOfRubi
                 Select Case clsCommon.DBNull2String(row(ColumnName))
-                    Case 1
+                    Case "1"
                         ret = "%OGM_List_str_ModeOfRubi1%"
-                    Case 2
+                    Case "2"
                         ' Modes 2 and 4 build their text with the iSizeOfRubi value of the same
                         ' row, and any mode outside 1 to 5 shows blank.
                         ret = Me.getMessage("OGM_List_str_ModeOfRubi2", clsCommon.DBNull2String(row("iSizeOfRubi")))
-                    Case 3
+                    Case "3"
                         ret = "%OGM_List_str_ModeOfRubi3%"
-                    Case 4
+                    Case "4"
                         ret = Me.getMessage("OGM_List_str_ModeOfRubi4", clsCommon.DBNull2String(row("iSizeOfRubi")))
-                    Case 5
+                    Case "5"
                         ret = "%OGM_List_str_ModeOfRubi5%"
                     Case Else
                         ret = ""
@@ -216,9 +216,9 @@ Public Class OGM_List
 
             Case OGM.lMultiApproval
                 Select Case clsCommon.DBNull2String(row(ColumnName))
-                    Case 0
+                    Case "0"
                         ret = "%OGM_List_str_DoNot%"
-                    Case 1
+                    Case "1"
                         ret = "%OGM_List_str_Do%"
                     Case Else
                         ret = ""
@@ -229,9 +229,9 @@ Public Class OGM_List
                  OGM.iKyotenMasterFlg, OGM.iProductMasterFlg, OGM.iGenkoImportFlg, OGM.iGenkoFlg , OGM.ShoninCheck_MSD
                 ' Any value other than 1, including a null read as an empty string, shows as off.
                 Select Case clsCommon.DBNull2String(row(ColumnName))
-                    Case 0
+                    Case "0"
                         ret = "%OGM_List_str_DisplayOff%"
-                    Case 1
+                    Case "1"
                         ret = "%OGM_List_str_DisplayOn%"
                     Case Else
                         ret = "%OGM_List_str_DisplayOff%"

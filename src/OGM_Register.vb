@@ -75,7 +75,7 @@ Public Class OGM_Register
         CheckProductionSide(_iCompetence, Response)
 
         Dim hiddenValue As String = ""
-        hiddenValue = "<input type=""hidden"" name=""sName"" value=""" & Me("SearchName") & """ />"
+        hiddenValue = "<input type=""hidden"" name=""sName"" value=""" & System.Web.HttpUtility.HtmlEncode(Me("SearchName")) & """ />"
         set_PageDataProc("OGM_Search.aspx", IIf(Me("backPage").Equals(""), "OGM_List.aspx", Me("backPage")), "%OGM_Master_Title%", hiddenValue)
 
     End Sub
@@ -170,6 +170,10 @@ Public Class OGM_Register
 
         If clsSettingXML._dcXMLValue(ConfigKeys.IPRestrictions) <> "" Then
             dbOGMAuthoIP = set_registerOGMAuthoIP()
+            If dbOGMAuthoIP Is Nothing Then
+                setMSG("IP制限の入力値が不正です")
+                Return False
+            End If
         End If
 
         'トランザクションスタート
@@ -246,6 +250,8 @@ Public Class OGM_Register
                 dbValue.DBRollBack()
             End If
         Catch ex As Exception
+            clsLog.Err("企業マスタ登録処理で例外が発生", ex)
+            Register_MainProc = False
             'ロールバック
             dbValue.DBRollBack()
         End Try
@@ -528,6 +534,7 @@ ExitFunction:
             For rowcount As Double = 0 To Val(AuthoIPNum) - 1
 
                 IPCount = 0
+                enableIPCount = 0
 
                 IP_Format = ""
 
@@ -759,6 +766,7 @@ ExitFunction:
             set_registerOGMAuthoIP = dbOGMAuthoIP
 
         Catch ex As Exception
+            clsLog.Err("IP制限の入力チェックでエラー", ex)
             set_registerOGMAuthoIP = Nothing
         End Try
 
@@ -841,8 +849,11 @@ ExitFunction:
 
             ' 外勤追加機能ON
             If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
-                If Me(OGM.iGaikinFlg).Equals("1") Or Me(OGM.iGaikinFlg).Equals("1") Then
-                    set_OGMProc = set_OGMProc_Dratatia()
+                If Me(OGM.iGaikinFlg).Equals("1") Or Me(OGM.iGaikinFlg).Equals("2") Then
+                    If set_OGMProc_Dratatia() = False Then
+                        set_OGMProc = False
+                        Exit Function
+                    End If
                 End If
             End If
 

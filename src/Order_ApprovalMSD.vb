@@ -99,7 +99,7 @@ Public Class Order_ApprovalMSD
             Exit Sub
         End If
 
-        If isOrder Then
+        If isOrder Or Not IsNothing(dbRRK) Then
             clsLog.Debug("制作サイドへの注文メール、発注者への注文ありがとうございましたメール送信", Nothing)
             ' The history insert and the mails happen here, after all MSD_Proc calls, not inside
             ' MSD_Proc.
@@ -1816,11 +1816,11 @@ Public Class Order_ApprovalMSD
             bKoukaiMasterInsert = False
             If clsSettingXML._dcXMLValue(ConfigKeys.Online).Equals("ON") Then
                 bKoukaiMasterInsert = True
-                If clsSettingXML._dcXMLValue(ConfigKeys.Online_OnlineMode).Equals("ON") Then
-                    If dcData(MSD.lOnlineMode).Equals(0) Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.Online_OnlineMode).Equals("1") Then
+                    If dcData(MSD.lOnlineMode).Equals("0") Then
                         bKoukaiMasterInsert = False
                     End If
-                    If clsSettingXML._dcXMLValue(ConfigKeys.Online_OnlineMode).Equals("1") Then
+                    If clsSettingXML._dcXMLValue(ConfigKeys.OGMGaikinAdd).Equals("ON") Then
                         If _dc_loginOGM(OGM.iGaikinFlg) = 4 Then
                             bKoukaiMasterInsert = False
                         End If
@@ -1902,7 +1902,7 @@ Public Class Order_ApprovalMSD
         Dim bresult As Boolean
         bresult = False '戻り
         Try
-            Dim PC As New System.Diagnostics.Process
+            Using PC As New System.Diagnostics.Process
 
             PC.StartInfo.ErrorDialog = True
             PC.StartInfo.FileName = sEXE
@@ -1915,6 +1915,7 @@ Public Class Order_ApprovalMSD
             Dim result As Boolean = PC.Start()
             clsLog.Debug("Start_Shell:" & result.ToString, Nothing)
             bresult = result
+            End Using
         Catch ex As Exception
             clsLog.Err(ex.Message, ex)
         End Try
@@ -1950,6 +1951,9 @@ Public Class Order_ApprovalMSD
             Exit Function
         End If
         sRetryCnt = clsSettingXML._dcXMLValue(ConfigKeys.JPGConvertRetry)
+        If sRetryCnt = "" Then
+            sRetryCnt = "1"
+        End If
 
         sPBPlusConnectExe = clsSettingXML._dcXMLValue(ConfigKeys.PBPlusV2ConnectExe)
 
@@ -1985,6 +1989,7 @@ Public Class Order_ApprovalMSD
             End Try
 
         Next
+        PC.Dispose()
         If Not bret Then
             Exit Function
         End If
@@ -2012,8 +2017,8 @@ Public Class Order_ApprovalMSD
         Dim bresult As Boolean = False
         Dim sDate As String
 
-        ' "hh" is the 12-hour hour, unlike the "HH" in the order number.
-        sDate = Format(Now, "yyyyMMddhhmmss")
+        ' "HH" is the 24-hour hour, as in the order number.
+        sDate = Format(Now, "yyyyMMddHHmmss")
 
         Dim sGNKData As String = PBPlus2JSONGNKDataMake(dbMSD, dRRKExRow)
         Dim sProductName As String = ""

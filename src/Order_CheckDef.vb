@@ -335,11 +335,11 @@ Public Class Order_CheckDef
             End If
 
             sHTML = String.Empty
-            ' A history date that formats to 1900/01/01 12:00:00 is shown as a full-width space
+            ' A history date that formats to 1900/01/01 00:00:00 is shown as a full-width space
             ' instead of a date.
             sHTML = sHTML &
                 "<TR><TH>%Order_str_UpdateDate%</TH><TD>" &
-                    IIf(Format(tRRK.TableValue.Rows(0).Item(GlobalConst.RRK_EX.dSCDAY), "yyyy/MM/dd HH:mm:ss") = "1900/01/01 12:00:00", "　", Format(tRRK.TableValue.Rows(0).Item(GlobalConst.RRK_EX.dSCDAY), "yyyy/MM/dd HH:mm:ss")) &
+                    IIf(Format(tRRK.TableValue.Rows(0).Item(GlobalConst.RRK_EX.dSCDAY), "yyyy/MM/dd HH:mm:ss") = "1900/01/01 00:00:00", "　", Format(tRRK.TableValue.Rows(0).Item(GlobalConst.RRK_EX.dSCDAY), "yyyy/MM/dd HH:mm:ss")) &
                     "</TD>" &
                 "<TD>" &
                 Format(tMSD.TableValue.Rows(0).Item(GlobalConst.MSD.dSCDAY), "yyyy/MM/dd HH:mm:ss") &

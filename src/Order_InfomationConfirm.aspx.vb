@@ -343,11 +343,11 @@ Public Class Order_InfomationConfirm
         End Select
 
         If clsSettingXML._dcXMLValue(ConfigKeys.Welbetor_SelectShonin).Equals("1") Then
-            dcViewItem.Add("sHaisoName", "受取先(ロケーションコード+氏名)")
+            dcViewItem("sHaisoName") = "受取先(ロケーションコード+氏名)"
 
             If Me._browserData("mode").Equals("cancel") Or Me._browserData("mode").Equals("reject") Then
-                dcViewItem.Add(MSD.sHaisoSendName, "申請先・承認者")
-                dcViewItem.Add(MSD.sSeikyuCode, "請求先")
+                dcViewItem(MSD.sHaisoSendName) = "申請先・承認者"
+                dcViewItem(MSD.sSeikyuCode) = "請求先"
             Else
                 dcViewItem.Add("selHikanriID", "申請先・承認者")
                 dcViewItem.Add("selYosanCode", "請求先")
@@ -439,6 +439,7 @@ Public Class Order_InfomationConfirm
                 pageBody = pageBody & gTab(1) & "<div >" & vbCrLf
             Else
                 '２件目以降オプションの部分
+                pageBody = pageBody & gTab(1) & "</div >" & vbCrLf
                 pageBody = pageBody & gTab(1) & "<div class=""otherMSD"" style=""padding:20px 0 0;margin: 20px 0 0;border-top: 1px solid #dedede;"" display:none >" & vbCrLf
             End If
             For Each key As String In splitData.Keys
@@ -717,7 +718,7 @@ Public Class Order_InfomationConfirm
 
         strHtml = strHtml & gTab(3) & "</div>" & vbNewLine
         strHtml = strHtml & gTab(2) & "</div>" & vbNewLine
-        totalKakaku = totalKakaku + rowMST.Item("lPrice")
+        totalKakaku = totalKakaku + price
         Return strHtml
     End Function
 
@@ -1305,7 +1306,7 @@ Public Class Order_InfomationConfirm
                 If key.Equals("backPage") Then
                     Continue For
                 End If
-                HiddenStr.Append("<input type=hidden name=""" & key & """ value=""")
+                HiddenStr.Append("<input type=hidden name=""" & HttpUtility.HtmlEncode(key) & """ value=""")
                 HiddenStr.Append(HttpUtility.HtmlEncode(Me._browserData(key)))
                 HiddenStr.Append(""">" & vbCrLf)
             Next
@@ -1375,6 +1376,9 @@ Public Class Order_InfomationConfirm
         Dim BrowserMode As String
         Try
             BackPage = browserData("backPage_search").ToLower
+            If BackPage = "" Then
+                BackPage = browserData("backPage").ToLower
+            End If
         Catch ex As Exception
             Try
                 BackPage = browserData("backPage").ToLower

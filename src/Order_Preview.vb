@@ -27,7 +27,7 @@ Partial Public Class Order_Preview
         HTMLFileName = "Order_Preview.html"
 
         'ブラウザデータがない場合、エラーページへ
-        If browserData.Equals("") Then Page.Response.Redirect(clsWebCommon.SendErrPage("%Common_Msg_Err003%"))
+        If browserData Is Nothing OrElse browserData.Count = 0 Then Page.Response.Redirect(clsWebCommon.SendErrPage("%Common_Msg_Err003%"))
 
         '******************************************
         'データテーブル初期化

@@ -396,6 +396,7 @@ SkipResultMail:
                     dcWhereADM.Add(ADM.sOrgaID, rowMSK(MSK.sOrgaID))
                     dcWhereADM.Add(ADM.sSyainNo, aryApprovalSyainNo(lapprovalcount).ToString)
                     dbApprovalADM.DBSelect(dbApprovalADM.createWhere(dcWhereADM))
+                    If dbApprovalADM.TableValue.Rows.Count = 0 Then Continue For
                     bRecvApplyMail = 0
                     If dbApprovalADM.TableValue.Rows(0)(ADM.iRecvAplyMail).ToString = "1" Then
                         bRecvApplyMail = 1
@@ -425,6 +426,7 @@ SkipResultMail:
             dcWhereADMShonin.Add(ADM.sSyainNo, rowMSK(MSK.sShoninSyainNo))
             If dbShoninADM.DBSelectCount(dbShoninADM.createWhere(dcWhereADMShonin)) > 0 Then
                 dbShoninADM.DBSelect(dbShoninADM.createWhere(dcWhereADMShonin))
+                bRecvApplyMail = 0
                 If dbShoninADM.TableValue.Rows(0)(ADM.iRecvAplyMail).ToString = "1" Then
                     bRecvApplyMail = 1
                 End If

@@ -29,9 +29,9 @@ Public Class PTM_List
             Case PTM.iSide
                 table_value = DBNull2String(row.Item(ColumnName))
                 Select Case table_value
-                    Case 0
+                    Case "0"
                         convVal = "%PTM_str_PrintSide0%"
-                    Case 1
+                    Case "1"
                         convVal = "%PTM_str_PrintSide1%"
                     Case Else
                         convVal = ""
@@ -39,13 +39,13 @@ Public Class PTM_List
             Case PTM.lDefNumChgMode
                 table_value = DBNull2String(row.Item(ColumnName))
                 Select Case table_value
-                    Case 0
+                    Case "0"
                         convVal = "%PTM_Edit_str_OutputCov_0%"
-                    Case 1
+                    Case "1"
                         convVal = "%PTM_Edit_str_OutputCov_1%"
-                    Case 2
+                    Case "2"
                         convVal = "%PTM_Edit_str_OutputCov_2%"
-                    Case 3
+                    Case "3"
                         convVal = "%PTM_Edit_str_OutputCov_3%"
                     Case Else
                         convVal = ""
@@ -53,9 +53,9 @@ Public Class PTM_List
             Case PTM.iKoyu, PTM.iSentaku1, PTM.iSentaku2, PTM.iSentaku3, PTM.iSentaku4
                 table_value = DBNull2String(row.Item(ColumnName))
                 Select Case table_value
-                    Case 0
+                    Case "0"
                         convVal = "%PTM_str_False01%"
-                    Case 1
+                    Case "1"
                         convVal = "%PTM_str_True01%"
                     Case Else
                         convVal = ""
@@ -70,9 +70,9 @@ Public Class PTM_List
                 table_value = DBNull2String(row.Item(ColumnName))
                 Select Case table_value
                     ' Only colour codes 1 and 4 have labels, so every other code shows as empty.
-                    Case 4
+                    Case "4"
                         convVal = "%PTM_str_Color04%"
-                    Case 1
+                    Case "1"
                         convVal = "%PTM_str_Color01%"
                     Case Else
                         convVal = ""
@@ -80,9 +80,9 @@ Public Class PTM_List
             Case PTM.lLanguage
                 table_value = DBNull2String(row.Item(ColumnName))
                 Select Case table_value
-                    Case 0
+                    Case "0"
                         convVal = "%PTM_str_Language00%"
-                    Case 1
+                    Case "1"
                         convVal = "%PTM_str_Language01%"
                     Case Else
                         convVal = ""
@@ -95,7 +95,7 @@ Public Class PTM_List
         If isSeparate Then
             convVal = HttpUtility.HtmlEncode(DBNull2String(row.Item(ColumnName)))
         End If
-        convVal.Trim()
+        convVal = convVal.Trim()
         valueConvertTableData = convVal
 
 
@@ -147,6 +147,7 @@ Public Class PTM_List
                         isNotAccess = True
                 End Select
             Catch ex As Exception
+                isNotAccess = True
 
             End Try
 

@@ -185,11 +185,11 @@ Public MustInherit Class PageBase
 
             clsLog.Err(ex.Message, ex)
 
-            Response.Redirect(clsWebCommon.SendErrPage("%Common_Msg_Err010%"))
             Try
                 DBConnection.DBClose()
             Catch ex2 As Exception
             End Try
+            Response.Redirect(clsWebCommon.SendErrPage("%Common_Msg_Err010%"))
         Catch ex As Exception
             '想定外のエラーが発生した場合は、エラーのhttpコードをキャッチ
             Dim errMsg = ex.Message
@@ -239,7 +239,7 @@ Public MustInherit Class PageBase
 
         Select Case key.ToLower
             Case "backpage", "backurl", "backpage_search"
-                If value.ToLower.Contains("http") Then urlErrCheck(value)
+                If value.ToLower.Contains("http") Or value.Contains("//") Or value.Contains("\") Then urlErrCheck(value)
 
             Case Else
 
@@ -259,7 +259,7 @@ Public MustInherit Class PageBase
             baseURL2 = baseURL.Remove(baseURL.LastIndexOf(":"), baseURL.Length - baseURL.LastIndexOf(":"))
         End If
 
-        If Not value.ToLower.Contains(baseURL2) Then
+        If Not value.ToLower.StartsWith(baseURL2.ToLower) Then
             Response.Redirect(clsWebCommon.SendErrPage("%Common_Msg_Err011%"))
         End If
 
@@ -273,7 +273,7 @@ Public MustInherit Class PageBase
         ret.AppendLine("history.pushState(null, null);")
         ret.AppendLine("window.addEventListener('popstate', function(e) {")
         If fName.Equals("") Then
-            ret.AppendLine("window.back;")
+            ret.AppendLine("history.back();")
         Else
             ret.AppendLine(fName & ";")
         End If

@@ -80,7 +80,7 @@ Public Class PaymentMaster_Edit
         setReplace_Value("%sOrgaID%", dc_loginADM("sOrgaID"))
         setReplace_Value("%IDVALUE%", System.Web.HttpUtility.HtmlEncode(row(tblPaymentMaster.sID)))
         setReplace_Value("%PAYMENTNUMBERVALUE%", System.Web.HttpUtility.HtmlEncode(row(tblPaymentMaster.sPaymentNumber)))
-        setReplace_Value("%Edit_Mode%", Me("Edit_Mode"))
+        setReplace_Value("%Edit_Mode%", System.Web.HttpUtility.HtmlEncode(Me("Edit_Mode")))
 
     End Sub
 

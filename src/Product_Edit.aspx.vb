@@ -79,6 +79,7 @@ Public Class Product_Edit
                 End If
 
             Catch ex As Exception
+                bError = True
             End Try
             '商品マスタ編集画面へのアクセスでない場合の処理
             If bError Then
@@ -306,14 +307,14 @@ Public Class Product_Edit
         End If
 
         sf_Html = sf_Html & "<div class=""formbox-radio-inline"" >" & vbCrLf
-        sf_Html = sf_Html & "<label class=""label-radio"" for=""" & IIf(iPrintSide = clsCommon.PrintSide.Omote, "rdoOColor", "rdoUColor") & "4""><input type=""radio"" name=""" & sColorType & """ id=""rdoColor4"" value=""4"" " & gsHanni & ">%PTM_str_Color04%</label>" & vbCrLf
-        sf_Html = sf_Html & "<label class=""label-radio"" for=""" & IIf(iPrintSide = clsCommon.PrintSide.Omote, "rdoOColor", "rdoUColor") & "1""><input type=""radio"" name=""" & sColorType & """ id=""rdoColor1"" value=""1"" " & color4Checked & ">%PTM_str_Color01%</label>" & vbCrLf
+        sf_Html = sf_Html & "<label class=""label-radio"" for=""" & IIf(iPrintSide = clsCommon.PrintSide.Omote, "rdoOColor", "rdoUColor") & "4""><input type=""radio"" name=""" & sColorType & """ id=""" & IIf(iPrintSide = clsCommon.PrintSide.Omote, "rdoOColor", "rdoUColor") & "4"" value=""4"" " & gsHanni & ">%PTM_str_Color04%</label>" & vbCrLf
+        sf_Html = sf_Html & "<label class=""label-radio"" for=""" & IIf(iPrintSide = clsCommon.PrintSide.Omote, "rdoOColor", "rdoUColor") & "1""><input type=""radio"" name=""" & sColorType & """ id=""" & IIf(iPrintSide = clsCommon.PrintSide.Omote, "rdoOColor", "rdoUColor") & "1"" value=""1"" " & color4Checked & ">%PTM_str_Color01%</label>" & vbCrLf
 
         sf_Html = sf_Html & "</div>" & vbCrLf
 
         sf_Html = sf_Html & "<div class=""formbox-radio-inline"" >" & vbCrLf
-        sf_Html = sf_Html & "<label class=""label-radio"" for=""" & IIf(iPrintSide = clsCommon.PrintSide.Omote, "rdoOLanguage", "rdoULanguage") & "0""><input type=""radio"" name=""" & sLanguageType & """ id=""rdoLanguage0"" value=""0"" " & language0Checked & ">%PTM_str_Language00%</label>" & vbCrLf
-        sf_Html = sf_Html & "<label class=""label-radio"" for=""" & IIf(iPrintSide = clsCommon.PrintSide.Omote, "rdoOLanguage", "rdoULanguage") & "1""><input type=""radio"" name=""" & sLanguageType & """ id=""rdoLanguage1"" value=""1"" " & language1Checked & ">%PTM_str_Language01%</label>" & vbCrLf
+        sf_Html = sf_Html & "<label class=""label-radio"" for=""" & IIf(iPrintSide = clsCommon.PrintSide.Omote, "rdoOLanguage", "rdoULanguage") & "0""><input type=""radio"" name=""" & sLanguageType & """ id=""" & IIf(iPrintSide = clsCommon.PrintSide.Omote, "rdoOLanguage", "rdoULanguage") & "0"" value=""0"" " & language0Checked & ">%PTM_str_Language00%</label>" & vbCrLf
+        sf_Html = sf_Html & "<label class=""label-radio"" for=""" & IIf(iPrintSide = clsCommon.PrintSide.Omote, "rdoOLanguage", "rdoULanguage") & "1""><input type=""radio"" name=""" & sLanguageType & """ id=""" & IIf(iPrintSide = clsCommon.PrintSide.Omote, "rdoOLanguage", "rdoULanguage") & "1"" value=""1"" " & language1Checked & ">%PTM_str_Language01%</label>" & vbCrLf
         sf_Html = sf_Html & "</div>" & vbCrLf
 
         Return sf_Html

@@ -22,7 +22,7 @@ Public Class Quotation_Delete
                         bcError = True
                 End Select
             Catch ex As Exception
-
+                bcError = True
             End Try
 
             If bcError Then
@@ -132,6 +132,10 @@ Public Class Quotation_Delete
 
         Dim DTCount As Integer = dbValue.DBSelectCount(sWhere, True)
         dbValue = Nothing
+        If DTCount <> iCount Then
+            clsLog.Debug("Input Value Error Count " & DTCount & "<>" & iCount, Nothing)
+            Exit Function
+        End If
         'エラーが無ければOK。
 
         result = True

@@ -76,7 +76,7 @@ Public Class Quotation_Edit : Inherits Edit_PageBase
             End Select
 
         Catch ex As Exception
-
+            bNotStandard = True
         End Try
 
         '権限がない場合
@@ -602,12 +602,6 @@ Public Class Quotation_Edit : Inherits Edit_PageBase
 
                     iDisplayOmote = "style=""display: none;"""
 
-                    '選択状態を取得し SELECTEDする部分を埋め込む
-                    If rowCount = PatternID_Lengh0 Or (PTMList0.Length > 0 AndAlso PTMList0(0) = "") Then
-                        iCheckUra = "checked"
-
-                    End If
-
 
                     'PATTERNの選択肢更新 表面
                     Dim I As Long
@@ -628,6 +622,12 @@ Public Class Quotation_Edit : Inherits Edit_PageBase
                     ListPTM.DBSelect(strWHERE, "", "", Nothing, 0, True)
 
                     rowCount = ListPTM.TableValue.Rows.Count
+
+                    '選択状態を取得し SELECTEDする部分を埋め込む
+                    If rowCount = PatternID_Lengh0 Or (PTMList0.Length > 0 AndAlso PTMList0(0) = "") Then
+                        iCheckUra = "checked"
+
+                    End If
 
                     'PATTERNの選択肢更新 裏面
                     For I = 0 To rowCount - 1

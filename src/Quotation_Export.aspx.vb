@@ -1,4 +1,5 @@
 Imports System.Text
+Imports System.Web
 
 Public Class Quotation_Export
     Inherits Export_PageBase
@@ -11,10 +12,10 @@ Public Class Quotation_Export
 
         'Listに渡す値：ボタンオブジェクト名=値
         retURL.Append("Quotation_Search.aspx")
-        retURL.Append("?iSide=" & Me.Item(QuotationTable.iSide))
-        retURL.Append("&sType=" & Me.Item(QuotationTable.sType))
-        retURL.Append("&sText=" & Me.Item(QuotationTable.sText))
-        retURL.Append("&sDisplay=" & Me.Item(QuotationTable.sDisplay))
+        retURL.Append("?iSide=" & HttpUtility.UrlEncode(Me.Item(QuotationTable.iSide)))
+        retURL.Append("&sType=" & HttpUtility.UrlEncode(Me.Item(QuotationTable.sType)))
+        retURL.Append("&sText=" & HttpUtility.UrlEncode(Me.Item(QuotationTable.sText)))
+        retURL.Append("&sDisplay=" & HttpUtility.UrlEncode(Me.Item(QuotationTable.sDisplay)))
 
         result = retURL.ToString()
 
@@ -66,7 +67,7 @@ Public Class Quotation_Export
                         blCheck = True
                 End Select
             Catch ex As Exception
-
+                blCheck = True
             End Try
 
             If blCheck Then

@@ -58,20 +58,20 @@ Public Class RRK_ConnectOnlineMeishi
         ' own organisation ID.
         setReplace_Value("%sOrgaID%", sOrgaIDA.Replace("%sOrgaID%", dcRRK(RRK_EX.sOrgaID))) 'PBPlusCONNECT取得の団体ID
         setReplace_Value("%sOrgaPass%", clsSettingXML._dcXMLValue(ConfigKeys.PBPlusConnectOrgaPass))
-        setReplace_Value("%sOrderNo%", dcRRK(RRK_EX.sOrderNo)) '注文番号
-        setReplace_Value("%sOrderDate%", dcRRK(RRK_EX.dMoskmDate)) '注文日付
-        setReplace_Value("%sSyainNo%", dcRRK(RRK_EX.sSyainNo)) '社員番号
-        setReplace_Value("%sSyainName%", dcRRK(RRK_EX.sOwn_NameSei) & dcRRK(RRK_EX.sOwn_NameMei)) '氏名
-        setReplace_Value("%sOrgaName%", dcRRK(RRK_EX.sOrgaName)) '会社名
-        setReplace_Value("%sCompetence%", dcRRK(RRK_EX.iOwn_Competence)) '権限
+        setReplace_Value("%sOrderNo%", HttpUtility.HtmlEncode(dcRRK(RRK_EX.sOrderNo))) '注文番号
+        setReplace_Value("%sOrderDate%", HttpUtility.HtmlEncode(dcRRK(RRK_EX.dMoskmDate))) '注文日付
+        setReplace_Value("%sSyainNo%", HttpUtility.HtmlEncode(dcRRK(RRK_EX.sSyainNo))) '社員番号
+        setReplace_Value("%sSyainName%", HttpUtility.HtmlEncode(dcRRK(RRK_EX.sOwn_NameSei) & dcRRK(RRK_EX.sOwn_NameMei))) '氏名
+        setReplace_Value("%sOrgaName%", HttpUtility.HtmlEncode(dcRRK(RRK_EX.sOrgaName))) '会社名
+        setReplace_Value("%sCompetence%", HttpUtility.HtmlEncode(dcRRK(RRK_EX.iOwn_Competence))) '権限
         ' iOwn_Competence must hold an integer, or Integer.Parse throws.
         setReplace_Value("%sCompetenceName%", clsCommon.getCompName(Integer.Parse(clsCommon.DBNull2String(dcRRK(RRK_EX.iOwn_Competence))))) '権限名
         setReplace_Value("%sItemID%", "1") '機能
         setReplace_Value("%sItemName%", "名刺") '機能名
-        setReplace_Value("%sOmotePatternID%", dcRRK(RRK_EX.lPatternID)) 'パターンID
-        setReplace_Value("%sOmotePatternName%", dcRRK(RRK_EX.sPatternName)) 'パターン名
-        setReplace_Value("%sUraPatternID%", dcRRK(RRK_EX.ura_lPatternID)) 'パターンID
-        setReplace_Value("%sUraPatternName%", dcRRK(RRK_EX.ura_sPatternName)) 'パターン名
+        setReplace_Value("%sOmotePatternID%", HttpUtility.HtmlEncode(dcRRK(RRK_EX.lPatternID))) 'パターンID
+        setReplace_Value("%sOmotePatternName%", HttpUtility.HtmlEncode(dcRRK(RRK_EX.sPatternName))) 'パターン名
+        setReplace_Value("%sUraPatternID%", HttpUtility.HtmlEncode(dcRRK(RRK_EX.ura_lPatternID))) 'パターンID
+        setReplace_Value("%sUraPatternName%", HttpUtility.HtmlEncode(dcRRK(RRK_EX.ura_sPatternName))) 'パターン名
         '表があればプレビューのURLの生成
         Dim PreUrl As String = clsSettingXML._dcXMLValue(ConfigKeys.SiteURL) &
                                "Online/" &
@@ -88,8 +88,8 @@ Public Class RRK_ConnectOnlineMeishi
         End If
         setReplace_Value("%sOmotePreviewURL%", OMOTEPreUrl)
         setReplace_Value("%sUraPreviewURL%", URAPreUrl)
-        setReplace_Value("%sDataNo%", dcRRK(RRK_EX.sMeishiNo)) 'データNo
-        setReplace_Value("%sData%", gPBPlusGNKDataMake()) 'データ
+        setReplace_Value("%sDataNo%", HttpUtility.HtmlEncode(dcRRK(RRK_EX.sMeishiNo))) 'データNo
+        setReplace_Value("%sData%", HttpUtility.HtmlEncode(gPBPlusGNKDataMake())) 'データ
         setReplace_Value("%ACTION%", clsSettingXML._dcXMLValue(ConfigKeys.PBPlusConnectURL)) '送信用URL（問合せ）
     End Sub
 

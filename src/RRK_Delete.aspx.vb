@@ -110,6 +110,7 @@ Public Class RRK_Delete
             End If
         Catch ex As Exception
             ' Any exception rolls back and is not rethrown.
+            rtnValue = False
             dbValue.DBRollBack()
         End Try
         Return rtnValue

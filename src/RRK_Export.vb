@@ -24,7 +24,7 @@ Public Class RRK_Export
     Private Const DATE_INT2 As String = "1900/01/01 00:00:00"
     '2017/10/06 リリース日更新 Add E ----------------------------------------------------
 
-    Private Shared RRKExclusionList As List(Of String) = New List(Of String) From {
+    Private RRKExclusionList As List(Of String) = New List(Of String) From {
     RRK_EX.nRowNo, RRK_EX.lOrderStatus, "ura_sYomiSei", "ura_sYomiMei",
     RRK_EX.sMoskmKaisyaNm, RRK_EX.sMoskmKaisyaBusyo, _
      RRK_EX.sMoskmNameSei, RRK_EX.sMoskmNameMei, RRK_EX.iDelivered, RRK_EX.iMailSend,
@@ -122,7 +122,7 @@ Public Class RRK_Export
         '2017/09/01 End ------------------------------------------------------------------
         '2019/12/04 No.305 改修 Start ---------------------------------------------------
         If browserData.ContainsKey("exportAcceptance") AndAlso browserData.Item("exportAcceptance").Equals("1") Then
-            ' RRKExclusionList is Shared, so every call must reset it here before anything reads
+            ' RRKExclusionList must be set here before anything reads
             ' it. calcTotalMoskmNumCsv reads the same field later, so this step has to stay ahead
             ' of the CSV total. An acceptance export swaps in a new list that keeps only the
             ' acceptance columns.
@@ -132,7 +132,7 @@ Public Class RRK_Export
             '姓,名,姓(ふりがな),名(ふりがな),発送先・請求先企業名,発送先・請求先部課名,名刺注文担当者名字,名刺注文担当者名前以外を出力する
             RRKExclusionList.Clear()
 
-            ' This clears whatever list the shared field holds now and refills it with the same
+            ' This clears whatever list the field holds now and refills it with the same
             ' default columns as the field initializer. Columns added by an earlier call's
             ' VALLAREN or price settings therefore do not carry over into this export.
             RRKExclusionList.AddRange(New String() {
@@ -288,7 +288,7 @@ Public Class RRK_Export
             If Me.dc_loginADM.Item(ADM.sOrgaID).Equals("0") Then
                 ' This file is produced by ListDictionary2xlsx whatever exportEx is. Only
                 ' organisation "0" gets it.
-                FileName = "SEIKYU_" & now_time.ToString("yyMMdd_HHmm") & System.Guid.NewGuid.ToString.Substring(0, 4) & "." & exportEx
+                FileName = "SEIKYU_" & now_time.ToString("yyMMdd_HHmm") & System.Guid.NewGuid.ToString.Substring(0, 4) & ".xlsx"
                 dcDBData_ExportRRK = createDataTable_ExportMelrevanSeikyu(db)
                 clsAboutCSV.ListDictionary2xlsx(dcDBData_ExportRRK, FilePath & FileName, Nothing, sortKeys)
                 MakeLink = MakeLink & "<BR><A HREF=""" & downPath & FileName & """>" & FileName & "</A>" & vbCrLf
@@ -307,7 +307,7 @@ Public Class RRK_Export
                     ' This requires competence "3", and the login organisation must have
                     ' iSeikyuExp "1" or be organisation "0". It can produce a second SEIKYU_ file
                     ' in the same call, and the GUID characters keep the two names apart.
-                    FileName = "SEIKYU_" & now_time.ToString("yyMMdd_HHmm") & System.Guid.NewGuid.ToString.Substring(0, 4) & "." & exportEx
+                    FileName = "SEIKYU_" & now_time.ToString("yyMMdd_HHmm") & System.Guid.NewGuid.ToString.Substring(0, 4) & ".xlsx"
                     dcDBData_ExportRRK = createDataTable_ExportSeikyuExp(db)
                     clsAboutCSV.ListDictionary2xlsx(dcDBData_ExportRRK, FilePath & FileName, Nothing, sortKeys)
                     MakeLink = MakeLink & "<BR><A HREF=""" & downPath & FileName & """>" & FileName & "</A>" & vbCrLf
@@ -573,7 +573,7 @@ Public Class RRK_Export
                 ' Office-code address columns are added after sorting, so columns that were not
                 ' already present land at the end of the row. This runs several queries per
                 ' exported row.
-                getOfficeCodeValues(befDB, outDic)
+                getOfficeCodeValues(befDB, outDic, row)
             End If
             ' 2017/10/10 オフィスコード連動改修 END
             dcDBData_ExportRRK.Add(outDic)
@@ -729,7 +729,7 @@ Public Class RRK_Export
     ''' <param name='dcOfficeCodeMasterRRK'>オフィスコードのマスタ紐付け内容</param>
     ''' <remarks></remarks>
     ''' <history></history>
-    Protected Sub getOfficeCodeValues(dbRRK As clsDataTable, ByRef dcOfficeCodeMasterRRK As Dictionary(Of String, String))
+    Protected Sub getOfficeCodeValues(dbRRK As clsDataTable, ByRef dcOfficeCodeMasterRRK As Dictionary(Of String, String), ByVal row As DataRow)
         Dim tableString As String = String.Empty
         If clsSettingXML._dcXMLValue(ConfigKeys.ADMNewAddLink).Equals("ON") Then
             ' sOrgaID is read from the row after sorting, so the header file must list sOrgaID, or
@@ -757,7 +757,7 @@ Public Class RRK_Export
 
             'RRK取得のユーザ情報を取得
 
-            Dim dcRRKSQLData As Dictionary(Of String, String) = dbRRK.getRow2dc(Nothing)
+            Dim dcRRKSQLData As Dictionary(Of String, String) = dbRRK.getRow2dc(row)
             'add start 20190515 オフィスコード無しの登録処理
             'セッションにオフィスコードがある場合
             If browserData.ContainsKey(tblADMlinkADR.sOfficeCode) Then
@@ -912,8 +912,8 @@ Public Class RRK_Export
         Dim app_name As String = ""
 
         For Each row In dt.Rows
-            ' Any exception inside the Try leaves a partially filled row, which is still added
-            ' below.
+            ' Any exception inside the Try is logged and rethrown, so no partially filled row
+            ' is added below.
             rec = befDB.getRow2dc(row)
             Dim retDic As New Dictionary(Of String, String)
 
@@ -964,7 +964,8 @@ Public Class RRK_Export
                     tmpStr = rec(RRK_EX.sOrderNo)
                     retDic.Add("ORDER_NO", tmpStr)
                 Catch ex As Exception
-
+                    clsLog.Debug("請求書用データの作成に失敗しました。", ex)
+                    Throw
                 End Try
             End With
             dcDBData_Export.Add(retDic)
@@ -1123,7 +1124,8 @@ Public Class RRK_Export
                     tmpStr = rec(RRK_EX.sApp_EMail)
                     retDic.Add("承認担当者メールアドレス", tmpStr)
                 Catch ex As Exception
-
+                    clsLog.Debug("請求書用データの作成に失敗しました。", ex)
+                    Throw
                 End Try
             End With
             dcDBData_Export.Add(retDic)
@@ -1257,7 +1259,8 @@ Public Class RRK_Export
                         ProductTotal = ProductTotal + ProductKei1
 
                     Catch ex As Exception
-
+                        clsLog.Debug("請求書用データの作成に失敗しました。", ex)
+                        Throw
                     End Try
                 End With
                 dcDBData_Export.Add(retDic)

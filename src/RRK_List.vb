@@ -268,7 +268,7 @@ Public Class RRK_List : Inherits List_PageBase
 
 
             Case RRK_EX.sNameSei    '名前
-                sBuf = clsCommon.DBNull2String(row(RRK_EX.sNameSei)) & " " & clsCommon.DBNull2String(row(RRK_EX.sNameMei))
+                sBuf = HttpUtility.HtmlEncode(clsCommon.DBNull2String(row(RRK_EX.sNameSei))) & " " & HttpUtility.HtmlEncode(clsCommon.DBNull2String(row(RRK_EX.sNameMei)))
 
             Case RRK_EX.lPrice  '価格
                 Dim wStr As String = clsCommon.DBNull2String(row(ColumnName))
@@ -377,9 +377,9 @@ Public Class RRK_List : Inherits List_PageBase
                     waStr = waStr.Replace("/", "_")
                     waStr = waStr & ".pdf"
                     waStr = waStr.Replace("\", "/")
-                    Dim sLink As String = "<a href=""javascrit:void(0);"" onClick=""window.open('" & wws & waStr & "','_target')"">"
+                    Dim sLink As String = "<a href=""javascript:void(0);"" onClick=""window.open('" & wws & waStr & "','_target')"">"
 
-                    sLink = sLink & sTempFileName & "</a>"
+                    sLink = sLink & HttpUtility.HtmlEncode(sTempFileName) & "</a>"
                     sBuf = sLink
                 End If
             Case RRK_EX.dHasoLimitDate
@@ -392,7 +392,7 @@ Public Class RRK_List : Inherits List_PageBase
             sBuf = HttpUtility.HtmlEncode(clsCommon.DBNull2String(row(ColumnName)))
         End If
 
-        sBuf.Trim()
+        sBuf = sBuf.Trim()
         litString = sBuf
 
         Return litString

@@ -91,8 +91,10 @@ Public Class RRK_Register
             Dim iAcceptance As String
             For Each row As DataRow In dbValue.TableValue.Rows
                 If row(RRK_EX.sOrgaID).Equals(_dc_loginOGM(OGM.sOrgaID)) Or _dc_loginOGM(OGM.sOrgaID).Equals("0") Then
+                    If dcOption <> "" Then dcOption = dcOption & " OR "
                     dcOption = dcOption & "nRowNo='" & row(RRK_EX.nRowNo) & "'"
                     iAcceptance = Me.Item(RRK_EX.iAcceptance)
+                    updData = String.Empty
                     Select Case iAcceptance
                         Case "1"
                             '検収処理
@@ -177,6 +179,7 @@ Public Class RRK_Register
             result = True
         Else
             Dim mail As New clsMailer()
+            result = True
             Dim l_eMail As New List(Of String)
             Dim dicMail As New Dictionary(Of String, String)
             Dim dicAD As Dictionary(Of String, String)
@@ -217,7 +220,7 @@ Public Class RRK_Register
                         body = body.Replace("%PRINTSIDE%", IIf(row(RRK_EX.lPAPR_MODE).ToString.Equals("1"), getMessage("Edit_str_PrintSide1"), getMessage("Edit_str_PrintSide0")))
                         body = body.Replace("%HAKO%", CStr(row(MSK.lMoskmNum)))
                         body = body.Replace("%BIKO%", CStr(row(MSK.sBikoHacchu)))
-                        result = mail.SendMail(l_eMail, autoTitle, body, "")
+                        If Not mail.SendMail(l_eMail, autoTitle, body, "") Then result = False
                     End If
                 End If
             Next

@@ -167,7 +167,7 @@ Public Class RRK_View
                     strValue = set_moskmDate()
                     strValue = strValue.Replace(" 0:00:00", "")
                 Case "dScheduleHasoDate"
-                    strValue = Format(dcRRK("dHasoLimitDate"), "yyyy/mm/dd")
+                    strValue = Format(CDate(dcRRK("dHasoLimitDate")), "yyyy/MM/dd")
                 Case RRK_EX.dHasoDate
                     If dcRRK(key).Equals(DATE_INT) Or dcRRK(key).Equals(DATE_INT2) Then
                         strValue = "　"
@@ -186,7 +186,7 @@ Public Class RRK_View
                 ' its placeholder is emptied.
                 Case "dHasoLimitDate"
                     If dcOGM(OGM.scheduleDate).Equals("1") Then
-                        strValue = Format(dcRRK(key), "yyyy/mm/dd")
+                        strValue = Format(CDate(dcRRK(key)), "yyyy/MM/dd")
                     End If
                 ' set_lPrice also sets the PRICE markers, so those markers are set only because
                 ' lPrice is a column of the row.
@@ -248,7 +248,7 @@ Public Class RRK_View
         Dim dScheduleHasoDate As String = ""
         ' The separate schedule block is hidden unless scheduleDate is "1".
         If dcOGM(OGM.scheduleDate).Equals("1") Then
-            dScheduleHasoDate = Format(dcRRK("dHasoLimitDate"), "yyyy/mm/dd")
+            dScheduleHasoDate = Format(CDate(dcRRK("dHasoLimitDate")), "yyyy/MM/dd")
         Else
             dScheduleHasoDate_S = "<!-- "
             dScheduleHasoDate_E = " -->"
@@ -411,7 +411,7 @@ Public Class RRK_View
         Dim haisoTypeValue As String = ""
 
         If dcOGM(RRK_EX.lHaisoType).Equals("1") Then
-            haisoTypeValue = clsWebCommon.setHassoTypeValue(Integer.Parse(dcRRK(RRK_EX.lHaisoType)), dc_loginOGM)
+            haisoTypeValue = clsWebCommon.setHassoTypeValue(Integer.Parse(dcRRK(RRK_EX.lHaisoType)), dcOGM)
         Else
             strKeyS = "<!-- "
             strKeyE = " -->"
@@ -748,7 +748,7 @@ Public Class RRK_View
 
                 If dcRRK(sRubiSei).Equals("") = False Then
                     strTable.Append("<tr>")
-                    strTable.Append("<th colspan=""2"" nowrap=""nowrap"">" & HttpUtility.HtmlEncode(clsWebCommon.tagReplace(titleRubiSei)))
+                    strTable.Append("<th colspan=""2"" nowrap=""nowrap"">" & HttpUtility.HtmlEncode(clsWebCommon.tagReplace(titleRubiSei)) & "</th>")
                     strTable.Append("<td>" & "%" & sRubiSei & "%</td>")
                     strTable.Append("</tr>")
                     strTable.Append(vbNewLine)
@@ -797,6 +797,7 @@ Public Class RRK_View
                 If Not bolGroupSpan Then
                     strTable.Append("<tr>")
                 End If
+                bolGroupSpan = False
 
                 If nGroupSpan < 1 Then
                     strColspan = "colspan=""2"""

@@ -82,6 +82,7 @@ Public MustInherit Class ResultMSD_PageBase
         Dim sOrderNo As String = ""
 
         Dim msdResult As Boolean
+        Dim lineFailed As Boolean = False
 
         Try
 
@@ -265,7 +266,15 @@ Public MustInherit Class ResultMSD_PageBase
                 ' after the loop.
                 setMailInfo(MailMSDInfo, row, dcADM, hakkoNumTotal, msdDB, dbADM, sOrderNo)
 
+                If Not msdResult Then
+                    lineFailed = True
+                End If
+
             Next
+
+            If lineFailed Then
+                msdResult = False
+            End If
 
 
             Dim noMailAddUser As New List(Of String)
@@ -343,11 +352,12 @@ Public MustInherit Class ResultMSD_PageBase
 
     ''' <summary>
     ''' Sends one mail per key group of recipients, listing that group's cards. It returns True when
-    ''' there is nothing to send. Otherwise it returns the result of the last SendMail.
+    ''' there is nothing to send. Otherwise it returns False when any SendMail failed.
     ''' </summary>
     Protected Overridable Function sendMail(ByVal mailMSDInfo As Dictionary(Of List(Of Dictionary(Of String, String)), List(Of Dictionary(Of String, String))),
                                                ByVal mailTempName As String, ByRef noMailAdduser As List(Of String)) As Boolean
         Dim result As Boolean = False
+        Dim anySendFailed As Boolean = False
 
         If mailMSDInfo.Count > 0 Then
 
@@ -386,11 +396,11 @@ Public MustInherit Class ResultMSD_PageBase
                     tantoApp.Add(item("sSyainNo"), item("sNameSei") & " " & item("sNameMei"))
                 Next
 
-                ' This returns at once, so groups after one with no recipients are not mailed.
+                ' A group with no recipients is skipped, and later groups are still mailed.
                 If toList.Count < 1 Then
                     clsLog.Debug("メール送信対象なし")
                     result = True
-                    Return result
+                    Continue For
                 End If
 
                 Dim meishiInfo As String = ""
@@ -448,6 +458,9 @@ Public MustInherit Class ResultMSD_PageBase
 
                 If Not clsSettingXML._dcXMLValue(ConfigKeys.demoMode).Equals("ON") Then
                     result = mailer.SendMail(toList, bunmen, MailText, "")
+                    If Not result Then
+                        anySendFailed = True
+                    End If
                 Else
                     result = True
                 End If
@@ -455,6 +468,10 @@ Public MustInherit Class ResultMSD_PageBase
         Else
             result = True
             clsLog.Debug("メールの送信先がありませんでした。")
+        End If
+
+        If anySendFailed Then
+            result = False
         End If
 
         Return result

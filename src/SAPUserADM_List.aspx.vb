@@ -72,7 +72,7 @@ Public Class SAPUserADM_List
         If errFlg Then
             wkValue = HttpUtility.HtmlEncode(DBNull2String(row(ColumnName)))
         End If
-        wkValue.Trim()
+        wkValue = wkValue.Trim()
         sParentName = wkValue
         Return sParentName
     End Function
@@ -215,14 +215,14 @@ Public Class SAPUserADM_List
                     link.Append(clsCommon.gTab(3 + 7) & "<dt>" & ViewInnerColumnDictionary(innerKey) & "</dt><dd>" & valueConvertTableData(innerKey, row) & "</dd>" & vbCrLf)
                     link.Append(clsCommon.gTab(3 + 6) & "</dl>" & vbCrLf)
                 Next
-                link.Append(clsCommon.gTab(3 + 5) & "</td>" & vbCrLf)
-                link.Append(clsCommon.gTab(3 + 4) & "</tr>" & vbCrLf)
+                link.Append(clsCommon.gTab(3 + 5) & "</div>" & vbCrLf)
+                link.Append(clsCommon.gTab(3 + 4) & "</td>" & vbCrLf)
             Else
                 link.Append(clsCommon.gTab(3 + 3) & "<tr>" & vbCrLf)
                 link.Append(clsCommon.gTab(3 + 4) & "<td COLSPAN=""" & colspan & """>" & vbCrLf)
                 link.Append(clsCommon.gTab(3 + 5) & "<div class=""inner-data inner-browse"">" & vbCrLf)
-                link.Append(clsCommon.gTab(3 + 5) & "</td>" & vbCrLf)
-                link.Append(clsCommon.gTab(3 + 4) & "</tr>" & vbCrLf)
+                link.Append(clsCommon.gTab(3 + 5) & "</div>" & vbCrLf)
+                link.Append(clsCommon.gTab(3 + 4) & "</td>" & vbCrLf)
             End If
             link.Append(clsCommon.gTab(3 + 3) & "</tr>" & vbCrLf)
             index += 1

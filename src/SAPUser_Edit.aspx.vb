@@ -67,7 +67,7 @@ Public Class SAPUser_Edit
             End If
         End If
         '   管理者情報
-        setReplace_Value(MV_ORGAIDVALUE, sOrgaID)
+        setReplace_Value(MV_ORGAIDVALUE, HttpUtility.HtmlEncode(sOrgaID))
         setReplace_Value(tblSAPUser.nRowNo & MV_VALUE, nRowNo)
         setReplace_Value(tblSAPUser.sCorporateCode & MV_VALUE, sCorporateCode)
         setReplace_Value(tblSAPUser.sSyainNo & MV_VALUE, sSyainNo)
@@ -76,7 +76,7 @@ Public Class SAPUser_Edit
         setReplace_Value(tblSAPUser.sSyainNo & MV_SEARCH & MV_VALUE, HttpUtility.HtmlEncode(Me(tblSAPUser.sSyainNo & MV_SEARCH)))
         setReplace_Value(tblSAPUser.sName & MV_SEARCH & MV_VALUE, HttpUtility.HtmlEncode(Me(tblSAPUser.sName & MV_SEARCH)))
 
-        setReplace_Value(MV_EDIT_MODE, Me(MV_EDIT_MODE))
+        setReplace_Value(MV_EDIT_MODE, HttpUtility.HtmlEncode(Me(MV_EDIT_MODE)))
 
         clsLog.Debug("E N D")
     End Sub

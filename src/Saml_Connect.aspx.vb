@@ -146,7 +146,15 @@ Public Class Saml_Connect
                 Dim lCount2 As Integer = orgaTable.DBSelectCount(orgaTable.createWhere(dcORG))
 
                 If lCount2 = 0 Then
+                    sErr = "SAML認証失敗[該当組織無し]"
+                    clsLog.Debug(sErr)
+                    sErr = Replace(clsSamlConnect.ERR_INFO, "%MSG%", "<br>「" & sErr & "」")
+                    HTMLFileName = "Saml_Connect_Error.html"
+                    setHTML()
+                    setReplace_Value("%ERR_MSG%", sErr)
 
+                    clsLog.Debug("E N D-----           ")
+                    Exit Sub
                 End If
 
                 orgaTable.DBSelect(orgaTable.createWhere(dcORG))

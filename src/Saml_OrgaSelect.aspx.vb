@@ -49,8 +49,8 @@ Public Class Saml_OrgaSelect
             If Not clsSettingXML._dcXMLValue(ConfigKeys.LOGININFO_WIDTH).Equals("") Then htmlWIDTH = clsSettingXML._dcXMLValue(ConfigKeys.LOGININFO_WIDTH)
             If Not clsSettingXML._dcXMLValue(ConfigKeys.LOGININFO_HEIGHT).Equals("") Then htmlHIGH = clsSettingXML._dcXMLValue(ConfigKeys.LOGININFO_HEIGHT)
 
-            LOGIN_INFO &= vbCrLf & "<object type=""text/html"" data=""./html/Login_Info.htm?" & Format(Now, "yyyymmddhhnnss") & """ " _
-                                    & "height=""" & htmlHIGH & """  >" & vbCrLf _
+            LOGIN_INFO &= vbCrLf & "<object type=""text/html"" data=""./html/Login_Info.htm?" & Format(Now, "yyyyMMddHHmmss") & """ " _
+                                    & "width=""" & htmlWIDTH & """ height=""" & htmlHIGH & """  >" & vbCrLf _
                                     & "</object>" & vbCrLf
         End If
 

@@ -118,7 +118,7 @@ Public Class Seikyu_Edit
         setReplace_Value("%ORGAIDVALUE%", HttpUtility.HtmlEncode(ORGAIDVALUE))
         setReplace_Value("%SEIKYUCODEVALUE%", SEIKYUCODEVALUE)
         setReplace_Value("%SEIKYUNAMEVALUE%", SEIKYUNAMEVALUE)
-        setReplace_Value("%SORTVALUE%", sortValue)
+        setReplace_Value("%SORTVALUE%", HttpUtility.HtmlEncode(sortValue))
         setReplace_Value("%SearchSeikyuCode%", HttpUtility.HtmlEncode(Me("SearchSeikyuCode")))
         setReplace_Value("%SearchSeikyuName%", HttpUtility.HtmlEncode(Me("SearchSeikyuName")))
         setReplace_Value("%Edit_Mode%", HttpUtility.HtmlEncode(Me("Edit_Mode")))

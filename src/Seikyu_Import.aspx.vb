@@ -23,6 +23,7 @@ Public Class Seikyu_Import
         Dim FileName As String = "SeikyuImport_" & Guid.NewGuid().ToString & ".csv"
         Dim Path As String = FolderPath & FileName
         objFile.SaveAs(Path)
+        Try
         Dim ReadFileName As String = FolderPath & FileName
         Dim objErr As Exception = Nothing
         Dim dc_File As String = clsCommon.OpenFile_getString(ReadFileName, IO.FileShare.ReadWrite, objErr, True)
@@ -48,6 +49,10 @@ Public Class Seikyu_Import
 
         ' Reached only when every row matched; a file with no data rows skips the loop and passes.
         bReturn = True  '戻り値
+
+        Finally
+            IO.File.Delete(Path)
+        End Try
 
         Return bReturn
     End Function

@@ -31,7 +31,7 @@ Public Class Seikyu_Search
             Response.Redirect(clsWebCommon.SendErrPage("%Common_Msg_Err002%"))
         End If
         Debug(ADM.sOrgaID & sOrgaID)
-        setReplace_Value("%ORGAIDVALUE%", sOrgaID)
+        setReplace_Value("%ORGAIDVALUE%", System.Web.HttpUtility.HtmlEncode(sOrgaID))
     End Sub
 
     Protected Sub setBackURLPage()

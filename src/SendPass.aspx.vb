@@ -89,6 +89,8 @@ Public Class SendPass
                     End If
                 End If
                 dbOGM.DBSelect(dbADM.createWhere(dcValue))
+                Dim oldPass As Object = dbADM.TableValue.Rows(0)(ADM.sPassword)
+                Dim oldChangePass As Object = dbADM.TableValue.Rows(0)(ADM.changePass)
                 newPass = changePassword_Random(dbADM, dbOGM)
                 If sEMail <> "" Then
                     'メールアドレスがNullのままの対策
@@ -101,6 +103,11 @@ Public Class SendPass
 
                     Dim mail As New clsMailer()
                     If Not mail.SendMail(receiveTo, subject, mailMessage) Then
+                        'メール送信に失敗した場合は元のパスワードに戻す
+                        dbADM.TableValue.Rows(0)(ADM.sPassword) = oldPass
+                        dbADM.TableValue.Rows(0)(ADM.changePass) = oldChangePass
+                        dbADM.DBUpdate()
+                        msg = "メールの送信に失敗しました。" : setMSG(msg) : Exit Sub
                     End If
                 End If
                 msg = "%SendPass_Msg_Result01%"

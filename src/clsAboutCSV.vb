@@ -254,7 +254,7 @@ Public Class clsAboutCSV
         If bHeaderOutput Then
             'カラム名の出力
             For Each col As String In lstColname
-                If ExclusionList.Contains(col) Then
+                If ExclusionList.Contains(col) OrElse ExclusionList.Contains(lstColumn(lstColname.IndexOf(col))) Then
                     Continue For
                 End If
 
@@ -279,7 +279,7 @@ Public Class clsAboutCSV
         For Each row As DataRow In dt.Rows
             bFlgSeparate = True
             For Each column As DataColumn In dt.Columns
-                If ExclusionList.Contains(column.ColumnName) Then
+                If ExclusionList.Contains(column.ColumnName) OrElse ExclusionList.Contains(lstColname(dt.Columns.IndexOf(column))) Then
                     Continue For
                 End If
                 If bFlgSeparate = True Then
@@ -295,8 +295,9 @@ Public Class clsAboutCSV
                     Continue For
                 End If
 
-                ' Each value is wrapped in double quotes, and DBNull writes as an empty string.
-                sb.Append(Chr(34)).Append(row(column.ColumnName)).Append(Chr(34))
+                ' Each value is wrapped in double quotes with inner quotes doubled, and DBNull
+                ' writes as an empty string.
+                sb.Append(Chr(34)).Append(row(column.ColumnName).ToString().Replace("""", """""")).Append(Chr(34))
 
             Next
             sb.Append(vbCrLf)
@@ -339,6 +340,10 @@ Public Class clsAboutCSV
         Dim bFlgSeparate = True
 
         Dim sb As New StringBuilder
+
+        If listDc.Count = 0 Then
+            Return ""
+        End If
 
         'カラム名の出力
         Dim lstColumn As List(Of String) = ConvertColumnList(listDc(0).Keys.ToArray())
@@ -410,7 +415,7 @@ Public Class clsAboutCSV
 
                     End Select
 
-                    sb.Append(sTD)
+                    sb.Append(sTD.Replace("""", """"""))
 
                     sb.Append(Chr(34))
                 End If
@@ -721,7 +726,16 @@ Public Class clsAboutCSV
                     clsLog.Debug("空行をスルー", Nothing)
                     Exit For
                 Else
-                    sOrgaID = strLine.Split(separate_str)(column_idx)
+                    Dim orgaFields() As String
+                    If separate_str.Equals(vbTab) Then
+                        orgaFields = strLine.Split(separate_str)
+                    Else
+                        orgaFields = Regex.Split(strLine, "\s*,\s*(?=(?:[^""]*""[^""]*"")*[^""]*$)")
+                    End If
+                    sOrgaID = orgaFields(column_idx)
+                    If sOrgaID.Length >= 2 AndAlso sOrgaID.StartsWith("""") AndAlso sOrgaID.EndsWith("""") Then
+                        sOrgaID = sOrgaID.Substring(1, sOrgaID.Length - 2).Replace("""""", """")
+                    End If
                     ' The result holds each non-empty sOrgaID once, in order of first appearance.
                     If Not sOrgaID = "" And Not lstOrgaIDList.Contains(sOrgaID) Then
                         lstOrgaIDList.Add(sOrgaID)

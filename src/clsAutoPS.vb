@@ -304,9 +304,9 @@ Public Class clsAutoPS
                     '比較用パターン抽出
                     _lstPatternDef.Add(sBuffer)
                 ElseIf bPatternDef = False Then
-                    ' At least 15 tab-separated fields are needed to reach esSubOrder. Shorter
+                    ' At least 14 tab-separated fields are needed to reach esSubOrder. Shorter
                     ' lines are ignored.
-                    If sBuffer.Split(vbTab).Count > emOldCol.esSubOrder + 1 Then
+                    If sBuffer.Split(vbTab).Count >= emOldCol.esSubOrder + 1 Then
                         '外字の場合、SJIS余分なタブが追加されるので、対応するため、ここでは格納パターン決定まで行わない（2022/12/09)
                         sItem = sBuffer.Split(vbTab)
                         If bSide1 Then

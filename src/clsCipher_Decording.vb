@@ -43,14 +43,16 @@ Public Class clsCipher_Decording
     ''' <param name="destFile">暗号化されたファイルを保存するファイルのパス</param>
     Public Sub EncryptFile(ByVal sourceFile As String, ByVal destFile As String, Optional sKey As String = "")
         Dim rijndael As New System.Security.Cryptography.RijndaelManaged()
+        Dim useKey As Byte() = key
+        Dim useIv As Byte() = iv
         If sKey <> "" Then
-            GenerateKeyFromPassword(sKey, 256, key, 128, iv)
+            GenerateKeyFromPassword(sKey, 256, useKey, 128, useIv)
         End If
         'Rijndaelプロバイダであるかどうかは確認せず、Rijndaelを使う
 
         '共有キーと初期化ベクタを生成
-        rijndael.Key = key
-        rijndael.IV = iv
+        rijndael.Key = useKey
+        rijndael.IV = useIv
 
         '出力ストリームの作成
         Dim outFs As New System.IO.FileStream(destFile, System.IO.FileMode.Create, System.IO.FileAccess.Write)
@@ -63,23 +65,32 @@ Public Class clsCipher_Decording
         Dim buf(1023) As Byte
         Dim readSize As Integer
 
-        '暗号化する元となるファイルの読み込み
-        Dim inFs As New System.IO.FileStream(sourceFile, System.IO.FileMode.Open, System.IO.FileAccess.Read)
-        Do
-            '読み込み
-            readSize = inFs.Read(buf, 0, buf.Length)
-            If readSize = 0 Then
-                Exit Do
-            End If
+        Dim inFs As System.IO.FileStream = Nothing
+        Try
+            '暗号化する元となるファイルの読み込み
+            inFs = New System.IO.FileStream(sourceFile, System.IO.FileMode.Open, System.IO.FileAccess.Read)
+            Do
+                '読み込み
+                readSize = inFs.Read(buf, 0, buf.Length)
+                If readSize = 0 Then
+                    Exit Do
+                End If
 
-            '書き込んでいく
-            cryptStrm.Write(buf, 0, readSize)
-        Loop
-        '閉じる
-        inFs.Close()
-        cryptStrm.Close()
-        encrypto.Dispose()
-        outFs.Close()
+                '書き込んでいく
+                cryptStrm.Write(buf, 0, readSize)
+            Loop
+        Finally
+            '閉じる
+            If inFs IsNot Nothing Then
+                inFs.Close()
+            End If
+            Try
+                cryptStrm.Close()
+            Finally
+                encrypto.Dispose()
+                outFs.Close()
+            End Try
+        End Try
     End Sub
 
     ''' <summary>
@@ -93,12 +104,14 @@ Public Class clsCipher_Decording
         Dim rijndael As System.Security.Cryptography.RijndaelManaged = New System.Security.Cryptography.RijndaelManaged()
         DecryptFile = True
 
+        Dim useKey As Byte() = key
+        Dim useIv As Byte() = iv
         If sKey <> "" Then
-            GenerateKeyFromPassword(sKey, 256, key, 128, iv)
+            GenerateKeyFromPassword(sKey, 256, useKey, 128, useIv)
         End If
         '共有キーと初期化ベクタを生成
-        rijndael.Key = key
-        rijndael.IV = iv
+        rijndael.Key = useKey
+        rijndael.IV = useIv
 
         '入力ストリームの作成
         Dim inFs As System.IO.FileStream = New System.IO.FileStream(sourceFile, System.IO.FileMode.Open, System.IO.FileAccess.Read)
@@ -144,12 +157,14 @@ Public Class clsCipher_Decording
         End If
         'RijndaelManagedオブジェクトを作成
         Dim rijndael As New System.Security.Cryptography.RijndaelManaged()
+        Dim useKey As Byte() = key
+        Dim useIv As Byte() = iv
         If sKey <> "" Then
-            GenerateKeyFromPassword(sKey, 256, key, 128, iv)
+            GenerateKeyFromPassword(sKey, 256, useKey, 128, useIv)
         End If
         '共有キーと初期化ベクタを生成
-        rijndael.Key = key
-        rijndael.IV = iv
+        rijndael.Key = useKey
+        rijndael.IV = useIv
 
         '文字列をバイト型配列に変換
         Dim strBytes As Byte() = System.Text.Encoding.UTF8.GetBytes(sourceString)
@@ -180,13 +195,15 @@ Public Class clsCipher_Decording
             Return ret
         End If
 
+        Dim useKey As Byte() = key
+        Dim useIv As Byte() = iv
         If sKey <> "" Then
-            GenerateKeyFromPassword(sKey, 256, key, 128, iv)
+            GenerateKeyFromPassword(sKey, 256, useKey, 128, useIv)
         End If
 
         '共有キーと初期化ベクタを生成
-        rijndael.Key = key
-        rijndael.IV = iv
+        rijndael.Key = useKey
+        rijndael.IV = useIv
 
         '文字列をバイト型配列に変換する
         Dim strBytes As Byte()

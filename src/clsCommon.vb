@@ -131,6 +131,7 @@ Public Class clsCommon
                 ex = New Exception("%Common_Msg_Err005%")
                 sRtn = "FilePath = " & vbCrLf
                 sRtn &= "notFile"
+                fs.Close()
                 Throw ex
             End If
         Else
@@ -157,6 +158,7 @@ Public Class clsCommon
         Catch ex As Exception
             clsLog.Debug("書き込みに失敗しました。")
             clsLog.Debug(ex.Message)
+            Throw
         End Try
     End Sub
 
@@ -584,7 +586,7 @@ Public Class clsCommon
     Public Shared Function isEmail(ByVal email As String) As Boolean
         ' 正規表現メールアドレスチェック
         ' Static キーワードを付加して初見時に生成。以降は再利用するために高速化
-        Static regex As New Regex("^[_a-z0-9-]+(.[a-z0-9-]+)@[a-z0-9-]+(.[a-z0-9-]+)*(.[a-z]{2,4})$")
+        Static regex As New Regex("^[_a-z0-9-]+(\.[a-z0-9-]+)*@[a-z0-9-]+(\.[a-z0-9-]+)*(\.[a-z]{2,})$", RegexOptions.IgnoreCase)
 
         Dim blnRes As Boolean = False
         '入力文字チェック
@@ -842,7 +844,7 @@ Public Class clsCommon
         Dim dataPTM As DataTable = dbPTM.TableValue
         Dim maxrow = dataPTM.Select("lID='" & patternID & "' AND iSide='" & iSide & "'").Count
         If maxrow > 0 Then
-            Dim row As DataRow = dataPTM.Select("lID='" & patternID & "'")(0)
+            Dim row As DataRow = dataPTM.Select("lID='" & patternID & "' AND iSide='" & iSide & "'")(0)
             dcPTM = dbPTM.getRow2dc(row)
             rtn = row.Item("F")
             Select Case row.Item("lPatternType")
@@ -970,6 +972,9 @@ Public Class clsCommon
             If postFlg Then
                 Select Case x
                     Case 0
+                        If (i = 4 Or i = 8) AndAlso Val(Mid(convNum, Math.Max(1, strLen - i - 3), Math.Min(4, strLen - i))) > 0 Then
+                            ans = unit(strIdx, i) & ans
+                        End If
                     Case 1
                         If strLen = i + 1 And ExtFlg Then
                             ans = str(strIdx, x) & unit(strIdx, i) & ans
@@ -2654,7 +2659,7 @@ Public Class clsCommon
 
             Dim sColumnName As String = wk(0)
 
-            Dim sCount As String = wk(1)
+            Dim sCount As String = HttpUtility.HtmlEncode(wk(1))
 
             Dim fontCd As String = wk(2)
 
@@ -3137,7 +3142,7 @@ Public Class clsCommon
             lf_MakeScheduleHasoDate = dWkHasoDate
         Else
             dWkHasoDate = dCompareDate
-            Select Case Now.DayOfWeek
+            Select Case dCompareDate.DayOfWeek
                 Case DayOfWeek.Saturday
                     dWkHasoDate = dWkHasoDate + oneDaySpan2
                     flgholidayOnlyDay = flgholidayOnlyDay - 1

@@ -217,6 +217,7 @@ Public Class clsDBConnection
             Catch ex As Exception
                 clsLog.Err(ex.ToString)
             Finally
+                If Not odr.IsClosed Then odr.Close()
                 If bDBClose Then closeCheck()
             End Try
         Else

@@ -217,7 +217,7 @@ Public Class clsDataTable
         tb.Columns.Add("sum")
         dbconnect.QueryExecuteReader(sSQL, tb, Nothing, bDBClose, True)
         For Each row As DataRow In tb.Rows
-            DBSelectSum = Integer.Parse(row("sum").ToString)
+            If row("sum").ToString <> "" Then DBSelectSum = Integer.Parse(row("sum").ToString)
         Next
     End Function
     ''================================================================================
@@ -707,6 +707,7 @@ Public Class clsDataTable
             sSQL = sSQL & " where "
             '主キーを利用したデータ整合
             For Each sDelCol As String In GetTableKey()
+                If Not sSQL.EndsWith(" where ") Then sSQL = sSQL & " AND "
                 sSQL = sSQL & sDelCol & "=" & GetColumnSQL(sDelCol, sDelID, , True)
             Next
             clsLog.Debug(sSQL, Nothing)
@@ -782,14 +783,9 @@ Public Class clsDataTable
         If tableName = tblDratatiaAgency.tablename Then
 
             Try
-                For Each row As DataRow In Me._dTableValue.Rows
-                    sSQL = "delete from " & tableName
-                    sSQL = sSQL & " where 1=1"
-                    bResult = dbconnect.QueryExecute(sSQL, bDBClose)
-                    If bResult = False Then
-                        Exit For
-                    End If
-                Next
+                sSQL = "delete from " & tableName
+                sSQL = sSQL & " where 1=1"
+                bResult = dbconnect.QueryExecute(sSQL, bDBClose)
             Catch ex As Exception
                 clsLog.Err(ex.Message, Nothing)
                 bResult = False
@@ -1105,10 +1101,10 @@ Public Class clsDataTable
                             End Select
 
                             If isInt Then
-                                If Not IsNumeric(dcWhere.Item(dccol)) Then
+                                If Not (dcWhere.Item(dccol).Equals("") Or IsNumeric(dcWhere.Item(dccol))) Then
                                     Throw New Exception("%DataCheck_Msg_Err092%")
                                 End If
-                                sWhere = sWhere & dccol & " = " & dcWhere.Item(dccol)
+                                sWhere = sWhere & dccol & " = " & GetColumnSQL(dccol, dcWhere.Item(dccol), False, isNPrefix)
                             Else
                                 sWhere &= dccol & IIf(isLIKE, " LIKE ", " = ") & GetColumnSQL(dccol, dcWhere.Item(dccol), isLIKE, isNPrefix)
                             End If

@@ -82,9 +82,9 @@ Public Class clsDratatia
 			If sArray2(0).ToLower = sOrgaID.ToLower And sArray2(1) = sPatternID Then
 				For Each sExcept In sExceptionPTM
 					sArray = sExcept.Split(",")
-					' The same two-field rule holds for every exception entry reached here,
-					' because And evaluates both sides. The first matching entry sets the limit.
-					If sArray(0).ToLower = sOrgaID.ToLower And sArray(1) = sPatternID Then
+					' The pattern field is read only when the org field matches, because AndAlso
+					' short-circuits. The first matching entry sets the limit.
+					If sArray(0).ToLower = sOrgaID.ToLower AndAlso sArray(1) = sPatternID Then
 						' The third field replaces the limit through an implicit String to Integer
 						' conversion. A non-numeric value throws InvalidCastException.
 						iMax = sArray(2)

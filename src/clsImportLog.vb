@@ -67,7 +67,11 @@ Public Class clsImportLog
                 clsLog.Err("ImportLogの書き込みに失敗")
                 If state <> 0 Then
                     System.Threading.Thread.Sleep(250)
-                    importLog(msg, state)
+                    Try
+                        File.AppendAllText(pathLog & logFileName & ".log", Log & vbNewLine, System.Text.Encoding.GetEncoding("utf-8"))
+                    Catch ex2 As Exception
+                        clsLog.Err("ImportLogの書き込みに失敗")
+                    End Try
                 End If
 
             End Try

@@ -4,8 +4,8 @@ Imports log4net
 Imports log4net.Config
 
 ''' <summary>
-''' Wraps log4net with shared state, so every request in the AppDomain shares the app name, session
-''' ID and stopwatch.
+''' Wraps log4net with shared state, so every request in the AppDomain shares the app name and session
+''' ID; the stopwatch is kept per thread.
 ''' </summary>
 Public Class clsLog
 
@@ -18,13 +18,23 @@ Public Class clsLog
     Private Shared AppName As String
     Private Shared SSaddress As Integer = 0
     Private Shared Saddress As String
+    <System.ThreadStatic>
     Private Shared TW As Stopwatch
 
+    <System.ThreadStatic>
     Private Shared lap As Integer
+    Private Shared ReadOnly initLock As New Object
     Public Shared clsLogException As Exception = Nothing
 
 
     Protected Sub New()
+    End Sub
+
+    Private Shared Sub ensureInit()
+        If isInit Then Return
+        SyncLock initLock
+            If Not isInit Then init(AppName)
+        End SyncLock
     End Sub
 
     Shared Sub init(app As String)
@@ -75,7 +85,7 @@ Public Class clsLog
 
     Public Shared Sub Debug(messeage As String, Optional ex As Exception = Nothing)
         ' Lazy init reuses the stored AppName, which is Nothing until init has run with a name.
-        If Not isInit Then init(AppName)
+        ensureInit()
         ' Debug output needs LOG_OUT to equal "ON" exactly; the other levels always write.
         If clsSettingXML._dcXMLValue(ConfigKeys.LOG_OUT).Equals("ON") Then
             BCPLog.Debug(set_messeage(messeage), ex)
@@ -86,26 +96,26 @@ Public Class clsLog
     ''' Writes a debug line that names the calling method, under the same LOG_OUT rule as Debug.
     ''' </summary>
     Public Shared Sub Debug_Trace()
-        If Not isInit Then init(AppName)
+        ensureInit()
         If clsSettingXML._dcXMLValue(ConfigKeys.LOG_OUT).Equals("ON") Then
             BCPLog.Debug(set_messeage("Trace"))
         End If
     End Sub
     Public Shared Sub Err(messeage As String, Optional ex As Exception = Nothing)
-        If Not isInit Then init(AppName)
+        ensureInit()
         BCPLog.Error(set_messeage(messeage), ex)
     End Sub
     Public Shared Sub Warn(messeage As String, Optional ex As Exception = Nothing)
-        If Not isInit Then init(AppName)
+        ensureInit()
         BCPLog.Warn(set_messeage(messeage), ex)
     End Sub
     Public Shared Sub info(messeage As String)
-        If Not isInit Then init(AppName)
+        ensureInit()
         BCPLog.Info(set_messeage(messeage))
 
     End Sub
     Public Shared Sub Fatal(messeage As String)
-        If Not isInit Then init(AppName)
+        ensureInit()
         BCPLog.Fatal(set_messeage(messeage))
     End Sub
     Public Shared Function set_messeage(messeage As String) As String

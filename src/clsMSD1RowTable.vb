@@ -481,6 +481,7 @@ Public Class clsMSD1RowTable
             setMSD2DataTable(dtDataTable, dbGNK, dbMSK, dbPRT, dbADR)
 
             If dbGNK.DBInsert() And dbPRT.DBInsert() And dbADR.DBInsert() Then
+                bRet = True
                 '-- テーブル差分 --
                 '同一キーがあればUpdate, なければInsert
                 For lpcnt As Integer = 0 To dbMSK.TableValue.Rows.Count - 1
@@ -494,12 +495,12 @@ Public Class clsMSD1RowTable
                     dbMSKwk.TableValue.Clear()
                     dbMSKwk.TableValue.ImportRow(dbMSK.TableValue.Rows(lpcnt))
                     If dbMSK.DBSelectCount(dbMSK.createWhere(dckey)) = 0 Then
-                        If dbMSKwk.DBInsert() Then
-                            bRet = True
+                        If Not dbMSKwk.DBInsert() Then
+                            bRet = False
                         End If
                     Else
-                        If dbMSKwk.DBUpdate(dbMSK.createWhere(dckey), False, Nothing, True, True) Then
-                            bRet = True
+                        If Not dbMSKwk.DBUpdate(dbMSK.createWhere(dckey), False, Nothing, True, True) Then
+                            bRet = False
                         End If
                     End If
                 Next

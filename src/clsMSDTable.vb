@@ -765,6 +765,8 @@ Public Class clsMSDTable
         'MSDRowが変更される前のデータベースを取得(MSD差し替え)
         Dim strMSDWhere As String = ""
         Dim strMSKWhere As String = ""
+        Dim arMSDWhere As New List(Of String)
+        Dim arMSKWhere As New List(Of String)
 
         Try
 
@@ -786,6 +788,7 @@ Public Class clsMSDTable
 
                 Dim isDBupsateFlag As Boolean = True
                 strMSDWhere = ""
+                strMSKWhere = ""
                 For Each col In Me.GetTableKey()
 
                     If Not strMSDWhere.Equals("") Then strMSDWhere += " AND "
@@ -811,6 +814,8 @@ Public Class clsMSDTable
                 Dim blnMSDSekae As Boolean = MyBase.DBSelectCount(strMSDWhere, False) = 1
 
                 If blnMSDSekae Then
+                    arMSDWhere.Add(strMSDWhere)
+                    arMSKWhere.Add(strMSKWhere)
                     Dim row As DataRow = dtUpdate.NewRow
                     CopyDataRow(dtRow, row)
                     dtUpdate.Rows.Add(row)
@@ -823,7 +828,11 @@ Public Class clsMSDTable
 
             If dtUpdate.Rows.Count > 0 Then
                 ''# DBUpsate呼び出し
-                resultMSDUpdate = DBUpdate_EditChangeSyain(strMSDWhere, strMSKWhere, isEmpryWrite:=isEmpryWrite, dtDataTable:=dtUpdate, bDebugOut:=False)
+                For i As Integer = 0 To dtUpdate.Rows.Count - 1
+                    Dim dtOneRow As DataTable = dtUpdate.Clone
+                    dtOneRow.ImportRow(dtUpdate.Rows(i))
+                    resultMSDUpdate = DBUpdate_EditChangeSyain(arMSDWhere(i), arMSKWhere(i), isEmpryWrite:=isEmpryWrite, dtDataTable:=dtOneRow, bDebugOut:=False) And resultMSDUpdate
+                Next
             End If
 
             result = resultMSDUpdate

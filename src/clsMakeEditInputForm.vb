@@ -268,9 +268,9 @@ Public Class clsMakeEditInputForm
             Dim bFlgJ As Boolean = False
             ' Counts the unbroken run of rows among sSikakuNm1, sSikakuNm2, sFree5 and sFree6. The
             ' run starts at the first of them whose genkoType is pattern_and_selecter. Any other
-            ' column ends the run, and it never restarts because indexJ is no longer 0. lstShikaku
-            ' receives the pattern_and_selecter columns in lSort order, so lstShikaku(0) is where
-            ' the grouped block is drawn.
+            ' column, or one of them with another genkoType, ends the run, and it never restarts
+            ' because indexJ is no longer 0. lstShikaku receives the pattern_and_selecter columns in
+            ' lSort order, so lstShikaku(0) is where the grouped block is drawn.
             For Each drJ As DataRow In dtMakeEdit
                 Select Case (drJ("sColumn"))
                     Case "sSikakuNm1", "sSikakuNm2", "sFree5", "sFree6"
@@ -279,6 +279,8 @@ Public Class clsMakeEditInputForm
                             lstShikaku.Add(CStr(drJ("sColumn")))
                             '1つ目の場合
                             If indexJ = 0 Then bFlgJ = True
+                        Else
+                            bFlgJ = False
                         End If
                     Case Else
                         bFlgJ = False
@@ -515,7 +517,7 @@ Public Class clsMakeEditInputForm
         If clsSettingXML._dcXMLValue(ConfigKeys.MakeInputForm_AlertOnFocus).Equals("ON") Then
             stralertFocus = rowMakeInput("AlertOnFocus")
             If stralertFocus <> "" Then
-                stralertFocus = " OnClick=""javascript:alert('" + stralertFocus + "');"" "
+                stralertFocus = " OnClick=""javascript:alert('" + HttpUtility.HtmlAttributeEncode(stralertFocus.Replace("\", "\\").Replace("'", "\'")) + "');"" "
             End If
         End If
 
@@ -1038,7 +1040,11 @@ End_Of_Sub:
                 '2018/02/28 姓名追加
                 If rowMakeInput("HankakuCheck") = "1" Then
                     '半角英数記号の場合
-                    sb.Append(clsCommon.gTab(iCount) & "if(checkHankakuAlphabetNumberSymbol(" & strCheckName & ".value)==false)")
+                    If Flg_7 Or Flg_10 Or Flg_11 Then
+                        sb.Append(clsCommon.gTab(iCount) & "if(checkHankakuAlphabetNumberSymbol(" & strValueCheckName & ")==false)")
+                    Else
+                        sb.Append(clsCommon.gTab(iCount) & "if(checkHankakuAlphabetNumberSymbol(" & strCheckName & ".value)==false)")
+                    End If
                     sb.AppendLine(" sInputHankakuCheck += ""[" & sViewName & "]"";" & vbCrLf)
                 End If
             End If

@@ -1,6 +1,7 @@
 Imports BizCardWEB.clsConst
 Imports System.IO
 Imports System.Text
+Imports System.Text.RegularExpressions
 Imports ZXing
 Imports ZXing.QrCode
 Imports ZXing.Aztec
@@ -41,6 +42,7 @@ Public Class clsMakeVCard
 
         Dim fileStr As String = ""
         Dim readflg As Boolean = True
+        Dim bMade As Boolean = False
 
         Const MAX_RETRY_CNT As Integer = 2  'リトライ回数
         Dim sFmtfile As String
@@ -118,7 +120,7 @@ Public Class clsMakeVCard
                     If strV4 <> "" Then
 
                         'V4カラム名をパラメータに置換
-                        fileStr = fileStr.Replace(strV4, borgStr)
+                        fileStr = Regex.Replace(fileStr, Regex.Escape(strV4) & "(?![0-9])", Function(m As Match) borgStr)
 
                     End If
 
@@ -142,19 +144,20 @@ Public Class clsMakeVCard
 
                 sw.Write(fileStr)
                 sw.Close()
+                bMade = True
 
             Catch ex As Exception
-                ' A write failure is only logged. The QR image is still made from the same text.
+                ' A write failure is logged and the result stays False. The QR image is still made from the same text.
                 clsLog.Debug("vCard用ファイル[" & sVCardPathFileName & "]の生成に失敗")
             End Try
 
             Dim sVCardQrPathFileName As String = sFolder & sGUID & VCARD_QR_EXP
             'QRコードの生成
-            ZXing_MakeQRCode(fileStr, sVCardQrPathFileName, System.Drawing.Imaging.ImageFormat.Jpeg)
+            If ZXing_MakeQRCode(fileStr, sVCardQrPathFileName, System.Drawing.Imaging.ImageFormat.Jpeg) = False Then bMade = False
 
         End If
 
-        makevCard_make = True
+        makevCard_make = bMade
 
     End Function
 
@@ -484,7 +487,10 @@ Public Class clsMakeVCard
         Catch ex As Exception
             msg = "vCard用QRコードファイル[" & sOutFile & "]の生成に失敗しました。"
             msg &= ex.Message
+            clsLog.Debug(msg)
             Exit Function
+        Finally
+            bmp.Dispose()
         End Try
         ZXing_MakeQRCode = True
 

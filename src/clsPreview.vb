@@ -449,7 +449,7 @@ Public Class clsPreview
                     End If
 
                     Dim endDate As DateTime = Now
-                    Dim ts As TimeSpan = startDate.Subtract(endDate)
+                    Dim ts As TimeSpan = endDate.Subtract(startDate)
                     clsLog.Debug("プレビュー処理時間(" & CStr(startDate) & "～" & CStr(endDate) & ")：" & ts.ToString)
                     rtnBool = makePreivewRes
                 End If
@@ -464,10 +464,10 @@ Public Class clsPreview
 
     'MSDからのデータの置換文字を元に戻す
     Protected Function msdString2String(ByVal msdStr As String, ByVal changeMode As Long) As String
-        'MSDからのデータはシングルクォートがメソッドの都合上^に置き換えられている為置換を行う
-        msdStr = msdStr.Replace("^", "'")
         'MSDからのデータはスペースがメソッドの都合上" ^ "に置き換えられている為置換を行う
         msdStr = msdStr.Replace(" ^ ", " ")
+        'MSDからのデータはシングルクォートがメソッドの都合上^に置き換えられている為置換を行う
+        msdStr = msdStr.Replace("^", "'")
         Return msdStr
     End Function
 
@@ -809,7 +809,8 @@ Public Class clsPreview
             rtnLofFilePath &= "@"
             OpenFile_writeString(rtnLofFilePath, lofFileArr, "utf-8")
         Catch ex As Exception
-
+            clsLog.Err(ex.Message, ex)
+            rtnLofFilePath = lofFilePath
         End Try
 
         Return rtnLofFilePath
@@ -861,7 +862,7 @@ Public Class clsPreview
                     End If
                     If Not File.Exists(imgPath.TrimEnd("""")) Then
                         clsLog.Debug("固定画像が指定のPathにないため、表示できません。path:" & imgPath)
-                        imgPath = ""
+                        imgPath = """"
                     End If
                     ' String.Replace rewrites every row identical to rowItem, not only this one.
                     lofText = lofText.Replace(rowItem, vbCrLf & vbTab & "FNAME=""" & imgPath)
@@ -955,7 +956,7 @@ Public Class clsPreview
         Dim block As New lofBlock
 
         For Each rowItem As String In lofRowData
-            If rowItem.Contains("NAME=") Then
+            If rowItem.Contains("NAME=") And Not rowItem.Contains("INAME=") Then
                 ' Takes the value after the last "=".
                 blockName = rowItem.Split("=")(rowItem.Split("=").Length - 1)
                 Continue For
@@ -1487,6 +1488,8 @@ Public Class clsPreview
         clsLog.Debug("UtfFileToPdfの実行")
         ret = gUtfFileToPdf(hdc, sPDFName, utfName, sFTFFile, fontType)
         g1.ReleaseHdc()
+        g1.Dispose()
+        bitmap1.Dispose()
         clsLog.Debug("gUtfFileToPdfからの返り値 : " & ret)
 
         ' gUtfFileToPdf reports success with 1, unlike DllAutoMain4, which uses 0.
@@ -1521,6 +1524,8 @@ Public Class clsPreview
         clsLog.Debug("UtfFileToPdfの実行")
         ret = gUtfFileToPdf(hdc, sPDFName, utfName, sFTFFile, fontType)
         g1.ReleaseHdc()
+        g1.Dispose()
+        bitmap1.Dispose()
         clsLog.Debug("gUtfFileToPdfからの返り値 : " & ret)
 
         Return ret.Equals(1)
@@ -1597,9 +1602,8 @@ Public Class clsPreview
             End If
             If bJListkHiton Then
                 SplitStr = sTxtFtf.Split(",")
-                ' Every comma line after FONTJLIST needs at least five fields, or SplitStr(4)
-                ' throws.
-                If SplitStr.Count > 1 Then
+                ' Only comma lines after FONTJLIST with at least five fields are checked.
+                If SplitStr.Count > 4 Then
                     sPath = SplitStr(4)
                     sPath = sPath.Replace("""", "").Trim
                     If sPath <> "" Then
@@ -1764,6 +1768,7 @@ Public Class clsPreview
         For Each dr As DataRow In cMsdTable.TableValue.Rows
 
             sType = dr(QuotationTable.sType).ToString
+            sText_Temp = ""
 
             Select Case sType
 
@@ -1818,6 +1823,7 @@ Public Class clsPreview
                     clsLog.Debug(sLogoFileAdd)
 
                     ' A logo already collected is blanked so its name is not added twice.
+                    bFileListed = False
                     For idx As Integer = 0 To icntLofF - 1
                         If filesIn(idx) = sLogoFileAdd Then
                             sLogoFileAdd = ""
@@ -1835,10 +1841,7 @@ Public Class clsPreview
                         If imgPatternID <> "" Then
                             imgPatternID &= "_"
                         End If
-                        imgPatternID &= dr(QuotationTable.sLogoFileAdd).ToString
-                        If dcMSD(MSD.lPrintSide) = CStr(1) Then
-                            imgPatternID &= dr(QuotationTable.sULogoFileAdd).ToString
-                        End If
+                        imgPatternID &= sLogoFileAdd
                     End If
 
 
@@ -1846,7 +1849,7 @@ Public Class clsPreview
             End If
         Next
 
-        ' On the back side both the front and back column values are appended to the name.
+        ' On the back side only the back logo column values are appended to the name.
         If Not imgPatternID = "" Then
             If Not imageFname = "" Then
                 LogoAddPath &= imageFname & afterExtension
@@ -1885,6 +1888,7 @@ Public Class clsPreview
         ' Encoding.UTF8 writes a byte order mark.
         Dim writeStream As New IO.StreamWriter(path_work & sDataFname, False, System.Text.Encoding.UTF8)
 
+        Try
         For Each drRRK As DataRow In dbRRK.TableValue.Rows
             Dim dcRRK As Dictionary(Of String, String) = dbRRK.getRow2dc(drRRK)
 
@@ -1964,8 +1968,9 @@ Public Class clsPreview
 
             writeStream.WriteLine(sOnelineText)
         Next
-
-        writeStream.Close()
+        Finally
+            writeStream.Close()
+        End Try
 
         Dim strExeFile As String = HttpContext.Current.Server.MapPath("../") & "Dratatia_SupplyBilling.exe"   '呼び出すファイル(フルパス)
         Dim strDatFile As String = path_work & sDataFname                 '第1引数

@@ -359,10 +359,10 @@ makeQRCode_END:
             Case stringResources.GetString("Column_QRType_Memo")
                 If sQRColumn = "" Then
                     If sQrMemo <> "" Then
-                        sQRValue = sQRValue & "URL:" & sQrMemo
+                        sQRValue = sQRValue & sQrMemo
                     End If
                 Else
-                    sQRValue = sQRValue & "URL:" & dcMSD(sQRColumn)
+                    sQRValue = sQRValue & dcMSD(sQRColumn)
                 End If
             Case stringResources.GetString("Column_QRType_LINE")
                 If sQrMemo <> "" Then
@@ -1149,6 +1149,8 @@ LoadEnd:
             sMSG = sMSG & ex.Message
             clsLog.Debug(sMSG)
             GoTo EndLine
+        Finally
+            bm.Dispose()
         End Try
         makeQRCode_MakeQR = True
 EndLine:
@@ -1363,7 +1365,7 @@ aaa:
 
         Dim i As Long
         For i = 0 To ltMSDSetADM.Count - 1
-            If iSide = ltMSDSetADM(i).iSide Then
+            If iSide = ltMSDSetADM(i).iSide AndAlso ltMSDSetADM(i).sDBCol IsNot Nothing Then
                 ' The indexer adds the key when absent and replaces it otherwise. Every column
                 ' configured for the side receives the same code.
                 dcMSD(ltMSDSetADM(i).sDBCol) = sQRCode
@@ -1399,7 +1401,7 @@ fff:
 
         Dim i As Long
         For i = 0 To ltMSDSetADM.Count - 1
-            If iSide = ltMSDSetADM(i).iSide Then
+            If iSide = ltMSDSetADM(i).iSide AndAlso ltMSDSetADM(i).sDBCol IsNot Nothing Then
                 ' Side 0 writes the plain column name. Any other side writes the "ura_" form, so
                 ' sFree1 becomes "ura_sFree1".
                 If iSide = 0 Then

@@ -1953,7 +1953,7 @@ Public Class clsWebCommon
                 'A4は郵便番号後ろ4桁
                 ret = Right(dcMSD("sYubin3"), 4)
             Case Else
-                ret = IIf(MSDColumn.Equals(""), "", dcMSD(MSDColumn))
+                ret = If(MSDColumn.Equals(""), "", dcMSD(MSDColumn))
                 If clsSettingXML._dcXMLValue(ConfigKeys.gaijiPreview).Equals("ON") Then
                     Dim sGaiji As String = dcMSD(MSD.sGaiji)
                     ' This substring test is only a pre-filter. Each entry's column name is then
@@ -2636,8 +2636,8 @@ Public Class clsWebCommon
                                         dcOmoteMSD As Dictionary(Of String, String),
                                         dbPTM As clsDataTable)
         ' Picks logo files from QuotationTable rows whose condition text matches this card, then
-        ' writes the result to sPartsSentaku1 or ura_sPartsSentaku1. dbPTM must still hold a row
-        ' from the caller's last pattern lookup; its sOrgaID scopes the query.
+        ' writes the result to sPartsSentaku1 or ura_sPartsSentaku1. The history row's sOrgaID
+        ' scopes the query.
         Dim sPartsSentaku As String = ""
         Dim sPartsSenOrgaImage As String = ""
         Dim sPartsLogo As String = ""
@@ -2700,7 +2700,7 @@ Public Class clsWebCommon
             iCount += 1
         Next
 
-        dcPTM_Patter.Add(QuotationTable.sOrgaID, dbPTM.TableValue.Rows(0)(PTM.sOrgaID))
+        dcPTM_Patter.Add(QuotationTable.sOrgaID, dcRRK(RRK_EX.sOrgaID))
         dcPTM_Patter.Add(QuotationTable.iSide, "0")
         Dim strWhere As String
         strWhere = dbPTM_Patter.createWhere(dcPTM_Patter)
@@ -2758,6 +2758,7 @@ Public Class clsWebCommon
                     End If
 
                     '同一ファイルはカットする
+                    bExist = False
                     For i As Integer = 0 To iArreCount - 1
                         If sImageFile(i) = sFileName Then
                             sFileName = ""
@@ -2772,9 +2773,10 @@ Public Class clsWebCommon
                     End If
                     If sFileName <> "" Then
                         If sPartsLogo <> "" Then sPartsLogo += "_"
-                        sPartsLogo += drPattern(QuotationTable.sLogoFileAdd).ToString
                         If dcMSD(MSD.lPrintSide) = "1" Then
                             sPartsLogo += drPattern(QuotationTable.sULogoFileAdd).ToString
+                        Else
+                            sPartsLogo += drPattern(QuotationTable.sLogoFileAdd).ToString
                         End If
                     End If
                 End If
@@ -3119,7 +3121,7 @@ Public Class clsWebCommon
         Dim bRet As Boolean = False
 
         Try
-            Dim objProc As New Process()
+            Using objProc As New Process()
 
             objProc.StartInfo.ErrorDialog = True
             objProc.StartInfo.FileName = sEXE
@@ -3135,6 +3137,7 @@ Public Class clsWebCommon
 
             clsLog.Debug("Start_Shell:" & fRet.ToString)
             bRet = fRet
+            End Using
         Catch ex As Exception
             clsLog.Err(ex.Message, ex)
         End Try

@@ -12,8 +12,10 @@ Public Class clsZipper
             '圧縮率を上げる
             zc.CompressionLevel = Ionic.Zlib.CompressionLevel.BestCompression
             '圧縮するファイルの相対パス
+            If password <> "" Then
+                zc.Password = password
+            End If
             zc.AddSelectedFiles(fileName, filePath, "", False)
-            zc.Password = password
             Dim zipFileName As String
             zipFileName = fileName & ".zip"
             '圧縮先のファイル名

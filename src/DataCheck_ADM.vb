@@ -633,6 +633,7 @@ Public Class DataCheck_ADM
         Try
             If dbList.Count < 1 Then
                 ErrMSG = "%DataCheck_Msg_Err001%"
+                returnBool = False
                 Exit Try
             End If
 

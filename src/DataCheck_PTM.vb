@@ -120,9 +120,10 @@ Public Class DataCheck_PTM
 
         Try
 
-            ' An empty list only sets ErrMSG and leaves the check.
+            ' An empty list is reported as an error and no row checks run.
             If dbList.Count < 1 Then
                 ErrMSG = "%DataCheck_Msg_Err001%"
+                rValue = False
                 Exit Try
             End If
 

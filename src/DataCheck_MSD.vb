@@ -2147,9 +2147,9 @@ Public Class DataCheck_MSD
                                 ByVal column As String)
 
         Try
-            If Not (Integer.Parse(dc_loginADM.Item(ADM.iCompetence).Equals(clsCommon.iCompetence.kanri)) Or
-                    Integer.Parse(dc_loginADM.Item(ADM.iCompetence).Equals(clsCommon.iCompetence.seisaku)) Or
-                    Integer.Parse(dc_loginADM.Item(ADM.iCompetence).Equals(clsCommon.iCompetence.dairiKanri))) Then
+            If Not (Integer.Parse(dc_loginADM.Item(ADM.iCompetence)).Equals(clsCommon.iCompetence.kanri) Or
+                    Integer.Parse(dc_loginADM.Item(ADM.iCompetence)).Equals(clsCommon.iCompetence.seisaku) Or
+                    Integer.Parse(dc_loginADM.Item(ADM.iCompetence)).Equals(clsCommon.iCompetence.dairiKanri)) Then
 
                 If row(column).Equals("0") = False And
                     row(column).Equals("") = False Then

@@ -136,7 +136,9 @@ Public Class ADM_Delete
             End If
         Catch ex As Exception
             '例外処理
+            clsLog.Err("削除処理で例外が発生しました。", ex)
             dbValue.DBRollBack()
+            result = False
         End Try
 
         Return result

@@ -119,7 +119,9 @@ Public Class ADMlinkADR_Delete
                 Me.setMSG(errMSG)
             End If
         Catch ex As Exception
+            clsLog.Err("削除処理で例外が発生しました。", ex)
             dbValue.DBRollBack()
+            bRET = False
         End Try
 
         delete_MainProc = bRET

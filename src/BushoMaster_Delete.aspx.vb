@@ -166,7 +166,9 @@ Public Class BushoMaster_Delete
                 setMSG(errMSG)
             End If
         Catch ex As Exception
+            clsLog.Err("削除処理で例外が発生しました。", ex)
             dbValue.DBRollBack()
+            delete_MainProc = False
 
         End Try
 

@@ -88,7 +88,9 @@ Public Class MSD_Delete
                 setMSG(errMSG)
             End If
         Catch ex As Exception
+            clsLog.Err("削除処理で例外が発生しました。", ex)
             dbValue.DBRollBack()
+            delete_MainProc = False
         End Try
 
     End Function

@@ -157,7 +157,9 @@ Public Class PTM_Delete
                 setMSG(errMSG)
             End If
         Catch ex As Exception
+            clsLog.Err("削除処理で例外が発生しました。", ex)
             dbValue.DBRollBack()
+            bResult = False
         End Try
 
         Return bResult

@@ -194,6 +194,7 @@ Public Class ChangePassword_Edit
             SessionDB.DBCommit()
         Else
             SessionDB.DBRollBack()
+            Throw New ApplicationException("Session token could not be saved.")
         End If
 
         Dim HiddenValue As String = "<INPUT TYPE=""hidden"" name=""Token"" value=""" & token & """>"

@@ -24,6 +24,7 @@ Public Class SAPUser_Import
         Dim FileName As String = "SAPUserImport_" & Guid.NewGuid().ToString & ".csv"
         Dim Path As String = FolderPath & FileName
         objFile.SaveAs(Path)
+        Try
         Dim ReadFileName As String = FolderPath & FileName
         Dim objErr As Exception = Nothing
         Dim dc_File As String = clsCommon.OpenFile_getString(ReadFileName, IO.FileShare.ReadWrite, objErr, True)
@@ -49,6 +50,10 @@ Public Class SAPUser_Import
 
         ' Reached only when every row matched; a file with no data rows also ends here.
         bReturn = True  '戻り値
+
+        Finally
+            IO.File.Delete(Path)
+        End Try
 
         Return bReturn
     End Function

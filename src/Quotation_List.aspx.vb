@@ -207,7 +207,7 @@ Public Class Quotation_List
             Next
             '-- hidden項目の作成
             For Each keyName In tableKeys
-                tableHTML.Append("<INPUT TYPE=""hidden"" NAME=""" & keyName & """ VALUE=""" & row(keyName).ToString & """>" & vbCrLf)
+                tableHTML.Append("<INPUT TYPE=""hidden"" NAME=""" & keyName & """ VALUE=""" & System.Net.WebUtility.HtmlEncode(row(keyName).ToString) & """>" & vbCrLf)
             Next
 
             tableHTML.Append(clsCommon.gTab(6) & "</tr>" & vbCrLf)
@@ -277,7 +277,7 @@ Public Class Quotation_List
             Next
             '-- hidden項目の作成
             For Each keyName In tableKeys
-                tableHTML.Append("<INPUT TYPE=""hidden"" NAME=""" & keyName & """ VALUE=""" & row(keyName).ToString & """>" & vbCrLf)
+                tableHTML.Append("<INPUT TYPE=""hidden"" NAME=""" & keyName & """ VALUE=""" & System.Net.WebUtility.HtmlEncode(row(keyName).ToString) & """>" & vbCrLf)
             Next
 
             tableHTML.Append(clsCommon.gTab(9) & "</tr>" & vbCrLf)

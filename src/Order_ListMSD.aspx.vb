@@ -631,17 +631,18 @@ Public Class Order_ListMSD
                     html.Append(clsCommon.gTab(9) & "</dl>" & vbCrLf)
                 Next
 
-                html.Append(clsCommon.gTab(8) & "</td>" & vbCrLf) ':DETAIL DIV
-                html.Append(clsCommon.gTab(7) & "</tr>" & vbCrLf) ':DETAIL CELL
+                html.Append(clsCommon.gTab(8) & "</div>" & vbCrLf) ':DETAIL DIV
+                html.Append(clsCommon.gTab(8) & "</td>" & vbCrLf) ':DETAIL CELL
+                html.Append(clsCommon.gTab(7) & "</tr>" & vbCrLf) ':DETAIL ROW
             Else
                 html.Append(clsCommon.gTab(6) & "<tr>" & vbCrLf) ':DETAIL ROW
                 html.Append(clsCommon.gTab(7) & "<td COLSPAN=""" & DetailColumn & """>" & vbCrLf) ':DETAIL CELL
                 html.Append(clsCommon.gTab(8) & "<div class=""inner-data inner-browse"">" & vbCrLf) ':DETAIL DIV
-                html.Append(clsCommon.gTab(8) & "</td>" & vbCrLf) ':DETAIL DIV
-                html.Append(clsCommon.gTab(7) & "</tr>" & vbCrLf) ':DETAIL CELL
+                html.Append(clsCommon.gTab(8) & "</div>" & vbCrLf) ':DETAIL DIV
+                html.Append(clsCommon.gTab(8) & "</td>" & vbCrLf) ':DETAIL CELL
+                html.Append(clsCommon.gTab(7) & "</tr>" & vbCrLf) ':DETAIL ROW
 
             End If
-            html.Append(clsCommon.gTab(6) & "</tr>" & vbCrLf) ':ROW
         Next
 
         Return html.ToString()

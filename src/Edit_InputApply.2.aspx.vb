@@ -563,6 +563,7 @@ Partial Public Class Edit_InputApply
                 sOtherHtml &= "</div>" & vbCrLf
                 sOtherHtml &= "</div>" & vbCrLf
             End If
+            sOtherHtml &= gTab(1) & "</div>" & vbCrLf
 
         Next
 

@@ -32,6 +32,7 @@ Public Class ADD_Export
                     End If
             End Select
         Catch ex As Exception
+            bcheck = True
         End Try
         If bcheck = True Then
             notCompetenceError()

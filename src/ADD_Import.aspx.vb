@@ -33,6 +33,7 @@ Public Class ADD_Import
                     End If
             End Select
         Catch ex As Exception
+            bcheck = True
         End Try
         If bcheck = True Then
             notCompetenceError()

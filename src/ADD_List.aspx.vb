@@ -36,6 +36,7 @@ Public Class ADD_List
                 End Select
 
             Catch ex As Exception
+                competencecheck = True
             End Try
 
             If competencecheck Then

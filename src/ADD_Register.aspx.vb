@@ -32,6 +32,7 @@ Public Class ADD_Register
 
 
             Catch ex As Exception
+                competencecheck = True
             End Try
 
             If competencecheck Then

@@ -13,8 +13,6 @@ Public Class ADD_Search
         End If
 
         Dim isCompetenceErr As Boolean = False
-        ' A parse failure is swallowed by the empty Catch. isCompetenceErr then stays False and
-        ' the screen is built.
         Try
             Select Case Integer.Parse(_dc_loginADM(ADM.iCompetence))
                 Case 0
@@ -32,6 +30,7 @@ Public Class ADD_Search
                 Case Else
             End Select
         Catch ex As Exception
+            isCompetenceErr = True
 
         End Try
 

@@ -65,6 +65,7 @@ Public Class ADMExport
 
 
             Catch ex As Exception
+                competencecheck = True
             End Try
 
             If competencecheck Then

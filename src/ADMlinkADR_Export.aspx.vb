@@ -102,6 +102,7 @@ Partial Public Class ADMlinkADR_Export
                         competence = True
                 End Select
             Catch ex As Exception
+                competence = True
             End Try
             If competence = True Then
                 Call notCompetenceError()

@@ -37,6 +37,7 @@ Partial Public Class ADMlinkADR_Import
                         competence = True
                 End Select
             Catch ex As Exception
+                competence = True
             End Try
             If competence = True Then
                 Call notCompetenceError()

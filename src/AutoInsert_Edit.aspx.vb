@@ -33,6 +33,7 @@ Public Class AutoInsert_Edit
                         bError = True
                 End Select
             Catch ex As Exception
+                bError = True
             End Try
 
             If bError Then : notCompetenceError()

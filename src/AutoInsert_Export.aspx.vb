@@ -24,6 +24,7 @@ Public Class AutoInsert_Export
                         bError = True
                 End Select
             Catch ex As Exception
+                bError = True
             End Try
 
             If bError Then : notCompetenceError()

@@ -27,6 +27,7 @@ Public Class AutoInsert_Import
                         bError = True
                 End Select
             Catch ex As Exception
+                bError = True
             End Try
 
             If bError Then : notCompetenceError()

@@ -21,6 +21,7 @@ Public Class AutoInsert_Register
                         bError = True
                 End Select
             Catch ex As Exception
+                bError = True
             End Try
 
             If bError Then : notCompetenceError()

@@ -26,6 +26,7 @@ Public Class AutoInsert_Search
                         bError = True
                 End Select
             Catch ex As Exception
+                bError = True
             End Try
 
             If bError Then : notCompetenceError()

@@ -20,8 +20,7 @@ Public Class BushoMaster_Delete
         End If
         '//権限チェック
         Dim bolCompetenceFlg As Boolean = False
-        ' A level that is missing or fails to parse, or any unlisted level such as 3, leaves the
-        ' flag False, and the page carries on.
+        ' Any unlisted level such as 3 leaves the flag False, and the page carries on.
         Try
             Select Case Integer.Parse(Me.dc_loginADM(ADM.iCompetence))
                 Case 0
@@ -41,6 +40,7 @@ Public Class BushoMaster_Delete
             End Select
 
         Catch ex As Exception
+            bolCompetenceFlg = True
 
         End Try
 

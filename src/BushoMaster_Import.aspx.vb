@@ -22,7 +22,7 @@ Public Class BushoMaster_Import
         Dim bolCompetenceFlg As Boolean = False
         Try
             ' Levels 0, 1 and 4 are refused, and 2 and 5 unless the pattern flag is "1". An
-            ' unparsable or unlisted level passes.
+            ' unparsable level is refused too; an unlisted level passes.
             Select Case Integer.Parse(Me.dc_loginADM(ADM.iCompetence))
                 Case 0
                     ' 表示
@@ -41,6 +41,7 @@ Public Class BushoMaster_Import
             End Select
 
         Catch ex As Exception
+            bolCompetenceFlg = True
 
         End Try
 

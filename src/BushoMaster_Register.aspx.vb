@@ -34,6 +34,7 @@ Public Class BushoMaster_Register
             End Select
 
         Catch ex As Exception
+            bolCompetenceFlg = True
 
         End Try
 

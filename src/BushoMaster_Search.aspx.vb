@@ -16,8 +16,6 @@ Public Class BushoMaster_Search
 
         Dim blnErr As Boolean = False
         Try
-            ' If the login data holds no parsable number, the exception is swallowed and blnErr
-            ' stays False, so no role error is raised.
             Dim iComp As Integer = Integer.Parse(dc_loginADM.Item(ADM.iCompetence))
             ' Roles 0, 1 and 4 are always refused. Roles 2 and 5 pass only when the pattern flag
             ' is "1". Role 3 and any value outside 0 to 5 pass.
@@ -46,7 +44,7 @@ Public Class BushoMaster_Search
                     End If
             End Select
         Catch ex As Exception
-            Exit Try
+            blnErr = True
         End Try
 
         If blnErr = True Then

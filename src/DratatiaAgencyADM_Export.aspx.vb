@@ -22,6 +22,7 @@ Public Class DratatiaAgencyADM_Export
                     bCompetence = True
             End Select
         Catch ex As Exception
+            bCompetence = True
         End Try
 
         '対象外の権限の場合

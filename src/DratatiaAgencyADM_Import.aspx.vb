@@ -36,6 +36,7 @@ Public Class DratatiaAgencyADM_Import
                     bCompetence = True
             End Select
         Catch ex As Exception
+            bCompetence = True
         End Try
 
         '対象外の権限の場合

@@ -50,6 +50,7 @@ Public Class ItemChange_Search
                 End Select
 
             Catch ex As Exception
+                boolCheck = True
 
             End Try
 

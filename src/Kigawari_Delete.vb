@@ -23,8 +23,7 @@ Public Class Kigawari_Delete
         '権限を確認
         Dim bNoAccess As Boolean = False
         Try
-            ' Only these cases set bNoAccess. Any other value, or one Integer.Parse rejects,
-            ' leaves it False.
+            ' Only these cases set bNoAccess. Any other value leaves it False.
             Select Case Integer.Parse(dc_loginADM(ADM.iCompetence))
                 Case 0
                     'Admin（アクセス不可）
@@ -45,6 +44,7 @@ Public Class Kigawari_Delete
                     bNoAccess = True
             End Select
         Catch ex As Exception
+            bNoAccess = True
         End Try
         If bNoAccess Then
             Me.notCompetenceError()

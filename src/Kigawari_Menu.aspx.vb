@@ -31,7 +31,7 @@ Public Class Kigawari_Menu
                         notCompetence = True
                 End Select
             Catch ex As Exception
-
+                notCompetence = True
             End Try
 
             If notCompetence Then

@@ -33,6 +33,7 @@ Public Class KyotenMasterMY_Search
                     chkComp = True
             End Select
         Catch ex As Exception
+            chkComp = True
 
         End Try
 

@@ -57,6 +57,7 @@ Public Class KyotenMaster_Register
                         notComp = True
                 End Select
             Catch ex As Exception
+                notComp = True
             End Try
 
             If notComp Then

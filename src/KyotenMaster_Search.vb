@@ -53,6 +53,7 @@ Public Class KyotenMaster_Search
             End Select
 
         Catch ex As Exception
+            NG_User_Flag = True
 
         End Try
 

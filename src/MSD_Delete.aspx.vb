@@ -39,11 +39,10 @@ Public Class MSD_Delete
             End Select
 
         Catch ex As Exception
+            isError = True
 
         End Try
 
-        ' An exception in the Select is caught silently, so only the checks that actually ran can
-        ' set isError.
         If isError Then notCompetenceError()
 
         dbMSD = New clsMSDTable("", DBConnection)

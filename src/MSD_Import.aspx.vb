@@ -47,6 +47,7 @@ Public Class MSD_Import
 
             Catch ex As Exception
                 ' 変換失敗時
+                bErr = True
             End Try
             If bErr Then
                 notCompetenceError()

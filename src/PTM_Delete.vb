@@ -41,6 +41,7 @@ Public Class PTM_Delete
                     NG_User_Flag = True
             End Select
         Catch ex As Exception
+            NG_User_Flag = True
         End Try
 
         If NG_User_Flag Then

@@ -53,7 +53,7 @@ Public Class PTM_Edit
                         bError = True
                 End Select
             Catch ex As Exception
-                'OK
+                bError = True
             End Try
 
             If bError Then

@@ -44,6 +44,7 @@ Public Class PTM_Export
                 End Select
 
             Catch ex As Exception
+                isNotAccess = True
 
             End Try
 

@@ -45,6 +45,7 @@ Public Class PTM_Import
                         isNotAccess = True
                 End Select
             Catch ex As Exception
+                isNotAccess = True
 
             End Try
 

@@ -42,6 +42,7 @@ Public Class PTM_Register
                         isNotAccess = True
                 End Select
             Catch ex As Exception
+                isNotAccess = True
 
             End Try
 

@@ -41,6 +41,7 @@ Public Class Product_Export
             End If
 
         Catch ex As Exception
+            isNotCompetence = True
 
         End Try
 
@@ -155,6 +156,7 @@ Public Class Product_Delete
             End If
 
         Catch ex As Exception
+            isNotCompetence = True
 
         End Try
 
@@ -371,6 +373,7 @@ Public Class Product_Import
             End If
 
         Catch ex As Exception
+            isNotCompetence = True
 
         End Try
 

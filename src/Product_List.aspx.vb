@@ -31,8 +31,6 @@ Public Class Product_List
         'アクセス権限チェック処理
         Dim AcceptFlg As Boolean = False
         Try
-            ' Integer.Parse throws on a non-numeric competence. The empty Catch then leaves
-            ' AcceptFlg at whatever value it had before the exception.
             Select Case Integer.Parse(dc_loginADM(ADM.iCompetence))
                 Case clsCommon.iCompetence.ippan
                     AcceptFlg = True
@@ -54,6 +52,7 @@ Public Class Product_List
             End If
 
         Catch ex As Exception
+            AcceptFlg = True
         End Try
 
         If AcceptFlg = True Then

@@ -70,6 +70,7 @@ Public Class Product_Register
                 blnNotCompetence = True
             End If
         Catch ex As Exception
+            blnNotCompetence = True
 
         End Try
 

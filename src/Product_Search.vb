@@ -63,6 +63,7 @@ Public Class Product_Search
             End If
 
         Catch ex As Exception
+            NG_User_Flag = True
 
         End Try
 

@@ -26,6 +26,7 @@ Public Class Quotation_Import
                         bcError = True
                 End Select
             Catch ex As Exception
+                bcError = True
 
             End Try
 

@@ -37,6 +37,7 @@ Public Class Quotation_List
                     blnNotCompetence = True
             End Select
         Catch ex As Exception
+            blnNotCompetence = True
 
         End Try
 

@@ -56,6 +56,7 @@ Public Class Quotation_Register
                         notComp = True
                 End Select
             Catch ex As Exception
+                notComp = True
             End Try
 
             If notComp Then

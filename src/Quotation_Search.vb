@@ -52,6 +52,7 @@ Public Class Quotation_Search
 
             End Select
         Catch ex As Exception
+            NG_User_Flag = True
 
         End Try
 

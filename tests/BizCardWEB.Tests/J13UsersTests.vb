@@ -69,6 +69,18 @@ Public Class J13UsersTests
     End Sub
 
     <Fact>
+    Public Sub ReEditingAFailedRegisterKeepsTheTypedOfficeCode()
+        Dim browser As WebClient = SignedIn("office", "demo", "ofcadmin", "Admin1234")
+        Dim result As String = EditAndRegister(browser, "ADM_Edit.aspx", {"Edit_Mode", "I", "sOrgaID", "office", "backPage", "ADM_List.aspx"}, "ADM_Register.aspx",
+            "Edit_Mode", "I", "backPage", "ADM_List.aspx", "sOrgaID", "office", "sSyainNo", "t13ofc", "sPassword", "T13Ofc001", "changePass", "0", "iCompetence", "0",
+            "sBusho", "総務部", "sNameSei", "", "sNameMei", "名", "sEMail", "t13ofc@example.com", "sHiKanriID", "0", "sKanriID", "K13", "iRecvAplyMail", "0", "lApproval", "0", "sOfficeCode", "OF13")
+        Assert.Contains("登録に失敗しました。", result)
+        ' 再編集 posts the result page's form to the edit page, which refills the form from the failed post
+        Dim again As String = WebClient.Text(browser.Post("ADM_Edit.aspx", FormFields(result, "frmBack", "Edit_Mode", "")))
+        Assert.Contains("name=""sOfficeCode"" value=""OF13""", again)
+    End Sub
+
+    <Fact>
     Public Sub AdministratorCannotDeleteHimself()
         Dim result As String = WebClient.Text(SignedIn().Post("ADM_Delete.aspx", "sOrgaID", "demo", "sSyainNo", "admin", "backPage", "ADM_List.aspx"))
         Assert.Contains("このデータは削除できません。", result)

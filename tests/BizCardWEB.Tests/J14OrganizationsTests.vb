@@ -52,9 +52,14 @@ Public Class J14OrganizationsTests
         ' the delete button sends the checked rows' IDs joined with commas
         Dim listed As String = List(browser, "t14")
         Dim checkedIDs As String = RowFields(listed, "t14c")("sOrgaID") & "," & RowFields(listed, "t14d")("sOrgaID")
+        Dim parts As String = IO.Path.Combine(SrcDirectory(), "cgi", "Parts")
+        Assert.True(IO.Directory.Exists(IO.Path.Combine(parts, "t14c")))
         Assert.Contains("このデータは正常に削除されました。", WebClient.Text(browser.Post("OGM_Delete.aspx", FormFields(listed, "frmAction", "Edit_Mode", "D", "sOrgaID", checkedIDs))))
         Assert.Contains("該当するデータがありません。", List(browser, "t14c"))
         Assert.Contains("該当するデータがありません。", List(browser, "t14d"))
+        ' each checked organization's folders go with it
+        Assert.False(IO.Directory.Exists(IO.Path.Combine(parts, "t14c")))
+        Assert.False(IO.Directory.Exists(IO.Path.Combine(parts, "t14d")))
     End Sub
 
     <Fact>

@@ -58,9 +58,12 @@ Public Class J26KyotenMasterTests
         Dim browser = SignedInManager()
         Dim edit = WebClient.Text(browser.Post("KyotenMaster_Edit.aspx", NewSite))
         Dim hidden = Text.RegularExpressions.Regex.Matches(edit, "<input type=""hidden"" name=""([^""]+)"" value=""([^""]*)"">", Text.RegularExpressions.RegexOptions.IgnoreCase).Cast(Of Text.RegularExpressions.Match)
-        Dim fields = hidden.SelectMany(Function(m) {m.Groups(1).Value, m.Groups(2).Value}).Concat({"sID", "", "iSide", "0", "lSort", "1", "sType", "sBusyoNm1", "sDisplay", "T26again", "sText", "x"}).ToArray()
+        Dim fields = hidden.SelectMany(Function(m) {m.Groups(1).Value, m.Groups(2).Value}).Concat({"sID", "", "iSide", "0", "lSort", "1", "sType", "sBusyoNm1", "sDisplay", "T26again", "sText", "x", "sYubin1", "105-0026", "sAddressA1", "東京都港区芝"}).ToArray()
         Assert.Contains("登録に失敗しました", WebClient.Text(browser.Post("KyotenMaster_Register.aspx", fields)))
-        Assert.Contains("value=""T26again""", WebClient.Text(browser.Post("KyotenMaster_Edit.aspx", "sOrgaID", "mst")))
+        Dim again = WebClient.Text(browser.Post("KyotenMaster_Edit.aspx", "sOrgaID", "mst"))
+        Assert.Contains("value=""T26again""", again)
+        Assert.Contains("name=""sYubin1"" value=""105-0026""", again)
+        Assert.Contains("name=""sAddressA1"" value=""東京都港区芝""", again)
     End Sub
 
     <Fact>

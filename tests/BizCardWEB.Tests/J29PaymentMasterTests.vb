@@ -44,6 +44,18 @@ Public Class J29PaymentMasterTests
     End Sub
 
     <Fact>
+    Public Sub ARowAnotherSessionDeletedFirstIsNotReportedDeleted()
+        Dim browser = SignedInManager()
+        EditAndRegister(browser, "PaymentMaster_Edit.aspx", {"Edit_Mode", "I", "backPage", "PaymentMaster_List.aspx"},
+                        "PaymentMaster_Register.aspx", "Edit_Mode", "I", "sOrgaID", "demo", "sID", "T29D", "sPaymentNumber", "PAY-T29D")
+        Assert.Contains("正常に削除されました", WebClient.Text(SignedInManager().Post("PaymentMaster_Delete.aspx", "sOrgaID", "demo", "sID", "T29D")))
+
+        Dim deleted = WebClient.Text(browser.Post("PaymentMaster_Delete.aspx", "sOrgaID", "demo", "sID", "T29D"))
+        Assert.Contains("このデータは削除できません", deleted)
+        Assert.DoesNotContain("正常に削除されました", deleted)
+    End Sub
+
+    <Fact>
     Public Sub AnExistingIdIsNotRegisteredTwice()
         Dim browser = SignedInManager()
         Dim page = EditAndRegister(browser, "PaymentMaster_Edit.aspx", {"Edit_Mode", "I"},

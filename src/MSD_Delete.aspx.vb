@@ -39,11 +39,10 @@ Public Class MSD_Delete
             End Select
 
         Catch ex As Exception
+            isError = True
 
         End Try
 
-        ' An exception in the Select is caught silently, so only the checks that actually ran can
-        ' set isError.
         If isError Then notCompetenceError()
 
         dbMSD = New clsMSDTable("", DBConnection)
@@ -88,7 +87,9 @@ Public Class MSD_Delete
                 setMSG(errMSG)
             End If
         Catch ex As Exception
+            clsLog.Err("削除処理で例外が発生しました。", ex)
             dbValue.DBRollBack()
+            delete_MainProc = False
         End Try
 
     End Function

@@ -41,6 +41,7 @@ Public Class PTM_Delete
                     NG_User_Flag = True
             End Select
         Catch ex As Exception
+            NG_User_Flag = True
         End Try
 
         If NG_User_Flag Then
@@ -157,7 +158,9 @@ Public Class PTM_Delete
                 setMSG(errMSG)
             End If
         Catch ex As Exception
+            clsLog.Err("削除処理で例外が発生しました。", ex)
             dbValue.DBRollBack()
+            bResult = False
         End Try
 
         Return bResult

@@ -293,7 +293,7 @@ Public Class Product_Import
             Dim a As New List(Of String)
             a.AddRange(Split(lines(offset), sep))
 
-            Dim okaiiwaf As Boolean = False
+            Dim lHakoNumf As Boolean = False
             Dim sOrgaIDf As Boolean = False
             Dim sProductCodef As Boolean = False
             Dim sNamef As Boolean = False
@@ -309,7 +309,7 @@ Public Class Product_Import
                     Case "sName" : sNamef = True
                     Case "lPrintSide" : lPrintSidef = True
                     Case "lID" : lIDf = True
-                    Case "lHakoNum" : okaiiwaf = True
+                    Case "lHakoNum" : lHakoNumf = True
                     Case "lPrice" : lPricef = True
                 End Select
 
@@ -318,7 +318,7 @@ Public Class Product_Import
             Dim tbl As String = ""
             If sOrgaIDf And sProductCodef And sNamef And lPrintSidef Then tbl = "tblProduct"
             If sOrgaIDf And sProductCodef And lPrintSidef And lIDf Then tbl = "tblProductPTM"
-            If sOrgaIDf And sProductCodef And okaiiwaf And lPricef Then tbl = "tblPriceTable"
+            If sOrgaIDf And sProductCodef And lHakoNumf And lPricef Then tbl = "tblPriceTable"
 
             If tbl = "" Then
                 title_proc = False

@@ -243,8 +243,8 @@ Public Class ADMExp_Import
         ADMEXPtoADM = False
         Dim sOrgaID As String = "solnero"
         clsLog.Debug("clsSettingXML._dcXMLValue(ConfigKeys.Solnero_ImportDefOrgaID)=" & clsSettingXML._dcXMLValue(ConfigKeys.Solnero_ImportDefOrgaID), Nothing)
-        If clsSettingXML._dcXMLValue(ConfigKeys.Solnero_ImportDefOrgaID).ToString.Length > 0 Then
-            sOrgaID = clsSettingXML._dcXMLValue(ConfigKeys.Solnero_ImportDefOrgaID).ToString()
+        If clsSettingXML._dcXMLValue(ConfigKeys.Solnero_ImportDefOrgaID).Length > 0 Then
+            sOrgaID = clsSettingXML._dcXMLValue(ConfigKeys.Solnero_ImportDefOrgaID)
         End If
         clsLog.Debug("sOrgaID=" & sOrgaID, Nothing)
         Dim sADMEXP As String
@@ -267,7 +267,7 @@ Public Class ADMExp_Import
         Dim i As Long = 0
         Dim j As Long = 1
         clsLog.Debug("clsSettingXML._dcXMLValue(ConfigKeys.Solnero_ImportHeaderWith)=" & clsSettingXML._dcXMLValue(ConfigKeys.Solnero_ImportHeaderWith), Nothing)
-        If clsSettingXML._dcXMLValue(ConfigKeys.Solnero_ImportHeaderWith).ToString() <> "1" Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.Solnero_ImportHeaderWith) <> "1" Then
             j = 0
         End If
         For i = j To aADMEXP.Count - 1

@@ -1012,7 +1012,7 @@ Public Class DataCheck_MSD
         Dim strOrderBy As String = "MSD.sOrgaID , MSD.sSyainNo , MSD.sMeishiNo , MSD.lPrintSide "
 
         ' The configured ORDER BY is used as written, and only when bOrder is True.
-        If clsSettingXML._dcXMLValue(ConfigKeys.OrderListOrderBy).ToString.Length > 0 And bOrder Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.OrderListOrderBy).Length > 0 And bOrder Then
             strOrderBy = clsSettingXML._dcXMLValue(ConfigKeys.OrderListOrderBy)
         End If
 

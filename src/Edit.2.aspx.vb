@@ -631,11 +631,11 @@ Public Partial Class Edit
                 '「参照から上書きしない項目」による抑止
                 '「clsSettingXML._dcXMLValue(ConfigKeys.EditForm_ReferenceColumn)」設定ファイルの中にある文字列をもつキーを
                 'キーリストから削除する。
-                If clsSettingXML._dcXMLValue(ConfigKeys.EditForm_ReferenceColumn).ToString.Length > 0 Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.EditForm_ReferenceColumn).Length > 0 Then
                     Dim i As Long = 0
                     Dim j As Long = 0
                     Dim EditForm_ReferenceColumns() As String = Nothing
-                    EditForm_ReferenceColumns = Split(clsSettingXML._dcXMLValue(ConfigKeys.EditForm_ReferenceColumn).ToString, ",")
+                    EditForm_ReferenceColumns = Split(clsSettingXML._dcXMLValue(ConfigKeys.EditForm_ReferenceColumn), ",")
                     For i = 0 To EditForm_ReferenceColumns.Count - 1
                         'MSD冗長対象リストの個数
                         For j = 0 To li_kagenTarget.Count - 1
@@ -738,7 +738,7 @@ Public Partial Class Edit
         Dim keywordCheckStr_order As String = ""
 
         'キーワードチェック対象ならば、
-        If clsSettingXML._dcXMLValue(ConfigKeys.EditFormKeywordCheck).ToString.Length > 0 Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.EditFormKeywordCheck).Length > 0 Then
             '　保存用チェックスクリプト生成
             '　注文時チェックスクリプト生成
             keywordCheckStr_save = clsCommon.set_KeywordCheck(dbMSD, newRow, dc_loginOGM)

@@ -86,7 +86,7 @@ Partial Public Class Edit_InputApply
                     ' CheckPreviewDone.
                     retHtml &= gTab(3) & "<input id=""btnPreview2"" class=""btn btn-primary btn-main"" type=""button"" value=""プレビュー"" name=""op"" OnClick=""CheckPreviewDone(" & index & ");"">" & vbCrLf
                 End If
-                If clsSettingXML._dcXMLValue(ConfigKeys.EditInputApply_ShinseiUntilCheckAllPreviewMsg01).ToString.Length > 0 Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.EditInputApply_ShinseiUntilCheckAllPreviewMsg01).Length > 0 Then
                     ' This placeholder token is emitted literally into the returned HTML.
                     retHtml &= "%CheckAllPreviewMsg01%"
                 End If

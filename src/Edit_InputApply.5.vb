@@ -271,12 +271,12 @@ Partial Public Class Edit_InputApply
         Dim PreviewCheckMsg2 As String = ""
 
         ' An empty setting leaves the message empty.
-        If clsSettingXML._dcXMLValue(ConfigKeys.EditInputApply_ShinseiUntilCheckAllPreviewMsg01).ToString.Length > 0 Then
-            PreviewCheckMsg1 = clsSettingXML._dcXMLValue(ConfigKeys.EditInputApply_ShinseiUntilCheckAllPreviewMsg01).ToString
+        If clsSettingXML._dcXMLValue(ConfigKeys.EditInputApply_ShinseiUntilCheckAllPreviewMsg01).Length > 0 Then
+            PreviewCheckMsg1 = clsSettingXML._dcXMLValue(ConfigKeys.EditInputApply_ShinseiUntilCheckAllPreviewMsg01)
         End If
 
-        If clsSettingXML._dcXMLValue(ConfigKeys.EditInputApply_ShinseiUntilCheckAllPreviewMsg02).ToString.Length > 0 Then
-            PreviewCheckMsg2 = clsSettingXML._dcXMLValue(ConfigKeys.EditInputApply_ShinseiUntilCheckAllPreviewMsg02).ToString
+        If clsSettingXML._dcXMLValue(ConfigKeys.EditInputApply_ShinseiUntilCheckAllPreviewMsg02).Length > 0 Then
+            PreviewCheckMsg2 = clsSettingXML._dcXMLValue(ConfigKeys.EditInputApply_ShinseiUntilCheckAllPreviewMsg02)
         End If
 
         ' In approval mode both messages are cleared unless the setting is exactly "ON". In

@@ -486,7 +486,7 @@ Partial Public MustInherit Class ListMSD_PageBase
                 End If
 
                 '選択中のパターンにのキーワードチェック
-                If clsSettingXML._dcXMLValue(ConfigKeys.EditFormKeywordCheck).ToString.Length > 0 Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.EditFormKeywordCheck).Length > 0 Then
 
                     Dim dcMSDKey As New Dictionary(Of String, String)
                     Dim m_DBTbl As clsDataTable

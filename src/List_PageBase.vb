@@ -305,7 +305,7 @@ Public MustInherit Class List_PageBase
 
         'お客様一覧の場合、並び方が特別なため、間にswitchを挟む
         If TableName.Equals("MSD") _
-            And (clsSettingXML._dcXMLValue(ConfigKeys.OrderListOrderBy).ToString.Length > 0) Then
+            And (clsSettingXML._dcXMLValue(ConfigKeys.OrderListOrderBy).Length > 0) Then
 
             Dim setNotOrder As Boolean = False
             ' Frame 1 is the method that called Make_ListHTML. setNotOrder is True only when that

@@ -172,7 +172,7 @@ Public Class Login
             For Each record As DataRow In targetTable.TableValue.Rows
                 clsLog.Debug("clsSettingXML._dcXMLValue(ConfigKeys.LoginOrgaList)=" & clsSettingXML._dcXMLValue(ConfigKeys.LoginOrgaList))
                 clsLog.Debug("clsSettingXML._dcXMLValue(ConfigKeys.Login_LoginOrgaList_HideOrga)=" & clsSettingXML._dcXMLValue(ConfigKeys.Login_LoginOrgaList_HideOrga))
-                If clsSettingXML._dcXMLValue(ConfigKeys.LoginOrgaList).Equals("ON") And clsSettingXML._dcXMLValue(ConfigKeys.Login_LoginOrgaList_HideOrga).ToString.Length > 0 Then
+                If clsSettingXML._dcXMLValue(ConfigKeys.LoginOrgaList).Equals("ON") And clsSettingXML._dcXMLValue(ConfigKeys.Login_LoginOrgaList_HideOrga).Length > 0 Then
                     '表示対象から除外対象があれば動作
                     Dim cArryList() As String = Nothing
                     cArryList = Split(clsSettingXML._dcXMLValue(ConfigKeys.Login_LoginOrgaList_HideOrga), ",")

@@ -1304,9 +1304,9 @@ Public Class OGM_Edit
             sHaisoTypeNameList(1) = "特急"
 
             Dim sSplitList() As String
-            If clsSettingXML._dcXMLValue(ConfigKeys.ProductMaster_HaisoTypeStr).ToString.Length > 0 Then
+            If clsSettingXML._dcXMLValue(ConfigKeys.ProductMaster_HaisoTypeStr).Length > 0 Then
                 '領域,至急,特急を分割
-                sSplitList = Strings.Split(clsSettingXML._dcXMLValue(ConfigKeys.ProductMaster_HaisoTypeStr).ToString, vbTab)
+                sSplitList = Strings.Split(clsSettingXML._dcXMLValue(ConfigKeys.ProductMaster_HaisoTypeStr), vbTab)
                 '至急文字格納
                 sHaisoTypeNameList(0) = sSplitList(1)
                 '特急文字格納

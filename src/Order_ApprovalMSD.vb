@@ -1668,14 +1668,14 @@ Public Class Order_ApprovalMSD
                                 End If
                             Case MSD.lHaisoType
                                 '配送方法
-                                If _dc_loginOGM(OGM.lHaisoType).Equals("1") And clsSettingXML._dcXMLValue(ConfigKeys.HaisoTypeStr).ToString.Length > 0 Then
+                                If _dc_loginOGM(OGM.lHaisoType).Equals("1") And clsSettingXML._dcXMLValue(ConfigKeys.HaisoTypeStr).Length > 0 Then
 
                                     Dim sHaisoType As String = ""
 
                                     ' HaisoTypeStr is a comma list indexed by lHaisoType; for
                                     ' example, "A,B,C" with 1 gives "B". An index out of range or
                                     ' a non-number falls back to the raw value.
-                                    Dim sHaisoTypes As String() = Split(clsSettingXML._dcXMLValue(ConfigKeys.HaisoTypeStr).ToString, ",")
+                                    Dim sHaisoTypes As String() = Split(clsSettingXML._dcXMLValue(ConfigKeys.HaisoTypeStr), ",")
 
                                     Try
                                         sHaisoType = sHaisoTypes(row.Item(key))

@@ -740,7 +740,7 @@ Public Class Product_Edit
         clsLog.Debug("clsSettingXML._dcXMLValue(ConfigKeys.ProductMaster_HaisoTypeStr)=" & clsSettingXML._dcXMLValue(ConfigKeys.ProductMaster_HaisoTypeStr))
 
         ' 配送区分文字定義がある場合
-        If (clsSettingXML._dcXMLValue(ConfigKeys.ProductMaster_HaisoTypeStr).ToString.Length > 0) Then
+        If (clsSettingXML._dcXMLValue(ConfigKeys.ProductMaster_HaisoTypeStr).Length > 0) Then
             sHaisoTypeStr = clsSettingXML._dcXMLValue(ConfigKeys.ProductMaster_HaisoTypeStr)
         End If
         clsLog.Debug("sDispStr=" & sHaisoTypeStr)

@@ -171,7 +171,7 @@ Public Class Product_List
         ' This is a tab-separated list of delivery-type labels. Entries 1 and 2 are needed for
         ' types 1 and 2, and entry 0 is used for any other type; "A<TAB>B<TAB>C" shows C for type
         ' 2 and A for type 0.
-        If _dcXMLValue(ConfigKeys.ProductMaster_HaisoTypeStr).ToString.Length > 0 Then
+        If _dcXMLValue(ConfigKeys.ProductMaster_HaisoTypeStr).Length > 0 Then
             HaisoTypeStr = Split(_dcXMLValue(ConfigKeys.ProductMaster_HaisoTypeStr), vbTab)
         End If
 

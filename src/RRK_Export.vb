@@ -274,7 +274,7 @@ Public Class RRK_Export
                 ' Only a value equal to "shift-jis", ignoring case, switches to code page 932. Any
                 ' other non-empty value keeps UTF-8.
                 If clsSettingXML._dcXMLValue(ConfigKeys.MYPlusSeikyuCSVCharCode) <> "" Then
-                    If clsSettingXML._dcXMLValue(ConfigKeys.MYPlusSeikyuCSVCharCode).ToString().ToLower = "shift-jis" Then
+                    If clsSettingXML._dcXMLValue(ConfigKeys.MYPlusSeikyuCSVCharCode).ToLower = "shift-jis" Then
                         str_enc = System.Text.Encoding.GetEncoding(932)
                     End If
                 End If

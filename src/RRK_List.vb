@@ -460,7 +460,7 @@ Public Class RRK_List : Inherits List_PageBase
         Dim Find As Boolean = True
 
         clsLog.Debug("clsSettingXML._dcXMLValue(ConfigKeys.RirekiDisableColumn)=" & clsSettingXML._dcXMLValue(ConfigKeys.RirekiDisableColumn))
-        If clsSettingXML._dcXMLValue(ConfigKeys.RirekiDisableColumn).ToString.Length > 0 Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.RirekiDisableColumn).Length > 0 Then
             If isDisableColumn(MSD.sOrgaID) Then
                 Find = False
             End If
@@ -500,7 +500,7 @@ Public Class RRK_List : Inherits List_PageBase
 
         '気変わり
         Dim sKigawari As String = ""
-        If clsSettingXML._dcXMLValue(ConfigKeys.RirekiDisableColumn).ToString.Length > 0 Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.RirekiDisableColumn).Length > 0 Then
             If isDisableColumn(MSD.lKigawari) Then
                 Find = False
             End If
@@ -614,7 +614,7 @@ Public Class RRK_List : Inherits List_PageBase
 
         Dim sHaisoTypeHead As String = ""
 
-        If clsSettingXML._dcXMLValue(ConfigKeys.RirekiDisableColumn).ToString.Length > 0 Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.RirekiDisableColumn).Length > 0 Then
             If isDisableColumn(RRK_EX.lHaisoType) Then
                 Find = False
             End If
@@ -1020,7 +1020,7 @@ Public Class RRK_List : Inherits List_PageBase
         '指定されたColumnの表示を非表示とするフラグ
         Dim bRet As Boolean = False
         '非表示指定がない場合
-        If clsSettingXML._dcXMLValue(ConfigKeys.RirekiDisableColumn).ToString.Length = 0 Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.RirekiDisableColumn).Length = 0 Then
         Else
             Dim vDisalble() As String = Nothing
             vDisalble = Split(clsSettingXML._dcXMLValue(ConfigKeys.RirekiDisableColumn), vbTab)

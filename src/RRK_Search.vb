@@ -1100,7 +1100,7 @@ Public Class RRK_Search
             Dim sHaisoType = New String() {"%Edit_str_DeliveryNormal%", "%Edit_str_DeliveryUrgent%", "%Edit_str_DeliveryExpress%"}
             ' HaisoTypeStr, when set, is split on commas. Indices 0 to 2 are read below, so it
             ' must hold at least three labels, and any beyond the third are ignored.
-            If (clsSettingXML._dcXMLValue(ConfigKeys.HaisoTypeStr).ToString.Length > 0) Then
+            If (clsSettingXML._dcXMLValue(ConfigKeys.HaisoTypeStr).Length > 0) Then
                 sHaisoType = Split(clsSettingXML._dcXMLValue(ConfigKeys.HaisoTypeStr), ",")
             End If
             If sHaisoType.Count = 0 Then

@@ -3181,10 +3181,10 @@ Public Class clsCommon
     Public Shared Function set_KeywordCheck(dbMSD As clsMSDTable, rowMSD As DataRow, ByRef dcLoginOGM As Dictionary(Of String, String), Optional ByRef bListMode As Boolean = False)
         Dim sKeyworCheckDisp As String = ""
         clsLog.Debug("clsSettingXML._dcXMLValue(ConfigKeys.EditFormKeywordCheck)=" & clsSettingXML._dcXMLValue(ConfigKeys.EditFormKeywordCheck))
-        If clsSettingXML._dcXMLValue(ConfigKeys.EditFormKeywordCheck).ToString.Length = 0 Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.EditFormKeywordCheck).Length = 0 Then
             Return sKeyworCheckDisp
         End If
-        Dim accountKeywords() As String = Split(clsSettingXML._dcXMLValue(ConfigKeys.EditFormKeywordCheck).ToString, "|")
+        Dim accountKeywords() As String = Split(clsSettingXML._dcXMLValue(ConfigKeys.EditFormKeywordCheck), "|")
 
         Dim i As Integer = -1
         For i = 0 To accountKeywords.Count - 1

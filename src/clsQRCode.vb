@@ -1317,7 +1317,7 @@ EndLine:
         MSDSetADMQRCode_Init = False
         clsLog.Debug("clsSettingXML._dcXMLValue(ConfigKeys.ADM_QRCodeSetCol)=" & clsSettingXML._dcXMLValue(ConfigKeys.ADM_QRCodeSetCol))
         ' With an empty setting the array stays Nothing, and callers write nothing.
-        If clsSettingXML._dcXMLValue(ConfigKeys.ADM_QRCodeSetCol).ToString.Length = 0 Then
+        If clsSettingXML._dcXMLValue(ConfigKeys.ADM_QRCodeSetCol).Length = 0 Then
             GoTo aaa
         End If
         'データベース列設定対応

@@ -299,7 +299,7 @@ endline:
     Private Shared Function SamlTagConvert(ByRef sDefTag As String, sConfigTag As String) As String
         Dim sTag As String = sDefTag
 
-        If clsSettingXML._dcXMLValue(sConfigTag).ToString().Length > 0 Then
+        If clsSettingXML._dcXMLValue(sConfigTag).Length > 0 Then
             sTag = clsSettingXML._dcXMLValue(sConfigTag)
         End If
         clsLog.Debug(sDefTag & "->" & sTag)

@@ -14,7 +14,7 @@ Public Class clsSolnero
         clsLog.Debug("printSide=" & printSide)
         If Not printSide = "0" Then Return False
         clsLog.Debug("clsSettingXML._dcXMLValue(ConfigKeys.Solnero_SetADMtoMSD)=" & clsSettingXML._dcXMLValue(ConfigKeys.Solnero_SetADMtoMSD))
-        If clsSettingXML._dcXMLValue(ConfigKeys.Solnero_SetADMtoMSD).ToString.Length = 0 Then Return False
+        If clsSettingXML._dcXMLValue(ConfigKeys.Solnero_SetADMtoMSD).Length = 0 Then Return False
 
         clsLog.Debug("clsSettingXML._dcXMLValue(ConfigKeys.Solnero_SetADMtoMSD_NullOverWrite)=" & clsSettingXML._dcXMLValue(ConfigKeys.Solnero_SetADMtoMSD_NullOverWrite))
         ' With no values passed in, the values are loaded by organization and employee number. With
@@ -29,7 +29,7 @@ Public Class clsSolnero
             dcmsdADM = RowToDic(dbADM.TableValue.Rows(0))
         End If
 
-        Dim sScript As String = clsSettingXML._dcXMLValue(ConfigKeys.Solnero_SetADMtoMSD).ToString
+        Dim sScript As String = clsSettingXML._dcXMLValue(ConfigKeys.Solnero_SetADMtoMSD)
 
         ' Placeholders are filled before the split on tab and "=", so both characters are masked
         ' in the ADM values here and restored after the split.

@@ -67,9 +67,7 @@ Partial Public Class DataCheck_ADMlinkADR
     ''' <remarks></remarks>
     Public Overrides Function createPageOrderBy(dblist As clsDataTable) As String
         ' The order is fixed: organization ID, then office code.
-        Dim _rtn As String = tblADMlinkADR.sOrgaID & " , " & tblADMlinkADR.sOfficeCode
-
-        Return _rtn
+        Return tblADMlinkADR.sOrgaID & " , " & tblADMlinkADR.sOfficeCode
 
     End Function
 

@@ -43,8 +43,7 @@ Public Class DataCheck_AutoInsert
 
         ' Mode is the first sort key, so rows are grouped by mode and ordered by number within
         ' each mode.
-        Dim str As String = AutoInsert.lMode & "," & AutoInsert.lNo           'csvの項目順で',"で設定する
-        Return str
+        Return AutoInsert.lMode & "," & AutoInsert.lNo           'csvの項目順で',"で設定する
     End Function
 
     Public Overrides Function deleteDataCheck(ByRef dbList As List(Of Dictionary(Of String, String)), ByRef ErrMSG As String, ByRef ErrCsv As String, ByRef DBConnection As clsDBConnection) As Boolean

@@ -98,8 +98,7 @@ Partial Public Class DataCheck_SAPUser : Inherits DataCheck_base
     End Function
 
     Private Function check_KanriID(ByVal checkStr As String, ByVal Competence As String) As String
-        Dim msg As String = ""
-        Return msg
+        Return ""
     End Function
 
     Public Overrides Function createPageOrderBy(ByVal dblist As clsDataTable) As String

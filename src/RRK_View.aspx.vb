@@ -1082,11 +1082,7 @@ Public Class RRK_View
 
     Protected Overrides Function setBackFunction() As String
 
-        Dim strPara As String = ""
-
-
-
-        Return strPara
+        Return ""
     End Function
 
 End Class

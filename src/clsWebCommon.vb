@@ -3184,9 +3184,8 @@ Public Class clsWebCommon
         ' gives Nothing.
         Dim asm As Assembly = Assembly.GetExecutingAssembly()
         Dim rm As New ResourceManager(asm.GetName().Name + ".LocalizedText", asm)
-        Dim message As String = rm.GetString(sOnlineOption)
 
-        Return message
+        Return rm.GetString(sOnlineOption)
     End Function
 
     ''' <summary>

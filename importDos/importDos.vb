@@ -20,7 +20,7 @@ Module importDos
         Dim fileName As String = Path.GetFileName(args(0))
         Dim importLog As clsImportLog = clsImportLog.GetInstance()
         importLog.init(fileName, 1)
-        importLog.importLog("%ImportLog_msg010%", 0)
+        importLog.importLog("%ImportLog_msg010%", clsCommon.ImportStatus.import_Progress)
         Try
             Dim isDelete As Boolean = fileName.EndsWith("_delimport.csv")
             Dim parts As List(Of String) = fileName.Split("_"c).ToList()
@@ -96,13 +96,13 @@ Module importDos
             End If
 
             If done Then
-                importLog.importLog("%ImportLog_msg011%", 1)
+                importLog.importLog("%ImportLog_msg011%", clsCommon.ImportStatus.import_Completed)
             Else
-                importLog.importLog(IIf(errMSG.Equals(""), "%ImportLog_msg_Error001%", errMSG), 2)
+                importLog.importLog(IIf(errMSG.Equals(""), "%ImportLog_msg_Error001%", errMSG), clsCommon.ImportStatus.import_Error)
             End If
         Catch ex As Exception
             clsLog.Err(ex.Message, ex)
-            importLog.importLog("%ImportLog_msg_Error001%" & clsCommon.convertCommaToHtmlString(ex.Message), 2)
+            importLog.importLog("%ImportLog_msg_Error001%" & clsCommon.convertCommaToHtmlString(ex.Message), clsCommon.ImportStatus.import_Error)
         End Try
     End Sub
 

@@ -277,7 +277,7 @@ Public Class Order_CheckDef
             ' only: pattern ID and ura_lJidori to -1, other "ura_s" columns to "" and other
             ' "ura_l" columns to 0. This matches the placeholder back row from MakeEmptyRow, so an
             ' absent back side does not show up as changes.
-            If tRRK.TableValue.Rows(0).Item(GlobalConst.RRK_EX.lPAPR_MODE) = 0 Then
+            If tRRK.TableValue.Rows(0).Item(GlobalConst.RRK_EX.lPAPR_MODE) = GlobalConst.PAPR_MODE.OmoteOfly Then
                 For Each sColumn In tRRK.GetColumns
                     ' The pattern/Jidori test must come before the generic "ura_l" branch, or
                     ' ura_lPatternID would get 0 instead of -1.
@@ -310,7 +310,7 @@ Public Class Order_CheckDef
             Dim iPaperModeUra As Long
 
             '裏
-            If iPaperMode = 1 Then
+            If iPaperMode = GlobalConst.PAPR_MODE.UraOmote Then
                 sBaseMSD = String.Empty
                 sBaseMSD &= " MSD." & GlobalConst.OGM.sOrgaID & "=" & _
                                      "ADM." & GlobalConst.ADM.sOrgaID & " AND " & _

@@ -1019,9 +1019,9 @@ Public Class DataCheck_MSD1Row
                 End If
             End If
         Else
-            Dim iside As Integer = 0
+            Dim iside As Integer = clsCommon.PrintSide.Omote
             ' The PTM side is 0 for the front and 1 for the back.
-            If column = "ura_lPatternID" Then iside = 1
+            If column = "ura_lPatternID" Then iside = clsCommon.PrintSide.Ura
             Dim wheredc As New Dictionary(Of String, String)
             wheredc.Add(PTM.sOrgaID, row(MSD.sOrgaID))
             wheredc.Add(PTM.lID, row(column))
@@ -1054,10 +1054,10 @@ Public Class DataCheck_MSD1Row
         ElseIf row(column).Equals("0") Then
             tempMSG = "%DataCheck_Msg_Err024%"
         Else
-            Dim iSide As Integer = 0
+            Dim iSide As Integer = clsCommon.PrintSide.Omote
             '表面の指定であればはiSide＝0で初期化済みなので　裏面の時だけ数値を変更する
             If column = "ura_lSeisakuPatternID" Then
-                iSide = 1
+                iSide = clsCommon.PrintSide.Ura
             End If
             Dim wheredc As New Dictionary(Of String, String)
             wheredc.Add(PTM.sOrgaID, row(MSD.sOrgaID))

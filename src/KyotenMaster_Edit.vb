@@ -97,7 +97,7 @@ Public Class KyotenMaster_Edit
         Dim strItemDDL As String = String.Empty
         Dim strID As String = String.Empty
 
-        Dim iSide As Integer = 0
+        Dim iSide As Integer = clsCommon.PrintSide.Omote
         Dim sType As String = "0"
         Dim lSort As Integer = 0
         Dim sDisplay As String = String.Empty
@@ -239,11 +239,11 @@ Public Class KyotenMaster_Edit
         setReplace_Value("%MODE%", System.Net.WebUtility.HtmlEncode(editMode))
 
         '自身のIDを埋め込んでおく
-        setReplace_Value("%PARENT_OMOTE%", MakeParentTree(0, strID))
-        setReplace_Value("%PARENT_URA%", MakeParentTree(1, strID))
+        setReplace_Value("%PARENT_OMOTE%", MakeParentTree(clsCommon.PrintSide.Omote, strID))
+        setReplace_Value("%PARENT_URA%", MakeParentTree(clsCommon.PrintSide.Ura, strID))
 
-        setReplace_Value("%PARENTSTYLEOMOTE%", IIf(iSide = 0, "display:block", "display:none"))
-        setReplace_Value("%PARENTSTYLEURA%", IIf(iSide = 1, "display:block", "display:none"))
+        setReplace_Value("%PARENTSTYLEOMOTE%", IIf(iSide = clsCommon.PrintSide.Omote, "display:block", "display:none"))
+        setReplace_Value("%PARENTSTYLEURA%", IIf(iSide = clsCommon.PrintSide.Ura, "display:block", "display:none"))
 
         clsLog.Debug("MakeHTML end", Nothing)
     End Sub

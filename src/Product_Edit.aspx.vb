@@ -391,16 +391,16 @@ Public Class Product_Edit
         Dim sChkName As String = "chkOAll"
         ' Any side other than 0 gets the back-side control names; the client script depends on
         ' these exact names.
-        If lPrintSide <> 0 Then
+        If lPrintSide <> clsCommon.PrintSide.Omote Then
             sChkName = "chkUAll"
         End If
         ' The checkbox and list both call the client functions with the side number, so those
         ' functions must accept 0 and non-zero.
-        sHtml = "<INPUT TYPE=""checkbox"" onclick=""JavaScript:PTMAllProc(" & lPrintSide.ToString & ");"" name=""" & sChkName & """" & IIf(lTablePTMCount = 0, " checked", "") & ">" & IIf(lPrintSide = 0, "%Product_Edit_str_PrintSide0%", "%Product_Edit_str_PrintSide1%") & "%Product_Edit_str_AllCheckBoxText%<BR/>" & vbCrLf
+        sHtml = "<INPUT TYPE=""checkbox"" onclick=""JavaScript:PTMAllProc(" & lPrintSide.ToString & ");"" name=""" & sChkName & """" & IIf(lTablePTMCount = 0, " checked", "") & ">" & IIf(lPrintSide = clsCommon.PrintSide.Omote, "%Product_Edit_str_PrintSide0%", "%Product_Edit_str_PrintSide1%") & "%Product_Edit_str_AllCheckBoxText%<BR/>" & vbCrLf
 
         ' 領域開始
         Dim sSelName As String = "selOPTM"
-        If lPrintSide <> 0 Then
+        If lPrintSide <> clsCommon.PrintSide.Omote Then
             sSelName = "selUPTM"
         End If
         sHtml = sHtml & "<SELECT name=""" & sSelName & """ size=""10"" onclick=""JavaScript:PTMSelectProc(" & lPrintSide.ToString & ");"" multiple style=""width:400px;height:150px""><BR/>" & vbCrLf
@@ -433,7 +433,7 @@ Public Class Product_Edit
         sHtml = sHtml & "</SELECT><BR/>" & vbCrLf
 
         sSelName = "hdnSelectOmotePTM"
-        If lPrintSide <> 0 Then
+        If lPrintSide <> clsCommon.PrintSide.Omote Then
             sSelName = "hdnSelectUraPTM"
         End If
 
@@ -646,7 +646,7 @@ Public Class Product_Edit
 
         Dim targetProductCodeView As String = String.Empty
         Dim targetNameView As String = String.Empty
-        Dim setPrintSideVal As Integer = 0
+        Dim setPrintSideVal As Integer = PrintSide.Omote
         Dim targetTankaVal As String = "0"
         Dim targetHaisoKbnVal As Long = 0
 

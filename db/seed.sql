@@ -32,15 +32,15 @@ VALUES
   ('demo', 'user01', 'c0a9694b5723891f128d3e7a0098065d7fe2279031d26017d9e0df87a1539061', 'W2nH8cJd', 0, '営業部', '社員', '太郎',
    'user01@localhost', '0', '0', 0, 0, 0, 0, '1990-01-01 00:00:00', '1990-01-01 00:00:00', NOW());
 
--- J19: departments of its own for the export and the picker tests.
+-- Departments of its own for the export and the picker tests.
 INSERT INTO `tblBushoMaster` (`sOrgaID`, `sID`, `sOmoteData1`, `sOmoteData2`, `sUpSyainNo`)
 VALUES ('demo', '1909', '出力部T19', '千代田区9-9', 'admin'),
   ('demo', '1908', '選択用T19', '横浜市西区5-5', 'admin');
 
--- J17: an office-code address of its own for the export test (office's employees below link to it).
+-- An office-code address of its own for the export test (office's employees below link to it).
 INSERT INTO `tblADMlinkADR` (`sOrgaID`, `sOfficeCode`, `sAddressNm1`, `sYubin1`, `sAddressA1`)
 VALUES ('office', 'T17X', '出力T17', '105-0001', '東京都港区');
--- J7: card patterns (front std/simple, back std) with their layout files under src/cgi/patternstd/demo/
+-- Card patterns (front std/simple, back std) with their layout files under src/cgi/patternstd/demo/
 -- (std_omote carries a contact QR code),
 -- and the input form rows the edit page is built from (src/cgi/FGENTPL/Edit_Form_<side>.html;
 -- sFree4 is the agency share code, Dratatia.DratatiaAgency_ShareCode).
@@ -67,7 +67,7 @@ INSERT INTO `MakeInputForm` (`sOrgaID`, `lPrintSide`, `isHidden`, `lID`, `lSort`
   ('demo', 1, 0, 2, 20, 'sFree1', 0, 2, 'メッセージ1', 60, 0, 0, 0),
   ('demo', 1, 0, 3, 30, 'sFree2', 0, 2, 'メッセージ2', 60, 0, 0, 0);
 
--- J7: an approver of demo for applications (demo / kacho01, password Shonin1234, iCompetence 1), and the
+-- An approver of demo for applications (demo / kacho01, password Shonin1234, iCompetence 1), and the
 -- order quantities (boxes) an order chooses from.
 INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
   `sEMail`, `sKanriID`, `sHiKanriID`, `iRecvAplyMail`, `lApproval`, `changePass`, `notLogin`, `password_mistake`,
@@ -76,7 +76,7 @@ VALUES
   ('demo', 'kacho01', 'fa51edac9a1116db547a20a3a8dcb67f9652899e596b4383b8a58291582dad92', 'S5pQ7rTz', 1, '営業部', '課長', '一郎',
    'kacho01@localhost', '0', '0', 1, 1, 0, 0, 0, '1990-01-01 00:00:00', '1990-01-01 00:00:00', NOW());
 INSERT INTO `KGM` (`sOrgaID`, `lHakoNum`, `iSort`) VALUES ('demo', 1, 1), ('demo', 2, 2), ('demo', 3, 3);
--- J8, J9: cards to find and edit, the external characters to put into them, and an organization
+-- Cards to find and edit, the external characters to put into them, and an organization
 -- (gaikin, password "demo") whose manager edits employees' cards one after another (continuous edit).
 -- Employees yamada01 and yamazaki01 sign in with User1234, gaikin's mgr01 with Admin1234 (same salts
 -- and hashes as user01 and admin). yamazaki01's card is the one the external-character test changes.
@@ -146,7 +146,7 @@ INSERT INTO `MakeInputForm` (`sOrgaID`, `lPrintSide`, `isHidden`, `lID`, `lSort`
 -- mgr01 has already edited g001's card in this round of continuous editing.
 INSERT INTO `tblEditChangeSyainList` (`sOrgaID`, `sSyainNo`, `lNo`, `sEdit_OrgaID`, `sEdit_SyainNo`, `sEdit_MeishiNo`) VALUES
   ('gaikin', 'mgr01', 1, 'gaikin', 'g001', '1');
--- J6: the production side, organization "0" (organization password "Seisaku0"), whose administrator
+-- The production side, organization "0" (organization password "Seisaku0"), whose administrator
 -- seisaku / Seisaku1234 (iCompetence 3) lands on the master menu (MenuMakeSide.html).
 INSERT INTO `OGM` (`sOrgaID`, `sPassword`, `salt`, `sName`, `Password_Length_min`, `Password_Length_max`)
 VALUES ('0', '9a1a9aca9ad82f9da674c2834c6bd981caeaa35f0ea051c1e2d16e8e70d42f69', 'Xp3Lk8Qz', '制作サイド', 8, 20);
@@ -155,13 +155,13 @@ INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `s
 VALUES ('0', 'seisaku', '7e2386451543d0bfdb5feafce186d05e8300a59a76c9095185b28a83da951ce2', 'Mn5Rt2Wy', 3, '制作部', '制作', '一郎',
   'seisaku@localhost', '0', '0', '1990-01-01 00:00:00', NOW());
 
--- J3: a user of its own for the password change (demo / pwuser, password Pwchange1, iCompetence 0).
+-- A user of its own for the password change (demo / pwuser, password Pwchange1, iCompetence 0).
 INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
   `sEMail`, `sKanriID`, `sHiKanriID`, `lastLoginDate`, `changePassDate`)
 VALUES ('demo', 'pwuser', 'ee5ded87834bec97e413c272388a7cb1d876a4221daa3495f639c2eee16b519e', 'Tg2Yn5Ex', 0, '営業部', '変更', '次郎',
   'pwuser@localhost', '0', '0', '1990-01-01 00:00:00', NOW());
 
--- J1, J3: an organization with the account lock on (3 wrong passwords lock an employee for 30 minutes)
+-- An organization with the account lock on (3 wrong passwords lock an employee for 30 minutes)
 -- and a password limit of 90 days (organization password "demo"): lock01 / User1234 for the lock, and
 -- old01 / User1234, whose password was last changed in 2020.
 INSERT INTO `OGM` (`sOrgaID`, `sPassword`, `salt`, `sName`, `Password_Length_min`, `Password_Length_max`,
@@ -175,13 +175,13 @@ VALUES
    'lock01@localhost', '0', '0', NOW()),
   ('acclock', 'old01', 'c0a9694b5723891f128d3e7a0098065d7fe2279031d26017d9e0df87a1539061', 'W2nH8cJd', 0, '営業部', '期限', '二郎',
    'old01@localhost', '0', '0', '2020-01-01 00:00:00');
--- J1: stop01 / User1234, whom the users master marks ログイン不可 (notLogin).
+-- stop01 / User1234, whom the users master marks ログイン不可 (notLogin).
 INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sNameSei`, `sNameMei`, `sEMail`,
   `sKanriID`, `sHiKanriID`, `changePassDate`, `notLogin`)
 VALUES ('acclock', 'stop01', 'c0a9694b5723891f128d3e7a0098065d7fe2279031d26017d9e0df87a1539061', 'W2nH8cJd', 0, '停止', '三郎',
   'stop01@localhost', '0', '0', NOW(), 1);
 
--- J1: the organization that Authentication.aspx signs directory users into (web.config OrgaID / OrgaPass
+-- The organization that Authentication.aspx signs directory users into (web.config OrgaID / OrgaPass
 -- "LdapOrga1"), and its employee ldapuser (web.config SyainPass "LdapSyain1"), who is uid=ldapuser in the
 -- test directory (db/directory.ldif).
 INSERT INTO `OGM` (`sOrgaID`, `sPassword`, `salt`, `sName`, `Password_Length_min`, `Password_Length_max`,
@@ -193,7 +193,7 @@ INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `s
 VALUES ('ldap', 'ldapuser', 'c4b7c4f29d1c3a004c4c2698a79c285fc7e80b22bc93d840969092aea5bc47a3', 'Hj6Kd9Ps', 0, '', 'ディレクトリ', '利用者',
   'ldapuser@localhost', '0', '0', '1990-01-01 00:00:00', NOW());
 
--- J1: an organization under maintenance (iMaintenanceFlg 1; organization password Mente1234) and its
+-- An organization under maintenance (iMaintenanceFlg 1; organization password Mente1234) and its
 -- employee m01 / Mente5678, whom every signed-in page sends to the maintenance notice.
 INSERT INTO `OGM` (`sOrgaID`, `sPassword`, `salt`, `sName`, `iMaintenanceFlg`, `Password_Length_min`, `Password_Length_max`)
 VALUES ('mente', '6f1631589afd7b32c8344e2ea4cf85bf4998e331458e22ec5367df3d1ae51228', 'Rb8Nw3Kc', 'メンテナンス株式会社', 1, 8, 20);
@@ -202,14 +202,14 @@ INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `s
 VALUES ('mente', 'm01', '91497b7594d8aa588257296fcf513aefe39d66964a2a09ccb8fadefdc713e13f', 'Fs4Jm7Ud', 0, '', 'メンテ', '太郎',
   'm01@localhost', '0', '0', '1990-01-01 00:00:00', NOW());
 
--- J21: an external character of its own for the export test.
+-- An external character of its own for the export test.
 INSERT INTO `tblGaiji` (`lID`, `sFontCode`, `sYomi`, `sOyamoji`, `lKakuNum`, `lGaijiType`, `sConvFontCode`)
 VALUES (900, '', 'しゅつ', '出', 5, 1, 'E900');
 
--- J22: a delivery address of demo of its own for the export test.
+-- A delivery address of demo of its own for the export test.
 INSERT INTO `tblHaiso` (`sOrgaID`, `sHaisoCode`, `sHaisoName`, `sAdd1`, `lSort`)
 VALUES ('demo', 'T22X', '出力倉庫T22', '港区9-9', 9);
--- J13: users of demo that the users-master tests edit, delete and delete-import (password T13pass01).
+-- Users of demo that the users-master tests edit, delete and delete-import (password T13pass01).
 INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
   `sEMail`, `sKanriID`, `sHiKanriID`, `lastLoginDate`, `changePassDate`)
 VALUES
@@ -220,7 +220,7 @@ VALUES
   ('demo', 't13delimp', 'd8c9a064f643bac33e3f630da349c32235948a47c96bf76f854b9271f6283b88', 'Tk3Lm9Qa', 0, '営業部', '一括', '削除',
    't13delimp@localhost', 'K13', '0', '1990-01-01 00:00:00', NOW());
 
--- J15: an organization of its own for the card data tests (w6msd, organization password W6msd123), its
+-- An organization of its own for the card data tests (w6msd, organization password W6msd123), its
 -- administrator w6admin / W6Admin12 (iCompetence 3) and a front pattern (layout src/cgi/patternstd/w6msd/w6_omote.lof).
 INSERT INTO `OGM` (`sOrgaID`, `sPassword`, `salt`, `sName`, `sEMailForOrder`, `Password_Length_min`, `Password_Length_max`)
 VALUES ('w6msd', '30f873b051b93d348643da14be0c6d6a53492aa5058aa028845a0cdd9946c456', 'Q7wE3rTy', 'カードデータ検証', 'order@localhost', 8, 20);
@@ -230,15 +230,15 @@ VALUES ('w6msd', 'w6admin', 'ea4a73113ca99df381771c23d8ff4abf80a464227f322f337a9
   'w6admin@localhost', '0', '0', '1990-01-01 00:00:00', NOW());
 INSERT INTO `PTM` (`sOrgaID`, `lID`, `iSide`, `lIDSeisaku`, `lSort`, `T`, `F`, `lPatternType`, `dUpdate`)
 VALUES ('w6msd', 1, 0, 1, 1, '検証（おもて）', 'w6_omote', 1, '2024-01-01 00:00:00');
--- J16: a visit destination of its own for the export test.
+-- A visit destination of its own for the export test.
 INSERT INTO `tblAddMaster` (`sOrgaID`, `sOfficeID`, `sOfficeName`, `lPrintSide`, `lSort`, `sAddressNm1`, `lType`)
 VALUES ('demo', 'T16X', '出力用T16', 0, 0, '東京都港区', 1);
 
--- J18: an automatic input rule of its own for the export test.
+-- An automatic input rule of its own for the export test.
 INSERT INTO `tblAutoInsert` (`sOrgaID`, `lNo`, `lMode`, `sDBName`, `sBeforeConvert`, `sUpdateDBName`, `sAfterConvert`)
 VALUES ('demo', 800, 1, 'sBusyoNm1', '出力T18', 'sYakuNm1', '出力担当T18');
 
--- J35: a manager of demo (iCompetence 2, the competence the logo selection permission pages let in),
+-- A manager of demo (iCompetence 2, the competence the logo selection permission pages let in),
 -- ppuser / Parts1234, and one permission row that the list and export show.
 INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
   `sEMail`, `sKanriID`, `sHiKanriID`, `lastLoginDate`, `changePassDate`)
@@ -247,10 +247,10 @@ VALUES ('demo', 'ppuser', 'daef26be744c9f57e94e0a03648cceda0102b66cc729a792ac3c5
 INSERT INTO `tblSelPrtPermission` (`sOrgaID`, `sPartsID`, `sKyotenCode`, `sFile`)
 VALUES ('demo', 'P35X', 'K35X', 'logo_x.png');
 
--- J36: the notice that LoginInfo_Edit edits (row 1) and writes to cgi/html/Login_Info.htm for the sign-in pages.
+-- The notice that LoginInfo_Edit edits (row 1) and writes to cgi/html/Login_Info.htm for the sign-in pages.
 INSERT INTO `tblOshirase` (`lID`, `lMode`, `sInfo`) VALUES (1, 0, 'システムからのお知らせはありません。');
 
--- J32: two organizations of their own for the quotation master tests, each with an administrator
+-- Two organizations of their own for the quotation master tests, each with an administrator
 -- (iCompetence 3): q32 (items registered through the pages, starting from none) and q32x (export and
 -- import, with one item that the export finds); organization password Quot3232, q32admin / Quot1234.
 INSERT INTO `OGM` (`sOrgaID`, `sPassword`, `salt`, `sName`, `Password_Length_min`, `Password_Length_max`,
@@ -268,15 +268,15 @@ VALUES ('q32', 'q32admin', '0d60530b6a682558f59ec5082fca43eee7b3022f78cdfe41717d
 INSERT INTO `QuotationTable` (`sOrgaID`, `lID`, `iSide`, `lSort`, `lParentID`, `lLevel`, `sType`, `sDisplay`, `sText`)
 VALUES ('q32x', 500, 1, 9, 0, 1, 'sSikakuNm2', '出力T32', '出力用T32');
 
--- J33: the billing code of demo that the SAP users' corporate code T33法人A names, and a SAP user that the
+-- The billing code of demo that the SAP users' corporate code T33法人A names, and a SAP user that the
 -- export finds.
 INSERT INTO `tblSeikyu` (`sOrgaID`, `sSeikyuCode`, `sSeikyuName`, `lSort`) VALUES ('demo', 'S33', 'T33法人A', 0);
 INSERT INTO `tblSAPUser` (`sOrgaID`, `sCorporateCode`, `sSeikyuCode`, `sSyainNo`, `sName`)
 VALUES ('demo', 'T33出力', '', 'U33X', '出力T33');
 
--- J34: a billing code of demo that the export finds.
+-- A billing code of demo that the export finds.
 INSERT INTO `tblSeikyu` (`sOrgaID`, `sSeikyuCode`, `sSeikyuName`, `lSort`) VALUES ('demo', 'S34X', '出力T34', 9);
--- J7: an employee of demo whose cards the edit tests make (demo / edit01, password User1234: user01's hash and salt).
+-- An employee of demo whose cards the edit tests make (demo / edit01, password User1234: user01's hash and salt).
 INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
   `sEMail`, `sKanriID`, `sHiKanriID`, `iRecvAplyMail`, `changePass`, `notLogin`, `password_mistake`,
   `accountLock_Time`, `lastLoginDate`, `changePassDate`)
@@ -284,7 +284,7 @@ VALUES
   ('demo', 'edit01', 'c0a9694b5723891f128d3e7a0098065d7fe2279031d26017d9e0df87a1539061', 'W2nH8cJd', 0, '企画部', '編集', '次郎',
    'edit01@localhost', '0', '0', 0, 0, 0, 0, '1990-01-01 00:00:00', '1990-01-01 00:00:00', NOW());
 
--- J10, J11, J12: an organization of its own, hanbai (organization password "demo": demo's hash and salt),
+-- An organization of its own, hanbai (organization password "demo": demo's hash and salt),
 -- whose approvers approve, reject and cancel pending orders and whose order history is searched and
 -- exported. Approvers boss01 (group K1) and boss02 (group K2, the tests' group) and the administrator
 -- hadmin sign in with Admin1234, employees with User1234 (admin's and user01's hashes and salts); the
@@ -382,7 +382,7 @@ INSERT INTO `RRK_EX` (`nRowNo`, `sOrderNo`, `sOrgaID`, `sSyainNo`, `sMeishiNo`, 
    'boss02@localhost', 0, '営業二課', '伊藤', '三郎', 'ito01@localhost', 'K2', '2024-04-02 10:00:00', 100, 0, '営業二課',
    '2024-03-31 09:00:00', 1, '販売標準（おもて）', 'hanbai_omote', '販売株式会社', '営業二課', '', '伊藤', '三郎', 'いとう', 'さぶろう',
    'ito01@localhost', '530-0001', '大阪府大阪市北区梅田1-1', '06-0000-0004', 'ito01', 6, '');
--- The order history rows the J11 and J12 tests change: copies of tanaka01's order 9003 under their own
+-- The order history rows the order history and order export tests change: copies of tanaka01's order 9003 under their own
 -- numbers (9011 registered, 9012 cancelled, 9013 deleted, 9021 downloaded, 9022 exported, 9023 delivered).
 INSERT INTO `RRK_EX` (`nRowNo`, `sOrderNo`, `sOrgaID`, `sSyainNo`, `sMeishiNo`, `sOrgaName`, `sApp_OrgaID`, `sApp_SyainNo`,
   `iApp_Competence`, `sApp_Busho`, `sApp_NameSei`, `sApp_NameMei`, `sApp_EMail`, `iOwn_Competence`, `sOwn_Busho`,
@@ -403,7 +403,7 @@ INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `s
   `sEMail`, `sKanriID`, `sHiKanriID`, `lastLoginDate`, `changePassDate`)
 VALUES ('demo', 'text01', 'd8c9a064f643bac33e3f630da349c32235948a47c96bf76f854b9271f6283b88', 'Tk3Lm9Qa', 0, '総務部', '勘定', '務',
   'text01@localhost', 'K13', '0', '1990-01-01 00:00:00', NOW());
--- J7: an employee of demo with two cards, the second of which the reference test takes over into the first
+-- An employee of demo with two cards, the second of which the reference test takes over into the first
 -- (demo / ref01, password User1234: user01's hash and salt).
 INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
   `sEMail`, `sKanriID`, `sHiKanriID`, `iRecvAplyMail`, `changePass`, `notLogin`, `password_mistake`,
@@ -422,7 +422,7 @@ INSERT INTO `ADR` (`sOrgaID`, `sSyainNo`, `sMeishiNo`, `lPrintSide`, `lKigawari`
   ('demo', 'ref01', '1', 0, 0, '100-0001', '東京都千代田区千代田1-1', '03-0000-0101'),
   ('demo', 'ref01', '2', 0, 0, '530-0001', '大阪府大阪市北区梅田1-1', '06-0000-0102');
 
--- J24-J31: a manager of demo (iCompetence 2), whom the payment master admits alongside the administrator:
+-- A manager of demo (iCompetence 2), whom the payment master admits alongside the administrator:
 -- kanri01 / Kanri1234 (sPassword made with clsCipher_Decording.HashPassword and the row's salt).
 INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
   `sEMail`, `sKanriID`, `sHiKanriID`, `iRecvAplyMail`, `changePass`, `notLogin`, `password_mistake`,
@@ -431,12 +431,12 @@ VALUES
   ('demo', 'kanri01', '67ed5692be58249864dc6cff512080e088e3724785c5474dc84e0d2ab32fba10', 'K8mP3qZw', 2, '総務部', '管理', '次郎',
    'kanri01@localhost', '0', '0', 0, 0, 0, 0, '1990-01-01 00:00:00', '1990-01-01 00:00:00', NOW());
 
--- J29: payment numbers of demo.
+-- Payment numbers of demo.
 INSERT INTO `tblPaymentMaster` (`sOrgaID`, `sID`, `sPaymentNumber`) VALUES
   ('demo', 'P001', 'PAY-1001'),
   ('demo', 'P002', 'PAY-1002');
 
--- J24-J31: organization mst (organization password Mst12345), whose masters these jobs keep apart from demo's
+-- Organization mst (organization password Mst12345), whose masters the master tests keep apart from demo's
 -- (its card input forms are rebuilt when its sites change), with the site, product, item change and period
 -- change flags on; its administrator mstadmin / Mstadmin1 (iCompetence 3) and manager mstkanri / Mstkanri1 (2).
 INSERT INTO `OGM` (`sOrgaID`, `sPassword`, `salt`, `sName`, `sEMailForOrder`, `iModeOfRubi`,
@@ -457,19 +457,19 @@ VALUES
   ('mst', 'mstkanri', 'c7653b421838fbde07db19a84adc5c6edf345cbfbeab4a432304013ff8b7e0e1', 'Jc6Tp2Lm', 2, '総務部', '検証', '二郎',
    'mstkanri@localhost', '0', '0', '1990-01-01 00:00:00', NOW());
 
--- J26: sites of mst: a department with a section under it (front side), and one on the back side.
+-- Sites of mst: a department with a section under it (front side), and one on the back side.
 INSERT INTO `KyotenMaster` (`sOrgaID`, `sID`, `iSide`, `lSort`, `sParentID`, `lLevel`, `sType`, `sDisplay`, `sText`,
   `sAddressNm1`, `sYubin1`, `sAddressA1`, `sTelA1`) VALUES
   ('mst', 'K01', 0, 1, '', 1, 'sBusyoNm1', '営業本部', '営業本部', '本社', '100-0001', '東京都千代田区1-1', '03-0000-0001'),
   ('mst', 'K02', 0, 2, 'K01', 2, 'sBusyoNm1', '第一営業部', '第一営業部', '', '', '', ''),
   ('mst', 'K03', 1, 1, '', 1, 'sBusyoNm2', '大阪支店', '大阪支店', '大阪', '530-0001', '大阪府大阪市北区1-1', '06-0000-0001');
 
--- J27: site codes of mst.
+-- Site codes of mst.
 INSERT INTO `tblKyoten` (`sOrgaID`, `sKyotenCode`, `sKyotenName`) VALUES
   ('mst', 'T100', '東京本社'),
   ('mst', 'O200', '大阪支店');
 
--- J30: patterns, box quantities and a product of mst: product MP01 (both sides) offers front pattern 101
+-- Patterns, box quantities and a product of mst: product MP01 (both sides) offers front pattern 101
 -- only and every back pattern, at 1000 yen for 100 cards and 1800 yen for 200.
 INSERT INTO `PTM` (`sOrgaID`, `lID`, `iSide`, `lIDSeisaku`, `lSort`, `T`, `F`, `lPatternType`, `dUpdate`) VALUES
   ('mst', 101, 0, 101, 1, '標準A（表）', 'mst_a_omote', 1, '2024-01-01 00:00:00'),
@@ -480,7 +480,7 @@ INSERT INTO `tblProduct` (`sOrgaID`, `sProductCode`, `sName`, `lPrintSide`) VALU
 INSERT INTO `tblProductPTM` (`sOrgaID`, `sProductCode`, `lPrintSide`, `lID`) VALUES ('mst', 'MP01', 0, 101);
 INSERT INTO `tblPriceTable` (`sOrgaID`, `sProductCode`, `lHakoNum`, `lPrice`) VALUES ('mst', 'MP01', 100, 1000), ('mst', 'MP01', 200, 1800);
 
--- J24: the input form rows of mst's card edit page (front: pattern, company, department, title, name;
+-- The input form rows of mst's card edit page (front: pattern, company, department, title, name;
 -- back: pattern, message), and cards of two mst employees for the item change (mst01 has both sides).
 INSERT INTO `MakeInputForm` (`sOrgaID`, `lPrintSide`, `isHidden`, `lID`, `lSort`, `sColumn`, `ItemType`, `InputType`,
   `sViewName`, `dispSize`, `minStrCount`, `iNeed`, `genkoType`) VALUES
@@ -507,7 +507,7 @@ INSERT INTO `GNK` (`sOrgaID`, `sSyainNo`, `sMeishiNo`, `lPrintSide`, `lKigawari`
   ('mst', 'mst01', '1', 1, 0, 201, '', '', '', '', '', 'よろしくお願いします'),
   ('mst', 'mst02', '1', 0, 0, 101, 'マスタ検証株式会社', '営業部', '', '石井', '二郎', '');
 
--- J28: the common input form rows (organization "0"), whose labels the input form editor shows as
+-- The common input form rows (organization "0"), whose labels the input form editor shows as
 -- the standard label of each organization's field; one for each field the organizations above use.
 INSERT INTO `MakeInputForm` (`sOrgaID`, `lPrintSide`, `isHidden`, `lID`, `lSort`, `sColumn`, `ItemType`, `InputType`,
   `sViewName`, `dispSize`, `minStrCount`, `iNeed`, `genkoType`) VALUES
@@ -526,12 +526,12 @@ INSERT INTO `MakeInputForm` (`sOrgaID`, `lPrintSide`, `isHidden`, `lID`, `lSort`
   ('0', 1, 0, 1, 10, 'lPatternID', 5, 2, 'パターン', 0, 0, 0, 5),
   ('0', 1, 0, 2, 20, 'sFree1', 0, 2, '自由項目１', 60, 0, 0, 0),
   ('0', 1, 0, 3, 30, 'sFree2', 0, 2, '自由項目２', 60, 0, 0, 0);
--- J12: the order the error data test delivers through Import_ErrorData after its refused import (a copy of 9003).
+-- The order the error data test delivers through Import_ErrorData after its refused import (a copy of 9003).
 INSERT INTO `RRK_EX` (`nRowNo`, `sOrderNo`, `sOrgaID`, `sSyainNo`, `sMeishiNo`, `sOrgaName`, `dMoskmDate`, `lPatternID`, `lState`)
 SELECT 9031, 'hanbai_202405011000t9031_9031', `sOrgaID`, `sSyainNo`, `sMeishiNo`, `sOrgaName`, '2024-05-01 10:00:00', `lPatternID`, 0
 FROM `RRK_EX` WHERE `nRowNo` = 9003;
 
--- J2: an employee whose password the forgotten-password test has mailed anew (password User1234 until then).
+-- An employee whose password the forgotten-password test has mailed anew (password User1234 until then).
 INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
   `sEMail`, `sKanriID`, `sHiKanriID`, `iRecvAplyMail`, `changePass`, `notLogin`, `password_mistake`,
   `accountLock_Time`, `lastLoginDate`, `changePassDate`)
@@ -539,7 +539,7 @@ VALUES
   ('demo', 'pwmail01', 'c0a9694b5723891f128d3e7a0098065d7fe2279031d26017d9e0df87a1539061', 'W2nH8cJd', 0, '営業部', '再発行', '一郎',
    'pwmail01@localhost', '0', '0', 0, 0, 0, 0, '1990-01-01 00:00:00', '1990-01-01 00:00:00', NOW());
 
--- J5: SAML sign-on (Saml.WindowsIDMode 1: the identity provider's NameID is ADM.sWindowsID).
+-- SAML sign-on (Saml.WindowsIDMode 1: the identity provider's NameID is ADM.sWindowsID).
 -- samltaro has one organization; samlhana is in demo and in a second organization saml2, so
 -- Saml_Connect sends her to Saml_OrgaSelect. Their passwords are User1234 (saml2's is demo),
 -- which a SAML sign-on does not need.
@@ -558,7 +558,7 @@ VALUES
   ('saml2', 'samlhana', 'c0a9694b5723891f128d3e7a0098065d7fe2279031d26017d9e0df87a1539061', 'W2nH8cJd', 0, '企画部', '連携', '花子',
    'samlhana@localhost', 'hana@idp', '0', '0', 0, 0, 0, 0, '1990-01-01 00:00:00', '1990-01-01 00:00:00', NOW());
 
--- J4: approvers the approver search (ApplyADM_Search / ApplyADM_List) offers to the applicant
+-- Approvers the approver search (ApplyADM_Search / ApplyADM_List) offers to the applicant
 -- apply01 (sHiKanriID K1): shonin01 (approver of K1) and shonin02 (iCompetence 2); shonin03
 -- approves K2 only. Passwords are User1234; none of them takes application mail (iRecvAplyMail 0).
 INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
@@ -573,7 +573,7 @@ VALUES
    'shonin02@localhost', 'K9', 'K9', 0, 0, 0, 0, '1990-01-01 00:00:00', '1990-01-01 00:00:00', NOW()),
   ('demo', 'shonin03', 'c0a9694b5723891f128d3e7a0098065d7fe2279031d26017d9e0df87a1539061', 'W2nH8cJd', 1, '企画部', '承認', '三郎',
    'shonin03@localhost', 'K2', 'K2', 0, 0, 0, 0, '1990-01-01 00:00:00', '1990-01-01 00:00:00', NOW());
--- J4: a sign-up whose confirmation link (id expired0000000000000000000000001) is past Option.ExpirationDate.
+-- A sign-up whose confirmation link (id expired0000000000000000000000001) is past Option.ExpirationDate.
 INSERT INTO `tblADMTmpRegist` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
   `sEMail`, `sKanriID`, `sHiKanriID`, `registDate`, `sGUID`)
 VALUES ('demo', 'expired01', 'c0a9694b5723891f128d3e7a0098065d7fe2279031d26017d9e0df87a1539061', 'W2nH8cJd', 0, '営業部', '期限', '切れ',
@@ -615,7 +615,7 @@ INSERT INTO `MakeInputForm` (`sOrgaID`, `lPrintSide`, `isHidden`, `lID`, `lSort`
   ('hanbai', 0, 0, 9, 90, 'sTelA1', 0, 1, '電話番号', 20, 0, 0, 0), ('hanbai', 0, 0, 10, 100, 'sEmail', 0, 0, 'E-mail', 60, 0, 0, 0),
   ('hanbai', 1, 0, 1, 10, 'lPatternID', 5, 2, 'パターン', 0, 0, 0, 5), ('hanbai', 1, 0, 2, 20, 'sFree1', 0, 2, 'メッセージ', 60, 0, 0, 0);
 
--- J17, J33: organization office (organization password "demo"), whose administrator ofcadmin (Admin1234) keeps
+-- Organization office (organization password "demo"), whose administrator ofcadmin (Admin1234) keeps
 -- the office-code addresses (lADMNewADDLink 1) and applies for cards with a billing code and its SAP user
 -- (iSeikyu 1): the cards of ofc01 (the approver) and ofc02 (User1234), on the front pattern whose layout is
 -- src/cgi/patternstd/office/office_omote.lof. The SAP user ofc01 is an employee, sap99 is none.
@@ -652,10 +652,10 @@ INSERT INTO `MakeInputForm` (`sOrgaID`, `lPrintSide`, `isHidden`, `lID`, `lSort`
 SELECT 'office', `lPrintSide`, `isHidden`, `lID`, `lSort`, `sColumn`, `ItemType`, `InputType`, `sViewName`, `dispSize`,
   `minStrCount`, `iNeed`, `genkoType` FROM `MakeInputForm` WHERE `sOrgaID` = 'hanbai';
 
--- J18, J19, J20: demo keeps automatic input rules, departments (the apply page's department choice) and
+-- demo keeps automatic input rules, departments (the apply page's department choice) and
 -- agency users (iGaikinFlg 4, one of the two flags the agency menu admits).
 UPDATE `OGM` SET `iAutoInsertFlg` = 1, `iBushoMaster` = 1, `iHaiso` = 1, `iGaikinFlg` = 4 WHERE `sOrgaID` = 'demo';
--- J19: an employee of demo who chooses the department on the apply page (busho01 / User1234, user01's hash
+-- An employee of demo who chooses the department on the apply page (busho01 / User1234, user01's hash
 -- and salt), with the site code the apply page offers first.
 INSERT INTO `ADM` (`sOrgaID`, `sSyainNo`, `sPassword`, `salt`, `iCompetence`, `sBusho`, `sNameSei`, `sNameMei`,
   `sEMail`, `sKanriID`, `sHiKanriID`, `sKyotenCode`, `lastLoginDate`, `changePassDate`)

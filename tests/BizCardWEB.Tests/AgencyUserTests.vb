@@ -1,8 +1,8 @@
 Imports System.Text.RegularExpressions
 
-''' <summary>J20: the agency users (tblDratatiaAgency) of the signed-in organization, kept by import and export, whose
+''' <summary>The agency users (tblDratatiaAgency) of the signed-in organization, kept by import and export, whose
 ''' script (written by the import) fills the card edit page from the share code.</summary>
-Public Class J20AgencyUserTests
+Public Class AgencyUserTests
 
     Private Const Header As String = "sOrgaID,sShareCode,sCol1,sCol2,sCol3,sCol4,sCol5,sCol6"
 

@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 
-''' <summary>J18: the automatic input rules (tblAutoInsert) of the signed-in organization.</summary>
-Public Class J18AutoInsertTests
+''' <summary>The automatic input rules (tblAutoInsert) of the signed-in organization.</summary>
+Public Class AutoInsertTests
 
     Private Shared Function Register(browser As WebClient, mode As String, lNo As String, ParamArray fields As String()) As String
         Dim edit As String = WebClient.Text(browser.Post("AutoInsert_Edit.aspx", "Edit_Mode", mode, "backPage", "AutoInsert_List.aspx", "sOrgaID", "demo", "lNo", lNo))

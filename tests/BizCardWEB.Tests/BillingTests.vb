@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 
-''' <summary>J34: the billing codes (tblSeikyu) that the production side keeps for an organization it chooses.</summary>
-Public Class J34BillingTests
+''' <summary>The billing codes (tblSeikyu) that the production side keeps for an organization it chooses.</summary>
+Public Class BillingTests
 
     Private Shared Function Seisaku() As WebClient
         Return SignedIn("0", "Seisaku0", "seisaku", "Seisaku1234")

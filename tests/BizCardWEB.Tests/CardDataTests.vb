@@ -1,5 +1,5 @@
-''' <summary>J15: the card data master (MSD) of the signed-in organization, with an organization of its own (w6msd).</summary>
-Public Class J15CardDataTests
+''' <summary>The card data master (MSD) of the signed-in organization, with an organization of its own (w6msd).</summary>
+Public Class CardDataTests
 
     Private Shared ReadOnly Columns As String() = ("sOrgaID,sSyainNo,sMeishiNo,lPrintSide,lKigawari,lPatternID,sBusyoNm1,sBusyoNm2,sBusyoNm3,sSikakuNm1,sSikakuNm2,sRubiSei,sRubiMei,sNameSei,sNameMei," &
         "sKeitai,sPasoID,sEmail,sURL,sFree1,sFree2,sFree3,sFree4,sKeitai2,sKeitai3,sEmail2,sEmail3,sFree5,sFree6,sFree7,sFree8,sFree9,sFree10,sGaiji,sJidori,sYakuNm1,sYakuNm2,sVmail," &

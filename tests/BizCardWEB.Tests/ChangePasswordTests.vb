@@ -4,7 +4,7 @@ Imports System.Net.Http
 Imports System.Text.RegularExpressions
 Imports BizCardWEB
 
-''' <summary>J3: the signed-in user changes the password (seeded user demo / pwuser, password Pwchange1).</summary>
+''' <summary>The signed-in user changes the password (seeded user demo / pwuser, password Pwchange1).</summary>
 Public Class ChangePasswordTests
 
     ''' <summary>Opens the change form for the signed-in user and sends it with the given passwords.</summary>

@@ -4,7 +4,7 @@ Imports System.Text.RegularExpressions
 Imports BizCardWEB
 
 ''' <summary>
-''' J9: an administrator finds an employee's card and opens it in the edit page, starts a new card for
+''' An administrator finds an employee's card and opens it in the edit page, starts a new card for
 ''' an employee, and edits the cards of organization gaikin one after another (seeded employees yamada01
 ''' of demo, g001 and g002 of gaikin with their manager mgr01).
 ''' </summary>

@@ -1,6 +1,6 @@
-''' <summary>J37: stringCipher_Decording, a page that hashes a fixed value with clsCipher_Decording.HashPassword,
+''' <summary>stringCipher_Decording, a page that hashes a fixed value with clsCipher_Decording.HashPassword,
 ''' writes the result to the debug log and names no template, so it ends on the error page.</summary>
-Public Class J37CipherPageTests
+Public Class CipherPageTests
 
     <Fact>
     Public Sub PageRunsAndEndsOnTheErrorPageForWantOfATemplate()

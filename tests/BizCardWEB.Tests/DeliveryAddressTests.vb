@@ -1,5 +1,5 @@
-''' <summary>J22: the delivery addresses (tblHaiso) of an organization, kept by the production side.</summary>
-Public Class J22DeliveryAddressTests
+''' <summary>The delivery addresses (tblHaiso) of an organization, kept by the production side.</summary>
+Public Class DeliveryAddressTests
 
     ''' <summary>The production side signed in, with demo chosen on the organization page for the delivery master.</summary>
     Private Shared Function ProductionSideOnDemo() As WebClient

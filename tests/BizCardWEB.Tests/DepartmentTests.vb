@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 
-''' <summary>J19: the departments master (tblBushoMaster) and the department the employee chooses on the apply page.</summary>
-Public Class J19DepartmentTests
+''' <summary>The departments master (tblBushoMaster) and the department the employee chooses on the apply page.</summary>
+Public Class DepartmentTests
 
     Private Shared ReadOnly DataColumns As String() = {"sID", "sOmoteData1", "sOmoteData2", "sOmoteData3", "sOmoteData4", "sUraData1", "sUraData2", "sUraData3", "sUraData4"}
 

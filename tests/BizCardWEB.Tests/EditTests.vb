@@ -4,12 +4,12 @@ Imports System.Text
 Imports System.Text.RegularExpressions
 
 ''' <summary>
-''' J7: an employee edits a card, previews it and applies for the order (Edit, ZoomPreview,
+''' An employee edits a card, previews it and applies for the order (Edit, ZoomPreview,
 ''' Edit_InputApply, the confirmation, Edit_ResultApply, the order mail), with the attachment upload,
 ''' and the rules and refusals these pages rest on. The cards are the seeded employee edit01's; the
 ''' tests of this class run one after the other, as each makes a new card of edit01.
 ''' </summary>
-Public Class J7EditTests
+Public Class EditTests
 
     ''' <summary>The fields a browser sends with the named form: inputs and selects, buttons left out, with changes.</summary>
     Private Shared Function FormFields(html As String, formName As String, ParamArray changes As String()) As String()

@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 
-''' <summary>J21: the external characters master (tblGaiji), kept by the production side (organization "0").</summary>
-Public Class J21GaijiMasterTests
+''' <summary>The external characters master (tblGaiji), kept by the production side (organization "0").</summary>
+Public Class GaijiMasterTests
 
     Private Shared Function ProductionSide() As WebClient
         Return SignedIn("0", "Seisaku0", "seisaku", "Seisaku1234")

@@ -4,7 +4,7 @@ Imports System.Text.RegularExpressions
 Imports BizCardWEB
 
 ''' <summary>
-''' J8: an external character is found and put into a card field while editing (seeded card of demo /
+''' An external character is found and put into a card field while editing (seeded card of demo /
 ''' yamazaki01, 山崎 一郎, and the external characters F040 to F044 of font type 0).
 ''' </summary>
 Public Class GaijiTests

@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 
-''' <summary>J23: the holidays calendar (tblHoliday), kept by the production side.</summary>
-Public Class J23HolidayTests
+''' <summary>The holidays calendar (tblHoliday), kept by the production side.</summary>
+Public Class HolidayTests
 
     Private Shared Function ProductionSide() As WebClient
         Return SignedIn("0", "Seisaku0", "seisaku", "Seisaku1234")

@@ -1,11 +1,11 @@
 Imports System.Text.RegularExpressions
 
 ''' <summary>
-''' J39: the import program (importDos.exe, delimportDos.exe) that the Import pages start with the
+''' The import program (importDos.exe, delimportDos.exe) that the Import pages start with the
 ''' CSV file they saved: it checks and registers (or deletes) the rows and reports through the
 ''' import log the pages read.
 ''' </summary>
-Public Class J39ImportProgramTests
+Public Class ImportProgramTests
 
     Private Const UsersHeader As String = "sOrgaID,sSyainNo,sPassword,iCompetence,sBusho,sNameSei,sNameMei,sEMail,sKanriID,iRecvAplyMail"
 

@@ -1,5 +1,5 @@
-''' <summary>J24: item changes across chosen cards (search, the transposed card list with its input form, the change).</summary>
-Public Class J24ItemChangeTests
+''' <summary>Item changes across chosen cards (search, the transposed card list with its input form, the change).</summary>
+Public Class ItemChangeTests
 
     Private Function SignedInAdministrator() As WebClient
         Dim browser As New WebClient()

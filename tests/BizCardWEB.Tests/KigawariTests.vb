@@ -1,5 +1,5 @@
-''' <summary>J25: the period change (upload of the employee file, its check, the period change program, deleting the file).</summary>
-Public Class J25KigawariTests
+''' <summary>The period change (upload of the employee file, its check, the period change program, deleting the file).</summary>
+Public Class KigawariTests
 
     Private Const Header As String = "sOrgaID,sSyainNo,sBusho,sNameSei,sNameMei,sEMail,iCompetence,sKanriID,sHiKanriID"
 

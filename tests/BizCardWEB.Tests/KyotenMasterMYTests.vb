@@ -1,5 +1,5 @@
-''' <summary>J27: the site code master (tblKyoten: search, list, register, edit, delete, export) and its data check.</summary>
-Public Class J27KyotenMasterMYTests
+''' <summary>The site code master (tblKyoten: search, list, register, edit, delete, export) and its data check.</summary>
+Public Class KyotenMasterMYTests
 
     <Fact>
     Public Sub ManagerRegistersEditsExportsAndDeletesASiteCode()

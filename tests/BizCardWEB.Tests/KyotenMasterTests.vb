@@ -1,5 +1,5 @@
-''' <summary>J26: the site master (search, tree list, register under a parent, edit, delete, export) and its data check.</summary>
-Public Class J26KyotenMasterTests
+''' <summary>The site master (search, tree list, register under a parent, edit, delete, export) and its data check.</summary>
+Public Class KyotenMasterTests
 
     Private Function SignedInManager() As WebClient
         Dim browser As New WebClient()

@@ -1,8 +1,8 @@
 Imports System.Net.Http
 
-''' <summary>J36: the notice of the sign-in page, which the production side edits (LoginInfo_Edit) and Login
+''' <summary>The notice of the sign-in page, which the production side edits (LoginInfo_Edit) and Login
 ''' shows from cgi/html/Login_Info.htm.</summary>
-Public Class J36LoginNoticeTests
+Public Class LoginNoticeTests
 
     <Fact>
     Public Sub ProductionSideEditsTheNoticeThatTheSignInPageShows()

@@ -4,10 +4,10 @@ Imports System.Text
 Imports System.Text.RegularExpressions
 
 ''' <summary>
-''' J2 and J38: the forgotten password sent by mail through clsMailer, read back from the SMTP sink
+''' The forgotten password sent by mail through clsMailer, read back from the SMTP sink
 ''' that start.sh runs (every message it receives goes to .run/smtp.log).
 ''' </summary>
-Public Class J2MailTests
+Public Class MailTests
 
     ''' <summary>The sink's log: BIZCARD_SMTP_LOG, or .run/smtp.log in the repository (the folder holding start.sh).</summary>
     Private Shared Function SmtpLogPath() As String

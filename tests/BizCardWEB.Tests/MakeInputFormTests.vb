@@ -1,8 +1,8 @@
 Imports System.Text.RegularExpressions
 
-''' <summary>J28: the input form builder of the production side (the field table of an organization, its
+''' <summary>The input form builder of the production side (the field table of an organization, its
 ''' registration, and making the organization's card input form from it).</summary>
-Public Class J28MakeInputFormTests
+Public Class MakeInputFormTests
 
     Private Function SignedInProductionSide() As WebClient
         Dim browser As New WebClient()

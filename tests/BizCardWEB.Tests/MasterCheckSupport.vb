@@ -2,7 +2,7 @@ Imports System.IO
 Imports System.Text.RegularExpressions
 
 ''' <summary>
-''' Shared steps of the master tests (J24-J31): the site root, the data check classes called directly
+''' Shared steps of the master tests: the site root, the data check classes called directly
 ''' (on the settings MasterPages.LoadSettings loads), and the edit-then-register step of the master pages.
 ''' </summary>
 Public Module MasterCheckSupport

@@ -4,7 +4,7 @@ Imports System.Text
 Imports System.Text.RegularExpressions
 
 ''' <summary>
-''' The steps the master pages (J16 to J23) share: the edit page's token, an import that is
+''' The steps the master pages share: the edit page's token, an import that is
 ''' followed until it ends, an export's file, and the program's own classes set up on the
 ''' repository's settings for the checks called directly.
 ''' </summary>

@@ -1,6 +1,6 @@
 Imports System.Net
 
-''' <summary>J6: the order menu, the production side's master menu, the error page and the application's error redirect.</summary>
+''' <summary>The order menu, the production side's master menu, the error page and the application's error redirect.</summary>
 Public Class MenuTests
 
     <Fact>

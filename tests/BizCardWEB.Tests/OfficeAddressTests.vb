@@ -1,8 +1,8 @@
 Imports System.Text.RegularExpressions
 
-''' <summary>J17: the office-code addresses (tblADMlinkADR) that users' cards link to, of the signed-in organization
+''' <summary>The office-code addresses (tblADMlinkADR) that users' cards link to, of the signed-in organization
 ''' (office, whose lADMNewADDLink offers them on the menu).</summary>
-Public Class J17OfficeAddressTests
+Public Class OfficeAddressTests
 
     Private Shared Function Administrator() As WebClient
         Return SignedIn("office", "demo", "ofcadmin", "Admin1234")

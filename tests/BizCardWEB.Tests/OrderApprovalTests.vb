@@ -1,10 +1,10 @@
 ''' <summary>
-''' J10: an approver finds the pending cards of the group, approves one, rejects another, and an
+''' An approver finds the pending cards of the group, approves one, rejects another, and an
 ''' applicant cancels an application (Order_SearchMSD, Order_ListMSD, Order_InfomationConfirm,
 ''' Order_ApprovalMSD, Order_RejectOrCancel), with the refusals these pages check. The cards are the
 ''' seeded ones of hanbai's group K2 (approver boss02, employees tanaka01 and ito01).
 ''' </summary>
-Public Class J10OrderApprovalTests
+Public Class OrderApprovalTests
 
     ''' <summary>boss02's list of pending cards, searched as the search page's form sends it.</summary>
     Private Shared Function PendingList(browser As WebClient) As String

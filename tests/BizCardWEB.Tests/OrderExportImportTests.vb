@@ -2,14 +2,14 @@ Imports System.Text
 Imports System.Text.RegularExpressions
 
 ''' <summary>
-''' J12: the production side (organization 0, seisaku05) downloads the order data of chosen orders
+''' The production side (organization 0, seisaku05) downloads the order data of chosen orders
 ''' for production, exports the searched orders through the search page's buttons (Export, Export_Kanri,
 ''' ...), and imports the delivered data (Delivered_Search, Delivered_Import) through the import program;
 ''' the order list's import (Import on the order table) and the result page's form for the corrected rows
 ''' of a refused import (Import_ErrorData) start it too. The rows used are the seeded copies 9021 to 9023
 ''' and 9031 of tanaka01's order.
 ''' </summary>
-Public Class J12OrderExportImportTests
+Public Class OrderExportImportTests
 
     Private Shared Function ProductionSide() As WebClient
         Return SignedIn("0", "Seisaku0", "seisaku05", "Seisaku1234")

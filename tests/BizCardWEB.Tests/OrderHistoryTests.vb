@@ -2,12 +2,12 @@ Imports System.Net.Http
 Imports System.Text.RegularExpressions
 
 ''' <summary>
-''' J11: the order history of hanbai (RRK_Search, RRK_List, RRK_View, RRK_Register, RRK_Delete,
+''' The order history of hanbai (RRK_Search, RRK_List, RRK_View, RRK_Register, RRK_Delete,
 ''' RRK_Export): search, view one order, change it, cancel and delete orders, export the search as an
 ''' Excel file, and the rules of the history search (DataCheck_RRK). The rows changed are the seeded
 ''' copies 9011 to 9013 of tanaka01's order.
 ''' </summary>
-Public Class J11OrderHistoryTests
+Public Class OrderHistoryTests
 
     ''' <summary>The search page's form as its script sends it: every state (lState -1) and the changes.</summary>
     Private Shared Function Searched(browser As WebClient, page As String, ParamArray changes As String()) As String

@@ -5,7 +5,7 @@ Imports System.Text
 Imports System.Text.RegularExpressions
 
 ''' <summary>
-''' The steps the order pages (J10 to J12) share: the fields a browser sends with a form, the
+''' The steps the order pages share: the fields a browser sends with a form, the
 ''' hidden fields of one row of a list, the mail the SMTP sink received last for an address, and
 ''' a value read back from the running database.
 ''' </summary>

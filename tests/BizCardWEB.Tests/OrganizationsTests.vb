@@ -1,5 +1,5 @@
-''' <summary>J14: the organizations master (OGM), kept by the production side (organization "0").</summary>
-Public Class J14OrganizationsTests
+''' <summary>The organizations master (OGM), kept by the production side (organization "0").</summary>
+Public Class OrganizationsTests
 
     Private Shared Function ProductionSide() As WebClient
         Return SignedIn("0", "Seisaku0", "seisaku", "Seisaku1234")

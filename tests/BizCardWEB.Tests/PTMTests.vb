@@ -1,5 +1,5 @@
-''' <summary>J31: the card pattern master (search, list, register, edit, delete, export) and its data check.</summary>
-Public Class J31PTMTests
+''' <summary>The card pattern master (search, list, register, edit, delete, export) and its data check.</summary>
+Public Class PTMTests
 
     Private Function SignedInAdministrator() As WebClient
         Dim browser As New WebClient()

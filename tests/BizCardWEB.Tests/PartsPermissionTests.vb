@@ -1,6 +1,6 @@
-''' <summary>J35: the logo selection permission list (tblSelPrtPermission) of the signed-in organization,
+''' <summary>The logo selection permission list (tblSelPrtPermission) of the signed-in organization,
 ''' kept by the competences its pages let in (the seeded manager ppuser, iCompetence 2).</summary>
-Public Class J35PartsPermissionTests
+Public Class PartsPermissionTests
 
     Private Shared Function Manager() As WebClient
         Return SignedIn("demo", "demo", "ppuser", "Parts1234")

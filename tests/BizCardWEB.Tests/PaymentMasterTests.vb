@@ -1,7 +1,7 @@
 Imports System.Net
 
-''' <summary>J29: the payment number master (search, list, register, edit, delete, export) and its data check.</summary>
-Public Class J29PaymentMasterTests
+''' <summary>The payment number master (search, list, register, edit, delete, export) and its data check.</summary>
+Public Class PaymentMasterTests
 
     Private Function SignedInManager() As WebClient
         Dim browser As New WebClient()

@@ -1,6 +1,6 @@
-''' <summary>J30: the product master with its patterns and prices (search, list, register, edit, delete, export)
+''' <summary>The product master with its patterns and prices (search, list, register, edit, delete, export)
 ''' and the data checks of its three import tables.</summary>
-Public Class J30ProductTests
+Public Class ProductTests
 
     Private Function SignedInManager() As WebClient
         Dim browser As New WebClient()

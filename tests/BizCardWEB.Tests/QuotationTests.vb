@@ -1,11 +1,11 @@
 Imports System.Net
 Imports System.Text.RegularExpressions
 
-''' <summary>J32: the quotation items (QuotationTable) of the signed-in organization, a tree of items per card
+''' <summary>The quotation items (QuotationTable) of the signed-in organization, a tree of items per card
 ''' field. The tests use organizations of their own: every register rewrites the organization's quotation
 ''' script and input forms, the first item of an organization is registered in q32, and the import checks
 ''' all the rows of q32x.</summary>
-Public Class J32QuotationTests
+Public Class QuotationTests
 
     Private Shared Function Administrator(Optional orgaID As String = "q32") As WebClient
         Return SignedIn(orgaID, "Quot3232", "q32admin", "Quot1234")

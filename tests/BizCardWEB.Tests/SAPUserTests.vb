@@ -1,8 +1,8 @@
 Imports System.Text.RegularExpressions
 
-''' <summary>J33: the SAP users (tblSAPUser) that the production side keeps for an organization, and the
+''' <summary>The SAP users (tblSAPUser) that the production side keeps for an organization, and the
 ''' choice of each card's SAP user under its billing code on the apply page and its approval (organization office).</summary>
-Public Class J33SAPUserTests
+Public Class SAPUserTests
 
     Private Shared Function Seisaku() As WebClient
         Return SignedIn("0", "Seisaku0", "seisaku", "Seisaku1234")

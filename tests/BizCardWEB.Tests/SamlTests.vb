@@ -5,10 +5,10 @@ Imports System.Text.RegularExpressions
 Imports System.Web
 
 ''' <summary>
-''' J5: SAML single sign-on and logout through the identity provider stand-in (stubs/SamlIdP, started
+''' SAML single sign-on and logout through the identity provider stand-in (stubs/SamlIdP, started
 ''' by start.sh), with the settings' Saml.WindowsIDMode 1 (the NameID is ADM.sWindowsID).
 ''' </summary>
-Public Class J5SamlTests
+Public Class SamlTests
 
     Private Shared ReadOnly IdP As New HttpClient(New HttpClientHandler With {.AllowAutoRedirect = False})
 

@@ -1,6 +1,6 @@
 Imports System.Net
 
-''' <summary>J1: signing out, the maintenance notice, the production side's sign-in, the organization choice and the directory sign-in.</summary>
+''' <summary>Signing out, the maintenance notice, the production side's sign-in, the organization choice and the directory sign-in.</summary>
 Public Class SignInPagesTests
 
     <Fact>

@@ -1,7 +1,7 @@
 Imports System.Net
 Imports System.Text.RegularExpressions
 
-''' <summary>J1: the sign-in page, signing in with the seeded organization and users, and the refusal.</summary>
+''' <summary>The sign-in page, signing in with the seeded organization and users, and the refusal.</summary>
 Public Class SignInTests
 
     <Fact>

@@ -1,11 +1,11 @@
 Imports System.Text.RegularExpressions
 
 ''' <summary>
-''' J4: self sign-up (ADM_Edit_SignUp, ADM_SignUp_Register: the provisional entry in tblADMTmpRegist,
+''' Self sign-up (ADM_Edit_SignUp, ADM_SignUp_Register: the provisional entry in tblADMTmpRegist,
 ''' the mailed confirmation link that makes the user), and the approver search of an application
 ''' (ApplyADM_Search, ApplyADM_List).
 ''' </summary>
-Public Class J4SignUpTests
+Public Class SignUpTests
 
     Private Shared Function SignUp(browser As WebClient, orgaID As String, syainNo As String, nameSei As String, eMail As String) As String
         Return WebClient.Text(browser.Post("ADM_SignUp_Register.aspx", "sOrgaID", orgaID, "sSyainNo", syainNo, "sNameSei", nameSei, "sNameMei", "花子",
@@ -20,7 +20,7 @@ Public Class J4SignUpTests
         Assert.Contains("action=""ADM_SignUp_Register.aspx""", WebClient.Text(browser.GetPage("ADM_Edit_SignUp.aspx")))
 
         Assert.Contains("仮登録を受け付けました。", SignUp(browser, "demo", "signup01", "登録", "signup01@example.com"))
-        Dim body As String = J2MailTests.Body(J2MailTests.LastMessageTo("signup01@example.com"))
+        Dim body As String = MailTests.Body(MailTests.LastMessageTo("signup01@example.com"))
         Dim link As String = Regex.Match(body, "http://\S+/cgi/(ADM_SignUp_Register\.aspx\?id=\w+)").Groups(1).Value
         Assert.NotEqual("", link)
         Assert.Contains("登録 花子 様", body)

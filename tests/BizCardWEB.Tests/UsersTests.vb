@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 
-''' <summary>J13: the users master (ADM) of the signed-in organization, and the production side's personnel file upload.</summary>
-Public Class J13UsersTests
+''' <summary>The users master (ADM) of the signed-in organization, and the production side's personnel file upload.</summary>
+Public Class UsersTests
 
     Private Shared Function Register(browser As WebClient, mode As String, syainNo As String, ParamArray fields As String()) As String
         Dim edit As String = WebClient.Text(browser.Post("ADM_Edit.aspx", "Edit_Mode", mode, "sOrgaID", "demo", "sSyainNo", syainNo, "backPage", "ADM_List.aspx"))

@@ -1,5 +1,5 @@
-''' <summary>J16: the visit destinations master (tblAddMaster) of the signed-in organization.</summary>
-Public Class J16VisitDestinationTests
+''' <summary>The visit destinations master (tblAddMaster) of the signed-in organization.</summary>
+Public Class VisitDestinationTests
 
     Private Shared Function Register(browser As WebClient, mode As String, ParamArray fields As String()) As String
         Dim edit As String = WebClient.Text(browser.Post("ADD_Edit.aspx", {"Edit_Mode", mode, "backPage", "ADD_List.aspx", "sOrgaID", "demo"}.Concat(fields.Take(2)).ToArray()))

@@ -95,7 +95,6 @@ Public Class ApplyADM_Search
         setReplace_Value("%MODE%", HttpUtility.HtmlEncode(Me.Item("sMode")))
         ' This is the same WhereMode that bJumpToList sends, so both paths search the same way.
         setReplace_Value("%WHEREMODE%", "SelectApply")
-        '#4018
         setReplace_Value("%TOKEN%", HttpUtility.HtmlEncode(Me.Item("Token")))
         setReplace_Value("%APPROVAL%", HttpUtility.HtmlEncode(Me.Item("approval")))
     End Sub
@@ -173,7 +172,7 @@ Public Class ApplyADM_Search
             If _dc_loginOGM(OGM.lMultiApprovalLvl) = _dc_loginADM(ADM.lApproval) Then
                 strApproval = ""
             Else
-                If Not Me.Item("approval").Equals("1") Then '#4018
+                If Not Me.Item("approval").Equals("1") Then
                     If Not CheckUpperApprovalLevelSyainExist() Then
                         strApproval = ""
                     End If
@@ -283,7 +282,6 @@ Public Class ApplyADM_Search
                 SendInput = SendInput + "<input type=""hidden"" name=""Search"" value=""" + appName + """ />"
                 SendInput = SendInput + "<Input type=""hidden"" name=""Token"" value=""" + HttpUtility.HtmlEncode(Me.Item("Token")) + """>"
                 SendInput = SendInput + "<Input type=""hidden"" name=""isDirect"" value=""1"">"
-                '#4018
                 SendInput = SendInput + "<Input type=""hidden"" name=""approval"" value=""" + HttpUtility.HtmlEncode(Me.Item("approval")) + """>"
 
                 '多段階承認なら

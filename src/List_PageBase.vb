@@ -235,7 +235,7 @@ Public MustInherit Class List_PageBase
         DC.Proc_init(dc_loginADM, dc_loginOGM, Me.browserData)
         Dim sWhere As String = DC.createPageWhere(dbList)
 
-        'リストの変更モード無効 2015.10.16 #3710
+        'リストの変更モード無効 2015.10.16
         If TableName.Equals("MSD") Then
 
             ' Edit change mode replaces the whole condition, so the reference exclusion below is

@@ -175,13 +175,13 @@ Public Class OGM_Edit
 
         set_oshirase()
 
-        '#11932 ONLINE名刺交換システム情報記載欄 表示
+        'ONLINE名刺交換システム情報記載欄 表示
         clsLog.Debug("clsSettingXML._dcXMLValue(ConfigKeys.PBPlusConnect)=" & clsSettingXML._dcXMLValue(ConfigKeys.PBPlusConnect), Nothing)
         clsLog.Debug("clsSettingXML._dcXMLValue(ConfigKeys.PBPlusV2Connect)=" & clsSettingXML._dcXMLValue(ConfigKeys.PBPlusV2Connect), Nothing)
         If clsSettingXML._dcXMLValue(ConfigKeys.PBPlusConnect).Equals("ON") Or clsSettingXML._dcXMLValue(ConfigKeys.PBPlusV2Connect).Equals("ON") Then
             setReplace_Value("%OnlineMeishi_S%", "")
             setReplace_Value("%OnlineMeishi_E%", "")
-            '#11932 ONLINE名刺交換システムとの連携処理
+            'ONLINE名刺交換システムとの連携処理
             set_PBPlusConnect()
             'Ver.2接続設定の場合、OGM_EditnewMSDを呼出(自動遷移ではなくリンクを使用-Xmlに依存する)
             If clsSettingXML._dcXMLValue(ConfigKeys.PBPlusV2Connect).Equals("ON") Then
@@ -209,12 +209,12 @@ Public Class OGM_Edit
         '申請一覧画面の複製ボタン　の表示
         set_EditFormCopyNew()
 
-        '#14648 入力画面外勤用連携処理
+        '入力画面外勤用連携処理
         set_Gaikin()
 
         set_EditChangeSyain()
 
-        '#18637 受付メールのみ送信可能とする工程を選択する対応
+        '受付メールのみ送信可能とする工程を選択する対応
         Dim sSendMailToShinseiUketsuke_S As String = ""
         Dim sSendMailToShinseiUketsuke_E As String = ""
         Dim sSendMailToShinseiUketsuke_Hidden As String = ""
@@ -226,15 +226,15 @@ Public Class OGM_Edit
         setReplace_Value("%ShinseiUketsukeMail_S%", sSendMailToShinseiUketsuke_S)
         setReplace_Value("%ShinseiUketsukeMail_E%", sSendMailToShinseiUketsuke_E)
         setReplace_Value("%ShinseiUketsukeMail_Hidden%", sSendMailToShinseiUketsuke_Hidden)
-        ' #21599 一覧画面上の検索条件を保持して画面遷移する対応　一覧で指定した検索値を制作発注先一覧に渡す
+        ' 一覧画面上の検索条件を保持して画面遷移する対応　一覧で指定した検索値を制作発注先一覧に渡す
         setReplace_Value("%SearchOrgaID%", HttpUtility.HtmlEncode(Me("SearchOrgaID")))
         setReplace_Value("%SearchName%", HttpUtility.HtmlEncode(Me("SearchName")))
 
-        '#21471 会社マスタ通常申請（特例対応有）機能追加
+        '会社マスタ通常申請（特例対応有）機能追加
         set_BizRelate()
-        '#20544 通常申請（特例対応有）機能追加
+        '通常申請（特例対応有）機能追加
         set_BELNEZA_TokureiShinsei()
-        '#21875 部署マスタの登録変更機能
+        '部署マスタの登録変更機能
         set_BushoMaster()
     End Sub
 
@@ -284,7 +284,7 @@ Public Class OGM_Edit
     ''' 編集データの設定
     ''' </summary>
     Protected Sub set_editData()
-        ' #18637 外部入稿システムでの入力漏れに伴い受付メールが送れない不具合改善
+        ' 外部入稿システムでの入力漏れに伴い受付メールが送れない不具合改善
         '会社ID、会社名
         setReplace_Value("%COMPANYIDVALUE%", IIf(dc_EditOGM(OGM.sOrgaID).Equals("0"), "", HttpUtility.HtmlEncode(dc_EditOGM(OGM.sOrgaID))))
         setReplace_Value("%COMPANYNAMEVALUE%", IIf(dc_EditOGM(OGM.sOrgaID).Equals("0"), "", HttpUtility.HtmlEncode(dc_EditOGM(OGM.sName))))
@@ -431,7 +431,7 @@ Public Class OGM_Edit
             sVal += gTab(10) + "<label class=""col-md-3 control-label"">%OGM_Edit_str_Password%</label>" + vbCrLf
             sVal += gTab(10) + "<div class=""col-md-9"">" + vbCrLf
             sVal += gTab(11) + "<INPUT class=""ime_off form-control"" TYPE=""password"" NAME=""adm_sPassword"" MAXLENGTH=""%SYAINNO_LENGTH%"" SIZE=""17"" VALUE="""">" + vbCrLf
-            '#13483 クリア機能を抑制しチェックボックス化
+            'クリア機能を抑制しチェックボックス化
             sVal += gTab(11) + "<div class=""remember"">" + vbCrLf
             sVal += gTab(12) + "<label><input  type=""checkbox"" name=""Spasscheck"" onchange=""javascript:passView('S')"">%Common_PassView%</label>" + vbCrLf
             sVal += gTab(11) + "</div>" + vbCrLf
@@ -472,7 +472,7 @@ Public Class OGM_Edit
             checkString += gTab(1) + "//制作サイド権限パスワード必須チェック" + vbCrLf
             checkString += gTab(1) + "if(InputCheck( document.frm.adm_sPassword, ""%OGM_Edit_str_AuthPassword%"")==false){return;}" + vbCrLf
 
-            ' #2541 パスワード条件設定不具合の対処
+            ' パスワード条件設定不具合の対処
             checkString += "//総合的なパスワードチェック" & vbCrLf
             checkString += gTab(1) + "var ErrMessage = PasswordSecureCheck(document.frm.adm_sPassword.value ,document.frm.adm_sEMail.value ,document.frm.adm_sSyainNo.value ,document.frm.Password_Length_min.value ,document.frm.Password_Length_max.value ,document.frm.Password_inputType_Num.checked ? 1 : 0 ,document.frm.Password_inputType_EStr.checked ? 1 : 0 ,document.frm.Password_inputType_sym.checked ? 1 : 0 );" + vbCrLf
             checkString += gTab(1) + "if(ErrMessage.length > 0 ){" + vbCrLf
@@ -592,7 +592,7 @@ Public Class OGM_Edit
             html &= gTab(11) + "<option value=""" + CStr(i) + """" & IIf(i = selectedVal, " selected", "") & ">" & i & "</option>" & vbCrLf
         Next
 
-        '#5532 承認者選択のコメント選択制約を無効にする対応 新規申請時の承認者選択のコメント必須制約コメントアウト設定　対応
+        '承認者選択のコメント選択制約を無効にする対応 新規申請時の承認者選択のコメント必須制約コメントアウト設定　対応
         '申込時に承認者を選択するかどうか
         Dim iSelectShonin() As String = {"", ""}
         clsWebCommon.set_checked(dc_EditOGM(OGM.iSelectShonin), iSelectShonin)
@@ -658,7 +658,7 @@ Public Class OGM_Edit
         Dim orderOnChange As String = ""
         If Not Me.isMode_I Then
             '' 編集Mode
-            orderOnChange = "//編集画面モードなので注文に変更があればアラートを表示する。" + vbCrLf '#9224
+            orderOnChange = "//編集画面モードなので注文に変更があればアラートを表示する。" + vbCrLf
             orderOnChange += "alert(""%OGM_OrderOnChangeAlert%"");"
         End If
 
@@ -864,7 +864,7 @@ Public Class OGM_Edit
     ''' 現行データ取込
     ''' </summary>
     Protected Sub set_genkoProc()
-        '#9036 ShimeDatev4の現行データおよび社員マスタ連携、検索プルダウンで掲載されるデータを取り込む機能
+        'ShimeDatev4の現行データおよび社員マスタ連携、検索プルダウンで掲載されるデータを取り込む機能
         Dim checkGenko(1) As String
         checkGenko = {"", ""}
         clsWebCommon.set_checked(dc_EditOGM(OGM.iGenkoFlg), checkGenko)
@@ -877,7 +877,7 @@ Public Class OGM_Edit
         setReplace_Value("%genkoimportvalue_0%", checkGenkoImport(0))
         setReplace_Value("%genkoimportvalue_1%", checkGenkoImport(1))
 
-        '#10937 申請毎の案件承認社選択機能
+        '申請毎の案件承認社選択機能
         Dim ShoninCheckMSD(2) As String
         ShoninCheckMSD = {"", "", ""}
         clsWebCommon.set_checked(dc_EditOGM(OGM.ShoninCheck_MSD), ShoninCheckMSD)
@@ -906,7 +906,7 @@ Public Class OGM_Edit
     ''' 社員マスタ取込
     ''' </summary>
     Protected Sub set_syainMasterProc()
-        '#6268 社員マスタ連携機能追加 対応
+        '社員マスタ連携機能追加 対応
         '社員マスタから入力画面の部署、依頼者の社員番号・名前連携 (入力画面での部署プルダウンに連動して、依頼者情報プルダウンの社員名のプルダウンが連動する)
         Dim checkSyain(1) As String
         checkSyain = {"", ""}
@@ -919,14 +919,14 @@ Public Class OGM_Edit
         clsWebCommon.set_checked(dc_EditOGM(OGM.iSyainImportFlg), checkSyainImport)
         setReplace_Value("%syainimportvalue_0%", checkSyainImport(0))
         setReplace_Value("%syainimportvalue_1%", checkSyainImport(1))
-        '#11378 特定の社員マスタを起点にしたADM権限の論理削除対応
+        '特定の社員マスタを起点にしたADM権限の論理削除対応
         Dim checkDelSyain(1) As String
         checkDelSyain = {"", ""}
         clsWebCommon.set_checked(dc_EditOGM(OGM.iDelSyainImportFlg), checkDelSyain)
         setReplace_Value("%delsyainimportvalue_0%", checkDelSyain(0))
         setReplace_Value("%delsyainimportvalue_1%", checkDelSyain(1))
 
-        '#12172 押印選択
+        '押印選択
         Dim ShoninCheckADM(2) As String
         ShoninCheckADM = {"", "", ""}
         clsWebCommon.set_checked(dc_EditOGM(OGM.ShoninCheck_ADM), ShoninCheckADM)
@@ -995,7 +995,7 @@ Public Class OGM_Edit
 
 
     Protected Sub set_QuotationProc()
-        ' #331 見積り登録機能
+        ' 見積り登録機能
         Dim checkQuotation(1) As String
         checkQuotation = {"", ""}
         clsWebCommon.set_checked(dc_EditOGM(OGM.iQuotationFlg), checkQuotation)
@@ -1123,7 +1123,7 @@ Public Class OGM_Edit
         setReplace_Value("%checkhaiso1%", haiso(1))
     End Sub
 
-    '#11814パスワードを変えられる権限IDの設定　対応
+    'パスワードを変えられる権限IDの設定　対応
     Protected Sub set_ChangePass()
 
         Dim MenuSetting_S As String = "<!--"
@@ -1182,7 +1182,7 @@ Public Class OGM_Edit
 
     End Sub
 
-    ' #23406 両面のみ制作管理機能 追加
+    ' 両面のみ制作管理機能 追加
     Protected Sub set_RyomenOnly()
         Dim RyomenOnly As String = ""
         If clsSettingXML._dcXMLValue(ConfigKeys.RyomenOnly).Equals("ON") Then
@@ -1204,7 +1204,7 @@ Public Class OGM_Edit
         setReplace_Value("%RyomenOnly%", RyomenOnly)
     End Sub
 
-    ' #23420 申請一覧画面の複製ボタン作成機能　全画面共通　新規申請・営業部事前申請・申請詳細画面・編集画面　に追加
+    ' 申請一覧画面の複製ボタン作成機能　全画面共通　新規申請・営業部事前申請・申請詳細画面・編集画面　に追加
     Protected Sub set_EditFormCopyNew()
         Dim EditFormCopyNew As String = ""
         If clsSettingXML._dcXMLValue(ConfigKeys.EditFormCopyNew).Equals("ON") Then
@@ -1228,7 +1228,7 @@ Public Class OGM_Edit
     End Sub
 
     Protected Sub set_Restriction()
-        ''#13272 任意項目　長期運用、かつ実行環境優先 判定対象「依頼者情報欄」を任意入力にし自由記入可能にする設定
+        '' 任意項目　長期運用、かつ実行環境優先 判定対象「依頼者情報欄」を任意入力にし自由記入可能にする設定
         ' アカウントロック機能とは別
         'Login_Restriction
         Select Case clsSettingXML._dcXMLValue(ConfigKeys.Login_Restriction)
@@ -1714,7 +1714,7 @@ Public Class OGM_Edit
     End Sub
 
     ''' <summary>
-    ''' #14648 入力画面外勤用連携処理
+    ''' 入力画面外勤用連携処理
     ''' </summary>
     Protected Sub set_Gaikin()
         Dim sHtml As String = String.Empty
@@ -1998,7 +1998,7 @@ Public Class OGM_Edit
         setReplace_Value("%OrderMailCheck%", sb.ToString())
     End Sub
 
-    '#11932 ONLINE名刺交換システム情報記載欄 表示
+    'ONLINE名刺交換システム情報記載欄 表示
     Protected Sub set_PBPlusConnect()
         Dim checkpbplusconnect(1) As String
         checkpbplusconnect = {"", ""}
@@ -2039,7 +2039,7 @@ Public Class OGM_Edit
     End Sub
 
     ''' <summary>
-    ''' #18291　IP制限機能3
+    ''' IP制限機能3
     ''' </summary>
     Private Sub set_IpCheck()
         Dim sCheck As String = String.Empty
@@ -2267,9 +2267,9 @@ Public Class OGM_Edit
         setReplace_Value("%BizRelateReturnURL_E%", sBizRelateReturnURL_E)
     End Sub
 
-    '#20544 通常申請（特例対応有）機能追加
+    '通常申請（特例対応有）機能追加
     Protected Sub set_BELNEZA_TokureiShinsei()
-        '#21220(#20544)部に「特例対応有」権限を設定しADM権限を払い出しての通常案件申請　対応
+        '部に「特例対応有」権限を設定しADM権限を払い出しての通常案件申請　対応
         Dim sTokurei_S As String = "<!--"
         Dim sTokurei_E As String = "-->"
         Dim itokureiValue(1) As String
@@ -2305,7 +2305,7 @@ Public Class OGM_Edit
         setReplace_Value("%checkTokurei0%", itokureiValue(0))
         setReplace_Value("%checkTokurei1%", itokureiValue(1))
 
-        ''#21853 通常案件申請者が選択する承認依頼者の選択　対応
+        '' 通常案件申請者が選択する承認依頼者の選択　対応
         clsLog.Debug("clsSettingXML._dcXMLValue(ConfigKeys.BELNEZA_TokureiShinsei)=" & clsSettingXML._dcXMLValue(ConfigKeys.BELNEZA_TokureiShinsei))
         If (clsSettingXML._dcXMLValue(ConfigKeys.BELNEZA_TokureiShinsei).Equals("1")) Then
             sTokurei_S = ""
@@ -2318,7 +2318,7 @@ Public Class OGM_Edit
     End Sub
 
     ''' <summary>
-    ''' #21875 部署マスタの登録変更機能
+    ''' 部署マスタの登録変更機能
     ''' </summary>
     Protected Sub set_BushoMaster()
 

@@ -133,9 +133,9 @@ Public Class forget_Password
                 End If
             End If
 
-            '2017/04/05 task#13305 setHTML共通化対応 START
+            '2017/04/05 setHTML共通化対応 START
             Me.HTML = clsCommon.OpenFile_getString(CStr(PasPath & Me.HTMLFileName))
-            '2017/04/05 task#13305 setHTML共通化対応 END
+            '2017/04/05 setHTML共通化対応 END
         End If
     End Sub
 

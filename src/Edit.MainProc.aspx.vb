@@ -62,12 +62,15 @@ Public Partial Class Edit
         '編集区分６，７（参照）は遷移先が特殊となるため特別に分岐を行う
 
         searchListURL = IIf(Me("backPage_search").Equals(""), backPage, Me("backPage_search"))
+        For i As Integer = 0 To notAllowedElement.Count - 1
+            If searchListURL.ToLower.Contains(notAllowedElement(i)) Then searchListURL = "MenuOrderSystem.aspx"
+        Next
 
         searchListURL = IIf(searchListURL.Equals(""), "Edit_SearchMSD.aspx", searchListURL)
 
         clsLog.Debug("検索一覧戻り先URL : " & searchListURL)
 
-        setReplace_Value("%backPage_search%", searchListURL)
+        setReplace_Value("%backPage_search%", System.Web.HttpUtility.HtmlEncode(searchListURL))
 
         setBackURL()
 

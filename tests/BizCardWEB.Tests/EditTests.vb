@@ -152,6 +152,10 @@ Public Class EditTests
         ' back from the order input to the edit page (Edit_Mode 4 keeps the card)
         page = WebClient.Text(browser.Post("Edit.aspx?Edit_Mode=4", "backPage_search", "Edit_SearchMSD.aspx"))
         Assert.Contains("var default_sNameMei = ""花子"";", page)
+
+        ' the search list to go back to keeps its quotes
+        page = WebClient.Text(browser.Post("Edit.aspx?Edit_Mode=4", "backPage_search", "Edit_ListMSD.aspx?sNameSei=""両面"""))
+        Assert.Contains("<form name=""frmBack"" action=""Edit_ListMSD.aspx?sNameSei=&quot;両面&quot;""", page)
     End Sub
 
     <Fact>

@@ -471,7 +471,7 @@ Public Partial Class Edit
                 If Me("Edit_Mode").Equals("8") Then
                     clsLog.Debug("保存後名刺一覧画面へ")
 
-                    redirectPath = IIf(Me("backPage_search").Equals(""), Me("backPage"), Me("backPage_search"))
+                    redirectPath = searchListURL
 
                     Response.Redirect(redirectPath)
 

@@ -153,9 +153,11 @@ Public Class EditTests
         page = WebClient.Text(browser.Post("Edit.aspx?Edit_Mode=4", "backPage_search", "Edit_SearchMSD.aspx"))
         Assert.Contains("var default_sNameMei = ""花子"";", page)
 
-        ' the search list to go back to keeps its quotes
+        ' the search list to go back to keeps its quotes, and a save with none given goes back to the search page
         page = WebClient.Text(browser.Post("Edit.aspx?Edit_Mode=4", "backPage_search", "Edit_ListMSD.aspx?sNameSei=""両面"""))
         Assert.Contains("<form name=""frmBack"" action=""Edit_ListMSD.aspx?sNameSei=&quot;両面&quot;""", page)
+        Dim saved = browser.Post("Edit.aspx", FormFields(page, "frm", "Edit_Mode", "8", "lPatternID", "2", "lPAPR_MODE", "1", "backPage", "", "backPage_search", ""))
+        Assert.Equal("/cgi/Edit_SearchMSD.aspx", saved.Headers.Location.OriginalString)
     End Sub
 
     <Fact>

@@ -98,11 +98,11 @@ Public Class Edit_ListRefMSD
         browserData.Add("WhereMode", "selectRefarence")
         Make_ListHTML(tableNameList.MSD, listheadALL, Nothing, 1, 0)
 
-        setReplace_Value("%hiddenApplyFlg%", Me("hiddenApplyFlg"))
-        setReplace_Value("%backPage_Edit%", Me("backPage_search"))
-        setReplace_Value("%BACK_URL%", Me("backPage_search"))
+        setReplace_Value("%hiddenApplyFlg%", System.Web.HttpUtility.HtmlEncode(Me("hiddenApplyFlg")))
+        setReplace_Value("%backPage_Edit%", System.Web.HttpUtility.HtmlEncode(Me("backPage_search")))
+        setReplace_Value("%BACK_URL%", System.Web.HttpUtility.HtmlEncode(Me("backPage_search")))
 
-        setReplace_Value("%lPrintSide%", Me("lPrintSide"))
+        setReplace_Value("%lPrintSide%", System.Web.HttpUtility.HtmlEncode(Me("lPrintSide")))
         '編集画面が発行したトークンを参照後編集(Edit_Mode=14)へ渡す
         setReplace_Value("%TOKEN%", System.Web.HttpUtility.HtmlEncode(If(DBsessionData.ContainsKey("Token"), DBsessionData("Token"), "")))
     End Sub

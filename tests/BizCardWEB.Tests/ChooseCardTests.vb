@@ -165,6 +165,10 @@ Public Class ChooseCardTests
         Assert.Contains("山田 花子", refs)
         Assert.Contains("name=""Edit_Mode"" value=""14""", refs)
         Assert.Equal("yamada01", Decrypt(RowKeys(refs, "sSyainNo")(0)))
+        ' the list to go back to reaches the edit page as it came, quotes and all
+        refs = WebClient.Text(browser.Post("Edit_ListRefMSD.aspx", "reference", "1", "flgList", "1", "lPrintSide", "0", "hiddenApplyFlg", "0",
+                                           "backPage_search", "Edit_ListMSD.aspx?sNameSei=""山田""", "sSyainNo", "yamada01"))
+        Assert.Contains("name=""backPage"" value=""Edit_ListMSD.aspx?sNameSei=&quot;山田&quot;""", refs)
     End Sub
 
     <Fact>

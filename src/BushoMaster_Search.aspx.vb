@@ -60,7 +60,7 @@ Public Class BushoMaster_Search
     End Sub
 
     Protected Sub set_Value()
-        Dim sID As String = Me.Item(tblBushoMaster.sID)
+        Dim sID As String = System.Web.HttpUtility.HtmlEncode(Me.Item(tblBushoMaster.sID))
         Dim sOmoteData1 As String = System.Web.HttpUtility.HtmlEncode(Me.Item(tblBushoMaster.sOmoteData1))
         Dim sOmoteData2 As String = System.Web.HttpUtility.HtmlEncode(Me.Item(tblBushoMaster.sOmoteData2))
         Dim sOmoteData3 As String = System.Web.HttpUtility.HtmlEncode(Me.Item(tblBushoMaster.sOmoteData3))

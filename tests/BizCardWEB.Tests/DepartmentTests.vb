@@ -37,6 +37,8 @@ Public Class DepartmentTests
 
         Dim listed As String = List(browser, "sOmoteData1", "T19")
         Assert.Contains("営業部T19", listed)
+        ' the search form shows a searched ID as it was typed
+        Assert.Contains("value=""&quot;19&quot;""", WebClient.Text(browser.Post("BushoMaster_Search.aspx", "sID", """19""")))
         Assert.Contains("人事企画部T19", listed)
 
         Assert.Contains("このデータは正常に削除されました。", WebClient.Text(browser.Post("BushoMaster_Delete.aspx", "sOrgaID", "demo", "sID", "1901")))

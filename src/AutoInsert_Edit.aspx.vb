@@ -94,14 +94,14 @@ Public Class AutoInsert_Edit
         End If
 
         setReplace_Value("%sOrgaID%", dc_loginOGM(OGM.sOrgaID))
-        setReplace_Value("%NOVALUE%", dc_Edit(AutoInsert.lNo))
+        setReplace_Value("%NOVALUE%", HttpUtility.HtmlEncode(dc_Edit(AutoInsert.lNo)))
 
-        setReplace_Value("%sBeforeConvertVALUE%", dc_Edit(AutoInsert.sBeforeConvert))
-        setReplace_Value("%sBeforeConvert2VALUE%", dc_Edit(AutoInsert.sBeforeConvert2))
-        setReplace_Value("%sBeforeConvert3VALUE%", dc_Edit(AutoInsert.sBeforeConvert3))
-        setReplace_Value("%sAfterConvertVALUE%", dc_Edit(AutoInsert.sAfterConvert))
-        setReplace_Value("%sAfterConvert2VALUE%", dc_Edit(AutoInsert.sAfterConvert2))
-        setReplace_Value("%sAfterConvert3VALUE%", dc_Edit(AutoInsert.sAfterConvert3))
+        setReplace_Value("%sBeforeConvertVALUE%", HttpUtility.HtmlEncode(dc_Edit(AutoInsert.sBeforeConvert)))
+        setReplace_Value("%sBeforeConvert2VALUE%", HttpUtility.HtmlEncode(dc_Edit(AutoInsert.sBeforeConvert2)))
+        setReplace_Value("%sBeforeConvert3VALUE%", HttpUtility.HtmlEncode(dc_Edit(AutoInsert.sBeforeConvert3)))
+        setReplace_Value("%sAfterConvertVALUE%", HttpUtility.HtmlEncode(dc_Edit(AutoInsert.sAfterConvert)))
+        setReplace_Value("%sAfterConvert2VALUE%", HttpUtility.HtmlEncode(dc_Edit(AutoInsert.sAfterConvert2)))
+        setReplace_Value("%sAfterConvert3VALUE%", HttpUtility.HtmlEncode(dc_Edit(AutoInsert.sAfterConvert3)))
 
         Dim DBNAME As String
         Dim sVal As String

@@ -33,6 +33,9 @@ Public Class AutoInsertTests
         Assert.Contains("営業主任R18", listed)
         Assert.DoesNotContain("営業担当R18", listed)
         Assert.DoesNotContain("総務部R18", listed)
+        ' the edit form shows a stored text with quotes whole
+        Assert.Contains("データを正常に登録しました。", Register(browser, "U", numbers(0), "sDBName", "sBusyoNm1", "sBeforeConvert", "営業R18", "sUpdateDBName", "sYakuNm1", "sAfterConvert", "営業""主任""R18"))
+        Assert.Contains("value=""営業&quot;主任&quot;R18""", WebClient.Text(browser.Post("AutoInsert_Edit.aspx", "Edit_Mode", "U", "sOrgaID", "demo", "lNo", numbers(0))))
     End Sub
 
     <Fact>

@@ -1,5 +1,7 @@
 Option Explicit On
 
+Imports System.Security.Cryptography.X509Certificates
+Imports System.Security.Cryptography.Xml
 Imports System.Web
 Imports System.Xml
 
@@ -38,6 +40,7 @@ Public Class clsSamlConnect
         Public sConditions_NotBefore As String
         Public sConditions_NotOnOrAfter As String
         Public sSessionIndex As String
+        Public sResponse As String
     End Structure
 
     Public Shared Function CommonSetup(ByRef xmlDoc As XmlDocument, ByRef stCommonSetup As tIni) As Boolean
@@ -259,6 +262,7 @@ E999:
 
         If sSAMLResponse <> Nothing Then
 
+            ltSAMLData.sResponse = sSAMLResponse
             ltSAMLData.sIssuer = getXMLValue(xmlResponse, "", sTag_Issuer)
             ltSAMLData.sAssertion_ID = getXMLAttributeValue(xmlResponse, sTag_Assertion, "ID")
             ltSAMLData.sAssertion_IssueInstant = getXMLAttributeValue(xmlResponse, sTag_Assertion, "IssueInstant")
@@ -484,6 +488,15 @@ endline:
             End If
         End If
 
+        '署名の検証(証明書は上で設定値と一致したもの)
+        If Len(Trim(ltIni.gIniVerify_x509Certificate)) > 0 Then
+            If Not CheckSignature(ltSaml, LTrim(RTrim(ltSaml.sSignature_KeyInfo_X509Data_X509Certificate))) Then
+                sMsg = "署名[SignatureValue]が不正です。"
+                VerifySAML = False
+                GoTo endline
+            End If
+        End If
+
         If Len(Trim(ltSaml.sSubject_NameID)) = 0 Then
             sMsg = "NameIDが取得出来ませんでした。"
             sMsg = sMsg & "[" & ltSaml.sSubject_NameID & "]"
@@ -494,6 +507,24 @@ endline:
 endline:
     End Function
 
+    ''' <summary>
+    ''' 署名(SignatureValue)が証明書(base64)で検証でき、Assertion か Response 全体を署名しているか
+    ''' </summary>
+    Private Shared Function CheckSignature(ltSaml As tSAMLData, sCertificate As String) As Boolean
+        Try
+            Dim xmlResponse As New XmlDocument With {.PreserveWhitespace = True}
+            xmlResponse.LoadXml(ltSaml.sResponse)
+            Dim signed As New SignedXml(xmlResponse)
+            signed.LoadXml(CType(xmlResponse.GetElementsByTagName("Signature", SignedXml.XmlDsigNamespaceUrl)(0), XmlElement))
+            Dim sUri As String = CType(signed.SignedInfo.References(0), Reference).Uri
+            Return signed.SignedInfo.References.Count = 1 AndAlso
+                (sUri = "#" & ltSaml.sAssertion_ID OrElse sUri = "#" & xmlResponse.DocumentElement.GetAttribute("ID")) AndAlso
+                signed.CheckSignature(New X509Certificate2(Convert.FromBase64String(sCertificate)), True)
+        Catch ex As Exception
+            clsLog.Debug("CheckSignature=" & ex.Message)
+            Return False
+        End Try
+    End Function
 
     Public Shared Function SamlLogoutChange(sHTML As String, sSessionID As String) As String
 

@@ -72,7 +72,8 @@ Public Class SamlTests
     <InlineData("<X509Certificate>MII", "<X509Certificate>MIIA", "x509署名[X509Certificate]が不正です。")>
     <InlineData("http://127\.0\.0\.1:8090/idp", "http://127.0.0.1:9999/idp", "発行者[Issuer]が不正です。")>
     <InlineData("(<saml:Conditions [^>]*NotOnOrAfter="")[^""]*", "${1}2000-01-01T00:00:00Z", "有効期限が切れています。")>
-    <InlineData("taro@idp", "nobody@idp", "SAML認証失敗[該当社員無し]")>
+    <InlineData("taro@idp", "hana@idp", "署名[SignatureValue]が不正です。")>
+    <InlineData("<SignatureValue>.", "<SignatureValue>A", "署名[SignatureValue]が不正です。")>
     Public Sub SamlConnectRefusesWhatItsChecksRefuse(pattern As String, replacement As String, message As String)
         Dim browser As New WebClient()
         Dim xml As String = Encoding.UTF8.GetString(Convert.FromBase64String(SignInAtIdP(browser, "taro@idp")))
@@ -80,6 +81,12 @@ Public Class SamlTests
         Dim answer As String = WebClient.Text(browser.Post("Saml_Connect.aspx", "SAMLResponse", changed, "RelayState", ""))
         Assert.Contains(message, answer)
         Assert.DoesNotContain("autho.aspx", answer)
+    End Sub
+
+    <Fact>
+    Public Sub SamlConnectRefusesAnUnknownEmployee()
+        Dim browser As New WebClient()
+        Assert.Contains("SAML認証失敗[該当社員無し]", WebClient.Text(browser.Post("Saml_Connect.aspx", "SAMLResponse", SignInAtIdP(browser, "nobody@idp"), "RelayState", "")))
     End Sub
 
     <Fact>

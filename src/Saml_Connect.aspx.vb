@@ -158,14 +158,13 @@ Public Class Saml_Connect
                 End If
 
                 orgaTable.DBSelect(orgaTable.createWhere(dcORG))
-                Dim jmisDec As New clsCipher_Decording
-                jmisDec.ini()
 
+                '保存されたパスワードは画面に出さない(autho.aspx はセッションの NameID で認証する)
                 sOrgaIDName = "selOrgaID"
                 sOrgaID = orgaTable.TableValue.Rows(0).Item(OGM.sOrgaID)
-                sOrgaPass = jmisDec.DecryptString(orgaTable.TableValue.Rows(0).Item(OGM.sPassword))
+                sOrgaPass = ""
                 sSyainNo = dbADM.TableValue.Rows(0).Item(ADM.sSyainNo)
-                sSyainPass = jmisDec.DecryptString(dbADM.TableValue.Rows(0).Item(ADM.sPassword))
+                sSyainPass = ""
             End If
 
         End If

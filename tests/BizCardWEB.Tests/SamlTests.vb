@@ -42,6 +42,7 @@ Public Class SamlTests
         Dim browser As New WebClient()
         Dim handover As String = WebClient.Text(browser.Post("Saml_Connect.aspx", "SAMLResponse", SignInAtIdP(browser, "taro@idp"), "RelayState", ""))
         Assert.Equal("autho.aspx", Action(handover, "frm"))
+        Assert.Equal({"", ""}, {Field(Hidden(handover), "sOrgaPassword"), Field(Hidden(handover), "sSyainPassword")})
         Dim signIn = browser.Post("autho.aspx", Hidden(handover))
         Assert.Equal("/cgi/MenuOrderSystem.aspx", signIn.Headers.Location.OriginalString)
         Assert.Contains("<a href=""Saml_LogoutRequest.aspx"">", browser.Follow(signIn))

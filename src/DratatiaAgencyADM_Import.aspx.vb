@@ -164,13 +164,13 @@ Public Class DratatiaAgencyADM_Import
         ' テーブルを回してcase数分のスクリプトを作成
         sListJS = ""
         For Each dr In cDratatiaAgency.TableValue.Rows
-            sListJS &= clsCommon.gTab(2) & "case """ & dr(tblDratatiaAgency.sShareCode) & """:" & vbCrLf
-            sListJS &= clsCommon.gTab(3) & "sCol1='" & dr(tblDratatiaAgency.sCol1) & "';" & vbCrLf
-            sListJS &= clsCommon.gTab(3) & "sCol2='" & dr(tblDratatiaAgency.sCol2) & "';" & vbCrLf
-            sListJS &= clsCommon.gTab(3) & "sCol3='" & dr(tblDratatiaAgency.sCol3) & "';" & vbCrLf
-            sListJS &= clsCommon.gTab(3) & "sCol4='" & dr(tblDratatiaAgency.sCol4) & "';" & vbCrLf
-            sListJS &= clsCommon.gTab(3) & "sCol5='" & dr(tblDratatiaAgency.sCol5) & "';" & vbCrLf
-            sListJS &= clsCommon.gTab(3) & "sCol6='" & dr(tblDratatiaAgency.sCol6) & "';" & vbCrLf
+            sListJS &= clsCommon.gTab(2) & "case """ & HttpUtility.JavaScriptStringEncode(dr(tblDratatiaAgency.sShareCode).ToString) & """:" & vbCrLf
+            sListJS &= clsCommon.gTab(3) & "sCol1='" & HttpUtility.JavaScriptStringEncode(dr(tblDratatiaAgency.sCol1).ToString) & "';" & vbCrLf
+            sListJS &= clsCommon.gTab(3) & "sCol2='" & HttpUtility.JavaScriptStringEncode(dr(tblDratatiaAgency.sCol2).ToString) & "';" & vbCrLf
+            sListJS &= clsCommon.gTab(3) & "sCol3='" & HttpUtility.JavaScriptStringEncode(dr(tblDratatiaAgency.sCol3).ToString) & "';" & vbCrLf
+            sListJS &= clsCommon.gTab(3) & "sCol4='" & HttpUtility.JavaScriptStringEncode(dr(tblDratatiaAgency.sCol4).ToString) & "';" & vbCrLf
+            sListJS &= clsCommon.gTab(3) & "sCol5='" & HttpUtility.JavaScriptStringEncode(dr(tblDratatiaAgency.sCol5).ToString) & "';" & vbCrLf
+            sListJS &= clsCommon.gTab(3) & "sCol6='" & HttpUtility.JavaScriptStringEncode(dr(tblDratatiaAgency.sCol6).ToString) & "';" & vbCrLf
             sListJS &= clsCommon.gTab(2) & "break;" & vbCrLf
         Next
 

@@ -14,7 +14,7 @@ Public Class AgencyUserTests
         Assert.Contains("action=""DratatiaAgencyADM_Import.aspx""", search)
 
         Assert.Contains("取込処理が完了しました。", ImportAndWait(browser, "DratatiaAgencyADM_Import.aspx", "agency.csv",
-            Header & vbCrLf & "demo,T20A,代理店A,東京,,,," & vbCrLf & "demo,T20B,代理店B,大阪,,,," & vbCrLf))
+            Header & vbCrLf & "demo,T20A,代理店A,東京,,,," & vbCrLf & "demo,T20B,代理店B,大阪,,,," & vbCrLf & "demo,T20C,O'Neil商事,,,,," & vbCrLf))
         Assert.Contains("選択されたファイルは取り込み形式が異なるため、実行できません。",
             ImportAndWait(browser, "DratatiaAgencyADM_Import.aspx", "agency.csv", "sOrgaID,sShareCode,sCol1" & vbCrLf & "demo,T20X,x" & vbCrLf))
         Assert.Contains("取込処理が完了しました。", ImportAndWait(browser, "DratatiaAgencyADM_Import.aspx", "agency.csv",
@@ -36,6 +36,7 @@ Public Class AgencyUserTests
         Dim js As String = WebClient.Text(employee.GetPage("../" & script.Groups(1).Value))
         Assert.Matches("case ""T20A"":\s*sCol1='代理店A';\s*sCol2='東京';", js)
         Assert.Matches("case ""T20B"":\s*sCol1='代理店B';\s*sCol2='名古屋';", js)
+        Assert.Matches("case ""T20C"":\s*sCol1='O\\u0027Neil商事';", js)
         Assert.Contains("setAgencyField(""sKaisyaNm"", sCol1);", js)
     End Sub
 

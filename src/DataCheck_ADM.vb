@@ -283,10 +283,10 @@ Public Class DataCheck_ADM
                             If clsSettingXML._dcXMLValue(ConfigKeys.NOHIKANRIIDMODE).Equals("ON") Then
                                 dbList(RowNum - 1)(ADM.sHiKanriID) = tmpDic(ADM.sKanriID)
                             End If
-                            errText = check_KanriID(tmpDic(key), dbList(RowNum - 1)(ADM.iCompetence))
+                            If errText.Equals("") Then errText = check_KanriID(tmpDic(key), dbList(RowNum - 1)(ADM.iCompetence))
                         Case ADM.sHiKanriID
                             If Not clsSettingXML._dcXMLValue(ConfigKeys.NOHIKANRIIDMODE).Equals("ON") Then
-                                errText = check_KanriID(tmpDic(key), dbList(RowNum - 1)(ADM.iCompetence))
+                                If errText.Equals("") Then errText = check_KanriID(tmpDic(key), dbList(RowNum - 1)(ADM.iCompetence))
                             End If
                         Case ADM.accountLock_Time   'アカウントロック日時フィールドは空白だとDBでエラーとなる為、1990-01-01 00:00を格納する。
                             If tmpDic(key).Equals("") Then

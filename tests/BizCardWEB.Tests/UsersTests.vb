@@ -151,6 +151,7 @@ Public Class UsersTests
     <InlineData("iCompetence", "9", "%DataCheck_Msg_Err018%")>
     <InlineData("iRecvAplyMail", "2", "%DataCheck_Msg_Err020%")>
     <InlineData("sKanriID", "", "%DataCheck_Msg_Err006%")>
+    <InlineData("sKanriID", "K;13", "%DataCheck_Msg_Err004%")>
     Public Sub CheckRefusesAUserWithAWrongValue(column As String, value As String, expected As String)
         Dim message As String = CheckMessage(column, value)
         Assert.Contains(expected, message)

@@ -154,8 +154,10 @@ Public Class DataCheck_PTM
 
                 row = row + 1
                 rowErrMSG = ""
+                whereDic.Clear()
 
                 For Each col In chkTable.GetTableKey
+                    whereDic.Add(col, ima(col))
 
                     ' A key column holding full-width characters changes under narrow conversion,
                     ' so any difference marks the column as an error.

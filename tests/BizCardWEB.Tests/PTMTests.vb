@@ -76,4 +76,16 @@ Public Class PTMTests
         Assert.Contains("%DataCheck_Msg_Err113%", errMSG)
         Assert.Contains("%DataCheck_Msg_Err114%", errMSG)
     End Sub
+
+    <Fact>
+    Public Sub DeleteCheckRefusesAPatternThatIsNotThere()
+        Dim rows As New List(Of Dictionary(Of String, String)) From {
+            New Dictionary(Of String, String) From {{"sOrgaID", "mst"}, {"lID", "999"}},
+            New Dictionary(Of String, String) From {{"sOrgaID", "mst"}, {"lID", "102"}}}
+        Dim errMSG As String = "", errCsv As String = ""
+
+        Assert.False(Check("PTM", "mst").deleteDataCheck(rows, errMSG, errCsv, Nothing))
+        Assert.Equal("1%DataCheck_str_RowNum%%DataCheck_Msg_Err003%" & vbCrLf, errMSG)
+        Assert.Equal("102", rows.Single()("lID"))
+    End Sub
 End Class

@@ -148,11 +148,11 @@ Public Class ADM_Register
                         ' "ABC". Any other non-"0" flag appends "_mdrt". An ID shorter than 5
                         ' characters throws, and the Catch rolls everything back.
                         If _dc_loginOGM(OGM.iGaikinFlg) = "2" Then
-                            ' 外勤の場合(法人コードにMDRTのコードをプラスで付加）
-                            '外勤MDRT法人コード=外勤法人コード&"_mdrt"
+                            ' 外勤MDRTの場合
                             targetOrgaID = _dc_loginOGM(OGM.sOrgaID).Substring(0, _dc_loginOGM(OGM.sOrgaID).Length - 5)
                         Else
-                            ' 外勤MDRTの場合
+                            ' 外勤の場合(法人コードにMDRTのコードをプラスで付加）
+                            '外勤MDRT法人コード=外勤法人コード&"_mdrt"
                             targetOrgaID = _dc_loginOGM(OGM.sOrgaID) + "_mdrt"
                         End If
                         Dim clsOGM As New clsDataTable(OGM.tableName, DBConnection)

@@ -145,7 +145,7 @@ Public Class Haiso_List
         If ogmValue(OGM.lHaisoType).Equals("1") Then
             'CYVAVIK系
             If clsSettingXML._dcXMLValue(ConfigKeys.SelectHaisoTypeOnHaisoMaster).Equals("ON") Then
-                sHiddenHaisotype = "<input type=""hidden"" name=""SearchHaisoCode"" value=""" + HttpUtility.HtmlEncode(Me("lHaisoType")) + """>"
+                sHiddenHaisotype = "<input type=""hidden"" name=""lHaisoType"" value=""" + HttpUtility.HtmlEncode(Me("lHaisoType")) + """>"
             End If
         End If
 

@@ -2254,11 +2254,11 @@ Public Class OGM_Edit
             sBizRelate_S = ""
             sBizRelate_E = ""
             setReplace_Value("%BizRelateAPIKey_VALUE%", HttpUtility.HtmlEncode(dc_EditOGM(OGM.sBizRelateAPIKey)))
+            setReplace_Value("%BizRelateAPIKeyReturn_VALUE%", HttpUtility.HtmlEncode(dc_EditOGM(OGM.sBizRelateReturnURL)))
         End If
         If clsSettingXML._dcXMLValue(ConfigKeys.companyMaster_BizRelateURL).Equals("0") Then
             sBizRelateReturnURL_S = "<!--"
             sBizRelateReturnURL_E = "-->"
-            setReplace_Value("%BizRelateAPIKeyReturn_VALUE%", HttpUtility.HtmlEncode(dc_EditOGM(OGM.sBizRelateReturnURL)))
         End If
 
         setReplace_Value("%BizRelate_S%", sBizRelate_S)

@@ -93,13 +93,14 @@ Public Class ADM_Register
             For Each key As String In dbValue.GetTableKey
                 'データテーブルにデータがあるか検証する
                 For Each row As DataRow In dbValue.TableValue.Rows
-                    ' A DBNull key in any row makes the function return False without saving
-                    ' anything.
+                    ' A DBNull key in any row rolls back the begun transaction and makes the
+                    ' function return False without saving anything.
                     If IsDBNull(row(key)) Then
                         '設定されていないカラム名無いときは終了
                         clsLog.Err("登録するデータテーブルにキーとなる値がありません", Nothing)
                         ' tableKey.Add throws if a second row carries the same key, so one row is
                         ' expected. That throw ends in the Catch rollback.
+                        dbValue.DBRollBack()
                         Exit Function
                     Else
                         'キーとなるWhere条件を生成する

@@ -491,7 +491,7 @@ Partial Public Class Edit
                     ' joined by "|". An empty entry is also taken over, so blanks left by the
                     ' split get reused. For example, with a 2-character sei and gaiji3="X", the
                     ' entry becomes "sNameMei,1,X".
-                    If itemgaiji.Contains(Gaijikey) Or itemgaiji.Equals("") Then
+                    If itemgaiji.StartsWith(Gaijikey & ",") Or itemgaiji.Equals("") Then
                         If Not Me("gaiji" & i2.ToString).Equals("") Then
                             ls_sGaiji.Item(idx) = Gaijitemp
                             isAddline = False

@@ -176,6 +176,16 @@ Public Class EditTests
     End Sub
 
     <Fact>
+    Public Sub GaijiOfTheFirstCharacterLeavesTheTenthsEntryAlone()
+        Dim browser As New WebClient()
+        Dim page As String = OpenNewCard(browser)
+        ' a ten-character sei whose 1st character's gaiji is changed: the 10th's entry stays as it is
+        page = PostEdit(browser, page, "1", "lPatternID", "1", "lPAPR_MODE", "0", "sNameSei", "一二三四五六七八九十", "sNameMei", "花子",
+                        "sGaiji", "sNameSei,1,F040|sNameSei,10,F041", "gaiji1", "F042", "gaiji10", "F041")
+        Assert.Contains("var default_sGaiji = ""sNameSei,1,F042|sNameSei,10,F041"";", page)
+    End Sub
+
+    <Fact>
     Public Sub EditRefusesWhatItsCodeChecks()
         Dim browser As New WebClient()
         Dim page As String = OpenNewCard(browser)

@@ -1124,13 +1124,15 @@ Public Class DataCheck_MSD
                                 strAdmWhere &= " AND " & DataCheck_base.makeMultiKanriIDWhere("ADM.sHiKanriID", dc_loginADM(ADM.sKanriID))
                             End If
                         Else
-                            strAdmWhere &= " AND " & DataCheck_base.makeMultiKanriIDWhere("ADM.sHiKanriID", dc_loginADM(ADM.sKanriID))
+                            ' The approver condition is an alternative to the managed-ID condition only.
+                            strAdmWhere &= " AND (" & DataCheck_base.makeMultiKanriIDWhere("ADM.sHiKanriID", dc_loginADM(ADM.sKanriID))
                             If clsSettingXML._dcXMLValue(ConfigKeys.DratatiaAgency).Equals("1") Then
                                 If dc_loginOGM.Item(OGM.iGaikinFlg).Equals("3") = True Or
                                     dc_loginOGM.Item(OGM.iGaikinFlg).Equals("0") Then
                                     strAdmWhere &= " or MSD.sShoninSyainNo='" & dc_loginADM(ADM.sSyainNo) & "'"
                                 End If
                             End If
+                            strAdmWhere &= ")"
                         End If
                     End If
 
@@ -2323,6 +2325,8 @@ Public Class DataCheck_MSD
 
             columnString &= ")"
         Next
+        ' An empty list matches no card.
+        If boolComma Then columnString &= "1 = 0"
 
         columnString &= ")"
 

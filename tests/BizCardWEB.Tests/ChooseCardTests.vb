@@ -141,6 +141,13 @@ Public Class ChooseCardTests
     End Sub
 
     <Fact>
+    Public Sub EditedCardsListIsEmptyBeforeTheFirstCardOfTheRound()
+        Dim browser As New WebClient()
+        browser.SignIn("gaikin", "demo", "kacho01", "Admin1234")
+        Assert.Contains("該当するデータがありません", WebClient.Text(browser.GetPage("Edit_ChangeSyainList.aspx?EditChange=1")))
+    End Sub
+
+    <Fact>
     Public Sub ContinuousEditIsRefusedToAnOrganizationWithoutIt()
         Dim browser As New WebClient()
         browser.SignIn("demo", "demo", "admin", "Admin1234")

@@ -91,6 +91,35 @@ Public Class OrderApprovalTests
     End Sub
 
     <Fact>
+    Public Sub AgencyApproverConditionKeepsEachCardWithItsOwner()
+        ' with the agency approver condition (Dratatia.DratatiaAgency 1), boss02 of group K2 also gets a K1 card naming him approver, once
+        Dim settings As String = IO.Path.GetTempFileName()
+        IO.File.WriteAllText(settings, IO.File.ReadAllText(ConfigPath()).Replace("<DratatiaAgency>ON<", "<DratatiaAgency>1<"))
+        Dim check As New DataCheck_MSD()
+        check.Proc_init(New Dictionary(Of String, String) From {{"sOrgaID", "hanbai"}, {"sSyainNo", "boss02"}, {"iCompetence", "1"}, {"sKanriID", "K2"}},
+                        New Dictionary(Of String, String) From {{"sOrgaID", "hanbai"}, {"iGaikinFlg", "0"}}, New Dictionary(Of String, String))
+        Dim where As String
+        Try
+            clsSettingXML.ini(settings)
+            where = check.admWhere(Nothing)
+        Finally
+            clsSettingXML.ini(ConfigPath())
+            IO.File.Delete(settings)
+        End Try
+        Dim connection As clsDBConnection = OpenDatabase()
+        Dim table As New Data.DataTable()
+        table.Columns.Add("n")
+        connection.DBBeginTransaction()
+        Try
+            connection.QueryExecute("update MSK set sShoninSyainNo='boss02' where sOrgaID='hanbai' and sSyainNo='suzuki01' and sMeishiNo='2'", False)
+            connection.QueryExecuteReader("select count(*) as n from MSD, ADM where MSD.sSyainNo='suzuki01' and MSD.sMeishiNo='2' and " & where, table, Nothing, False)
+        Finally
+            connection.DBRollBack()
+        End Try
+        Assert.Equal("1", table.Rows(0)("n").ToString())
+    End Sub
+
+    <Fact>
     Public Sub EmployeesCannotOpenTheApprovalPages()
         Dim browser As WebClient = SignedIn("hanbai", "demo", "tanaka01", "User1234")
         For Each page As String In {"Order_SearchMSD.aspx", "Order_ListMSD.aspx"}

@@ -653,6 +653,8 @@ Public Class DataCheck_ADM
             '秘密管理者（3）のデータ数（セキュリティチェック）
             wherekey.Add(ADM.iCompetence, 3)
             registerCompCount = tbl.DBSelectCount(tbl.createWhere(wherekey), True)
+            '組織ごとの秘密管理者数（削除する行の組織で数える）
+            Dim orgaCompCount As New Dictionary(Of String, Integer) From {{dc_loginADM(ADM.sOrgaID), registerCompCount}}
 
             Dim RectiefilelList As New List(Of Dictionary(Of String, String))      '補正したcsv形式のリスト
             Dim RectiefilelListReg As New List(Of Dictionary(Of String, String))
@@ -725,10 +727,14 @@ Public Class DataCheck_ADM
                                     '秘密管理者が一人もいなくならないかをチェック
                                     If row2dic.Count > 0 Then
                                         If Integer.Parse(row2dic(key)).Equals(3) Then
-                                            '操作対象が秘密管理者で、秘密管理者数が1なら
-                                            registerCompCount -= 1
+                                            '操作対象が秘密管理者で、その組織の秘密管理者数が1なら
+                                            If Not orgaCompCount.ContainsKey(row2dic(ADM.sOrgaID)) Then
+                                                orgaCompCount.Add(row2dic(ADM.sOrgaID), tbl.DBSelectCount(tbl.createWhere(New Dictionary(Of String, String) From {{ADM.sOrgaID, row2dic(ADM.sOrgaID)}, {ADM.iCompetence, 3}}), True))
+                                            End If
+                                            orgaCompCount(row2dic(ADM.sOrgaID)) -= 1
+                                            registerCompCount = Math.Min(registerCompCount, orgaCompCount(row2dic(ADM.sOrgaID)))
                                             RigReList.Add(New Dictionary(Of String, String)(tmpDic))
-                                            If registerCompCount < 1 Then
+                                            If orgaCompCount(row2dic(ADM.sOrgaID)) < 1 Then
                                                 errText = "%DataCheck_Msg_Err011%"
                                             End If
                                         End If

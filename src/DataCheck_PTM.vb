@@ -529,7 +529,7 @@ Public Class DataCheck_PTM
                             End If
                         Case PTM.sDisableCol, PTM.sNeedCol 'disablecol, needcol
 
-                            If Not ima(col) = "" Then
+                            If Not ima(col) = "" And (clsSettingXML._dcXMLValue(ConfigKeys.DisabledGenkoColumn).Equals("ON") Or clsSettingXML._dcXMLValue(ConfigKeys.RequiredGenkoColumn).Equals("ON")) Then
 
                                 ' The value is a "|"-separated list of column names. Every name
                                 ' must be a key of the dictionary loaded above.

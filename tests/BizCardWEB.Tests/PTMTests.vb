@@ -78,6 +78,17 @@ Public Class PTMTests
     End Sub
 
     <Fact>
+    Public Sub CheckLeavesTheGenkoColumnsAloneWhileTheirSettingsAreOff()
+        Dim rows As New List(Of Dictionary(Of String, String)) From {
+            New Dictionary(Of String, String) From {{"sOrgaID", "mst"}, {"lID", "7"}, {"T", ""}, {"sDisableCol", "sKaisyaNm"}, {"sNeedCol", "sKaisyaNm"}}}
+        Dim errMSG As String = ""
+
+        Assert.False(Check("PTM", "mst").registerDataChecklist(rows, errMSG, Nothing, Nothing))
+        Assert.StartsWith("1%DataCheck_str_RowNum%", errMSG)
+        Assert.DoesNotContain("%DataCheck_Msg_Err133%", errMSG)
+    End Sub
+
+    <Fact>
     Public Sub DeleteCheckRefusesAPatternThatIsNotThere()
         Dim rows As New List(Of Dictionary(Of String, String)) From {
             New Dictionary(Of String, String) From {{"sOrgaID", "mst"}, {"lID", "999"}},

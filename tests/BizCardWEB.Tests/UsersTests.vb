@@ -115,6 +115,29 @@ Public Class UsersTests
         Assert.Contains("(なし)", WebClient.Text(browser.GetPage("ADM_Upload.aspx")))
     End Sub
 
+    <Fact>
+    Public Sub DeleteCheckKeepsTheLastSecretAdministratorOfTheDeletedUsersOrganization()
+        Dim rows As New List(Of Dictionary(Of String, String)) From {
+            New Dictionary(Of String, String) From {{"sOrgaID", "demo"}, {"sSyainNo", "admin"}, {"iCompetence", "3"}}}
+        Dim errMSG As String = "", errCsv As String = ""
+        Dim check As DataCheck_base = MasterCheckSupport.Check("ADM", "0", "seisaku")
+
+        ' the production side keeping other organizations' users, which the shipped settings leave off
+        Dim settings As String = IO.Path.GetTempFileName()
+        IO.File.WriteAllText(settings, IO.File.ReadAllText(ConfigPath()).Replace("</BCPConfig>", "<MakeSide><ADMMente>ON</ADMMente></MakeSide></BCPConfig>"))
+        Dim passed As Boolean
+        Try
+            clsSettingXML.ini(settings)
+            passed = check.deleteDataCheck(rows, errMSG, errCsv, Nothing)
+        Finally
+            clsSettingXML.ini(ConfigPath())
+            IO.File.Delete(settings)
+        End Try
+
+        Assert.False(passed)
+        Assert.Contains("%DataCheck_Msg_Err011%", errMSG)
+    End Sub
+
     Private Shared Function CheckMessage(ParamArray values As String()) As String
         Dim connection As clsDBConnection = OpenDatabase()
         clsLog.init("ADM_Register.aspx") ' the page that calls the check; its name tells the check (NotLoginRestriction) no import runs

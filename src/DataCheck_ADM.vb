@@ -778,8 +778,6 @@ Public Class DataCheck_ADM
                 If registerCompCount < 1 Then
                     '秘密管理者が１人以下の場合
                     RectiefilelList.AddRange(RigReList)
-                Else
-                    dbList.AddRange(RigReList)
                 End If
 
                 ErrCsv = clsAboutCSV.ListDictionary2ExportCSV(RectiefilelList, clsSettingXML._dcXMLValue(ConfigKeys.SEPARATE_STR))

@@ -138,6 +138,19 @@ Public Class UsersTests
         Assert.Contains("%DataCheck_Msg_Err011%", errMSG)
     End Sub
 
+    <Fact>
+    Public Sub DeleteCheckLeavesEveryRefusedRowOutOfTheDelete()
+        ' seisaku deleting himself (a secret administrator) and a user who is not there: neither row is left to delete
+        Dim rows As New List(Of Dictionary(Of String, String)) From {
+            New Dictionary(Of String, String) From {{"sOrgaID", "0"}, {"sSyainNo", "seisaku"}, {"iCompetence", "3"}},
+            New Dictionary(Of String, String) From {{"sOrgaID", "0"}, {"sSyainNo", "nobody"}, {"iCompetence", "0"}}}
+        Dim errMSG As String = "", errCsv As String = ""
+
+        Assert.False(MasterCheckSupport.Check("ADM", "0", "seisaku").deleteDataCheck(rows, errMSG, errCsv, Nothing))
+        Assert.Contains("%DataCheck_Msg_Err014%", errMSG)
+        Assert.Empty(rows)
+    End Sub
+
     Private Shared Function CheckMessage(ParamArray values As String()) As String
         Dim connection As clsDBConnection = OpenDatabase()
         clsLog.init("ADM_Register.aspx") ' the page that calls the check; its name tells the check (NotLoginRestriction) no import runs

@@ -86,16 +86,7 @@ Public Class ChangePasswordTests
         Dim message As String = ""
 
         ' the rules apply where the agency mode is off; the shipped settings run it, and there any password passes
-        Dim settings As String = Path.GetTempFileName()
-        File.WriteAllText(settings, File.ReadAllText(ConfigPath()).Replace("<DratatiaAgency>ON<", "<DratatiaAgency>OFF<"))
-        Dim passed As Boolean
-        Try
-            clsSettingXML.ini(settings)
-            passed = clsCommon.isPasswordStrength(password, organization, user, message)
-        Finally
-            clsSettingXML.ini(ConfigPath())
-            File.Delete(settings)
-        End Try
+        Dim passed As Boolean = OnChangedSettings("<DratatiaAgency>ON<", "<DratatiaAgency>OFF<", Function() clsCommon.isPasswordStrength(password, organization, user, message))
 
         Assert.Equal(expected, message)
         Assert.Equal(expected = "", passed)

@@ -31,6 +31,19 @@ Public Module MasterCheckSupport
         Return dc
     End Function
 
+    ''' <summary>The step's result on a copy of the program's settings with one text replaced; the program's settings are loaded again after it.</summary>
+    Public Function OnChangedSettings(Of T)(oldText As String, newText As String, [step] As Func(Of T)) As T
+        Dim settings As String = Path.GetTempFileName()
+        File.WriteAllText(settings, File.ReadAllText(ConfigPath()).Replace(oldText, newText))
+        Try
+            BizCardWEB.clsSettingXML.ini(settings)
+            Return [step]()
+        Finally
+            BizCardWEB.clsSettingXML.ini(ConfigPath())
+            File.Delete(settings)
+        End Try
+    End Function
+
     ''' <summary>Opens the edit page with its fields, then posts the register page with the page's token.</summary>
     Public Function EditAndRegister(browser As WebClient, editPage As String, editFields As String(), registerPage As String, ParamArray fields As String()) As String
         Dim edit As String = WebClient.Text(browser.Post(editPage, editFields))

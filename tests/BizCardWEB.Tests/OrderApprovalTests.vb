@@ -93,19 +93,10 @@ Public Class OrderApprovalTests
     <Fact>
     Public Sub AgencyApproverConditionKeepsEachCardWithItsOwner()
         ' with the agency approver condition (Dratatia.DratatiaAgency 1), boss02 of group K2 also gets a K1 card naming him approver, once
-        Dim settings As String = IO.Path.GetTempFileName()
-        IO.File.WriteAllText(settings, IO.File.ReadAllText(ConfigPath()).Replace("<DratatiaAgency>ON<", "<DratatiaAgency>1<"))
         Dim check As New DataCheck_MSD()
         check.Proc_init(New Dictionary(Of String, String) From {{"sOrgaID", "hanbai"}, {"sSyainNo", "boss02"}, {"iCompetence", "1"}, {"sKanriID", "K2"}},
                         New Dictionary(Of String, String) From {{"sOrgaID", "hanbai"}, {"iGaikinFlg", "0"}}, New Dictionary(Of String, String))
-        Dim where As String
-        Try
-            clsSettingXML.ini(settings)
-            where = check.admWhere(Nothing)
-        Finally
-            clsSettingXML.ini(ConfigPath())
-            IO.File.Delete(settings)
-        End Try
+        Dim where As String = OnChangedSettings("<DratatiaAgency>ON<", "<DratatiaAgency>1<", Function() check.admWhere(Nothing))
         Dim connection As clsDBConnection = OpenDatabase()
         Dim table As New Data.DataTable()
         table.Columns.Add("n")

@@ -123,16 +123,8 @@ Public Class UsersTests
         Dim check As DataCheck_base = MasterCheckSupport.Check("ADM", "0", "seisaku")
 
         ' the production side keeping other organizations' users, which the shipped settings leave off
-        Dim settings As String = IO.Path.GetTempFileName()
-        IO.File.WriteAllText(settings, IO.File.ReadAllText(ConfigPath()).Replace("</BCPConfig>", "<MakeSide><ADMMente>ON</ADMMente></MakeSide></BCPConfig>"))
-        Dim passed As Boolean
-        Try
-            clsSettingXML.ini(settings)
-            passed = check.deleteDataCheck(rows, errMSG, errCsv, Nothing)
-        Finally
-            clsSettingXML.ini(ConfigPath())
-            IO.File.Delete(settings)
-        End Try
+        Dim passed As Boolean = OnChangedSettings("</BCPConfig>", "<MakeSide><ADMMente>ON</ADMMente></MakeSide></BCPConfig>",
+                                                  Function() check.deleteDataCheck(rows, errMSG, errCsv, Nothing))
 
         Assert.False(passed)
         Assert.Contains("%DataCheck_Msg_Err011%", errMSG)
